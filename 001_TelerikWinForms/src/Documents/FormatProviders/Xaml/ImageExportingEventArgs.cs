@@ -1,0 +1,20 @@
+using System;
+using Telerik.WinForms.Documents.Model;
+
+namespace Telerik.WinForms.Documents.FormatProviders.Xaml
+{
+	public class ImageExportingEventArgs : EventArgs
+	{
+		public ImageInline Image { get; private set; }
+
+		/// <summary>
+		/// Only the exporter can read the XAML a handler supplies for the image.
+		/// </summary>
+		public string XamlContent { internal get; set; }
+
+		public ImageExportingEventArgs(ImageInline image)
+		{
+			this.Image = image;
+		}
+	}
+}

@@ -1,0 +1,32 @@
+using System;
+
+namespace Telerik.WinForms.Documents.Model.Styles
+{
+    /// <summary>
+    /// Describes how a property value affects the layouting system.
+    /// </summary>
+    [Flags]
+    public enum StylePropertyOptions
+    {
+        /// <summary>
+        /// Flag values; AffectsLayout equals 0x03, which covers both arrange and measure.
+        /// </summary>
+        None = 0,
+
+        /// <summary>
+        /// A change of the measured property will make item arrangement invalid.
+        /// </summary>
+        AffectsArrange = 0x01,
+
+        /// <summary>
+        /// A change of the measured property will make item measurement invalid.
+        /// </summary>
+        AffectsMeasure = 0x02,
+
+        /// <summary>
+        /// A change of the measured property will affect the item layout.
+        /// </summary>
+        AffectsLayout = AffectsArrange | AffectsMeasure,
+
+    }
+}

@@ -1,0 +1,12 @@
+namespace Telerik.WinControls.RichTextEditor.UI
+{
+    /// <summary>
+    /// Empty panel base. All behavior is inherited from FrameworkElement.
+    /// </summary>
+    public class Panel : FrameworkElement
+    {
+        public Panel()
+        { 
+        }
+    }
+}

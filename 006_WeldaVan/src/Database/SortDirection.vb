@@ -1,0 +1,10 @@
+Namespace Database
+<Serializable()>
+Public Enum SortDirection
+	''' <summary>
+	''' Descending is 2; 0 is not a member.
+	''' </summary>
+	Accending = 1
+	Descending
+End Enum
+End Namespace

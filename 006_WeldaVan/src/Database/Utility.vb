@@ -1,0 +1,86 @@
+#Region "Imports"
+Imports System.ServiceModel
+
+Imports WeldaVan.BraberexHostedManagementService
+Imports WeldaVan.BraberexClientService
+#End Region
+
+Namespace Database
+Public Class Utility
+
+    Public Shared Function GetConnectionString(ByVal profileId As Integer, ByVal publisher As String, ByVal userId As String, ByVal password As String, ByVal connectionType As String) As String
+        Dim scenario As WeldaVan.Configuration.InstallationScenario = WeldaVan.Configuration.InstallationShared.GetInstallationScenario()
+        ' The hosted path makes one call with no retry.
+        If scenario = WeldaVan.Configuration.InstallationScenario.BraberexHostedCloud Then
+            Dim props As IProfiles = Nothing
+            props = CreateHostedManagementService()
+            Dim connectionString As String = props.GetConnectionString(CStr(profileId), publisher, True, True, connectionType)
+            Dim credentials As String
+            Dim IdAndPassword As String
+            ' Trim of Nothing returns "", so a missing or blank user id drops the credentials. For
+            ' example, user id sa with password x gives "UID=sa;PWD=x;".
+            If Not (Trim(userId) = "") Then
+                IdAndPassword = "UID=" + userId + ";PWD=" + password + ";"
+            Else
+                IdAndPassword = ""
+            End If
+            credentials = connectionString.Replace("{CREDENTIALS}", IdAndPassword)
+            Return credentials
+        Else
+            Dim result As String = Nothing
+            ' Up to 10 attempts. The service is started only when its status is Stopped.
+            For retry = 1 To 10
+                Try
+                    Dim profileHandler As IProfileHandler = Nothing
+                    profileHandler = CreateProfileClient()
+                    result = profileHandler.GetConnectionString(profileId, publisher, userId, password, connectionType)
+                    Exit For
+                Catch ex As Exception
+                    Dim sc As New System.ServiceProcess.ServiceController("Braberex Client Service")
+                    If sc.Status = ServiceProcess.ServiceControllerStatus.Stopped Then
+                        sc.Start()
+                        Try
+                            ' A 30 s start timeout is ignored, and the next attempt shows whether
+                            ' the service is reachable.
+                            sc.WaitForStatus(ServiceProcess.ServiceControllerStatus.Running, New TimeSpan(0, 0, 30))
+                        Catch
+                            'Silently Ignore
+                        End Try
+                    End If
+                    ' Waits 10 s after the first failure, rising to 100 s after the tenth, 550 s
+                    ' in all before the last exception is rethrown.
+                    System.Threading.Thread.Sleep(1000 * retry * 10)
+                    If retry = 10 Then
+                        Throw
+                    End If
+                End Try
+            Next
+            Return result
+        End If
+    End Function
+
+    ''' <summary>
+    ''' The factory is returned through ByRef so the caller can close it. The parameterless overload
+    ''' discards it.
+    ''' </summary>
+    Public Shared Function CreateProfileClient(ByRef factory As ChannelFactory(Of IProfileHandler)) As IProfileHandler
+        Dim binding As New NetNamedPipeBinding()
+        binding.Security.Mode = NetNamedPipeSecurityMode.None
+        factory = New ChannelFactory(Of IProfileHandler)(binding, New EndpointAddress("net.pipe://WeldaVan/ClientProfileHandler"))
+        Return factory.CreateChannel()
+
+    End Function
+
+    Public Shared Function CreateProfileClient() As IProfileHandler
+        Dim factory As ChannelFactory(Of IProfileHandler) = Nothing
+        Return CreateProfileClient(factory)
+    End Function
+
+
+    Friend Shared Function CreateHostedManagementService() As BraberexHostedManagementService.IProfiles
+        Dim channelFactory As New ChannelFactory(Of BraberexHostedManagementService.IProfiles)(New BasicHttpsBinding(), New EndpointAddress("https://ws." + WeldaVan.Configuration.InstallationShared.Get365Domain() + "/BraberexManagementService.Controller.svc"))
+        Return channelFactory.CreateChannel()
+    End Function
+
+End Class
+End Namespace

@@ -1,0 +1,586 @@
+Imports System.Runtime.InteropServices
+Imports WeldaVan.XmlApi.Enumerations
+
+Namespace XmlApi
+
+''' <summary>
+''' COM wrapper over the list of quote lines. It adds currency and quantity formatting to the shared
+''' list members.
+''' </summary>
+<ComClass(QuoteLineList.ClassId, QuoteLineList.InterfaceId, QuoteLineList.EventsId)> _
+Public Class QuoteLineList
+    Inherits ListObject
+
+#Region "COM GUIDs"
+    ''' <summary>
+    ''' These GUIDs identify the class, its interface and its event interface to COM. Registered
+    ''' clients bind by them, so changing any one breaks existing callers until they are
+    ''' re-registered and rebuilt.
+    ''' </summary>
+    Public Const ClassId As String = "babb013f-8f92-4ac1-8b3d-f9ac93270ab9"
+    Public Const InterfaceId As String = "4d3f3080-19f7-447f-a616-c3750eb550ff"
+    Public Const EventsId As String = "3aeccb4c-1d46-4829-8df4-50ab326dd6a6"
+#End Region
+
+    ''' <summary>
+    ''' COM creation needs a public parameterless constructor. Every object created this way shares
+    ''' App.SharedInstance.
+    ''' </summary>
+    Public Sub New()
+
+        Me.New(App.SharedInstance)
+
+    End Sub
+
+    ''' <summary>
+    ''' .NET callers can pass their own App, so the data object comes from that App's ObjectFactory.
+    ''' </summary>
+    Public Sub New(appObject As App)
+
+        MyBase.New(appObject)
+
+    End Sub
+
+    ''' <summary>
+    ''' Supplies the data object that the forwarded calls go to. Each wrapper chooses its own
+    ''' factory method.
+    ''' </summary>
+    Protected Overrides Function GetNewInternalObject() As Object
+
+        Return AppObject.ObjectFactory.GetQuoteLineList()
+
+    End Function
+
+    ''' <summary>
+    ''' DispIds are fixed so late-bound clients keep reaching the same member. Renumbering or
+    ''' reusing one sends existing calls to a different member. Here GetItemQuantity holds 1 and the
+    ''' currency members 2 and 3, ahead of the inherited members.
+    ''' </summary>
+    <DispId(2)> _
+    Public Function GetItemCurrency(row As Integer, column As String, _
+                                    currencycode As String, _
+                                    formatstyle As CurrencyFormatStyle, _
+                                    roundingstyle As RoundingStyle, _
+                                    includesymbol As Boolean) As String
+
+        Return GetInternalObject().GetItemCurrency(row, column, currencycode, formatstyle, roundingstyle, includesymbol)
+
+    End Function
+
+    <DispId(3)> _
+    Public Function GetItemCurrencyMask(row As Integer, column As String, _
+                                        currencycode As String, _
+                                        formatstyle As CurrencyFormatStyle, _
+                                        includesymbol As Boolean) As String
+
+        Return GetInternalObject().GetItemCurrencyMask(row, column, currencycode, formatstyle, includesymbol)
+
+    End Function
+
+    <DispId(1)> _
+    Public Function GetItemQuantity(row As Integer, column As String, _
+                                    formatstyle As QuantityFormatStyle, _
+                                    roundingstyle As RoundingStyle) As String
+
+        Return GetInternalObject().GetItemQuantity(row, column, formatstyle, roundingstyle)
+
+    End Function
+
+    ''' <summary>
+    ''' This override only forwards to the base. It exists to place the member on this class's COM
+    ''' interface under its own DispId. The same holds for every member below that just calls
+    ''' MyBase.
+    ''' </summary>
+    <DispId(17)> _
+    Public Overrides Function ClearData() As Integer
+
+        Return MyBase.ClearData()
+
+    End Function
+
+    <DispId(15)> _
+    Public Overrides Function GetItem(row As Integer, column As String) As String
+
+        Return MyBase.GetItem(row, column)
+
+    End Function
+
+    <DispId(19)> _
+    Public Overrides Function GetItemDateTime(row As Integer, column As String) As DateTime
+
+        Return MyBase.GetItemDateTime(row, column)
+
+    End Function
+
+    <DispId(20)> _
+    Public Overrides Function GetItemFormatted(row As Integer, column As String) As String
+
+        Return MyBase.GetItemFormatted(row, column)
+
+    End Function
+
+    <DispId(18)> _
+    Public Overrides Function GetItemNumber(row As Integer, column As String) As Double
+
+        Return MyBase.GetItemNumber(row, column)
+
+    End Function
+
+    <DispId(22)> _
+    Public Overrides Function GetItemUrlEnc(row As Integer, column As String) As String
+
+        Return MyBase.GetItemUrlEnc(row, column)
+
+    End Function
+
+    <DispId(12)> _
+    Public Overrides Function GetXml() As String
+
+        Return MyBase.GetXml()
+
+    End Function
+
+    <DispId(13)> _
+    Public Overrides Function GetXmlDtd() As String
+
+        Return MyBase.GetXmlDtd()
+
+    End Function
+
+    <DispId(14)> _
+    Public Overrides Function RowCount() As Integer
+
+        Return MyBase.RowCount()
+
+    End Function
+
+    <DispId(16)> _
+    Public Overrides Function SetSourceXml(xml As String) As Integer
+
+        Return MyBase.SetSourceXml(xml)
+
+    End Function
+
+    <DispId(23)> _
+    Public Overrides Function SaveAs(filename As String, savetype As Integer, includecolumnheaders As Boolean) As Integer
+
+        Return MyBase.SaveAs(filename, savetype, includecolumnheaders)
+
+    End Function
+
+    ''' <summary>
+    ''' Hidden from COM so it does not appear on the class interface. .NET callers still reach the
+    ''' base Dispose through it.
+    ''' </summary>
+    <ComVisible(False)> _
+    Public Overloads Sub Dispose()
+
+        MyBase.Dispose()
+
+    End Sub
+
+    <DispId(5)> _
+    Public Overrides Function AddSelectCriteria(field As String, value As String, matchtype As Integer) As Integer
+
+        Return MyBase.AddSelectCriteria(field, value, matchtype)
+
+    End Function
+
+    <DispId(6)> _
+    Public Overrides Function AddSelectCriteriaSql(sql As String) As Integer
+
+        Return MyBase.AddSelectCriteriaSql(sql)
+
+    End Function
+
+    <DispId(7)> _
+    Public Overrides Function ClearSelectCriteria() As Integer
+
+        Return MyBase.ClearSelectCriteria()
+
+    End Function
+
+    <DispId(8)> _
+    Public Overrides Function GetSqlSelect() As String
+
+        Return MyBase.GetSqlSelect()
+
+    End Function
+
+    <DispId(4)> _
+    Public Overrides Function Retrieve() As Integer
+
+        Return MyBase.Retrieve()
+
+    End Function
+
+    <DispId(10)> _
+    Public Overrides Function GetFilter() As String
+
+        Return MyBase.GetFilter()
+
+    End Function
+
+    <DispId(11)> _
+    Public Overrides Function SetFilter(filter As String) As Integer
+
+        Return MyBase.SetFilter(filter)
+
+    End Function
+
+    <DispId(9)> _
+    Public Overrides Function SetSqlSelect(sql As String) As Integer
+
+        Return MyBase.SetSqlSelect(sql)
+
+    End Function
+
+End Class
+
+''' <summary>
+''' COM wrapper over the extra data of a single quote line. Callers load it by line id, edit it with
+''' the SetItem members, then call Save.
+''' </summary>
+<ComClass(QuoteLineXtra.ClassId, QuoteLineXtra.InterfaceId, QuoteLineXtra.EventsId)> _
+Public Class QuoteLineXtra
+    Inherits XtraObject
+
+#Region "COM GUIDs"
+    Public Const ClassId As String = "094eb690-8bb8-4ca3-b649-4879b49d4067"
+    Public Const InterfaceId As String = "59c05788-53f0-457d-ab57-5a3c7b79edbd"
+    Public Const EventsId As String = "e3e5741b-116a-49d0-aca1-d3bda7350da7"
+#End Region
+
+    Public Sub New()
+
+        Me.New(App.SharedInstance)
+
+    End Sub
+
+    Public Sub New(appObject As App)
+
+        MyBase.New(appObject)
+
+    End Sub
+
+    Protected Overrides Function GetNewInternalObject() As Object
+
+        Return AppObject.ObjectFactory.GetQuoteLineXtra()
+
+    End Function
+
+    <DispId(13)> _
+    Public Overrides Function ClearData() As Integer
+
+        Return MyBase.ClearData()
+
+    End Function
+
+    <DispId(11)> _
+    Public Overrides Function GetItem(row As Integer, column As String) As String
+
+        Return MyBase.GetItem(row, column)
+
+    End Function
+
+    <DispId(15)> _
+    Public Overrides Function GetItemDateTime(row As Integer, column As String) As DateTime
+
+        Return MyBase.GetItemDateTime(row, column)
+
+    End Function
+
+    <DispId(16)> _
+    Public Overrides Function GetItemFormatted(row As Integer, column As String) As String
+
+        Return MyBase.GetItemFormatted(row, column)
+
+    End Function
+
+    <DispId(14)> _
+    Public Overrides Function GetItemNumber(row As Integer, column As String) As Double
+
+        Return MyBase.GetItemNumber(row, column)
+
+    End Function
+
+    <DispId(18)> _
+    Public Overrides Function GetItemUrlEnc(row As Integer, column As String) As String
+
+        Return MyBase.GetItemUrlEnc(row, column)
+
+    End Function
+
+    <DispId(8)> _
+    Public Overrides Function GetXml() As String
+
+        Return MyBase.GetXml()
+
+    End Function
+
+    <DispId(9)> _
+    Public Overrides Function GetXmlDtd() As String
+
+        Return MyBase.GetXmlDtd()
+
+    End Function
+
+    <DispId(10)> _
+    Public Overrides Function RowCount() As Integer
+
+        Return MyBase.RowCount()
+
+    End Function
+
+    <DispId(12)> _
+    Public Overrides Function SetSourceXml(xml As String) As Integer
+
+        Return MyBase.SetSourceXml(xml)
+
+    End Function
+
+    <DispId(19)> _
+    Public Overrides Function SaveAs(filename As String, savetype As Integer, includecolumnheaders As Boolean) As Integer
+
+        Return MyBase.SaveAs(filename, savetype, includecolumnheaders)
+
+    End Function
+
+    <ComVisible(False)> _
+    Public Overloads Sub Dispose()
+
+        MyBase.Dispose()
+
+    End Sub
+
+    <DispId(3)> _
+    Public Overrides Function Save(autocommit As Boolean) As Integer
+
+        Return MyBase.Save(autocommit)
+
+    End Function
+
+    <DispId(2)> _
+    Public Overrides Function SetItem(row As Integer, column As String, value As String) As Integer
+
+        Return MyBase.SetItem(row, column, value)
+
+    End Function
+
+    <DispId(6)> _
+    Public Overrides Function SetItemDateTime(row As Integer, column As String, value As DateTime) As Integer
+
+        Return MyBase.SetItemDateTime(row, column, value)
+
+    End Function
+
+    <DispId(5)> _
+    Public Overrides Function SetItemNumber(row As Integer, column As String, value As Double) As Integer
+
+        Return MyBase.SetItemNumber(row, column, value)
+
+    End Function
+
+    ''' <summary>
+    ''' COM clients load the extra data by line id through this overload.
+    ''' </summary>
+    <DispId(1)> _
+    Public Overloads Function Load(lineid As Integer) As Integer
+
+        Return GetInternalObject().Load(lineid)
+
+    End Function
+
+    ''' <summary>
+    ''' Kept off COM, so reusing DispId 1 does not clash with Load(Integer); COM clients see only
+    ''' the integer overload. The argument array goes to UpdateObject.LoadFromArray with
+    ''' Load(Integer) as the callback, so array-based and direct loading share one path.
+    ''' </summary>
+    <ComVisible(False), DispId(1)> _
+    Public Overloads Overrides Function Load(arguments As Object()) As Integer
+
+        Return UpdateObject.LoadFromArray(Of Integer)(arguments, New Func(Of Integer, Integer)(AddressOf Load))
+
+    End Function
+
+End Class
+
+''' <summary>
+''' COM wrapper over the list of quotes, with filtering and SQL selection criteria.
+''' </summary>
+<ComClass(QuoteList.ClassId, QuoteList.InterfaceId, QuoteList.EventsId)> _
+Public Class QuoteList
+    Inherits ListObject
+
+#Region "COM GUIDs"
+    Public Const ClassId As String = "e0ae4188-3b98-49e2-9316-ed3149718c2b"
+    Public Const InterfaceId As String = "eacf3e50-1cd1-4d3e-bbcf-5de2ca9d1dc6"
+    Public Const EventsId As String = "a76f5b3e-fa93-4995-a676-36715f6f2cea"
+#End Region
+
+    Public Sub New()
+
+        Me.New(App.SharedInstance)
+
+    End Sub
+
+    Public Sub New(appObject As App)
+
+        MyBase.New(appObject)
+
+    End Sub
+
+    Protected Overrides Function GetNewInternalObject() As Object
+
+        Return AppObject.ObjectFactory.GetQuoteList()
+
+    End Function
+
+    <DispId(14)> _
+    Public Overrides Function ClearData() As Integer
+
+        Return MyBase.ClearData()
+
+    End Function
+
+    <DispId(12)> _
+    Public Overrides Function GetItem(row As Integer, column As String) As String
+
+        Return MyBase.GetItem(row, column)
+
+    End Function
+
+    <DispId(16)> _
+    Public Overrides Function GetItemDateTime(row As Integer, column As String) As DateTime
+
+        Return MyBase.GetItemDateTime(row, column)
+
+    End Function
+
+    <DispId(17)> _
+    Public Overrides Function GetItemFormatted(row As Integer, column As String) As String
+
+        Return MyBase.GetItemFormatted(row, column)
+
+    End Function
+
+    <DispId(15)> _
+    Public Overrides Function GetItemNumber(row As Integer, column As String) As Double
+
+        Return MyBase.GetItemNumber(row, column)
+
+    End Function
+
+    <DispId(19)> _
+    Public Overrides Function GetItemUrlEnc(row As Integer, column As String) As String
+
+        Return MyBase.GetItemUrlEnc(row, column)
+
+    End Function
+
+    <DispId(9)> _
+    Public Overrides Function GetXml() As String
+
+        Return MyBase.GetXml()
+
+    End Function
+
+    <DispId(10)> _
+    Public Overrides Function GetXmlDtd() As String
+
+        Return MyBase.GetXmlDtd()
+
+    End Function
+
+    <DispId(11)> _
+    Public Overrides Function RowCount() As Integer
+
+        Return MyBase.RowCount()
+
+    End Function
+
+    <DispId(13)> _
+    Public Overrides Function SetSourceXml(xml As String) As Integer
+
+        Return MyBase.SetSourceXml(xml)
+
+    End Function
+
+    <DispId(20)> _
+    Public Overrides Function SaveAs(filename As String, savetype As Integer, includecolumnheaders As Boolean) As Integer
+
+        Return MyBase.SaveAs(filename, savetype, includecolumnheaders)
+
+    End Function
+
+    <ComVisible(False)> _
+    Public Overloads Sub Dispose()
+
+        MyBase.Dispose()
+
+    End Sub
+
+    ''' <summary>
+    ''' Unlike QuoteLineList, the criteria, filter and retrieve members here call the internal
+    ''' object directly instead of MyBase. Any work the base implementation of these members would
+    ''' do is therefore not run for QuoteList.
+    ''' </summary>
+    <DispId(2)> _
+    Public Overloads Overrides Function AddSelectCriteria(field As String, value As String, matchtype As Integer) As Integer
+
+        Return GetInternalObject().AddSelectCriteria(field, value, matchtype)
+
+    End Function
+
+    <DispId(3)> _
+    Public Overloads Overrides Function AddSelectCriteriaSql(sql As String) As Integer
+
+        Return GetInternalObject().AddSelectCriteriaSql(sql)
+
+    End Function
+
+    <DispId(4)> _
+    Public Overloads Overrides Function ClearSelectCriteria() As Integer
+
+        Return GetInternalObject().ClearSelectCriteria()
+
+    End Function
+
+    <DispId(5)> _
+    Public Overloads Overrides Function GetSqlSelect() As String
+
+        Return GetInternalObject().GetSqlSelect()
+
+    End Function
+
+    <DispId(1)> _
+    Public Overloads Overrides Function Retrieve() As Integer
+
+        Return GetInternalObject().Retrieve()
+
+    End Function
+
+    <DispId(7)> _
+    Public Overloads Overrides Function GetFilter() As String
+
+        Return GetInternalObject().GetFilter()
+
+    End Function
+
+    <DispId(8)> _
+    Public Overloads Overrides Function SetFilter(filter As String) As Integer
+
+        Return GetInternalObject().SetFilter(filter)
+
+    End Function
+
+    <DispId(6)> _
+    Public Overloads Overrides Function SetSqlSelect(sql As String) As Integer
+
+        Return GetInternalObject().SetSqlSelect(sql)
+
+    End Function
+
+End Class
+
+End Namespace

@@ -1,0 +1,13 @@
+Namespace Common
+
+
+''' <summary>
+''' NotSet is 0, the value an unassigned field of this type holds.
+''' </summary>
+Public Enum DivisionImportLedger
+	NotSet = 0
+	Sales = 1
+	Purchase = 2
+End Enum
+
+End Namespace

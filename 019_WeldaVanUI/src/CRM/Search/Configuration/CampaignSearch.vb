@@ -1,0 +1,44 @@
+Namespace CRM.Search.Configuration
+''' <summary>
+''' Search settings for campaigns. Each override returns a fixed name or path, and a new list object
+''' on every call.
+''' </summary>
+Public Class CampaignSearch
+    Inherits SearchBase
+
+    ''' <summary>
+    ''' Shared so callers can compare types without an instance. GetObjectType returns the same
+    ''' value.
+    ''' </summary>
+    Public Shared ReadOnly ObjectType As String = "campaign"
+
+    Public Sub New()
+        MyBase.New(App.SharedInstance)
+    End Sub
+
+    Public Overrides Function GetCrmClientSelectName() As String
+        Return "w_response_select_campaign"
+    End Function
+
+    Public Overrides Function GetCrmClientSheetName() As String
+        Return "w_sheet_list_campaign"
+    End Function
+
+    Public Overrides Function GetMainImage() As String
+        Return "system:Icons\Objects\Campaign\Campaign.png"
+    End Function
+
+    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+        Return New XmlApi.CampaignList(AppObject)
+    End Function
+
+    Public Overrides Function GetObjectType() As String
+        Return ObjectType
+    End Function
+
+    Public Overrides Function GetTitleText() As String
+        Return "Campaign Search"
+    End Function
+
+End Class
+End Namespace

@@ -1,0 +1,178 @@
+Imports System.ComponentModel
+
+Namespace Forms
+    ''' <summary>
+    ''' Button whose click scripts can cancel before Click runs. It can be hidden either by Visible
+    ''' or by the customisation layer.
+    ''' </summary>
+    <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
+    Public Class Button
+        Inherits System.Windows.Forms.Button
+        Implements IControl
+
+        ''' <summary>
+        ''' Created with the field, so click forwarding is in place for every instance.
+        ''' </summary>
+        Private _eventHandler As PsControlEventHandler = New PsControlEventHandler(Me)
+        Private _customisationVisible As Boolean = True
+        ''' <summary>
+        ''' Requested visibility. It is False until SetVisibleCore is first called.
+        ''' </summary>
+        Private _visible As Boolean
+
+#Region "Click events"
+#Region "Click before event"
+
+        Public Event ClickedBefore As CancelEventHandler
+        ''' <exclude />
+        Protected Overloads Overrides Sub OnClick(ByVal e As System.EventArgs)
+            Dim args As New CancelEventArgs()
+            OnClickBefore(args)
+            ' On cancel the method returns early: Click handlers and ClickedAfter are both
+            ' skipped.
+            If args.Cancel Then Return Else MyBase.OnClick(e)
+            ' Raised only after the base Click handlers have finished, with EventArgs.Empty.
+            OnClickAfter(EventArgs.Empty)
+        End Sub
+        ''' <exclude />
+        Protected Overridable Overloads Sub OnClickBefore(ByVal e As CancelEventArgs)
+            RaiseEvent ClickedBefore(Me, e)
+        End Sub
+
+#End Region
+#Region "Click after event"
+
+        Public Event ClickedAfter As EventHandler
+        ''' <exclude />
+        Protected Overridable Overloads Sub OnClickAfter(ByVal e As System.EventArgs)
+            RaiseEvent ClickedAfter(Me, e)
+        End Sub
+
+#End Region
+#End Region
+
+#Region "Visible property"
+
+        ''' <summary>
+        ''' <p>This method overloads the SetVisibleCore method
+        ''' and makes a call to the base class with the visibility
+        ''' combined with the customisation visibility.</p>
+        ''' </summary>
+        ''' <param name="value">
+        ''' A VBoolean specifying the visibility of the
+        ''' component.
+        ''' </param>
+        ''' <remarks>
+        ''' This code is called after the Visible property has been set.
+        ''' The property stores the value and this method is then called to perform 
+        ''' any other actions required to fully set the new visibility of the
+        ''' component. 
+        ''' </remarks>
+        ''' <exclude />
+        Protected Overloads Overrides Sub SetVisibleCore( _
+            ByVal value As Boolean)
+
+            _visible = value
+
+            ' Hidden if either flag is False. Visible = True with customisation False gives a
+            ' hidden button.
+            MyBase.SetVisibleCore(_visible And _customisationVisible)
+
+        End Sub
+
+        ''' <summary>
+        ''' <p>Sets the visibility of the component by the 
+        ''' Customisation layer.</p>
+        ''' </summary>
+        ''' <param name="value">
+        ''' A VBoolean specifying the visibility of the
+        ''' component.
+        ''' </param>
+        ''' <threadsafety static="true" instance="false" />
+        ''' <remarks>
+        ''' <p>Setting the visibility of the component by the
+        ''' customisation layer stores the value locally and then
+        ''' sets the visibility based on both this value and the
+        ''' value set using the Visible property. This enables
+        ''' the control to be hidden either programatically or 
+        ''' via the customisation layer.</p>
+        ''' </remarks>
+        Sub SetCustomisationVisible(ByVal value As Boolean) Implements IControl.SetCustomisationVisible
+
+            Dim _currentSetting As Boolean = _visible
+            _customisationVisible = value
+            ' Pushes the stored request through again so the changed customisation flag applies
+            ' immediately; the request stays as it was.
+            SetVisibleCore(_visible)
+            _visible = _currentSetting
+
+        End Sub
+
+        ''' <summary>
+        ''' <p>Gets the customisation visibility within a
+        ''' Boolean value.</p>
+        ''' </summary>
+        ''' <returns>
+        '''A VBoolean specifying the customisation visibilty.
+        '''</returns>
+        ''' <threadsafety static="true" instance="false" />
+        ''' <remarks>
+        ''' <p>See also SetCustomisationVisible.</p>
+        ''' </remarks>
+        ''' <seealso cref="WeldaVan.UI.Forms.PsListView.SetCustomisationVisible">
+        ''' PsListView.SetCustomisationVisible Method</seealso>
+        Function GetCustomisationVisible() As Boolean Implements IControl.GetCustomisationVisible
+
+            Return _customisationVisible
+
+        End Function
+
+#End Region
+
+        Public ReadOnly Property PsControlEventHandler() As PsControlEventHandler
+
+            Get
+                Return _eventHandler
+            End Get
+
+        End Property
+
+        Public Property CompatibilityName() As String
+
+        Public Property FullName() As String
+            Get
+                ' Computed once from the parent chain and cached, so moving the button to another
+                ' parent keeps the old name.
+                If String.IsNullOrEmpty(_fullName) Then
+                    _fullName = PsControlEventHandler.GenerateFullName(Me)
+                End If
+
+                Return _fullName
+            End Get
+            Set(ByVal value As String)
+                _fullName = value
+            End Set
+        End Property
+        Dim _fullName As String
+
+        Public Sub HandleGeneralEventFeedback() Implements IControl.HandleGeneralEventFeedback
+
+            Dim value As String = PsControlEventHandler.EventMessage.GetDataValueString(String.Concat(FullName, ".text"))
+            ' Blank or identical values are ignored, so a script cannot set an empty caption.
+            If (Me.Text <> value And Trim(value) <> "") Then
+                Me.Text = value
+            End If
+
+        End Sub
+
+        Public Sub PopulateEventDetails() Implements IControl.PopulateEventDetails
+
+            With PsControlEventHandler.EventMessage
+                ' Same ".text" key that HandleGeneralEventFeedback reads.
+                .SetDataString(String.Concat(FullName, ".text"), Me.Text)
+            End With
+
+        End Sub
+
+    End Class
+End Namespace

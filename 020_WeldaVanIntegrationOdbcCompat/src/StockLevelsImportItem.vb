@@ -1,0 +1,29 @@
+Imports WeldaVan.Import
+Imports WeldaVanFramework.CRM.Integration
+Imports WeldaVanFramework.Database
+
+Public Class StockLevelsImportItem
+    Inherits ImportItem
+
+    Public Sub New()
+        SourceConnectionModule = ConnectionModule.MainAccountsAbra
+    End Sub
+
+    Public Overrides Function GetTitle() As String
+        Return "Stock Levels"
+    End Function
+
+    Public Overrides Function GetNewSourceReport() As Report
+        Dim reportName As String = "import_odbc_stockbywarehouse"
+        Try
+            Return New Report(OperatingCompany & "_" & reportName, LibraryList.ImportReportsViaOdbc)
+        Catch ex As Sybase.DataWindow.MethodFailureException
+            Return New Report(reportName, LibraryList.ImportReportsViaOdbc)
+        End Try
+    End Function
+
+    Public Overrides Function GetNewTargetReport() As Report
+        Return New Report("d_import_stockbywarehouse_prospect", LibraryList.CRM, "Stock Levels")
+    End Function
+
+End Class

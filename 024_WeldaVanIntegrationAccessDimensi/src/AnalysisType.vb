@@ -1,0 +1,8 @@
+Imports System.ComponentModel
+
+Public Enum AnalysisType
+    <Description("S")>
+    Sales
+    <Description("B")>
+    Purchase
+End Enum

@@ -1,0 +1,37 @@
+Imports WeldaVan.Database
+Imports WeldaVan.DataWindow
+Imports WeldaVan.Import
+
+
+''' <summary>
+''' Syncs price matrix wod detail rows with the default settings.
+''' </summary>
+Public Class PriceMatrixWodDetImportItem
+    Inherits AccessImportItem
+
+    Public Sub New(appObject As App, ao_connectionModule As ConnectionModule)
+
+        MyBase.New(appObject, ao_connectionModule)
+
+        Me.PerformCataloguePriorityChecks = False
+
+    End Sub
+    Public Overrides Function GetNewSourceReport() As WeldaVan.DataWindow.DataStore
+
+        Return New DataStore("d_accimp_dimensions_stkpricematrixwoddet_source",
+                                 AccessFunctions.GetLibraryLocation(), Me.AppObject)
+
+    End Function
+
+    Public Overrides Function GetNewTargetReport() As WeldaVan.DataWindow.DataStore
+
+        Return New DataStore("d_accimp_dimensions_stkpricematrixwoddet_target",
+                                 AccessFunctions.GetLibraryLocation(), Me.AppObject)
+
+    End Function
+
+    Public Overrides Function GetTitle() As String
+        Return "Price Matrix Wod Det"
+    End Function
+
+End Class

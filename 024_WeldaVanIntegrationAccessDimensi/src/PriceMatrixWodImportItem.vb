@@ -1,0 +1,37 @@
+Imports WeldaVan.Database
+Imports WeldaVan.DataWindow
+Imports WeldaVan.Import
+
+
+''' <summary>
+''' Syncs price matrix wod rows with the default settings.
+''' </summary>
+Public Class PriceMatrixWodImportItem
+    Inherits AccessImportItem
+
+    Public Sub New(appObject As App, ao_connectionModule As ConnectionModule)
+
+        MyBase.New(appObject, ao_connectionModule)
+
+        Me.PerformCataloguePriorityChecks = False
+
+    End Sub
+    Public Overrides Function GetNewSourceReport() As WeldaVan.DataWindow.DataStore
+
+        Return New DataStore("d_accimp_dimensions_stkpricematrixwod_source",
+                                 AccessFunctions.GetLibraryLocation(), Me.AppObject)
+
+    End Function
+
+    Public Overrides Function GetNewTargetReport() As WeldaVan.DataWindow.DataStore
+
+        Return New DataStore("d_accimp_dimensions_stkpricematrixwod_target",
+                                 AccessFunctions.GetLibraryLocation(), Me.AppObject)
+
+    End Function
+
+    Public Overrides Function GetTitle() As String
+        Return "Price Matrix Wod"
+    End Function
+
+End Class

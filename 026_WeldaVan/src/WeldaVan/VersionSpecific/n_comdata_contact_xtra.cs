@@ -1,0 +1,25 @@
+namespace WeldaVan.VersionSpecific {
+/// <summary>
+/// Wrapper over the runtime extra-fields object for a contact.
+/// </summary>
+[System.Diagnostics.DebuggerStepThrough()]public class n_comdata_contact_xtra : n_comdataobj_detail {
+public n_comdata_contact_xtra() {
+c__dotnetxmlapi.InitAssembly();
+// The flag is true only when this exact class is built.
+__nvo__ = (c__n_comdata_contact_xtra)((Sybase.PowerBuilder.PBSessionBase)Sybase.PowerBuilder.Win.PBSession.CurrentSession).CreateInstance(typeof(c__n_comdata_contact_xtra), GetType().Name == "n_comdata_contact_xtra");
+c__dotnetxmlapi.RestoreOldSession();
+}
+
+internal n_comdata_contact_xtra(c__n_comdata_contact_xtra nvo) {
+this.__nvo__ = nvo;
+}
+
+public virtual int load(int id) {
+// Switch into the owning session before the call, then restore it.
+c__dotnetxmlapi.InitSession(__nvo__.Session);
+int ls_return;
+Sybase.PowerBuilder.PBLong __arg_id = new Sybase.PowerBuilder.PBLong(id);
+ls_return = (int)((c__n_comdata_contact_xtra)this.__nvo__).load(__arg_id);
+c__dotnetxmlapi.RestoreOldSession();
+return ls_return;
+}}}

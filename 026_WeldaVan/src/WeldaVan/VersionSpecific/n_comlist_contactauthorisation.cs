@@ -1,0 +1,29 @@
+using Sybase.PowerBuilder;
+using Sybase.PowerBuilder.Win;
+
+namespace WeldaVan.VersionSpecific
+{
+    /// <summary>
+    /// A list of contact authorisations; it adds nothing to n_comdataobj_list.
+    /// </summary>
+    [System.Diagnostics.DebuggerStepThrough]
+    public class n_comlist_contactauthorisation : n_comdataobj_list
+    {
+
+        public n_comlist_contactauthorisation()
+        {
+            c__dotnetxmlapi.InitAssembly();
+            this.__nvo__ = 
+                (c__n_comlist_contactauthorisation)((PBSession)PBSession.CurrentSession).
+                CreateInstance(typeof(c__n_comlist_contactauthorisation),  GetType().Name == "n_comlist_contactauthorisation");
+            c__dotnetxmlapi.RestoreOldSession();
+        }
+
+        internal n_comlist_contactauthorisation(c__n_comlist_contactauthorisation nvo)
+        {
+            this.__nvo__ = nvo;
+        }
+
+    } // end of n_comlist_contactauthorisation
+
+}

@@ -1,0 +1,29 @@
+using Sybase.PowerBuilder;
+using Sybase.PowerBuilder.Win;
+
+namespace WeldaVan.VersionSpecific
+{
+    /// <summary>
+    /// A list of delivery locations; it adds nothing to n_comdataobj_list.
+    /// </summary>
+    [System.Diagnostics.DebuggerStepThrough]
+    public class n_comlist_deliverylocations : n_comdataobj_list
+    {
+
+        public n_comlist_deliverylocations()
+        {
+            c__dotnetxmlapi.InitAssembly();
+            this.__nvo__ = 
+                (c__n_comlist_deliverylocations)((PBSession)PBSession.CurrentSession).
+                CreateInstance(typeof(c__n_comlist_deliverylocations),  GetType().Name == "n_comlist_deliverylocations");
+            c__dotnetxmlapi.RestoreOldSession();
+        }
+
+        internal n_comlist_deliverylocations(c__n_comlist_deliverylocations nvo)
+        {
+            this.__nvo__ = nvo;
+        }
+
+    } // end of n_comlist_deliverylocations
+
+}

@@ -1,0 +1,69 @@
+Imports System.Net.NetworkInformation
+Imports System.ServiceModel
+Imports System.ServiceModel.Configuration
+Imports System.ServiceModel.Description
+Imports BraberexService.Profiles
+
+
+Public Class ProfileServiceWorker
+    Inherits ServiceWorker
+
+    Private _profileHandler As ProfileHandler
+    Private _host As ServiceHost
+
+    Public ReadOnly Property ProfileHandler As ProfileHandler
+        Get
+            Return _profileHandler
+        End Get
+    End Property
+
+    Public Sub New()
+        Interval = TimeSpan.FromHours(6)
+        _profileHandler = New ProfileHandler
+    End Sub
+
+    Protected Overrides Sub TaskSetup()
+        MyBase.TaskSetup()
+
+        AddHandler NetworkChange.NetworkAddressChanged, AddressOf NetworkAddressChanged
+
+        If Not WeldaVan.App.SharedInstance.GetInstallation.IsLiveEnvironment Then
+            Dim baseAddress As New Uri("http://localhost/braberexClientService/")
+            _host = New ServiceHost(_profileHandler, New Uri() {baseAddress})
+
+            _host.AddServiceEndpoint(GetType(IProfileHandler), New NetHttpBinding, "PS365ProfileHandler_http")
+            Dim smb As New ServiceMetadataBehavior
+            smb.HttpGetEnabled = True
+            _host.Description.Behaviors.Add(smb)
+        Else
+            _host = New ServiceHost(_profileHandler, New Uri() {})
+        End If
+
+        Dim npb As New NetNamedPipeBinding
+        npb.Security.Mode = NetNamedPipeSecurityMode.None
+        npb.HostNameComparisonMode = HostNameComparisonMode.Exact
+        _host.AddServiceEndpoint(GetType(IProfileHandler), npb, "net.pipe://WeldaVan/ClientProfileHandler")
+        _host.Description.Behaviors.OfType(Of ServiceDebugBehavior).First.IncludeExceptionDetailInFaults = True
+        _host.Open()
+
+        _profileHandler.ReloadProfilesFromWeb()
+    End Sub
+
+    Protected Overrides Sub TaskCleanup()
+        _host.Close()
+        RemoveHandler NetworkChange.NetworkAddressChanged, AddressOf NetworkAddressChanged
+
+        MyBase.TaskCleanup()
+    End Sub
+
+    Private Sub NetworkAddressChanged(sender As Object, e As EventArgs)
+        _profileHandler.NetworkAddressChanged()
+    End Sub
+
+    Protected Overrides Sub PerformTask()
+        _profileHandler.ReloadProfilesFromWeb()
+        _profileHandler.GetInsiderFeatures()
+    End Sub
+
+
+End Class
