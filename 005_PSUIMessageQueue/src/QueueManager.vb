@@ -56,6 +56,8 @@ Public Class QueueManager
                 io_postActionQueue.Enqueue(ao_uiEvent)
                 PostMessage(ao_uiEvent.Handle, 1024, 0, 0)
             End SyncLock
+        Catch ex As TypeLoadException
+            ' No user32 here (Mono off Windows): the request stays queued, no window is poked.
         Catch ex As Exception
             MessageBox.Show(ex.StackTrace, ex.Message)
         End Try
@@ -75,6 +77,8 @@ Public Class QueueManager
                 ' the lock on a new thread, so a handler that calls it returns without waiting.
                 SendMessage(ao_uiEvent.Handle, 1024, 0, 0)
             End SyncLock
+        Catch ex As TypeLoadException
+            ' No user32 here (Mono off Windows): the request stays queued, no window is poked.
         Catch ex As Exception
             MessageBox.Show(ex.StackTrace, ex.Message)
         End Try

@@ -455,6 +455,33 @@ Public Class App : Implements IDisposable
     End Function
 
     ''' <summary>
+    ''' Loads the version-specific API for the profile, then initialises this App object through it.
+    ''' </summary>
+    ''' <returns>An Enumerations.InitialiseResponses code: 1 on success, 0 when already connected.</returns>
+    <DispId(5)>
+    Public Function Initialise() As Integer
+        If Me.HasBeenConnected() AndAlso Me.IsConnected() Then Return Enumerations.InitialiseResponses.AlreadyConnected
+
+        _lastException = Nothing
+        Try
+            Me.VersionSetup.Initialise(Me)
+        Catch ex As Exception
+            _lastException = ex
+            Me.GetLogger.WriteLine("Unable to load the version-specific API: " & ex.ToString, LOG_SECTION)
+            Return Enumerations.InitialiseResponses.MissingVersionSpecific
+        End Try
+
+        Try
+            Dim li_return As Integer = InitialiseInternal()
+            If li_return = 1 Then InitialiseInsiderFeatures()
+            Return li_return
+        Catch ex As Exception
+            _lastException = ex
+            Throw
+        End Try
+    End Function
+
+    ''' <summary>
     '''   Initializes this App object
     ''' </summary>
     ''' <returns>

@@ -350,6 +350,33 @@ Friend Class VersionSetup
 
 	#End Region
 
+	''' <summary>
+	''' Start-up: reads the API version of the App's profile (cached per user, else from the database),
+	''' loads that version-specific assembly and marks this object initialised. A second App sharing
+	''' this object with the same profile finds it already initialised.
+	''' </summary>
+	Public Sub Initialise(ByVal appObject As App)
+		If _initialised AndAlso _profileName = appObject.GetProfile() Then Return
+
+		_appObject = appObject
+		_profileName = appObject.GetProfile()
+		_versionLoadedFromDb = False
+		InitialiseSystemSettings()
+
+		Dim version As String = CStr(Registry.GetValue("HKEY_CURRENT_USER\Software\WeldaVan\Profiles\" & _profileName, "Cache Api Version", ""))
+		If Trim(version) = "" Then version = ReloadCacheFromDB()
+
+		Try
+			_xmlApiAssembly = LoadXmlApiVersion(version)
+		Catch ex As Exception When Not _versionLoadedFromDb
+			' The cached version may be out of date: read it from the database and try once more.
+			_xmlApiAssembly = LoadXmlApiVersion(ReloadCacheFromDB())
+		End Try
+
+		_xmlApiNetAssembly = _xmlApiAssembly
+		_initialised = True
+	End Sub
+
 	Public Function GetNewObjectInstance(ByVal className As String) As Object
 		' n_comapp_threadsafe may be created before initialisation, with the name matched
 		' case-insensitively. The type name is also matched ignoring case.

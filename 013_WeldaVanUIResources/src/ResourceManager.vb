@@ -18,6 +18,14 @@ Public Class ResourceManager
         ImageSize32 = 32
         ImageSize48 = 48
         ImageSize64 = 64
+        ' The names the callers use.
+        Small = 16
+        Small16 = 16
+        Size16 = 16
+        Size_16 = 16
+        Size16x16 = 16
+        Medium = 32
+        Size48 = 48
     End Enum
 
     Public Shared Function GetImage(ByVal path As String, ByVal size As ImageSize) As Image
@@ -139,17 +147,17 @@ Public Class ResourceManager
         path = Regex.Replace(path, "[^A-Za-z0-9]+", "_").ToLower
         Select Case size
             Case ImageSize.ImageSize10
-                Return MIBELOR10.ResourceManager.GetObject(path)
+                Return PSCRM10.ResourceManager.GetObject(path)
             Case ImageSize.ImageSize16
-                Return MIBELOR16.ResourceManager.GetObject(path)
+                Return PSCRM16.ResourceManager.GetObject(path)
             Case ImageSize.ImageSize24
-                Return MIBELOR24.ResourceManager.GetObject(path)
+                Return PSCRM24.ResourceManager.GetObject(path)
             Case ImageSize.ImageSize32
                 Return MIBELOR32.ResourceManager.GetObject(path)
             Case ImageSize.ImageSize48
-                Return MIBELOR48.ResourceManager.GetObject(path)
+                Return PSCRM48.ResourceManager.GetObject(path)
             Case ImageSize.ImageSize64
-                Return MIBELOR64.ResourceManager.GetObject(path)
+                Return PSCRM64.ResourceManager.GetObject(path)
             Case Else
                 Throw New NotImplementedException("Image size " & size.ToString & " not implemented")
         End Select

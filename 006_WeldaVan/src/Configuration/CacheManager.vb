@@ -1,6 +1,7 @@
 Option Explicit On
 Imports System.Runtime.InteropServices
 Imports prs = WeldaVan.My.Resources
+Imports WeldaVan.Database
 Imports PsDataWindow = WeldaVan.DataWindow
 Imports PsErrorHandler = WeldaVan.ErrorHandler
 
@@ -629,12 +630,12 @@ Namespace Configuration
         End Function
 
         <ComVisible(False)>
-        Public Function LoadCachedReport(as_reportName As String, as_libraryLocation As String, ai_loadType As LoadCachedMode, dependantSection As String, ao_args() As Object) As PsDataWindow.DataStore
+        Public Function LoadCachedReport(as_reportName As String, as_libraryLocation As String, ai_loadType As LoadCachedMode, dependantSection As String, ParamArray ao_args() As Object) As PsDataWindow.DataStore
             Return LoadCachedReport(as_reportName, as_libraryLocation, ai_loadType, {dependantSection}, ao_args)
         End Function
 
         <ComVisible(False)>
-        Public Function LoadCachedReport(as_reportName As String, as_libraryLocation As String, ai_loadType As LoadCachedMode, as_dependantSections As IEnumerable(Of String), ao_args() As Object) As PsDataWindow.DataStore
+        Public Function LoadCachedReport(as_reportName As String, as_libraryLocation As String, ai_loadType As LoadCachedMode, as_dependantSections As IEnumerable(Of String), ParamArray ao_args() As Object) As PsDataWindow.DataStore
             Return LoadCachedReport(as_reportName, as_libraryLocation, ai_loadType, as_dependantSections, ao_args, False)
         End Function
 

@@ -11,7 +11,6 @@ Namespace Configuration
 ''' </summary>
 <ClassInterface(ClassInterfaceType.None)> _
 <Guid("f334cbef-4a95-4c99-89ea-ec056b0094c0")> _
-<ComClass("f334cbef-4a95-4c99-89ea-ec056b0094c0", "abbcab27-aaf1-441b-9259-42e40a71b43f", "7fe8f5bd-e116-4aad-8deb-6517862214e6")> _
 Public Class ComDiagnostics
 
 #Region "COM GUIDs"

@@ -2,8 +2,6 @@ Imports System.Runtime.InteropServices
 Namespace Configuration
 <ClassInterface(ClassInterfaceType.None)> _
 <Guid("d42a01e7-2bc1-49a7-91aa-f33179faad70")> _
-<ComClass("d42a01e7-2bc1-49a7-91aa-f33179faad70", "f8588575-25e1-4d3f-ac81-ee362b964fe9", _
-"20319e29-8e40-46b6-8f1b-e036afe28138")> _
 Public Class PBConnectionHandler
     Inherits BaseObject
 #Region " COM GUIDs "

@@ -2,10 +2,7 @@ Imports System.Runtime.InteropServices
 
 Namespace Configuration
 <ClassInterface(ClassInterfaceType.None), _
-Guid("84e2068d-32af-46e0-a623-bd89c07b9cce"), _
-ComClass("84e2068d-32af-46e0-a623-bd89c07b9cce", _
-"973ba605-bd37-4a30-95d4-353f8610bda8", _
-"1db8ca58-2d20-433f-aea2-5f1a57b8fef0")> _
+Guid("84e2068d-32af-46e0-a623-bd89c07b9cce")> _
 Public Class SystemOptionsManager
 #Region "COM GUIDs"
     ' These  GUIDs provide the COM identity for this class 

@@ -527,7 +527,7 @@ Public MustInherit Class DWColumn
         Describeable.Modify(Name + ".Values='" + ls_list + "'")
     End Sub
 
-    Public Overrides Function GetControlType() As Sybase.DataWindow.ControlType
+    Public Overrides Function GetControlType() As ControlType
         Return ControlType.Column
     End Function
 

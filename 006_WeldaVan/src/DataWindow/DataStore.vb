@@ -522,11 +522,11 @@ Public Class DataStore
         Return GetItem(ai_row, as_columnName, DataBuffer.Primary)
     End Function
 
-    Public Function GetItem(ByVal ai_row As Integer, ByVal as_columnName As String, ao_buffer As DataBuffer) As String
+    Public Function GetItem(ByVal ai_row As Integer, ByVal as_columnName As String, ao_buffer As Sybase.DataWindow.DataBuffer) As String
         Return GetItem(ai_row, as_columnName, ao_buffer, False)
     End Function
 
-    Public Function GetItem(ByVal ai_row As Integer, ByVal as_columnName As String, ao_buffer As DataBuffer, ab_orignalData As Boolean) As String
+    Public Function GetItem(ByVal ai_row As Integer, ByVal as_columnName As String, ao_buffer As Sybase.DataWindow.DataBuffer, ab_orignalData As Boolean) As String
 
         Try
             Dim lsColumnName = as_columnName.ToLower()

@@ -12,9 +12,9 @@ Partial Public Class DWReport
             Try
                 Dim x As Integer = Describeable.Describe(Me.Name & ".X")
                 Dim y As Integer = Describeable.Describe(Me.Name & ".Y")
-                Return New Size(x, y)
+                Return New Drawing.Size(x, y)
             Catch ex As Exception
-                Return New Size(0, 0) 'we could not find the position
+                Return New Drawing.Size(0, 0) 'we could not find the position
             End Try
         End Get
         Set(ByVal Value As Drawing.Point)

@@ -350,7 +350,7 @@ Namespace DataWindow
                 ' example, "customer.id" becomes "customer_id".
                 lo_statusList.Add(_dataWindow.GetItemStatus(i, lokvp.Value.KeyColumns(0).Replace(".",
                                                                                                  "_"),
-                                                            DataBuffer.Primary))
+                                                            Sybase.DataWindow.DataBuffer.Primary))
               Next
             End If
             _pkStatuses.Add(lokvp.Value, lo_statusList)

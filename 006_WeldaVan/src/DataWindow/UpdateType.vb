@@ -6,5 +6,8 @@ Public Enum UpdateType
 	KeyColumnsOnly
 	KeyAndUpdatable
 	KeyAndModified
+	KeyOnly = KeyColumnsOnly
+	KeySearchOnly = KeyColumnsOnly
+	KeyAndTimestamp = KeyAndModified
 End Enum
 End Namespace

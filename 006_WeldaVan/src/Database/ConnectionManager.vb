@@ -413,7 +413,7 @@ Partial Public Class ConnectionManager
         ' After clearing, the next Transaction call builds and connects a fresh pool.
         _transactions.Clear()
 
-        For Each ao_connection As Transaction In _availableConnections
+        For Each ao_connection As IDbConnection In _availableConnections
             Disconnect(ao_connection)
             ao_connection.Dispose()
         Next
@@ -433,6 +433,13 @@ Partial Public Class ConnectionManager
     Public Overridable Function Disconnect(ao_transaction As Transaction) As Long
         If ao_transaction.IsConnected Then
             ao_transaction.Disconnect()
+        End If
+        Return 1
+    End Function
+
+    Public Overridable Function Disconnect(ao_connection As IDbConnection) As Long
+        If ao_connection.State <> ConnectionState.Closed Then
+            ao_connection.Close()
         End If
         Return 1
     End Function
@@ -537,13 +544,21 @@ Partial Public Class ConnectionManager
         Return ao_connection
     End Function
 
+    ''' <summary>
+    ''' Opens a new connection of this manager's connection method.
+    ''' </summary>
+    Protected Overridable Function GetNewConnection() As IDbConnection
+        If GetConnectionMethod() = ConnectionMethod.OleDb Then Return GetOleDbConnection()
+        Return GetOdbcConnection()
+    End Function
+
     Public Overridable Function TranslateSql(ByVal sql As String) As String
-        Return sql
+        Return WeldaVan.SqlTranslation.SqlAnywhereTranslator.Translate(sql)
     End Function
 
     Public Overridable Function GetConnectionAndTranslateSql(ByRef sql As String, Optional ByVal forceNewConnection As Boolean = False) As IDbConnection
         ' sql is ByRef so the caller's command text becomes the translated form. The base
-        ' TranslateSql returns it unchanged.
+        ' TranslateSql hands it to the shared SQL Anywhere translator.
         sql = TranslateSql(sql)
         Return GetConnectionAndSetInUse(forceNewConnection)
     End Function

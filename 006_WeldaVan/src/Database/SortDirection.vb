@@ -6,5 +6,6 @@ Public Enum SortDirection
 	''' </summary>
 	Accending = 1
 	Descending
+	Ascending = Accending
 End Enum
 End Namespace

@@ -64,11 +64,24 @@ Public Class Utility
     ''' discards it.
     ''' </summary>
     Public Shared Function CreateProfileClient(ByRef factory As ChannelFactory(Of IProfileHandler)) As IProfileHandler
-        Dim binding As New NetNamedPipeBinding()
-        binding.Security.Mode = NetNamedPipeSecurityMode.None
-        factory = New ChannelFactory(Of IProfileHandler)(binding, New EndpointAddress("net.pipe://WeldaVan/ClientProfileHandler"))
+        factory = New ChannelFactory(Of IProfileHandler)(CreateProfileHandlerBinding(), New EndpointAddress(ProfileHandlerAddress))
         Return factory.CreateChannel()
 
+    End Function
+
+    ''' <summary>
+    ''' The one place that sets the address of the profile service (IProfileHandler) for its host and
+    ''' all its clients. Named pipes do not work on Mono, so it is TCP on this machine's loopback.
+    ''' </summary>
+    Public Const ProfileHandlerAddress As String = "net.tcp://localhost:8733/WeldaVan/ClientProfileHandler"
+
+    ''' <summary>
+    ''' The binding that goes with ProfileHandlerAddress, unsecured like the named pipe it replaces.
+    ''' </summary>
+    Public Shared Function CreateProfileHandlerBinding() As Channels.Binding
+        Dim binding As New NetTcpBinding(SecurityMode.None)
+        binding.MaxReceivedMessageSize = Integer.MaxValue
+        Return binding
     End Function
 
     Public Shared Function CreateProfileClient() As IProfileHandler

@@ -9,7 +9,6 @@ Namespace STS
 ''' </summary>
 <Serializable(),
 ClassInterface(ClassInterfaceType.None),
-ComClass("dcafbc30-7fcb-4f60-acc5-5c1de678e98a", "1e23d988-afb4-4e9e-b3c9-e25157892b26", "a4204d9f-a576-4430-afd6-1cebf46e4f12"),
 System.ComponentModel.DesignerCategory("code"),
 XmlType(AnonymousType:=True)>
 Public Class ClientDatabaseInfo
@@ -81,7 +80,6 @@ End Class
 ''' </summary>
 <Serializable(),
 ClassInterface(ClassInterfaceType.None),
-ComClass("606259b3-b4df-4f45-b797-81d653cd1158", "4fd2f600-0cc4-4b5a-880a-e2dcc748fc84", "87dbb171-8f3d-421c-a835-ea1d7147c077"),
 System.ComponentModel.DesignerCategory("code"),
 XmlType(AnonymousType:=True),
 XmlRoot([Namespace]:="", IsNullable:=False)>
@@ -227,7 +225,6 @@ End Class
 
 <Serializable(),
 ClassInterface(ClassInterfaceType.None),
-ComClass("2b927de3-d8b7-40c4-a3f3-5e125192a067", "d321d78c-a003-4738-9d2a-503a17a92dae", "9f25d66b-7c06-4301-bdb8-0f937baa0078"),
 System.ComponentModel.DesignerCategory("code"),
 XmlType(AnonymousType:=True)>
 Public Class ClientInsightDashboardInfo
@@ -264,7 +261,6 @@ End Class
 
 <Serializable(),
 ClassInterface(ClassInterfaceType.None),
-ComClass("3d2c3849-8d67-44cd-a706-8519d2fe1006", "5e531a22-5201-431e-b28f-2ad5f2c119ac", "997f8e9f-1a0f-45f3-bc6f-c73d6739a804"),
 System.ComponentModel.DesignerCategory("code"),
 XmlType(AnonymousType:=True)>
 Public Class ClientInsightInfo
@@ -317,7 +313,6 @@ End Class
 
 <Serializable(),
 ClassInterface(ClassInterfaceType.None),
-ComClass("715a7ed4-6faa-4a53-8f89-8bfe5c299543", "87510c26-630e-40a4-9a2d-8a91c3a88a4a", "80e7a3e0-b9b2-4689-aa9c-12f39f3ca6b0"),
 System.ComponentModel.DesignerCategory("code"),
 XmlType(AnonymousType:=True)>
 Public Class ClientLicenceInfo

@@ -142,7 +142,7 @@ Namespace XmlApi
     <ComVisible(False)> _
     Public Overrides Function Load(ByVal arguments() As Object) As Integer
         Dim instance As AddPhone = Me
-        Return UpdateObject.LoadFromArray(arguments, AddressOf instance.Load)
+        Return UpdateObject.LoadFromArray(Of Integer)(arguments, AddressOf instance.Load)
     End Function
 
     ''' <summary>

@@ -11,8 +11,7 @@ Namespace XmlApi
     ''' with one row per object type.
     ''' </summary>
     <System.Runtime.InteropServices.Guid(Ancestor.ClassId), _
-     System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None), _
-     Microsoft.VisualBasic.ComClass(Ancestor.ClassId, Ancestor.InterfaceId, Ancestor.EventsId)> Public Class Ancestor
+     System.Runtime.InteropServices.ClassInterface(System.Runtime.InteropServices.ClassInterfaceType.None)> Public Class Ancestor
         Inherits BaseObject
 
 #Region "COM GUIDs"

@@ -32,7 +32,7 @@ Public Class Campaign
     ''' Constructor that uses an App instance as a parameter
     ''' </summary>
     ''' <param name="appObject">Instance to the WeldaVan.XmlApi App object</param>
-    Sub New(ByVal appObject As WeldaVan.XmlApi.App)
+    Sub New(ByVal appObject As WeldaVan.App)
         MyBase.New(appObject)
     End Sub
 #End Region

@@ -7,7 +7,7 @@ Namespace XmlApi
 ''' </summary>
 <Microsoft.VisualBasic.ComClass("58fd91af-26e0-4799-b5c3-17f25e72e46d", "e9e2a811-8b1b-485b-99d1-96f186087671", "68a08b2e-e5d0-4e4f-b930-c1c13bbfbdfd")>
 Public Class CampaignActivityContactList
-    Inherits WeldaVan.XmlApi.ListObject
+    Inherits WeldaVan.ListObject
 
     ''' <summary>
     ''' Holds the same value as the first ComClass GUID.

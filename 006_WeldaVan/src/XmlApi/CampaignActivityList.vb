@@ -7,7 +7,7 @@ Namespace XmlApi
 ''' </summary>
 <Microsoft.VisualBasic.ComClass("7c75bdcb-0d84-4f61-a3ed-48da753aa0ff", "1ece6daa-7e06-452c-b62f-d41171451d3e", "a3cf7d26-1d38-496e-a12d-31be81fa859d")>
 Public Class CampaignActivityList
-    Inherits WeldaVan.XmlApi.ListObject
+    Inherits WeldaVan.ListObject
 
     Public Const ClassId As String = "7c75bdcb-0d84-4f61-a3ed-48da753aa0ff"
     Public Const InterfaceId As String = "1ece6daa-7e06-452c-b62f-d41171451d3e"

@@ -7,7 +7,7 @@ Namespace XmlApi
     ''' </summary>
     <ComClass(Company.ClassId, Company.InterfaceId, Company.EventsId)>
     Public Class Company
-        Inherits WeldaVan.XmlApi.DetailObject
+        Inherits WeldaVan.DetailObject
 
 #Region "COM Registration"
 

@@ -30,7 +30,7 @@ Public Class Contract
     <ComVisible(False)>
     Public Overrides Function Load(ByVal arguments() As Object) As Integer
         Dim instance As Contract = Me
-        Return UpdateObject.LoadFromArray(arguments, AddressOf instance.Load)
+        Return UpdateObject.LoadFromArray(Of Integer)(arguments, AddressOf instance.Load)
     End Function
 
     Protected Overrides Function GetNewInternalObject() As Object

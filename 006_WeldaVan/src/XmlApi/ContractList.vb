@@ -3,7 +3,7 @@ Namespace XmlApi
 ''' No ComClass attribute and no redeclared members; everything comes from ListObject.
 ''' </summary>
 Public Class ContractList
-    Inherits WeldaVan.XmlApi.ListObject
+    Inherits WeldaVan.ListObject
 
     Public Sub New()
         MyClass.New(App.SharedInstance)

@@ -22,7 +22,7 @@ Public Class ContractSchedule
     <ComVisible(False)>
     Public Overrides Function Load(ByVal arguments() As Object) As Integer
         Dim instance As ContractSchedule = Me
-        Return UpdateObject.LoadFromArray(arguments, AddressOf instance.Load)
+        Return UpdateObject.LoadFromArray(Of Integer)(arguments, AddressOf instance.Load)
     End Function
 
     Protected Overrides Function GetNewInternalObject() As Object

@@ -1,6 +1,6 @@
 Namespace XmlApi
 Public Class ContractScheduleList
-    Inherits WeldaVan.XmlApi.ListObject
+    Inherits WeldaVan.ListObject
 
     Public Sub New()
         MyClass.New(App.SharedInstance)

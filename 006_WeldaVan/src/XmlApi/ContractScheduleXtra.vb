@@ -7,7 +7,7 @@ Namespace XmlApi
 ''' only constructors, Load and the factory getter.
 ''' </summary>
 Public Class ContractScheduleXtra
-    Inherits WeldaVan.XmlApi.XtraObject
+    Inherits WeldaVan.XtraObject
 
     ' A creatable COM class must have a Public Sub New() 
     ' with no parameters, otherwise, the class will not be 
@@ -31,7 +31,7 @@ Public Class ContractScheduleXtra
 
     <ComVisible(False)>
     Public Overrides Function Load(ByVal arguments() As Object) As Integer
-        Return LoadFromArray(arguments, AddressOf Load)
+        Return LoadFromArray(Of Integer)(arguments, AddressOf Load)
     End Function
 
     Protected Overrides Function GetNewInternalObject() As Object

@@ -8,7 +8,7 @@ Namespace XmlApi
 ''' </summary>
 <ComClass("f0c14f5f-8a0f-4e36-aaff-834b6751ae2c", "54f08294-4389-4536-ab0a-6d0342e829bc", "405e8248-49b1-4fb2-a41e-502aa59ab6f3")>
 Public Class Division
-    Inherits WeldaVan.XmlApi.DetailObject
+    Inherits WeldaVan.DetailObject
 #Region "COM GUIDs"
     ' These  GUIDs provide the COM identity for this class 
     ' and its COM interfaces. If you change them, existing 
@@ -141,7 +141,7 @@ Public Class Division
     ''' </summary>
     <ComVisible(False)>
     Public Overrides Function Load(ByVal arguments() As Object) As Integer
-        Return LoadFromArray(arguments, AddressOf Load)
+        Return LoadFromArray(Of Integer)(arguments, AddressOf Load)
     End Function
 
     ''' <summary>

@@ -8,7 +8,7 @@ Namespace XmlApi
 ''' </summary>
 <ComClass("d1c4da3b-895d-4c98-9864-1b83bb37e1d7", "a97bec37-ec34-485f-acd1-baaf620856f1", "12993ad4-f41c-4316-9396-f8527c58ec21")>
 Public Class DivisionList
-    Inherits WeldaVan.XmlApi.ListObject
+    Inherits WeldaVan.ListObject
 #Region "COM GUIDs"
     ' These  GUIDs provide the COM identity for this class 
     ' and its COM interfaces. If you change them, existing 

@@ -8,7 +8,7 @@ Namespace XmlApi
 ''' </summary>
 <ComClass("7365e168-750e-4c47-acf1-91f6d799d001", "d75a28ef-e6a0-4db9-820b-7960ba4c2c76", "d851da46-8845-41c4-bc02-851c79f84a6e")>
 Public Class DivisionXtra
-    Inherits WeldaVan.XmlApi.XtraObject
+    Inherits WeldaVan.XtraObject
 #Region "COM GUIDs"
     ' These  GUIDs provide the COM identity for this class 
     ' and its COM interfaces. If you change them, existing 
@@ -120,7 +120,7 @@ Public Class DivisionXtra
 
     <ComVisible(False)>
     Public Overrides Function Load(ByVal arguments() As Object) As Integer
-        Return LoadFromArray(arguments, AddressOf Load)
+        Return LoadFromArray(Of Integer)(arguments, AddressOf Load)
     End Function
 
 

@@ -7,7 +7,7 @@ Namespace XmlApi
 ''' </summary>
 <ComClass("a4d1b565-cc00-4b15-9791-6ad14fa522cb", "ed366aec-5e51-4c7e-9210-087ad87eebc6", "da455ecd-1667-4490-bf63-4201cc0e1eff")>
 Public Class Document
-    Inherits WeldaVan.XmlApi.DetailObject
+    Inherits WeldaVan.DetailObject
 #Region "COM GUIDs"
     ''' <summary>
     ''' These values are the COM identity of the class and its interfaces. Changing them stops
@@ -128,7 +128,7 @@ Public Class Document
     ''' </summary>
     <ComVisible(False)>
     Public Overrides Function Load(ByVal arguments() As Object) As Integer
-        Return LoadFromArray(arguments, AddressOf Load)
+        Return LoadFromArray(Of Integer)(arguments, AddressOf Load)
     End Function
 
 

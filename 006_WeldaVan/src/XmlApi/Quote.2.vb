@@ -1,5 +1,5 @@
 Imports System.Runtime.InteropServices
-Imports WeldaVan.XmlApi.Enumerations
+Imports WeldaVan.Enumerations
 
 Namespace XmlApi
 

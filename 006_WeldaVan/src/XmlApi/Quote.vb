@@ -132,7 +132,7 @@ Namespace XmlApi
         End Function
 
         <ComVisible(False)>
-        Public Function GetItemCurrency(row As Integer, column As String, currencycode As String, formatstyle As WeldaVan.XmlApi.Enumerations.CurrencyFormatStyle, roundingstyle As WeldaVan.XmlApi.Enumerations.RoundingStyle, includesymbol As Boolean) As String
+        Public Function GetItemCurrency(row As Integer, column As String, currencycode As String, formatstyle As WeldaVan.Enumerations.CurrencyFormatStyle, roundingstyle As WeldaVan.Enumerations.RoundingStyle, includesymbol As Boolean) As String
             Return GetInternalObject().getitemcurrency(row, column, currencycode, formatstyle, roundingstyle, includesymbol)
         End Function
 

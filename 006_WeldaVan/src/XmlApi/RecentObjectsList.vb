@@ -7,7 +7,7 @@ Namespace XmlApi
 ''' </summary>
 <Microsoft.VisualBasic.ComClass("cd0496bb-bd03-4aae-be0f-8664359f3d51", "e6a3df6e-5c90-4acf-af63-0e83b3a6a9a8", "38d090ac-3354-488d-82e3-5c6011946e06")>
 Public Class RecentObjectsList
-    Inherits WeldaVan.XmlApi.DataObject
+    Inherits WeldaVan.DataObject
 
     Public Const ClassId As String = "cd0496bb-bd03-4aae-be0f-8664359f3d51"
     Public Const InterfaceId As String = "e6a3df6e-5c90-4acf-af63-0e83b3a6a9a8"

@@ -14,7 +14,7 @@ Public Class ReconnectHandler
         Me.New(App.SharedInstance)
     End Sub
 
-    Public Sub New(appObject As WeldaVan.Core.App)
+    Public Sub New(appObject As WeldaVan.App)
         MyBase.New(appObject, False)
     End Sub
 

@@ -20,7 +20,7 @@ Public Class StockByWarehouse
         Me.New(App.SharedInstance)
     End Sub
 
-    Public Sub New(appObject As WeldaVan.Core.App)
+    Public Sub New(appObject As WeldaVan.App)
         MyBase.New(appObject)
     End Sub
 

@@ -19,7 +19,7 @@ Public Class StockByWarehouseList
         Me.New(App.SharedInstance)
     End Sub
 
-    Public Sub New(appObject As WeldaVan.Core.App)
+    Public Sub New(appObject As WeldaVan.App)
         MyBase.New(appObject)
     End Sub
 

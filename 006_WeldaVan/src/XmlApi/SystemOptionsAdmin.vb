@@ -6,7 +6,7 @@ Namespace XmlApi
 	''' ClassId, InterfaceId and EventsId resolve to this class's own constants. They form its COM
 	''' identity and must not change once clients depend on them.
 	''' </summary>
-	<ComClass(ClassId, InterfaceId, EventsId)>
+	<ComClass(SystemOptionsAdmin.ClassId, SystemOptionsAdmin.InterfaceId, SystemOptionsAdmin.EventsId)>
 	Public Class SystemOptionsAdmin
 		Inherits AdminObject
 

@@ -146,7 +146,7 @@ Namespace XmlApi
     <DispId(1)> _
     Public Overrides Function Load(ByVal arguments() As Object) As Integer
         Dim instance As XMLAPIOption = Me
-        Return UpdateObject.LoadFromArray(arguments, AddressOf instance.Load)
+        Return UpdateObject.LoadFromArray(Of String)(arguments, AddressOf instance.Load)
     End Function
 
 #End Region

@@ -6,7 +6,7 @@ Namespace Database.SqlAnywhere
 ''' sys.syscolumn. Dispose it to release them.
 ''' </summary>
 Public Class Table
-    Inherits WeldaVan.Database.BaseObject
+    Inherits WeldaVan.BaseObject
 
 #Region "Constructors / Destructors"
     Public Sub New()

@@ -1,0 +1,76 @@
+Imports System.IO
+Imports System.Threading
+
+' One class, so the tests that share HKCU\Software\WeldaVanCRM\Events run one after another.
+' The program test starts windows: run it under xvfb-run (as .ci/run does).
+Public Class MessageQueueTests
+
+    Private Const EventsKey = "Software\WeldaVanCRM\Events"
+
+    Private Shared Function ReadEvent(name As String) As String
+        Using key = Registry.CurrentUser.OpenSubKey(EventsKey)
+            Return If(key Is Nothing, Nothing, CStr(key.GetValue(name)))
+        End Using
+    End Function
+
+    ''' <summary>Waits until Update changes from its value before the step, then returns Request|Action|Method.</summary>
+    Private Shared Function AfterUpdate(work As Action) As String
+        Dim before = ReadEvent("Update")
+        work()
+        Dim deadline = DateTime.Now.AddSeconds(30)
+        While ReadEvent("Update") = before
+            If DateTime.Now > deadline Then Throw New TimeoutException("Events\Update was not written")
+            Thread.Sleep(100)
+        End While
+        Return ReadEvent("Request") & "|" & ReadEvent("Action") & "|" & ReadEvent("Method")
+    End Function
+
+    Private Shared Function Launch(ParamArray args As String()) As Process
+        Dim exe = GetType(QueueManager).Assembly.Location
+        Dim info As New ProcessStartInfo("mono", """" & exe & """ " & String.Join(" ", args)) With {.UseShellExecute = False}
+        Return Process.Start(info)
+    End Function
+
+    <Fact>
+    Public Sub Program_QueuesForwardedRequests_DequeuesToTheRegistry_AndCloses()
+        ' The first launch is the one instance; later launches hand their arguments to it and exit.
+        Dim first As Process = Nothing
+        Try
+            Assert.Equal("||", AfterUpdate(Sub() first = Launch("-dequeue")))
+            Launch("-postaction", "req-1", "openwindow", "0").WaitForExit()
+            Launch("-postaction", "req-2", "openwindow", "notanumber").WaitForExit()
+            Thread.Sleep(1000)
+            Assert.Equal("req-1|openwindow|postaction", AfterUpdate(Sub() Launch("-dequeue").WaitForExit()))
+            ' The request with a non-numeric handle was dropped.
+            Assert.Equal("||", AfterUpdate(Sub() Launch("-dequeue").WaitForExit()))
+            Launch("-close").WaitForExit()
+            Assert.True(first.WaitForExit(30000), "-close did not end the running instance")
+        Finally
+            If first IsNot Nothing AndAlso Not first.HasExited Then first.Kill()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DeQueue_TakesDoActionsFirst_ThenPostActions_ThenClears()
+        Dim queue As New QueueManager()
+        queue.AddToPostQueue(New UIEvent("p1", "openreport", "postaction", 0))
+        queue.AddToPostQueue(New UIEvent("p2", "openwindow", "postaction", 0))
+        queue.AddToDoQueue(New UIEvent("d1", "closewindow", "doaction", 0))
+        Thread.Sleep(500)
+        Assert.Equal("d1|closewindow|doaction", AfterUpdate(AddressOf queue.DeQueue))
+        Dim posts = {AfterUpdate(AddressOf queue.DeQueue), AfterUpdate(AddressOf queue.DeQueue)}
+        Array.Sort(posts)
+        Assert.Equal({"p1|openreport|postaction", "p2|openwindow|postaction"}, posts)
+        Assert.Equal("||", AfterUpdate(AddressOf queue.DeQueue))
+    End Sub
+
+    <Fact>
+    Public Sub SaveToRegistry_SplitsForwardAndBackSlashesIntoSubKeys()
+        Dim path = "Software/WeldaVanCRM.Tests\" & Guid.NewGuid().ToString("N")
+        QueueManager.SaveToRegistry(Registry.CurrentUser, path, "Value", "x")
+        Using key = Registry.CurrentUser.OpenSubKey(path.Replace("/", "\"))
+            Assert.Equal("x", key.GetValue("Value"))
+        End Using
+        Registry.CurrentUser.DeleteSubKeyTree("Software\WeldaVanCRM.Tests")
+    End Sub
+End Class
