@@ -1,0 +1,4 @@
+-- The rows an installation needs for 006.
+insert into dba.homecurrency (opco_code, opco_desc) values ('UK', 'WeldaVan UK');
+insert into dba.system_cache (sectionname, itemid, md5hash) values ('system_cache', 'summary', md5('initial'));
+insert into dba.options ("option", "value") values ('XMLAPIVersion', '702000000');
