@@ -1,8 +1,6 @@
 using System;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Layout;
-using Telerik.WinForms.UI.Gdi;
-using Telerik.WinControls.RichTextEditor.Rendering;
 using Telerik.WinForms.Documents.Commands;
 using Telerik.WinForms.Documents.DocumentStructure;
 

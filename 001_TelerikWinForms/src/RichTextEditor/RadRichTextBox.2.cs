@@ -10,23 +10,14 @@ using Telerik.WinControls.Themes;
 
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.RichTextBoxCommands;
-using Telerik.WinForms.RichTextEditor.Commands;
-using Telerik.WinForms.RichTextEditor.Data;
-using Telerik.WinForms.RichTextEditor.Export;
-using Telerik.WinForms.RichTextEditor.Import;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.UI;
-using Telerik.WinForms.Documents.Spell;
 
 using DocumentModel = Telerik.WinForms.Documents.Model.RadDocument;
 using Telerik.WinControls.RichTextEditor;
 using System.ComponentModel.Design;
-using Telerik.WinControls.RichTextEditor.PrintEngine;
-using Telerik.WinControls.RichTextEditor.PrintEngine.PrintTasks;
 using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinForms.Documents;
-using Telerik.WinForms.Documents.Layout.Text;
-using Telerik.WinForms.Documents.ContextMenu;
 using System.Windows.Forms.VisualStyles;
 using System.ComponentModel.Composition;
 using ElementFill = Telerik.WinForms.Documents.Model.Fill;

@@ -6,8 +6,6 @@ using System.Windows.Forms;
 using Telerik.WinControls;
 using Telerik.WinControls.UI;
 using Telerik.WinForms.RichTextEditor;
-using Telerik.WinForms.RichTextEditor.Layout;
-using Telerik.WinForms.RichTextEditor.Rendering;
 using Telerik.WinControls.Layouts;
 using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinForms.Documents.Layout;
@@ -19,8 +17,6 @@ using Telerik.WinForms.Documents.UI;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Styles;
 using Telerik.WinForms.Documents.RichTextBoxCommands;
-using Telerik.WinForms.Documents.UI.Dialogs;
-using Telerik.WinControls.RichTextEditor.UI.Dialogs;
 using Telerik.WinControls.Primitives;
 using System.Drawing.Printing;
 

@@ -16,8 +16,6 @@ namespace Telerik.WinForms.RichTextEditor
     using Telerik.WinForms.Documents.Layout;
     using Telerik.WinForms.Documents.Model;
     using Telerik.WinForms.Documents.Model.BibliographicReferences;
-    using Telerik.WinForms.Documents.Model.Fields.FieldInfos;
-    using Telerik.WinForms.Documents.Model.Fields.FieldInfos.TypedFieldInfos;
     using Telerik.WinForms.Documents.Model.Styles;
     using Telerik.WinForms.Documents.RichTextBoxCommands;
     using Telerik.WinForms.Documents.Selection;

@@ -7,36 +7,18 @@ using System.Globalization;
 using System.Linq;
 using System.Runtime.InteropServices;
 using System.Windows.Forms;
-using Telerik.WinForms.Documents.Common.Theming;
-using Telerik.WinForms.Documents.Media;
 using Telerik.WinForms.Documents.Model;
-using Telerik.WinForms.Documents.Model.Caching;
-using Telerik.WinForms.Documents.Model.Comments;
-using Telerik.WinForms.Documents.Model.Editing;
 using Telerik.WinForms.Documents.Model.Fields;
-using Telerik.WinForms.Documents.Model.Floating;
-using Telerik.WinForms.Documents.Model.History;
-using Telerik.WinForms.Documents.Model.Layout;
-using Telerik.WinForms.Documents.Model.Lists;
 using Telerik.WinForms.Documents.Model.Notes;
 using Telerik.WinForms.Documents.Model.Revisions;
-using Telerik.WinForms.Documents.Model.Security;
-using Telerik.WinForms.Documents.Model.SectionElements;
 using Telerik.WinForms.Documents.Model.Styles;
-using Telerik.WinForms.Documents.Model.Tables;
-using Telerik.WinForms.Documents.Print;
 using Telerik.WinForms.Documents.Proofing;
 using Telerik.WinForms.Documents.RichTextBoxCommands;
 using Telerik.WinForms.Documents.TextSearch;
 using Telerik.WinForms.Documents.UI;
-using Telerik.WinForms.Documents.UI.Commands;
 using Telerik.WinForms.Documents.UI.Extensibility;
 using Telerik.WinForms.Documents.UI.Layers;
-using Telerik.WinForms.Documents.UI.Navigation;
-using Telerik.WinForms.Documents.UI.ScrollViewer;
-using Telerik.WinForms.Documents.UI.Services;
 using Telerik.WinForms.Documents.Utils;
-using Telerik.WinForms.Documents.ViewSettings;
 using Telerik.WinControls;
 using Telerik.WinControls.Design;
 using Telerik.WinControls.Paint;
@@ -44,11 +26,9 @@ using Telerik.WinControls.Primitives;
 using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinControls.Themes;
 using Telerik.WinControls.UI;
-using Telerik.WinControls.RichTextEditor.Design;
 
 namespace Telerik.WinForms.RichTextEditor
 {
-    using Telerik.WinForms.Documents.UI.Extensibility.Forms;
 
     /// <summary>
     /// <see cref="T:System.Windows.Forms.Control" /> that represents RadRichTextBox in Telerik WinForms vector presentation bundle.
@@ -996,35 +976,11 @@ namespace Telerik.WinForms.RichTextEditor
             }
         }
 
-        /// <summary>
-        /// Occurs when an error is thrown during execution of a command.
-        /// </summary>
-        public event EventHandler<CommandErrorEventArgs> CommandError;
 
-        /// <summary>
-        /// Occurs when a new comment is showing to the user.
-        /// </summary>
-        public event EventHandler<CommentShowingEventArgs> CommentShowing;
 
-        /// <summary>
-        /// Occurs before a command execution.
-        /// </summary>
-        public event EventHandler<CommandExecutingEventArgs> CommandExecuting;
 
-        /// <summary>
-        /// Occurs after a command has been executed.
-        /// </summary>
-        public event EventHandler<CommandExecutedEventArgs> CommandExecuted;
 
-        /// <summary>
-        /// Occurs when the user uses the control key to click on an hyperlink,
-        /// </summary>
-        public event EventHandler<HyperlinkClickedEventArgs> HyperlinkClicked;
 
-        /// <summary>
-        /// Occurs when an attempt to convert a <see cref="MergeFieldRun" /> element to a <see cref="string" /> is made.
-        /// </summary>
-        public event EventHandler<MergeFieldToStringConvertingEventArgs> MergeFieldToStringConverting;
 
         /// <summary>
         /// Occurs when selection is changed after clicking with the left mouse button. Two clicks that results with
@@ -1037,45 +993,21 @@ namespace Telerik.WinForms.RichTextEditor
         /// </summary>
         public event EventHandler DoubleLeftMouseButtonClickSelectionChanged;
 
-        /// <summary>
-        /// Occurs when the print operation is competed.
-        /// </summary>
-        public event EventHandler<PrintCompletedEventArgs> PrintCompleted;
 
-        /// <summary>
-        /// Occurs when the print operation is started.
-        /// </summary>
-        public event EventHandler PrintStarted;
 
         /// <summary>
         /// Occurs when the print operation is cancelled.
         /// </summary>
         public event EventHandler PrintCancelled;
 
-        /// <summary>
-        /// Occurs when the stream linked with a certain uri used in a hyperlink should be resolved.
-        /// </summary>
-        public event EventHandler<StreamFromUriResolvingEventArgs> StreamFromUriResolving;
 
         /// <summary>
         /// Occurs when the text properties are changed.
         /// </summary>
         public event EventHandler TextPropertiesChanged;
 
-        /// <summary>
-        /// Occurs when the active document editor has changed.
-        /// </summary>
-        public event EventHandler<ActiveDocumentEditorChangedEventArgs> ActiveDocumentEditorChanged;
 
-        /// <summary>
-        /// Occurs before key preview.
-        /// </summary>
-        public event PreviewEditorKeyEventHandler PreviewEditorKeyDown;
 
-        /// <summary>
-        /// Occurs when some untracked change command is about to be executed.
-        /// </summary>
-        public event EventHandler<UntrackableCommandExecutingEventArgs> UntrackableCommandExecuting;
 
         /// <summary>
         /// Occurs when a mouse button is clicked.

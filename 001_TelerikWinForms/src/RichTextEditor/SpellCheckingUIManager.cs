@@ -12,7 +12,6 @@ using Telerik.WinForms.Documents.Selection;
 using Telerik.WinForms.Documents.TextSearch;
 using Telerik.WinForms.Documents.UI.Extensibility.SpellChecking;
 using Telerik.WinForms.Documents.Utils;
-using Telerik.WinForms.RichTextEditor.Interfaces;
 
 namespace Telerik.WinForms.RichTextEditor
 {

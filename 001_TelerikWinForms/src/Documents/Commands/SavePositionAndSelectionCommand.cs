@@ -1,4 +1,3 @@
-using Telerik.WinForms.Documents.Model.Setters;
 
 namespace Telerik.WinForms.Documents.Commands
 {

@@ -5,9 +5,7 @@ using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents;
 using System;
 using Telerik.WinForms.RichTextEditor;
-using Telerik.WinForms.Utils;
 using System.ComponentModel;
-using Telerik.WinForms.Documents.Utilities;
 using Telerik.WinForms.Documents.FormatProviders;
 
 namespace Telerik.WinForms.Documents.FormatProviders

@@ -3,11 +3,8 @@ using System.Linq;
 using System.Collections.Generic;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinControls.RichTextEditor.UI;
-using Telerik.WinForms.Documents.Fragments;
 using Telerik.WinForms.Documents.Model;
-using Telerik.WinForms.Documents.Model.Data.Shapes;
 using Telerik.WinForms.Documents.Model.FloatingBlocks;
-using Telerik.WinForms.Documents.Model.Rendering;
 using Telerik.WinForms.Documents.DocumentStructure;
 
 namespace Telerik.WinForms.Documents.Layout

@@ -1,7 +1,5 @@
 using Telerik.WinControls.RichTextEditor.UI;
-using Telerik.WinForms.Documents.Images;
 using Telerik.WinForms.Documents.Model;
-using Telerik.WinForms.Documents.Fragments;
 using Telerik.WinForms.Documents.DocumentStructure;
 
 namespace Telerik.WinForms.Documents.Layout

@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using Telerik.WinControls.RichTextEditor.UI;
-using Telerik.WinForms.Documents.ContentExporting;
 using Telerik.WinForms.Documents.Core;
 using Telerik.WinForms.Documents.DocumentStructure;
 using Telerik.WinForms.Documents.Model;

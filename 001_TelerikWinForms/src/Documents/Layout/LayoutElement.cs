@@ -860,10 +860,10 @@ namespace Telerik.WinForms.Documents.Layout
             }
 
             // Do the transformation...
-            float aM11 = RadMatrix.M11;
-            float aM12 = RadMatrix.M12;
-            float aM21 = RadMatrix.M21;
-            float aM22 = RadMatrix.M22;
+            float aM11 = layoutTransform.M11;
+            float aM12 = layoutTransform.M12;
+            float aM21 = layoutTransform.M21;
+            float aM22 = layoutTransform.M22;
 
             float a = 0;
             float b = 0;

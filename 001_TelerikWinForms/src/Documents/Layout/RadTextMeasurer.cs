@@ -1,6 +1,5 @@
 using System;
 using Telerik.WinForms.Documents.Core;
-using Telerik.WinForms.Documents.Core.Fonts;
 using Size = Telerik.WinControls.RichTextEditor.UI.Size;
 using Telerik.WinForms.Documents.Core.TextMeasurer;
 using Telerik.WinForms.Documents.Model;

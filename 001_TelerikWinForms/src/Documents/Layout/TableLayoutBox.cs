@@ -4,9 +4,6 @@ using System.Linq;
 using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinForms.Documents.Cache;
 using Telerik.WinForms.Documents.DocumentStructure;
-using Telerik.WinForms.Documents.Layout.CachedLayoutBoxModel;
-using Telerik.WinForms.Documents.Layout.FixedModel;
-using Telerik.WinForms.Documents.Layout.FlowModel;
 using Telerik.WinForms.Documents.Model;
 
 

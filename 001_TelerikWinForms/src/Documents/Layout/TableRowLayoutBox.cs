@@ -251,7 +251,7 @@ namespace Telerik.WinForms.Documents.Layout
             y += (float)(table.Grid.Columns[currentGridColumnIndex].Width + table.CellSpacing);
           }
 
-          if (table.FlowDirection == Telerik.WinForms.Documents.Model.Themes.FlowDirection.LeftToRight) {
+          if (table.FlowDirection == Telerik.WinControls.RichTextEditor.UI.FlowDirection.LeftToRight) {
             childCell.Arrange(new Telerik.WinForms.Documents.Model.RectangleF(y, x, childCell.DesiredSize.Width, childCell.DesiredSize.Height));
           } else {
             childCell.Arrange(new Telerik.WinForms.Documents.Model.RectangleF(finalSize.Width - y - childCell.DesiredSize.Width, x, childCell.DesiredSize.Width, childCell.DesiredSize.Height));

@@ -1,10 +1,8 @@
 using System;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Layout;
-using Telerik.WinForms.Documents.Layout.Toolbox;
 using System.Windows.Forms;
 using Telerik.WinForms.Documents.DocumentStructure;
-using Telerik.WinForms.Documents.Layout.Borders;
 using Telerik.WinControls.RichTextEditor.UI;
 using UIElement = Telerik.WinControls.RichTextEditor.UI.UIElement;
 

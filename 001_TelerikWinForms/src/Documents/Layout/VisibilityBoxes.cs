@@ -1,4 +1,5 @@
 using Telerik.WinForms.Documents.Model;
+using Telerik.WinControls;
 
 namespace Telerik.WinForms.Documents.Layout
 {

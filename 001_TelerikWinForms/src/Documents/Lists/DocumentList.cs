@@ -2,10 +2,8 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using Telerik.WinForms.Documents.Layout;
-using Telerik.WinForms.Documents.Layout.HitTesting;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Utils;
-using Telerik.WinForms.Documents.ComponentModel;
 
 namespace Telerik.WinForms.Documents.Lists
 {

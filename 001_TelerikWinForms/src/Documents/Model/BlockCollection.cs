@@ -1,4 +1,3 @@
-using Telerik.WinForms.Documents.Layout.Rendering;
 using Telerik.WinForms.Documents.Layout;
 
 namespace Telerik.WinForms.Documents.Model

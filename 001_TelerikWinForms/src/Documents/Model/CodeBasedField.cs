@@ -4,11 +4,7 @@ using System.Linq;
 using Telerik.WinForms.Documents.Model.Fields;
 using Telerik.WinForms.Documents.Model.Fields.CodeExpressions;
 using Telerik.WinForms.Documents.Layout;
-using WeldaVan.Validator.Assets;
 using System.Windows;
-using System.Windows.Documents;
-using System.Windows.Controls;
-using System.Windows.Controls.Primitives;
 
 namespace Telerik.WinForms.Documents.Model
 {

@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using Telerik.WinForms.Documents.Fields.CodeExpressions;
 using Telerik.WinForms.Documents.Model.Fields.CodeExpressions;
 using Telerik.WinForms.Documents.Utils;
 

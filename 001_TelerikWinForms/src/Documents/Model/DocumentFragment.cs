@@ -10,7 +10,6 @@ namespace Telerik.WinForms.Documents.Model
     using Telerik.WinForms.Documents.Model.Fields;
     using Telerik.WinForms.Documents.Model.Revisions;
     using Telerik.WinForms.Documents.Model.Styles;
-    using Telerik.WinForms.Documents.Processing;
     using Telerik.WinForms.Documents.Selection;
 
     /// <summary>

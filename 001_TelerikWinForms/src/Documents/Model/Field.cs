@@ -9,9 +9,7 @@ using Telerik.WinForms.Documents.Model.Fields;
 using Telerik.WinForms.Documents.Model.Fields.CodeExpressions;
 using Telerik.WinForms.Documents.Model.Styles;
 using System.Windows;
-using System.Windows.Documents;
 using System.ComponentModel.Design;
-using System.Windows.Controls;
  
 namespace Telerik.WinForms.Documents.Model
 {

@@ -3,8 +3,6 @@ using System.Collections.Generic;
 using System.ComponentModel;
 using Telerik.WinForms.Documents.DocumentStructure;
 using Telerik.WinForms.Documents.Layout;
-using Telerik.WinForms.Documents.Model.DocumentUndo;
-using Telerik.WinForms.Documents.UIModel;
 using Telerik.WinControls.RichTextEditor.UI;
 
 namespace Telerik.WinForms.Documents.Model

@@ -3,7 +3,6 @@ using System.Linq;
 using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinForms.Documents.Imaging;
 using Telerik.WinForms.Documents.Layout;
-using Telerik.WinForms.Documents.Model.Serialization;
 using Image = Telerik.WinControls.RichTextEditor.UI.Image;
 using Point = Telerik.WinControls.RichTextEditor.UI.Point;
 using Telerik.WinForms.Documents.Model.Themes;

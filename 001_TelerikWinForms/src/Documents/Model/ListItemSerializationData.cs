@@ -1,6 +1,5 @@
 using Telerik.WinForms.Documents.Utils;
 using Telerik.WinForms.Documents.Lists;
-using Telerik.WinForms.Documents.ComponentModel;
 
 namespace Telerik.WinForms.Documents.Model
 {

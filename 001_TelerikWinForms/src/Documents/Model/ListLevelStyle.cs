@@ -7,7 +7,6 @@ using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Styles;
 using Telerik.WinForms.Documents.Utils;
 using Telerik.WinControls.RichTextEditor.UI;
-using Telerik.WinForms.Documents.Abstractions;
 
 namespace Telerik.WinForms.Documents.Model
 {

@@ -2,10 +2,7 @@ using System;
 using Telerik.WinForms.Documents.Model.Fields;
 using Telerik.WinForms.Documents.Model.Fields.CodeExpressions;
 using System.Reflection;
-using WeldaVan.Validator.Assets;
 using System.Windows;
-using System.Windows.Controls;
-using System.Windows.Controls.Primitives;
 
 namespace Telerik.WinForms.Documents.Model
 {

@@ -1,4 +1,3 @@
-using Telerik.WinForms.Documents.Media;
 using Telerik.WinForms.Documents.Model.Styles;
 
 namespace Telerik.WinForms.Documents.Model

@@ -11,7 +11,6 @@ namespace Telerik.WinForms.Documents.Model
     using Telerik.WinForms.Documents.Lists;
     using Telerik.WinForms.Documents.Model.BibliographicReferences;
     using Telerik.WinForms.Documents.Model.Code;
-    using Telerik.WinForms.Documents.Model.Languages;
     using Telerik.WinForms.Documents.Model.Notes;
     using Telerik.WinForms.Documents.Model.Styles;
     using Telerik.WinForms.Documents.Model.Themes;

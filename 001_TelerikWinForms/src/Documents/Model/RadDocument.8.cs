@@ -9,11 +9,7 @@ using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Lists;
 using System.Windows.Markup;
-using Telerik.WinForms.Documents.Fields;
-using Telerik.WinForms.Documents.Model.Diagnostics;
-using Telerik.WinForms.Documents.Model.DocumentMotion;
 using Telerik.WinForms.Documents.Model.Fields;
-using Telerik.WinForms.Documents.Model.Lists;
 using Telerik.WinForms.Documents.Model.Notes;
 using Telerik.WinForms.Documents.Model.Styles;
 using Telerik.WinForms.Documents.Model.Themes;
@@ -21,7 +17,6 @@ using Telerik.WinForms.Documents.FormatProviders;
 using Telerik.WinForms.Documents.Model.BibliographicReferences;
 using Telerik.WinControls.Data;
 using System.Windows.Input;
-using Telerik.WinForms.Documents.Model.Shapes;
 
 namespace Telerik.WinForms.Documents.Model
 {
@@ -122,124 +117,18 @@ namespace Telerik.WinForms.Documents.Model
 
 		#region UserRanges
 
-		/// <summary>
-		/// Both collections are required, but either may be empty. The add and remove work runs as
-		/// one batched update.
-		/// </summary>
-		public void UpdatePermissionRanges(IEnumerable<PermissionRangeInfo> permissionsToAdd, IEnumerable<PermissionRangeInfo> permissionsToRemove)
-		{
-			if (permissionsToAdd == null)
-			{
-				throw new ArgumentNullException("permissionsToAdd");
-			}
-			if (permissionsToRemove == null)
-			{
-				throw new ArgumentNullException("permissionsToRemove");
-			}
-			// Wrapping the editor call in GetBatchUpdate groups the change into a single batch;
-			// the lambda returns true because the batch helper expects a result.
-			this.GetBatchUpdate(() =>
-			{
-				documentEditor.UpdatePermissionRanges(permissionsToAdd, permissionsToRemove);
-				return true;
-			});
-		}
 
 		#endregion
 
 		#region Bibliographic References
 
-		public void ChangeBibliographicStyle(BibliographicReferenceStyleBase newBibliographicStyle)
-		{
-			if (newBibliographicStyle == null)
-			{
-				throw new ArgumentNullException("newBibliographicStyle");
-			}
-			GetBatchUpdate(() =>
-			{
-				documentEditor.ChangeBibliographicStyle(newBibliographicStyle);
-				return true;
-			});
-		}
 
-		/// <summary>
-		/// Linear scan over every BibliographicSource in the document; the first source whose
-		/// TagName matches exactly (ordinal string equality) wins. Returns null when no source
-		/// matches or tagName is null and no source has a null tag.
-		/// </summary>
-		public BibliographicSource GetBibliographicSource(string tagName)
-		{
-			foreach (BibliographicSource source in this.EnumerateChildrenOfType<BibliographicSource>())
-			{
-				if (source.TagName == tagName)
-				{
-					return source;
-				}
-			}
-
-			return null;
-		}
 
 		#endregion
 
 		#region Notes
 
-		/// <summary>
-		/// The note must be a footnote and must already belong to this document; both are checked
-		/// before any edit starts, so a rejected note leaves the document unchanged.
-		/// </summary>
-		public void InsertFootnote(Telerik.WinForms.Documents.Model.Notes.Note footnote)
-		{
-			if (footnote == null)
-			{
-				throw new ArgumentNullException("footnote");
-			}
 
-			if (!footnote.IsFootnote)
-			{
-				throw new ArgumentException("Cannot insert str footnote with str FootnoteType different from Footnote.");
-			}
-
-			// Reference comparison: a note created for another RadDocument instance is rejected
-			// even if its content is identical.
-			if (footnote.Document != this)
-			{
-				throw new ArgumentException("Cannot insert the specified footnote because the document of the footnote is different from this document.");
-			}
-
-			this.GetBatchUpdate(() =>
-			{
-				documentEditor.InsertFootnote(footnote);
-				return true;
-			});
-		}
-
-		/// <summary>
-		/// Mirror of InsertFootnote: any note whose IsFootnote is false is accepted as an endnote.
-		/// </summary>
-		public void InsertEndnote(Telerik.WinForms.Documents.Model.Notes.Note endnote)
-		{
-			if (endnote == null)
-			{
-				throw new ArgumentNullException("endnote");
-			}
-
-			if (endnote.IsFootnote)
-			{
-				throw new ArgumentException("Cannot insert str footnote with str FootnoteType different from Endnote.");
-			}
-
-			if (endnote.Document != this)
-			{
-				throw new ArgumentException("Cannot insert the specified footnote because the document of the footnote is different from this document.");
-			}
-
-			this.GetBatchUpdate(() =>
-			{
-				documentEditor.InsertEndnote(endnote);
-				return true;
-			});
-		}
 
 		#endregion
 
@@ -255,71 +144,10 @@ namespace Telerik.WinForms.Documents.Model
 			return f.Field != null;
 		}
 
-		/// <summary>
-		/// Unlike the other field operations, this returns the editor's own result instead of a
-		/// constant true.
-		/// </summary>
-		public bool InsertField(Field field, FieldDisplayMode displayMode)
-		{
-			if (field == null)
-			{
-				throw new ArgumentNullException("field");
-			}
 
-			return this.GetBatchUpdate(() =>
-			{
-				return this.documentEditor.InsertField(field, displayMode);
-			});
-		}
 
-		public void UpdateField(FieldRangeStart fieldStart)
-		{
-			if (fieldStart == null)
-			{
-				throw new ArgumentNullException("fieldStart");
-			}
-			this.GetBatchUpdate(() =>
-			{
-				this.documentEditor.UpdateField(fieldStart);
-				return true;
-			});
-		}
 
-		/// <summary>
-		/// Affects every field in the document in a single batch, so the whole pass is one unit of
-		/// change.
-		/// </summary>
-		public void UpdateAllFields(FieldDisplayMode displayMode)
-		{
-			this.GetBatchUpdate(() =>
-			{
-				this.documentEditor.UpdateAllFields(displayMode);
-				return true;
-			});
-		}
 
-		public void ChangeFieldDisplayMode(FieldRangeStart fieldStart, FieldDisplayMode displayMode)
-		{
-			if (fieldStart == null)
-			{
-				throw new ArgumentNullException("fieldStart");
-			}
-
-			this.GetBatchUpdate(() =>
-			{
-				this.documentEditor.ChangeFieldDisplayMode(fieldStart, displayMode);
-				return true;
-			});
-		}
-
-		public void ChangeAllFieldsDisplayMode(FieldDisplayMode displayMode)
-		{
-			this.GetBatchUpdate(() =>
-			{
-				this.documentEditor.ChangeAllFieldsDisplayMode(displayMode);
-				return true;
-			});
-		}
 
 		#endregion
 
@@ -371,20 +199,6 @@ namespace Telerik.WinForms.Documents.Model
 			return kvp.Value;
 		}
 
-		/// <summary>
-		/// Deferred iterator: sections are read when enumerated, not when called, so changes to
-		/// Sections before enumeration are reflected.
-		/// </summary>
-		public IEnumerable<RadDocument> GetAllHeaderFooterDocuments()
-		{
-			foreach (Section section in Sections)
-			{
-				foreach (RadDocument doc in section.GetAllHeaderFooterDocuments())
-				{
-					yield return doc;
-				}
-			}
-		}
 
 		/// <summary>
 		/// Lazily yields nested documents in a fixed order: comment bodies, then note bodies, then

@@ -4,20 +4,14 @@ using System.ComponentModel;
 using System.Windows.Markup;
 using Telerik.WinForms.Documents.FormatProviders;
 using Telerik.WinForms.Documents.FormatProviders.Html;
-using Telerik.WinForms.Documents.FormatProviders.Ooxml;
-using Telerik.WinForms.Documents.FormatProviders.Ooxml.Model;
 using Telerik.WinForms.Documents.FormatProviders.Pdf;
 using Telerik.WinForms.Documents.FormatProviders.Rtf;
 using Telerik.WinForms.Documents.FormatProviders.Txt;
 using Telerik.WinForms.Documents.FormatProviders.Xaml;
-using Telerik.WinForms.Documents.FormatProviders.Xaml.Serialization;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Model.Notes;
 using Telerik.WinForms.Documents.Model.Revisions;
-using Telerik.WinForms.Documents.Model.TrackChanges;
 using Telerik.WinForms.Documents.Selection;
-using Telerik.WinForms.Drawing;
-using Telerik.Windows.ApplicationServices;
 
 namespace Telerik.WinForms.Documents.Model
 {

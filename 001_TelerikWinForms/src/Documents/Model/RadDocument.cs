@@ -25,16 +25,7 @@ namespace Telerik.WinForms.Documents.Model
     {
         private PageLayoutSettings pageLayoutSettings;
 
-        /// <summary>
-        /// Defines the maximum allowed width and height for a page in a document.
-        /// </summary>
-        public static readonly SizeF MAX_DOCUMENT_SIZE;
 
-        private static readonly int defaultContentChangedInterval;
-        internal static readonly string HeadingFontFamilyName;
-        internal static readonly Regex HeadingStyleRegex;
-        internal static readonly double DefaultBreakFontSize;
-        internal static readonly FontFamily DefaultBreakFontFamily;
 
         private Telerik.WinForms.Documents.Layout.DocumentLayoutBox documentLayoutBox;
         private SectionCollection sections;
@@ -85,33 +76,13 @@ namespace Telerik.WinForms.Documents.Model
         private bool isInHeaderFooterEditMode;
         private readonly MailMergeDataSource mailMergeDataSource = new MailMergeDataSource();
 
-        public static readonly StylePropertyDefinition<double?, DocumentProperties> DefaultTabWidthProperty;
-        public static readonly StylePropertyDefinition<Size?, DocumentProperties> SectionDefaultPageSizeProperty;
-        public static readonly StylePropertyDefinition<Padding?, DocumentProperties> SectionDefaultPageMarginProperty;
-        public static readonly StylePropertyDefinition<PageOrientation?, DocumentProperties> SectionDefaultPageOrientationProperty;
-        public static readonly StylePropertyDefinition<ListNumberingFormat?, DocumentProperties> FootnotesNumberingFormatProperty;
-        public static readonly StylePropertyDefinition<int?, DocumentProperties> FootnotesFirstNumberProperty;
-        public static readonly StylePropertyDefinition<NumberingRestartType?, DocumentProperties> FootnotesNumberingRestartTypeProperty;
-        public static readonly StylePropertyDefinition<FootnotesPosition?, DocumentProperties> FootnotesPositionProperty;
-        public static readonly StylePropertyDefinition<ListNumberingFormat?, DocumentProperties> EndnotesNumberingFormatProperty;
-        public static readonly StylePropertyDefinition<int?, DocumentProperties> EndnotesFirstNumberProperty;
-        public static readonly StylePropertyDefinition<NumberingRestartType?, DocumentProperties> EndnotesNumberingRestartTypeProperty;
-        public static readonly StylePropertyDefinition<EndnotesPosition?, DocumentProperties> EndnotesPositionProperty;
 
-        /// <summary>
-        /// Occurs when the value of a DocumentVariable in the document needs to be evaluated.
-        /// </summary>
-        public event EventHandler<DocumentVariableEvaluatingEventArgs> DocumentVariableEvaluating;
 
         /// <summary>
         /// Occurs when the content of the document is changed.
         /// </summary>
         public event EventHandler ContentChanged;
 
-        /// <summary>
-        /// Occurs when formatting and styling applied on the document elements changes.
-        /// </summary>
-        public event EventHandler<PresentationChangedEventArgs> PresentationChanged;
 
         /// <summary>
         /// Occurs when the document selection has been changed.
@@ -143,45 +114,17 @@ namespace Telerik.WinForms.Documents.Model
         /// </summary>
         public event EventHandler<DocumentCommandErrorEventArgs> DocumentCommandError;
 
-        /// <summary>
-        /// Occurs when an hyperlink is clicked.
-        /// </summary>
-        public event EventHandler<HyperlinkClickedEventArgs> HyperlinkClicked;
 
-        /// <summary>
-        /// Occurs when an element is added to the document.
-        /// </summary>
-        public event EventHandler<DocumentElementAddedEventArgs> DocumentElementAdded;
 
-        /// <summary>
-        /// Occurs when an element is removed from the document.
-        /// </summary>
-        public event EventHandler<DocumentElementRemovedEventArgs> DocumentElementRemoved;
 
-        /// <summary>
-        /// Occurs when a merge field element is about to get converted to its text representation.
-        /// </summary>
-        public event EventHandler<MergeFieldToStringConvertingEventArgs> MergeFieldToStringConverting;
 
-        /// <summary>
-        /// Occurs when a stream is about to get resolved from an URI value.
-        /// </summary>
-        public event EventHandler<StreamFromUriResolvingEventArgs> StreamFromUriResolving;
 
-        /// <summary>
-        /// Occurs when an user credentials are required in order to access the network resource.
-        /// </summary>
-        public event EventHandler<UserAuthenticationRequestEventArgs> UserAuthenticationRequest;
 
         /// <summary>
         /// Occurs when the <see cref="MailMergeDataSource"/> has been changed.
         /// </summary>
         public event EventHandler MailMergeDataSourceChanged;
 
-        /// <summary>
-        /// Occurs when the current user info is required.
-        /// </summary>
-        public event EventHandler<RequestCurrentUserInfoEventArgs> RequestCurrentUserInfo;
 
         /// <summary>
         /// Inserts the specified string at the current caret position. This method is deprecated.

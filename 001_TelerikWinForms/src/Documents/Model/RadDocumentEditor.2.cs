@@ -11,7 +11,6 @@ namespace Telerik.WinForms.Documents.Model
     using Telerik.WinForms.Documents.Layout;
     using Telerik.WinForms.Documents.Model;
     using Telerik.WinForms.Documents.Model.Revisions;
-    using Telerik.WinForms.Documents.Model.Tables;
     using Telerik.WinForms.Documents.Selection;
     using Telerik.WinForms.Documents.UI;
 

@@ -22,18 +22,11 @@ using Telerik.WinForms.Documents.Commands.Styles.Tables;
 using Telerik.WinForms.Documents.Commands.Tables;
 using Telerik.WinForms.Documents.History;
 using Telerik.WinForms.Documents.Layout;
-using Telerik.WinForms.Documents.Model.Bookmarks;
-using Telerik.WinForms.Documents.Model.Comments;
 using Telerik.WinForms.Documents.Model.Fields;
-using Telerik.WinForms.Documents.Model.Navigation;
-using Telerik.WinForms.Documents.Model.Options;
-using Telerik.WinForms.Documents.Model.RangePermissions;
 using Telerik.WinForms.Documents.Model.Revisions;
-using Telerik.WinForms.Documents.Model.Shapes;
 using Telerik.WinForms.Documents.Model.Styles;
 using Telerik.WinForms.Documents.Selection;
 using Telerik.WinForms.Documents.UI;
-using Telerik.WinForms.Documents.UI.Commands;
 using Telerik.WinForms.Documents.Utils;
 
 namespace Telerik.WinForms.Documents.Model {

@@ -12,22 +12,14 @@ namespace Telerik.WinForms.Documents.Model
     using Telerik.WinForms.Documents.Commands.Styles;
     using Telerik.WinForms.Documents.Commands.Tabs;
     using Telerik.WinForms.Documents.Commands.Watermarks;
-    using Telerik.WinForms.Documents.Fonts;
     using Telerik.WinForms.Documents.History;
     using Telerik.WinForms.Documents.Layout;
     using Telerik.WinForms.Documents.Model.BibliographicReferences;
     using Telerik.WinForms.Documents.Model.Fields;
-    using Telerik.WinForms.Documents.Model.Fields.FormFields;
-    using Telerik.WinForms.Documents.Model.FloatingContent;
-    using Telerik.WinForms.Documents.Model.MetaData;
     using Telerik.WinForms.Documents.Model.Notes;
-    using Telerik.WinForms.Documents.Model.References;
-    using Telerik.WinForms.Documents.Model.StructuredDocumentTags;
-    using Telerik.WinForms.Documents.Model.VersionControl;
     using Telerik.WinForms.Documents.Selection;
     using Telerik.WinForms.Documents.TextSearch;
     using Telerik.WinForms.Documents.Utils;
-    using Telerik.WinForms.Documents.Validation;
 
     public partial class RadDocumentEditor : IDocumentEditor, Telerik.WinForms.Documents.UI.ITextInputCommandsHandler
     {

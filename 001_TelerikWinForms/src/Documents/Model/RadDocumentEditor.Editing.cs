@@ -2,12 +2,9 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using Telerik.WinControls.RichTextEditor.UI;
-using Telerik.WinForms.Documents.Disposing;
 using Telerik.WinForms.Documents.History;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Model.Fields;
-using Telerik.WinForms.Documents.Model.Fields.FormField;
-using Telerik.WinForms.Documents.Model.Search;
 using Telerik.WinForms.Documents.Model.Styles;
 using Telerik.WinForms.Documents.Selection;
 using Telerik.WinForms.Documents.UI;
@@ -20,7 +17,6 @@ using Telerik.WinForms.Documents.Commands.Styles.TableCells;
 using Telerik.WinForms.Documents.Commands.Styles;
 using Telerik.WinForms.Documents.Commands.Styles.TableRows;
 using Telerik.WinForms.Documents.Commands.Styles.Spans;
-using Telerik.WinForms.Documents.Model.Fields.FormElements;
 
 namespace Telerik.WinForms.Documents.Model
 {

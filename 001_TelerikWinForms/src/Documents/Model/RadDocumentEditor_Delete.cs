@@ -19,7 +19,6 @@ using Telerik.WinForms.Documents.Model.Revisions;
 using Telerik.WinForms.Documents.Selection;
 using Telerik.WinForms.Documents.UI;
 
-using Telerik.WinForms.Documents.Model.Comments;
 
 namespace Telerik.WinForms.Documents.Model
 {

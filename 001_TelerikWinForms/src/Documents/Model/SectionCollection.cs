@@ -1,5 +1,4 @@
 using Telerik.WinForms.Documents.DocumentStructure;
-using Telerik.WinForms.Documents.Model.Properties;
 
 namespace Telerik.WinForms.Documents.Model
 {

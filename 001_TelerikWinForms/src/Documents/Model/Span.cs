@@ -3,7 +3,6 @@ using System.ComponentModel.Design;
 using System.Linq;
 using System.Text;
 using Telerik.WinControls.RichTextEditor.UI;
-using Telerik.WinControls.RichTextEditor.UI.Export;
 using Telerik.WinForms.Documents.DocumentStructure;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Model.Revisions;

@@ -6,8 +6,6 @@ using Telerik.WinForms.Documents.Model.Fields;
 using Telerik.WinForms.Documents.Model.Styles;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.DocumentStructure;
-using Telerik.WinForms.Documents.Model.Editing;
-using Telerik.WinForms.Documents.Model.Fields.FieldInfo;
 using Telerik.WinForms.Documents.Selection;
 
 namespace Telerik.WinForms.Documents.Model

@@ -3,10 +3,7 @@ using System.Windows.Markup;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Model.Revisions;
 using Telerik.WinForms.Documents.Model.Styles;
-using Telerik.WinForms.Documents.Common.Extensions;
 using Telerik.WinForms.Documents.DocumentStructure;
-using Telerik.WinForms.Documents.Model.Styles.Converters;
-using Telerik.WinForms.Documents.Model.Styles.Enumerations;
 
 namespace Telerik.WinForms.Documents.Model
 {

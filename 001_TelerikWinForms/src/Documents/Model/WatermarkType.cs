@@ -8,5 +8,7 @@ namespace Telerik.WinForms.Documents.Model
         NoWatermark,
         ImageWatermark,
         TextWatermark,
+        // The name part of the code reads; the same as NoWatermark.
+        None = NoWatermark,
     }
 }

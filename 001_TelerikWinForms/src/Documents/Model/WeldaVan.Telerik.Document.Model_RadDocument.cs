@@ -597,6 +597,16 @@ namespace Telerik.WinForms.Documents.Model
         }
 
         #region events
+        // Handlers of the events below, kept in these fields by the add/remove accessors.
+        private EventHandler<DocumentVariableEvaluatingEventArgs> bjm;
+        private EventHandler bjn;
+        private EventHandler<PresentationChangedEventArgs> bjo;
+        private EventHandler bjp;
+        private EventHandler bjq;
+        private EventHandler bjr;
+        private EventHandler<DocumentCommandExecutingEventArgs> bjs;
+        private EventHandler<DocumentCommandExecutedEventArgs> bjt;
+
         /// <summary>
         /// Fires before DocumentVariableField instance(s) are evaluated. This event is used to specify the variable value from a formatProvider.
         /// </summary>

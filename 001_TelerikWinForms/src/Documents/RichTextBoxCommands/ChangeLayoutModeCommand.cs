@@ -2,7 +2,6 @@ using System;
 using Telerik.WinControls;
 using Telerik.WinControls.Primitives;
 using Telerik.WinControls.RichTextEditor.UI;
-using Telerik.WinForms.Documents.Common;
 using Telerik.WinForms.Documents.Utils;
 
 using Telerik.WinForms.Documents.Model;

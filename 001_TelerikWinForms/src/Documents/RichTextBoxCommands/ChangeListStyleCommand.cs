@@ -4,7 +4,6 @@ using Telerik.WinControls.Primitives;
 using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinForms.Documents.Lists;
 using Telerik.WinForms.Documents.Utils;
-using Telerik.WinForms.Documents.Common;
 using Telerik.WinForms.Documents.Model;
 
 namespace Telerik.WinForms.Documents.RichTextBoxCommands

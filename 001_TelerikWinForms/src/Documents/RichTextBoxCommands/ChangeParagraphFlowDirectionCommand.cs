@@ -3,7 +3,6 @@ using Telerik.WinControls;
 using Telerik.WinControls.Primitives;
 using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinForms.Documents.Utils;
-using Telerik.WinForms.Documents.Common;
 
 using Telerik.WinForms.Documents.Model;
 

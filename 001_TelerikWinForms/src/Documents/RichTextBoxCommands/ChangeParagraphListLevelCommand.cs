@@ -3,10 +3,8 @@ using Telerik.WinControls.Primitives;
 using Telerik.WinControls.RichTextEditor.UI;
 
 using Telerik.WinForms.Documents;
-using Telerik.WinForms.Documents.Common;
 using Telerik.WinForms.Documents.Utils;
 
-using Telerik.WinForms.Documents.Flow.FormatProviders.Html;
 using Telerik.WinForms.Documents.Model;
 
 namespace Telerik.WinForms.Documents.RichTextBoxCommands

@@ -3,7 +3,6 @@ using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinControls;
 
 using Telerik.WinForms.Documents;
-using Telerik.WinForms.Documents.Common;
 using Telerik.WinForms.Documents.Utils;
 using Telerik.WinForms.Documents.Model;
 

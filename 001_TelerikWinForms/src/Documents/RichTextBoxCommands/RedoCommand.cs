@@ -1,6 +1,5 @@
 using System;
 using Telerik.WinForms.RichTextEditor;
-using Telerik.WinForms.Documents.Model.History;
 using Telerik.WinForms.Documents.RichTextBoxCommands.ContextListeners;
 
 namespace Telerik.WinForms.Documents.RichTextBoxCommands

@@ -1,5 +1,4 @@
 using Telerik.WinForms.Documents.Model.Revisions;
-using Telerik.WinForms.Documents.Model.TextSearch;
 using Telerik.WinForms.Documents.RichTextBoxCommands.ContextListeners;
 using Telerik.WinForms.RichTextEditor;
 

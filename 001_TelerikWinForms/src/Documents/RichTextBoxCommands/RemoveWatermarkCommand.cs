@@ -1,4 +1,3 @@
-using Telerik.WinForms.Documents.Media;
 using Telerik.WinForms.RichTextEditor;
 using Telerik.WinForms.Documents.RichTextBoxCommands.ContextListeners;
 

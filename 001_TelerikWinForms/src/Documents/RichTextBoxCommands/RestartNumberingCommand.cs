@@ -1,4 +1,3 @@
-using Telerik.WinForms.Documents.Model.Lists;
 using Telerik.WinForms.RichTextEditor;
 
 namespace Telerik.WinForms.Documents.RichTextBoxCommands

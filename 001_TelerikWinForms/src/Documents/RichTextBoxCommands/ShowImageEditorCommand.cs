@@ -1,5 +1,4 @@
 using Telerik.WinForms.Documents.Model;
-using Telerik.WinForms.Documents.Media.ImageEditing.Contexts;
 using Telerik.WinForms.Documents.RichTextBoxCommands.ContextListeners;
 
 namespace Telerik.WinForms.Documents.RichTextBoxCommands

@@ -1,8 +1,6 @@
 using Telerik.WinForms.Documents.UI;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.RichTextBoxCommands.ContextListeners;
-using Telerik.WinForms.Documents.Spelling.Dialog.Contexts;
-using Telerik.WinForms.Documents.Spelling;
 
 namespace Telerik.WinForms.Documents.RichTextBoxCommands
 {

@@ -2,7 +2,6 @@ using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Utils;
 using Telerik.WinForms.RichTextEditor;
 using Telerik.WinForms.Documents.Lists;
-using Telerik.WinForms.Documents.Fields;
 
 namespace Telerik.WinForms.Documents.RichTextBoxCommands
 {

@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinForms.Documents.Layout;
-using Telerik.WinForms.Documents.Layout.CanvasAdapters;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Notes;
 using Telerik.WinForms.Documents.UI;
@@ -14,7 +13,6 @@ using Size = System.Drawing.SizeF;
 using SizeF = Telerik.WinForms.Documents.Model.SizeF;
 using RectangleF = Telerik.WinForms.Documents.Model.RectangleF;
 using PointF = Telerik.WinForms.Documents.Model.PointF;
-using Telerik.WinForms.Documents.Commenting;
 
 namespace Telerik.WinForms.Documents.UI
 {

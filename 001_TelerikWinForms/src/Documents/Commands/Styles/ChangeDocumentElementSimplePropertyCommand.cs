@@ -1,7 +1,6 @@
 using System;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Model;
-using Telerik.WinForms.Documents.Utils.Comparers;
 
 namespace Telerik.WinForms.Documents.Commands.Styles
 {

@@ -1,6 +1,5 @@
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Utils;
-using Telerik.WinForms.Documents.Utils.Comparers;
 
 namespace Telerik.WinForms.Documents.Commands.Styles
 {

@@ -1,6 +1,5 @@
 using System;
 using Telerik.WinControls;
-using Telerik.WinForms.Documents.Common.Model;
 using Telerik.WinForms.Documents.FormatProviders;
 using Telerik.WinForms.RichTextEditor;
 

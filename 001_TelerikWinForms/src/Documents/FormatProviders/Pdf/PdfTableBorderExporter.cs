@@ -6,10 +6,6 @@ using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.FormatProviders.Pdf.RadPdf;
 using Telerik.WinForms.Documents.UI.Layers.TableDecorationLayers.TableBorders;
 using Telerik.WinForms.Documents.UI;
-using Telerik.WinForms.Documents.UI.MarkerControls;
-using Telerik.WinForms.Documents.UI.PageNumberingControls;
-using Telerik.WinForms.Documents.UI.Layers.TableDecorationLayers.TableBorders.ThreeDBorder;
-using Telerik.WinForms.Documents.UI.Layers.TableDecorationLayers.TableBorders.DoubleBorder;
 
 namespace Telerik.WinForms.Documents.FormatProviders.Pdf
 {

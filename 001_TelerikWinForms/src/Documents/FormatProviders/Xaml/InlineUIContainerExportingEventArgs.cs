@@ -1,7 +1,7 @@
 using System;
 using Telerik.WinForms.Documents.Model;
 
-namespace Telerik.WinForms.Documents.FormatProviders.Xaml
+namespace Telerik.WinForms.Documents.FormatProviders
 {
 	public class InlineUIContainerExportingEventArgs : EventArgs
 	{

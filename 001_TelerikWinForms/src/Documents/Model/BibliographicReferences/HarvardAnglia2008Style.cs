@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Text;
 using Telerik.WinControls.RichTextEditor.UI;
-using Telerik.Windows.Documents.Model.BibliographicReferences.Internal;
 namespace Telerik.WinForms.Documents.Model.BibliographicReferences
 {
 	/// <summary>

@@ -1,5 +1,4 @@
 using System.Collections.Generic;
-using Telerik.WinForms.Documents.Model.Lists;
 
 namespace Telerik.WinForms.Documents.Model.Styles
 {

@@ -1,9 +1,7 @@
 using System;
-using Telerik.WinForms.Controls.Data;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Lists;
 using Telerik.WinForms.Documents.Model.Notes;
-using Telerik.WinForms.Documents.Model.OpenXml;
 using Telerik.WinForms.Documents.Utils;
 using Telerik.WinControls.RichTextEditor.UI;
 

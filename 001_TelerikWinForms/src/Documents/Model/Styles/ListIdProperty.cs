@@ -1,7 +1,6 @@
 using System;
 using Telerik.WinForms.Documents.Lists;
 using Telerik.WinForms.Documents.Utils;
-using Telerik.WinForms.Documents.Model.Lists;
 
 namespace Telerik.WinForms.Documents.Model.Styles
 {

@@ -28,5 +28,19 @@ namespace Telerik.WinForms.Documents.Model.Styles
         /// </summary>
         AffectsLayout = AffectsArrange | AffectsMeasure,
 
+        Inherited = 0x04,
+
+        Inheritable = 0x08,
+
+        CanInherit = 0x10,
+
+        NotXamlSerializable = 0x20,
+
+        SkipInStyleDefinitionPersistence = 0x40,
+
+        AffectsBoxesMeasure = 0x80,
+
+        AffectsEntireDocumentLayout = 0x100,
+
     }
 }

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Linq;
 using Telerik.WinForms.Documents.DocumentStructure;
 using Telerik.WinForms.Documents.Model;
-using Telerik.WinForms.Documents.TextLayout;
 
 namespace Telerik.WinForms.Documents.Selection.PathBuilder
 {

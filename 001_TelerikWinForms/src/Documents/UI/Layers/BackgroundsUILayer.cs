@@ -5,13 +5,10 @@ using Telerik.WinForms.Documents.UI.UIProviders;
 using Telerik.WinForms.Documents.UI.Extensibility;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinControls.RichTextEditor.UI;
-using Telerik.WinForms.Documents.UI.Commands;
 using Telerik.WinForms.RichTextEditor;
 using Telerik.WinForms.Documents.Core;
 using Telerik.WinForms.Documents.FormatProviders;
 using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx;
-using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Document;
-using Telerik.WinControls.RichTextEditor.UI.Shapes;
 
 namespace Telerik.WinForms.Documents.UI.Layers
 {

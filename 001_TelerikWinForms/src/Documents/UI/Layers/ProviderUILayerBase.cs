@@ -7,7 +7,6 @@ using Telerik.WinForms.Documents.UI.Extensibility;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.FormatProviders;
 using Telerik.WinForms.Documents.Model;
-using Telerik.WinForms.Documents.UI.Commands;
 
 namespace Telerik.WinForms.Documents.UI.Layers
 {

@@ -4,7 +4,6 @@ namespace Telerik.WinForms.Documents.UI.Layers
     using Telerik.WinControls.RichTextEditor.UI;
     using Telerik.WinForms.Documents.Layout;
     using Telerik.WinForms.Documents.Model;
-    using Telerik.WinForms.Documents.UI.Events.Routed;
     using Telerik.WinForms.Documents.UI.UIProviders;
 
     public class UIElementsLayer : IUILayer

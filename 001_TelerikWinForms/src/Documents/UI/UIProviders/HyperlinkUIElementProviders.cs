@@ -6,7 +6,6 @@ using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Styles;
-using Telerik.WinForms.Documents.Options;
 using Telerik.WinForms.Documents.UI.Layers;
 using Telerik.WinForms.Documents.UI.TextBlocks;
 

@@ -8,7 +8,6 @@ using Telerik.WinForms.Documents.Layout;
 using System.Windows.Forms;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.UI.Layers;
-using Telerik.WinForms.Documents.Editing.TableEditing;
 using Telerik.WinForms.Documents.History;
 using Telerik.WinForms.RichTextEditor;
 

@@ -4,7 +4,6 @@ using Telerik.WinForms.Documents.Commands;
 using Telerik.WinForms.Documents.Commands.Styles.Sections;
 using Telerik.WinForms.Documents.Lists;
 using Telerik.WinForms.Documents.Model;
-using Telerik.WinForms.Documents.Model.Editing;
 using Telerik.WinForms.Documents.Model.Notes;
 using Telerik.WinForms.Documents.UI.Extensibility;
 using Telerik.WinControls.RichTextEditor.UI;

@@ -6,7 +6,6 @@ using System.Windows.Forms;
 using Telerik.WinControls.UI;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.UI.Extensibility;
-using Telerik.WinForms.RichTextEditor.UI;
 
 namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
 {

@@ -9,7 +9,6 @@ using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Lists;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.UI.Extensibility;
-using Telerik.WinForms.RichTextEditor.UI;
 
 namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
 {

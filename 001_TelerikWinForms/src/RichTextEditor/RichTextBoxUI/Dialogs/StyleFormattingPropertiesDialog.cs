@@ -13,12 +13,9 @@ using Telerik.WinControls.UI.Data;
 using Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs.StyleFormattingProperties;
 using Telerik.WinForms.Documents;
 using Telerik.WinForms.Documents.Model;
-using Telerik.WinForms.Documents.FormatProviders.OpenXml.Packaging;
 using Telerik.WinForms.Documents.Lists;
 using Telerik.WinForms.Documents.Model.Styles;
 using Paragraph = Telerik.WinForms.Documents.Model.Paragraph;
-using Telerik.WinForms.Documents.Fields;
-using Telerik.WinForms.Documents.Model.Shapes;
 using Telerik.WinForms.Documents.Model.Themes;
 
 using Telerik.WinForms.Documents.UI.Extensibility;

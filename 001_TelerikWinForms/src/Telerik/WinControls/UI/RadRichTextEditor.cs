@@ -29,7 +29,6 @@ namespace Telerik.WinControls.UI
     using Telerik.WinForms.Documents.UI;
     using Telerik.WinForms.Documents.UI.TextDecorations.DecorationProviders;
     using Telerik.WinForms.RichTextEditor;
-    using Telerik.WinForms.RichTextEditor.RibbonView;
     using UI = Telerik.WinControls.RichTextEditor.UI;
     using Color = System.Drawing.Color;
     using Size = System.Drawing.Size;

@@ -9,7 +9,6 @@ using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinControls.UI;
 using Telerik.WinForms.Documents;
 using Telerik.WinForms.Documents.Model.Styles;
-using Telerik.WinForms.Documents.Model.Data;
 using Telerik.Windows.Media.Imaging;
 
 namespace Telerik.WinForms.Controls.RichTextBoxUI.Dialogs.Styles

@@ -1,5 +1,4 @@
 using System.Collections.Generic;
-using Telerik.WinForms.Documents.Core.Fonts;
 using Telerik.WinForms.Documents.Core.TextMeasurer;
 using Telerik.WinForms.Documents.FormatProviders.Pdf.RadPdf;
 using Telerik.WinForms.Documents.Model;

@@ -2,16 +2,11 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using Telerik.WinControls.RichTextEditor.UI;
-using Telerik.WinForms.Documents.FormatProviders.Rtf.Model;
 using Telerik.WinForms.Documents.FormatProviders.Utils;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Styles;
-using Telerik.WinForms.Documents.Model.Lists;
-using Telerik.WinForms.Documents.Model.Shading;
 using Telerik.WinForms.Documents.Lists;
-using Telerik.WinForms.Documents.Model.ComplexFields;
 using Telerik.WinForms.Documents.Utils;
-using Telerik.WinForms.Documents.Model.Comments;
 
 namespace Telerik.WinForms.Documents.FormatProviders.Rtf.Export
 {

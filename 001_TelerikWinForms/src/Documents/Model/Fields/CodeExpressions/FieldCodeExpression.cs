@@ -2,7 +2,6 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Text;
-using Telerik.WinForms.Documents.Fields.CodeExpressions;
 
 namespace Telerik.WinForms.Documents.Model.Fields.CodeExpressions
 {

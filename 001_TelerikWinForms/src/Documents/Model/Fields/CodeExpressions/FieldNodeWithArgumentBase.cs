@@ -1,5 +1,4 @@
 using System.Collections.Generic;
-using Telerik.WinForms.Documents.Fields.CodeExpressions;
 
 namespace Telerik.WinForms.Documents.Model.Fields.CodeExpressions
 {

@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using Telerik.WinForms.Documents.Fields.CodeExpressions;
 
 namespace Telerik.WinForms.Documents.Model.Fields.CodeExpressions
 {

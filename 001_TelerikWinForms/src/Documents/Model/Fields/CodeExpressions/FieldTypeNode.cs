@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using Telerik.WinForms.Documents.Fields.CodeExpressions;
 
 namespace Telerik.WinForms.Documents.Model.Fields.CodeExpressions
 {

@@ -7,7 +7,6 @@ using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Lists;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Styles;
-using Telerik.WinForms.Documents.UI.Scrolling;
 using Telerik.WinForms.Documents.UI.TextBlocks;
 using Telerik.WinForms.Documents.UI.TextDecorations;
 using Telerik.WinForms.Documents.UI.TextDecorations.DecorationProviders;

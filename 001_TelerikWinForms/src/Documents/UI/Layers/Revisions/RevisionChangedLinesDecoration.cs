@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Linq;
 using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinForms.Documents.Layout;
-using Telerik.WinForms.Documents.Layout.Algorithms;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Revisions;
 using Telerik.WinForms.RichTextEditor;

@@ -8,7 +8,6 @@ using Telerik.WinForms.Documents.Model.Revisions;
 using Telerik.WinForms.Documents.UI.UIProviders;
 using Telerik.WinForms.Documents.Selection;
 using Telerik.WinForms.Documents;
-using Telerik.WinForms.Documents.ReviewingCore;
 
 namespace Telerik.WinForms.Documents.UI.Layers.Revisions
 {

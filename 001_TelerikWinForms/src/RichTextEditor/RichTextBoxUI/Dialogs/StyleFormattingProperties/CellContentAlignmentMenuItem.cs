@@ -7,7 +7,6 @@ using Telerik.WinControls;
 using Telerik.WinControls.Enumerations;
 using Telerik.WinControls.UI.Core;
 using Telerik.WinForms.Documents.Layout;
-using Telerik.WinForms.Documents.UI.Dialogs;
 using System.Collections.Generic;
 using Telerik.WinControls.Layouts;
 using Enumerations = Telerik.WinControls.Enumerations;

@@ -14,7 +14,6 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs.Symbols
     using Telerik.WinControls.UI;
     using Telerik.WinControls.UI.Data;
     using Telerik.WinForms.Documents.Layout;
-    using Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs.Tables;
     using FontFamily = Telerik.WinControls.RichTextEditor.UI.FontFamily;
 
     [ToolboxItem(false)]

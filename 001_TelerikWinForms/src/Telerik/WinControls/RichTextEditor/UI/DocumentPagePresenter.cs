@@ -9,12 +9,8 @@ using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Fields;
 using Telerik.WinForms.Documents.Selection;
 using Telerik.WinForms.Documents.UI;
-using Telerik.WinForms.Documents.UI.Adorner;
 using Telerik.WinForms.Documents.UI.Layers;
-using Telerik.WinForms.Documents.UI.Layers.CommentLayers;
-using Telerik.WinForms.Documents.UI.Layers.NoteLayers;
 using Telerik.WinForms.Documents.UI.Layers.TextDecorationLayers;
-using Telerik.WinForms.Documents.UI.Layers.Watermarks;
 using LocalizationManager = Telerik.WinForms.RichTextEditor.LocalizationManager;
 using MouseButtons = System.Windows.Forms.MouseButtons;
 

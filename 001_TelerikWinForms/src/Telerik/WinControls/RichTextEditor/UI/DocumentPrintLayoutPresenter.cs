@@ -7,12 +7,10 @@ using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Notes;
 using Telerik.WinForms.Documents.Proofing;
 using Telerik.WinForms.Documents.UI;
-using Telerik.WinForms.Documents.UI.ClipboardHandlers;
 using Telerik.WinForms.Documents.UI.UIProviders;
 using Telerik.WinControls;
 using Telerik.WinControls.ElementTree;
 using Telerik.WinControls.UI;
-using Telerik.Windows.Controls.ScrollBar;
 using System.Linq;
 using Telerik.WinControls.RichTextEditor.UI;
 

@@ -9,7 +9,6 @@ namespace Telerik.WinControls.RichTextEditor.UI
     using Telerik.WinForms.Documents.Model;
     using Telerik.WinForms.Documents.Model.Notes;
     using Telerik.WinForms.Documents.UI;
-    using Telerik.WinForms.Documents.UI.Adorner;
     using Telerik.WinForms.Documents.UI.Layers;
     using Telerik.WinForms.Documents.UI.Layers.TextDecorationLayers;
 

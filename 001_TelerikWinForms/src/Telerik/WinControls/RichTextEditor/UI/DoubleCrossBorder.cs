@@ -4,7 +4,6 @@ using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.UI.Layers.TableDecorationLayers.TableBorders;
-using Telerik.WinForms.Documents.UI.Layers.TableDecorationLayers.TableBorders.DoubleBorder;
 using TelerikRectangle = Telerik.WinControls.RichTextEditor.UI.Rectangle;
 
 namespace Telerik.WinControls.RichTextEditor.UI

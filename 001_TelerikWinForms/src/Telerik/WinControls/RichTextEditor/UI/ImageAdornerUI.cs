@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using System.Drawing;
 using Telerik.WinControls.Primitives;
-using Telerik.WinForms.Documents.UI.Adorner;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Model;
 using System.Drawing.Drawing2D;

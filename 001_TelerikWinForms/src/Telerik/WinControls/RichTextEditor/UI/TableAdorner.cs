@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
-using Telerik.WinControls.RichTextEditor.UI.Routing;
 using Telerik.WinForms.Documents.UI.Layers.TableDecorationLayers.TableMovement;
 using Telerik.WinControls.RichTextEditor.UI;
 using System.Windows;

@@ -5,7 +5,6 @@ using System.Text;
 using System.Drawing;
 using Telerik.WinControls.Paint;
 using Telerik.WinForms.RichTextEditor;
-using Telerik.WinForms.Documents.Core.Fonts;
 using Telerik.WinForms.Documents.Core.TextMeasurer;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.Collections.Generic;

@@ -1,6 +1,5 @@
 namespace Telerik.Windows.Media.Imaging
 {
-    using Telerik.Windows.Media.Imaging.Zip;
 
     /// <summary>
     /// Represents encoding settings for encoding an image as png.

@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using Telerik.WinForms.Documents.FormatProviders.OpenXml.Common;
 
 namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
 {

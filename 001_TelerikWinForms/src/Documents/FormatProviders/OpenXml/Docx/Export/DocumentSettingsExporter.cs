@@ -1,4 +1,3 @@
-using Telerik.WinForms.Documents.FormatProviders.OpenXml.Common;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Styles;
 

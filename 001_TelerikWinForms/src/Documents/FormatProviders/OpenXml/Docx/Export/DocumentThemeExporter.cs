@@ -2,7 +2,6 @@ using System;
 using System.IO;
 using System.Reflection;
 using Telerik.WinControls.UI;
-using Telerik.WinForms.Documents.FormatProviders.OpenXml.Common;
 using Telerik.WinForms.Documents.Model;
 
 namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export

@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using System.IO;
-using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Common;
 
 namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
 {

@@ -6,7 +6,6 @@ using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Fields;
 using Telerik.WinForms.Documents.Model.Styles;
 using Telerik.WinForms.Documents.Model.Themes;
-using Telerik.WinForms.Documents.Model.Numbering;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.FormatProviders.Utils;
 

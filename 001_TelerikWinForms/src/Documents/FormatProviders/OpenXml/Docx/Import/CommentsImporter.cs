@@ -1,6 +1,5 @@
 using System.Collections.Generic;
 using Telerik.WinForms.Documents.Model;
-using Telerik.WinForms.Documents.Model.Sections;
 
 namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Import
 {

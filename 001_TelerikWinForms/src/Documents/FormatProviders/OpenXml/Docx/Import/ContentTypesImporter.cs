@@ -1,6 +1,4 @@
 using System.Collections.Generic;
-using Telerik.WinForms.Documents.Extensibility;
-using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Common;
 using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export;
 using Telerik.WinForms.Documents.Model;
 namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Import

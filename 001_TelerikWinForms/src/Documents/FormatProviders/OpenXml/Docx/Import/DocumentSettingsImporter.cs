@@ -1,4 +1,3 @@
-using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Common;
 using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Parsing;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Notes;

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.IO;
 using System.Xml;
 using System.Linq;
-using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Common;
 using Telerik.WinForms.Documents.Model.Styles;
 using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Parsing;
 using Telerik.WinForms.Documents.Model;

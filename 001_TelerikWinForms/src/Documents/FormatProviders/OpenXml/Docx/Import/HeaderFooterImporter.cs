@@ -1,5 +1,4 @@
 using System;
-using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Common;
 using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Parsing;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Styles;

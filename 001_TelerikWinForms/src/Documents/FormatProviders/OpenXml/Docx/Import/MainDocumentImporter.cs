@@ -1,13 +1,11 @@
 using System;
 using System.Collections.Generic;
-using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Common;
 using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Parsing;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Notes;
 using Telerik.WinForms.Documents.Model.Revisions;
 using Telerik.WinForms.Documents.Model.Styles;
-using Telerik.WinForms.Documents.Primitives;
 using Telerik.WinControls.RichTextEditor.UI;
 
 namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Import

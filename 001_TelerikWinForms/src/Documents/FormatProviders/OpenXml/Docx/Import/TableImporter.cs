@@ -1,11 +1,9 @@
 using System;
 using System.Collections.Generic;
 using Telerik.WinControls.RichTextEditor.UI;
-using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Model;
 using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Parsing;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Model;
-using Telerik.WinForms.Documents.Model.Drawing;
 using Telerik.WinForms.Documents.Model.Revisions;
 using Telerik.WinForms.Documents.Model.Styles;
 using Telerik.WinForms.Documents.Utils;

@@ -1,5 +1,4 @@
 using Telerik.WinControls.RichTextEditor.UI;
-using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Model;
 using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Parsing;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Model;

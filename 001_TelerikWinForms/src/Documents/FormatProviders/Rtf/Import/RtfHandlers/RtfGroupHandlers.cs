@@ -2,12 +2,9 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using Telerik.WinForms.Documents.FormatProviders.Rtf.Exceptions;
-using Telerik.WinForms.Documents.FormatProviders.Rtf.Parser;
-using Telerik.WinForms.Documents.FormatProviders.Rtf.Sys;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Fields;
 using Telerik.WinForms.Documents.Model.Fields.CodeExpressions;
-using Telerik.WinForms.Documents.Model.Lists;
 using Telerik.WinForms.Documents.Model.Styles;
 
 namespace Telerik.WinForms.Documents.FormatProviders.Rtf.Import.RtfHandlers

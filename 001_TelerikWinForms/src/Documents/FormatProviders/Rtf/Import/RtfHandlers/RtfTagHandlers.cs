@@ -1,8 +1,6 @@
 using System;
 using System.Collections.Generic;
 using Telerik.WinForms.Documents.FormatProviders.Rtf.Exceptions;
-using Telerik.WinForms.Documents.FormatProviders.Rtf.Parser;
-using Telerik.WinForms.Documents.FormatProviders.Rtf.Sys;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Styles;

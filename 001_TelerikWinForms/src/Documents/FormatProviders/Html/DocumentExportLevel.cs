@@ -1,0 +1,8 @@
+namespace Telerik.WinForms.Documents.FormatProviders.Html
+{
+    public enum DocumentExportLevel
+    {
+        Document,
+        Fragment,
+    }
+}

@@ -1,0 +1,63 @@
+using System;
+
+namespace Telerik.WinForms.Documents
+{
+    /// <summary>
+    /// Argument checks that throw the usual exceptions.
+    /// </summary>
+    internal static class Guard
+    {
+        public static void ThrowExceptionIfNull(object value, string parameterName)
+        {
+            if (value == null)
+            {
+                throw new ArgumentNullException(parameterName);
+            }
+        }
+
+        public static void ThrowExceptionIfNullOrEmpty(string value, string parameterName)
+        {
+            if (string.IsNullOrEmpty(value))
+            {
+                throw new ArgumentException("The value cannot be null or empty.", parameterName);
+            }
+        }
+
+        public static void ThrowExceptionIfFalse(bool condition, string message)
+        {
+            if (!condition)
+            {
+                throw new ArgumentException(message);
+            }
+        }
+
+        public static void ThrowExceptionIfTrue(bool condition, string message)
+        {
+            ThrowExceptionIfFalse(!condition, message);
+        }
+
+        public static void ThrowExceptionIfConditionNotSatisfied(bool condition, string message)
+        {
+            if (!condition)
+            {
+                throw new InvalidOperationException(message);
+            }
+        }
+
+        public static void ThrowExceptionIfLessThan<T>(T lowerBound, T value, string parameterName) where T : IComparable<T>
+        {
+            if (value.CompareTo(lowerBound) < 0)
+            {
+                throw new ArgumentOutOfRangeException(parameterName);
+            }
+        }
+
+        public static void ThrowExceptionIfNotInRange<T>(T value, T min, T max, string parameterName) where T : IComparable<T>
+        {
+            if (value.CompareTo(min) < 0 || value.CompareTo(max) > 0)
+            {
+                throw new ArgumentOutOfRangeException(parameterName);
+            }
+        }
+    }
+}

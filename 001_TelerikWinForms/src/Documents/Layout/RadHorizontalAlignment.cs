@@ -1,0 +1,9 @@
+namespace Telerik.WinForms.Documents.Layout
+{
+    public enum RadHorizontalAlignment
+    {
+        Left,
+        Center,
+        Right,
+    }
+}

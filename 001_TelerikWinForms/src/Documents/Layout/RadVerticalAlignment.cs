@@ -1,0 +1,9 @@
+namespace Telerik.WinForms.Documents.Layout
+{
+    public enum RadVerticalAlignment
+    {
+        Top,
+        Center,
+        Bottom,
+    }
+}

@@ -1,0 +1,11 @@
+namespace Telerik.WinForms.Documents.Model
+{
+    public enum AnnotationMarkerDeleteBehavior
+    {
+        SkipAnnotationMarker,
+        SelectAnnotationMarker,
+        SelectAnnotation,
+        RemoveAnnotation,
+        PreserveAnnotation,
+    }
+}

@@ -1,0 +1,9 @@
+namespace Telerik.WinForms.Documents.Model
+{
+    public enum DocumentLayoutMode
+    {
+        Paged,
+        Flow,
+        FlowNoWrap,
+    }
+}

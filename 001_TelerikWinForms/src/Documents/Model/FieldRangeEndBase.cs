@@ -1,0 +1,13 @@
+namespace Telerik.WinForms.Documents.Model
+{
+    /// <summary>
+    /// The end of a field-like range.
+    /// </summary>
+    public abstract class FieldRangeEndBase : AnnotationRangeEnd
+    {
+        public override bool SkipPositionBefore
+        {
+            get { return true; }
+        }
+    }
+}

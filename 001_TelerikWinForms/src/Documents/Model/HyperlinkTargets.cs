@@ -1,0 +1,8 @@
+namespace Telerik.WinForms.Documents.Model
+{
+    public enum HyperlinkTargets
+    {
+        Blank,
+        Self,
+    }
+}

@@ -1,0 +1,6 @@
+namespace Telerik.WinForms.Documents.Model.Notes
+{
+    public class Note
+    {
+    }
+}

@@ -1,0 +1,8 @@
+namespace Telerik.WinControls.RichTextEditor.UI
+{
+    public enum FlowDirection
+    {
+        LeftToRight,
+        RightToLeft
+    }
+}

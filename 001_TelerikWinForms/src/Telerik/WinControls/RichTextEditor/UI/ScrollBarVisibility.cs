@@ -1,0 +1,10 @@
+namespace Telerik.WinControls.RichTextEditor.UI
+{
+    public enum ScrollBarVisibility
+    {
+        Disabled,
+        Auto,
+        Hidden,
+        Visible
+    }
+}
