@@ -17,6 +17,13 @@ Class LoginHandler
     End Sub
 
     ''' <summary>
+    ''' Login handler of the process's shared application object (the profile service 029 uses this form).
+    ''' </summary>
+    Public Sub New()
+        Me.New(WeldaVan.App.SharedInstance)
+    End Sub
+
+    ''' <summary>
     ''' Gets the working directory for use
     ''' </summary>
     Private Function GetCachePath() As String

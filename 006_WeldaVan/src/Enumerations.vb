@@ -9,6 +9,7 @@ Public Class Enumerations
 
     Public Enum SendToApplication
         Excel = 0
+        [Default] = Excel
     End Enum
 
 
@@ -35,6 +36,7 @@ Public Class Enumerations
         StringFormatForDisplay = 1
         DecimalFormat = 2
         WholeItems = 3
+        Standard = Native
         RemainingParts = 4
     End Enum
 
@@ -43,6 +45,7 @@ Public Class Enumerations
         RoundDown = 0
         RoundNearest = 1
         RoundUp = 2
+        Nearest = RoundNearest
     End Enum
 
 End Class

@@ -4,9 +4,9 @@
 
 ''' <summary>
 ''' Each instance is bound to the one INI path given at construction, and all reads and writes go
-''' through the Windows profile API.
+''' through the profile functions (the Windows profile API's behaviour, in managed code).
 ''' </summary>
-Public Class INIFile
+Partial Public Class INIFile
 
 #Region " Private Instance Fields "
 
@@ -20,15 +20,7 @@ Public Class INIFile
 
 #Region " Private APIs Calls "
 
-    Private Declare Unicode Function WritePrivateProfileString Lib "kernel32" Alias "WritePrivateProfileStringW" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpString As String, ByVal lpFileName As String) As Integer
-    Private Declare Unicode Function GetPrivateProfileString Lib "kernel32" Alias "GetPrivateProfileStringW" (ByVal lpApplicationName As String, ByVal lpKeyName As String, ByVal lpDefault As String, ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
-    Private Declare Unicode Function GetPrivateProfileSection Lib "kernel32" Alias "GetPrivateProfileSectionW" (ByVal lpApplicationName As String, ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
-    Private Declare Unicode Function GetPrivateProfileSectionNames Lib "kernel32" Alias "GetPrivateProfileSectionNamesW" (ByVal lpReturnedString As String, ByVal nSize As Integer, ByVal lpFileName As String) As Integer
-    ''' <summary>
-    ''' The parameters are Int32 so Flush can pass 0 as null pointers. Only the file name is a real
-    ''' string, so the ANSI entry point serves.
-    ''' </summary>
-    Private Declare Function FlushPrivateProfileString Lib "kernel32.dll" Alias "WritePrivateProfileStringA" (ByVal lpApplicationName As Int32, ByVal lpKeyName As Int32, ByVal lpString As Int32, ByVal lpFileName As String) As Int32
+    ' The profile functions are managed (INIFile.Profile.vb): Mono has no kernel32.
 
 #End Region
 

@@ -174,6 +174,9 @@ Public Class ODataHelper
     End Function
 
     Private Function GetBaseUrl() As String
+        ' The installation setting ODataApiAddress points the client at another host (this machine's stand-in).
+        Dim address As String = CStr(Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan", "ODataApiAddress", ""))
+        If Not String.IsNullOrEmpty(address) Then Return address
         Return String.Format("{0}.{1}/", BASE_API_URL, Configuration.InstallationShared.Get365Domain())
     End Function
 

@@ -573,6 +573,8 @@ Public Class PsSystem
 	Public Enum RecordLinkType
 		Desktop
 		WebCRM
+		[System] = Desktop
+		Web = WebCRM
 	End Enum
 
 	''' <summary>

@@ -30,4 +30,10 @@ Public Enum PscrmModules
 	CampaignManager = 42
 	InventoryRegister = 43
 	Job = 44
+	' Names the callers also use.
+	CRM_Account = ContactManagerB2B
+	CRM_Contact = ContactManagerB2C
+	CRM_Lead = SalesLeadTracker
+	CRM_Problem = ProblemTracker
+	Quotes = QuotationEngine
 End Enum

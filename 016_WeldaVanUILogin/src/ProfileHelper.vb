@@ -26,17 +26,15 @@ Friend Class ProfileHelper
     End Sub
 
     Public Shared Function CreateProfileClient() As Braberex.IProfileHandler
-        Dim nnpb As New NetNamedPipeBinding()
-        nnpb.Security.Mode = NetNamedPipeSecurityMode.None
-
-        Dim f As New ChannelFactory(Of Braberex.IProfileHandler)(nnpb, New EndpointAddress("net.pipe://WeldaVan/ClientProfileHandler"))
+        ' The one address and binding of the profile service (006 Database.Utility).
+        Dim f As New ChannelFactory(Of Braberex.IProfileHandler)(WeldaVan.Database.Utility.CreateProfileHandlerBinding(), New EndpointAddress(WeldaVan.Database.Utility.ProfileHandlerAddress))
         Return f.CreateChannel()
     End Function
 
     ''' <summary>
     ''' Gets a list of profiles from the server based on the supplied client information
     ''' </summary>
-    Public Shared Sub GetProfiles(clientInfo As ClientInfo, forceReload As Boolean, callback As Action(Of Braberex.ProfileConfiguration), errorHandler As Action(Of Exception))
+    Public Shared Sub GetProfiles(clientInfo As STS.ClientInfo, forceReload As Boolean, callback As Action(Of Braberex.ProfileConfiguration), errorHandler As Action(Of Exception))
         ' Runs on a thread-pool thread, so callback and errorHandler are invoked there, not on the
         ' UI thread. Form updates must be marshalled by the caller.
         ThreadPool.QueueUserWorkItem(

@@ -726,7 +726,7 @@ Friend Class SplashScreen
             ' The cache is encrypted with DPAPI for the current Windows user, so another user's
             ' file fails to decrypt and the exception reaches the caller. It is decoded as UTF-16
             ' to match the Encoding.Unicode write in CacheAuthenticatedClient.
-            Dim xml As String = Encoding.Unicode.GetString(Security.Cryptography.ProtectedData.Unprotect(IO.File.ReadAllBytes(cachePath), Nothing, Security.Cryptography.DataProtectionScope.CurrentUser))
+            Dim xml As String = Encoding.Unicode.GetString(System.Security.Cryptography.ProtectedData.Unprotect(IO.File.ReadAllBytes(cachePath), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser))
             Dim cachedInfo As ClientInfo = ClientInfo.FromXml(xml)
 
             If checkExpiry Then
@@ -803,7 +803,7 @@ Friend Class SplashScreen
             path = cachePath & "\" & g.ToString("N") & ".client"
         Loop While IO.File.Exists(path)
 
-        IO.File.WriteAllBytes(path, Security.Cryptography.ProtectedData.Protect(Encoding.Unicode.GetBytes(loginBrowser.ClientXml), Nothing, Security.Cryptography.DataProtectionScope.CurrentUser))
+        IO.File.WriteAllBytes(path, System.Security.Cryptography.ProtectedData.Protect(Encoding.Unicode.GetBytes(loginBrowser.ClientXml), Nothing, System.Security.Cryptography.DataProtectionScope.CurrentUser))
 
         Dim oldGuid = LoginProvider.Settings("ClientCachePath")
 

@@ -4,6 +4,7 @@ using Sybase.PowerBuilder;
 [PBGroup("f_validateconnection",PBGroupType.FUNCTION,"","c:\\users\\administrator\\desktop\\powerbuilder repositories\\7.02.000\\7.02.000000 2017-10-02 abc 2. full build\\intnlobj.pbl",null,"dotnetxmlapi")]
 internal class c__f_validateconnection : Sybase.PowerBuilder.PBFunction_Object
 {
+	public static PBBoolean f_validateconnection(PBTransaction ao_tr) { return f_validateconnection((c__n_tr)ao_tr); }
 	[PBFunction("f_validateconnection",new String[] {"n_tr"},PBModifier.Public,PBFunctionType.GlobalFunction)]
 	public static PBBoolean f_validateconnection(c__n_tr ao_tr)
 	{

@@ -2,7 +2,7 @@ using Sybase.PowerBuilder;
 
 [Sybase.PowerBuilder.PBGroupAttribute("n_com_objectfactory", PBGroupType.UserObject, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 usr 2. full build\prospcom.pbl", null
 , @"dotnetxmlapi")]
-internal class c__n_com_objectfactory : c__n_comobj {
+internal partial class c__n_com_objectfactory : c__n_comobj {
     /// <summary>
     /// This single-record type is requested with format 1, not the 2 used by most single records.
     /// The format number and the cast have to stay together.

@@ -1,4 +1,5 @@
 using Sybase.PowerBuilder;
+using Sybase.PowerBuilder.Win;
 using Sybase.PowerBuilder.WinWebDataWindowCommon;
 
 [PBGroup("n_ds_internalobj" , PBGroupType.UserObject , "" , @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 pelradex 2. full build\intnlobj.pbl" , null , "dotnetxmlapi")]

@@ -33,7 +33,7 @@ internal class c__n_intdata_contact: c__n_internaldataobj_detail {
 		PBString ls_contno = PBString.DefaultValue;
 		PBString ls_divno = PBString.DefaultValue;
 		PBLong ll_contno = PBLong.DefaultValue;
-		PBDWItemStatusValue l_itemstatus = default(PBDWItemStatusValue);
+		PBDWItemStatusValue l_itemstatus = new PBDWItemStatusValue();
 		PBLong ll_spokehistoryid = PBLong.DefaultValue;
 		PBString ls_primephone = PBString.DefaultValue;
 		c__n_intdata_addphone ln_addphone = null;
@@ -52,7 +52,7 @@ internal class c__n_intdata_contact: c__n_internaldataobj_detail {
 		// Only a single contact row is supported. Zero or several rows count as a failure even if
 		// the base save succeeded.
 		if ((PBBoolean)((PBLong)this.rowcount() != (PBLong)(PBInt)1)) {
-			li_rc.AssignFrom(((PBInt)-1));
+			li_rc.AssignFrom(((PBInt)(-1)));
 		}
 		if ((PBBoolean)((PBLong)li_rc >= (PBLong)(PBInt)0)) {
 			ll_contno.AssignFrom(PBSystemFunctions.Long(this.getitem((PBLong)(PBInt)1, "contact_contno").ToAny()));
@@ -88,7 +88,7 @@ internal class c__n_intdata_contact: c__n_internaldataobj_detail {
 				}
 				while ((PBBoolean)!c__f_validateconnection.f_validateconnection(this.ids_data.itr_object));
 				if ((PBBoolean)(this.ids_data.itr_object.SQLCode != (PBLong)(PBInt)0)) {
-					li_rc.AssignFrom(((PBInt)-1));
+					li_rc.AssignFrom(((PBInt)(-1)));
 				}
 				if ((PBBoolean)((PBLong)li_rc >= (PBLong)(PBInt)0)) {
 					// ib_clearrecall and the recall fields are set by addnote. Clearing removes
@@ -114,7 +114,7 @@ internal class c__n_intdata_contact: c__n_internaldataobj_detail {
 					// SQLCode reflects the last statement run. When neither recall branch ran,
 					// this is still the code of the history insert.
 					if ((PBBoolean)(this.ids_data.itr_object.SQLCode != (PBLong)(PBInt)0)) {
-						li_rc.AssignFrom(((PBInt)-1));
+						li_rc.AssignFrom(((PBInt)(-1)));
 					}
 				}
 			}

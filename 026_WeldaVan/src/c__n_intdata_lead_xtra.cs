@@ -76,7 +76,7 @@ partial class c__n_intdata_lead_xtra : c__n_internaldataobj_detail_xtra
 	{
 		PBLong ll_rows = PBLong.Null;
 		PBLong ll_leadno = PBLong.Null;
-		PBString ls_name = PBString.Null;
+		PBString ls_name = PBString.NullValue;
 		ls_name = new PBString("lead_xtra_leadno");
 		ll_leadno = this.ids_data.GetItemNumber(new PBInt(1), ls_name);		
 		// The insert is repeated until the connection check passes. SQLCode is read only after the

@@ -23,7 +23,7 @@ partial class c__n_intdata_mailmerge_xtra : c__n_internaldataobj_detail_xtra
 	"long"}, PBModifier.Implicit, PBFunctionType.User, PBAccess.Implicit, PBPassRef.None) ]
 	public override PBLong load(PBLong id)
 	{
-		PBString ls_primarykey = PBString.Null;
+		PBString ls_primarykey = PBString.NullValue;
 		PBLong ll_rtn = PBLong.Null;
 		PBInt ll_cnt = PBInt.DefaultValue;
 		clearselectcriteria();
@@ -76,7 +76,7 @@ partial class c__n_intdata_mailmerge_xtra : c__n_internaldataobj_detail_xtra
 	{
 		PBLong ll_rows = PBLong.Null;
 		PBLong ll_id = PBLong.Null;
-		PBString ls_name = PBString.Null;
+		PBString ls_name = PBString.NullValue;
 		ls_name = new PBString("mailmerge_xtra_mailmergeid");
 		ll_id = this.ids_data.GetItemNumber(new PBInt(1), ls_name);		
 		// The insert is repeated until the connection check passes, and only the final attempt's

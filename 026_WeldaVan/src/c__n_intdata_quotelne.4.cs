@@ -1,4 +1,5 @@
 using Sybase.PowerBuilder;
+using Sybase.PowerBuilder.Win;
 using Sybase.PowerBuilder.DB;
 using System;
 using System.Windows.Forms;

@@ -1,6 +1,5 @@
 using Sybase.PowerBuilder;
-using Sybase.PowerBuilder.PBSystemFunctions;
-using Sybase.PowerBuilder.PBSystemFunctions.Converter;
+using static Sybase.PowerBuilder.PBSystemFunctions;
 using Sybase.PowerBuilder.WinWebDataWindowCommon;
 
 

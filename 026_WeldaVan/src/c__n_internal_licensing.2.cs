@@ -3,7 +3,7 @@ using Sybase.PowerBuilder;
 using Sybase.PowerBuilder.DB;
 using Sybase.PowerBuilder.Win;
 
-[PBGroup(nameof(n_internal_licensing), PBGroupType.NonVisual, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 plj 2. full build\intnlobj.pbl", null, "dotnetxmlapi")]
+[PBGroup("n_internal_licensing", PBGroupType.NonVisual, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 plj 2. full build\intnlobj.pbl", null, "dotnetxmlapi")]
 internal partial class c__n_internal_licensing : c__n_internalobject
 {
     [PBFunction(nameof(of_getexpirydatefromchars), new string[] { "string", "string", "string", "string", "string", "string", "string", "ref string" }, PBModifier.Protected, PBFunctionType.Transaction)]
@@ -501,7 +501,7 @@ internal partial class c__n_internal_licensing : c__n_internalobject
                 lblob_char.AssignFrom(PBSystemFunctions.BlobMid(lblob_Digest.ToPBBlob(-1), (PBULong)ll_byte_cnt, (PBULong)1));
                 PBSystemFunctions.GetByte(lblob_Digest.ToPBBlob(-1), (PBULong)ll_byte_cnt, ref lbyte_char);
                 ll_hex_val_2 = (PBInt)PBSystemFunctions.Mod((PBDouble)lbyte_char, (PBDouble)16);
-                ll_hex_val_1 = (PBInt)((PBDouble)lbyte_char / (PBDouble)16);
+                ll_hex_val_1 = (PBInt)PBSystemFunctions.Truncate((PBDecimal)((PBDouble)lbyte_char / (PBDouble)16), new PBInt(0));
                 digbuf += (PBString)(PBChar)hex_table[(PBLong)ll_hex_val_1] + (PBString)(PBChar)hex_table[(PBLong)ll_hex_val_2];
             }
         }

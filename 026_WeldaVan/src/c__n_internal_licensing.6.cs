@@ -113,7 +113,7 @@ internal partial class c__n_internal_licensing : c__n_internalobject
 			// update goes ahead without warning the user.
 			if (this.getappobj().geterror().getmode() == c__n_internal_error._u0023_error_mode_messagebox)
 			{
-				Sybase.PowerBuilder.Win.PBSystemFunctions.MessageBox(new PBString( "Licensed Modules"), new PBString( "Your licensed modules have changed and will now be updated."), new PBIconValue( PBIcon.Information));
+				Sybase.PowerBuilder.PBSystemFunctions.MessageBox(new PBString( "Licensed Modules"), new PBString( "Your licensed modules have changed and will now be updated."), new PBIconValue( PBIcon.Information));
 			}
 
 			do {

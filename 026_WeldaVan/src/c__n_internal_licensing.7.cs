@@ -247,25 +247,25 @@ internal partial class c__n_internal_licensing : c__n_internalobject
 	{
 		PBLong ll_filenumber = new PBLong();
 
-		ll_filenumber = (PBLong)Sybase.PowerBuilder.Win.PBSystemFunctions.FileOpen(as_filepath, new PBFileModeValue(PBFileMode.LineMode), new PBFileAccessValue(PBFileAccess.Write), new PBFileLockValue(PBFileLock.LockReadWrite), new PBWriteModeValue(PBWriteMode.Replace));
+		ll_filenumber = (PBLong)Sybase.PowerBuilder.PBSystemFunctions.FileOpen(as_filepath, new PBFileModeValue(PBFileMode.LineMode), new PBFileAccessValue(PBFileAccess.Write), new PBFileLockValue(PBFileLock.LockReadWrite), new PBWriteModeValue(PBWriteMode.Replace));
 		// The first line is the letter "c" followed by the customer id as text, for example c1234
 		// for customer 1234.
-		Sybase.PowerBuilder.Win.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)("c") + Sybase.PowerBuilder.PBSystemFunctions.String((PBAny)of_getcustomerid()));
-		Sybase.PowerBuilder.Win.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethashedmoboserialnofromdb());
-		Sybase.PowerBuilder.Win.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethashedcurrentrequest());
-		Sybase.PowerBuilder.Win.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethashedprocessordetailsfromdb());
-		Sybase.PowerBuilder.Win.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethasheddiskserialnofromdb());
-		Sybase.PowerBuilder.Win.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_getencryptednetworkinfo());
-		Sybase.PowerBuilder.Win.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_getencrypteddbhostname());
-		Sybase.PowerBuilder.Win.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethashedlogindetails());
-		Sybase.PowerBuilder.Win.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethashedopcolettersanddates());
-		Sybase.PowerBuilder.Win.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethashedserverplatform());
-		Sybase.PowerBuilder.Win.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethasheddbhostname());
-		Sybase.PowerBuilder.Win.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_getencryptedserverplatform());
-		Sybase.PowerBuilder.Win.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethashedwindowsproductidfromdb());
+		Sybase.PowerBuilder.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)("c") + Sybase.PowerBuilder.PBSystemFunctions.String((PBAny)of_getcustomerid()));
+		Sybase.PowerBuilder.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethashedmoboserialnofromdb());
+		Sybase.PowerBuilder.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethashedcurrentrequest());
+		Sybase.PowerBuilder.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethashedprocessordetailsfromdb());
+		Sybase.PowerBuilder.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethasheddiskserialnofromdb());
+		Sybase.PowerBuilder.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_getencryptednetworkinfo());
+		Sybase.PowerBuilder.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_getencrypteddbhostname());
+		Sybase.PowerBuilder.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethashedlogindetails());
+		Sybase.PowerBuilder.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethashedopcolettersanddates());
+		Sybase.PowerBuilder.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethashedserverplatform());
+		Sybase.PowerBuilder.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethasheddbhostname());
+		Sybase.PowerBuilder.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_getencryptedserverplatform());
+		Sybase.PowerBuilder.PBSystemFunctions.FileWrite((PBInt)ll_filenumber, (PBString)of_gethashedwindowsproductidfromdb());
 		// The file is held with a read/write lock from open until this close, so other processes
 		// cannot read a partly written file.
-		Sybase.PowerBuilder.Win.PBSystemFunctions.FileClose((PBInt)ll_filenumber);
+		Sybase.PowerBuilder.PBSystemFunctions.FileClose((PBInt)ll_filenumber);
 		return ;
 	}
 }

@@ -436,24 +436,24 @@ internal partial class c__n_internal_licensing : c__n_internalobject
 		// The file is replaced and each value goes on its own line. Line order is the format the
 		// file's reader expects, so it must not change. The FileOpen result is not checked before
 		// writing.
-		ll_fileptr = Win.PBSystemFunctions.FileOpen(as_filepath, new PBFileModeValue(PBFileMode.LineMode), new PBFileAccessValue(PBFileAccess.Write), new PBFileLockValue(PBFileLock.LockReadWrite), new PBWriteModeValue(PBWriteMode.Replace));
+		ll_fileptr = PBSystemFunctions.FileOpen(as_filepath, new PBFileModeValue(PBFileMode.LineMode), new PBFileAccessValue(PBFileAccess.Write), new PBFileLockValue(PBFileLock.LockReadWrite), new PBWriteModeValue(PBWriteMode.Replace));
 		
-		Win.PBSystemFunctions.FileWrite(ll_fileptr, PBSystemFunctions.String(this.of_getcustomerid()));
-		Win.PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethashedmoboserialno());
-		Win.PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethashedappropriaterequest(ab_createforfailover));
-		Win.PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethashedprocessordetails());
-		Win.PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethasheddiskserialno());
-		Win.PBSystemFunctions.FileWrite(ll_fileptr, this.of_getencryptednetworkinfo());
-		Win.PBSystemFunctions.FileWrite(ll_fileptr, this.of_getencrypteddbhostname());
-		Win.PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethashedlogindetails());
-		Win.PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethashedopcolettersanddates());
-		Win.PBSystemFunctions.FileWrite(ll_fileptr, this.of_getencrypteddiskserialno());
-		Win.PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethashedserverplatform());
-		Win.PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethasheddbhostname());
-		Win.PBSystemFunctions.FileWrite(ll_fileptr, this.of_getencryptedserverplatform());
-		Win.PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethashedwindowsproductid());
+		PBSystemFunctions.FileWrite(ll_fileptr, PBSystemFunctions.String(this.of_getcustomerid()));
+		PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethashedmoboserialno());
+		PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethashedappropriaterequest(ab_createforfailover));
+		PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethashedprocessordetails());
+		PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethasheddiskserialno());
+		PBSystemFunctions.FileWrite(ll_fileptr, this.of_getencryptednetworkinfo());
+		PBSystemFunctions.FileWrite(ll_fileptr, this.of_getencrypteddbhostname());
+		PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethashedlogindetails());
+		PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethashedopcolettersanddates());
+		PBSystemFunctions.FileWrite(ll_fileptr, this.of_getencrypteddiskserialno());
+		PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethashedserverplatform());
+		PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethasheddbhostname());
+		PBSystemFunctions.FileWrite(ll_fileptr, this.of_getencryptedserverplatform());
+		PBSystemFunctions.FileWrite(ll_fileptr, this.of_gethashedwindowsproductid());
 		
-		Win.PBSystemFunctions.FileClose(ll_fileptr);
+		PBSystemFunctions.FileClose(ll_fileptr);
 		
 		return 1;
 	}

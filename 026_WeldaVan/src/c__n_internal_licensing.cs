@@ -15,25 +15,8 @@ internal partial class c__n_internal_licensing : c__n_internalobject
     [PBVariable(VariableTypeKind.Instance, "in_baseconvert", null, "n_internal_licensing", null, null, PBModifier.Protected, "")]
     protected c__n_numberbaseconvert in_baseconvert;
 
-    /// <summary>
-    /// The A entry point with CharSet.Ansi marshals the container and provider names as ANSI
-    /// strings.
-    /// </summary>
-    [DllImport("advapi32.dll", EntryPoint="CryptAcquireContextA", CharSet=CharSet.Ansi)]
-    public static extern short __PBExternal_cryptacquirecontexta(ref uint hprov, StringBuilder pszcontainer, StringBuilder pszprovider, uint dwprovtype, uint dwflags);
-    [DllImport("advapi32.dll", EntryPoint="CryptReleaseContext", CharSet=CharSet.Unicode)]
-    public static extern short __PBExternal_cryptreleasecontext(uint hprov, uint dwflags);
-    [DllImport("advapi32.dll", EntryPoint="CryptCreateHash", CharSet=CharSet.Unicode)]
-    public static extern short __PBExternal_cryptcreatehash(uint hprov, ushort algid, uint hkey, uint dwflags, ref uint phhash);
-    [DllImport("advapi32.dll", EntryPoint="CryptHashData", CharSet=CharSet.Ansi)]
-    public static extern short __PBExternal_crypthashdata(uint hhash, [In, Out] byte[] pbdata, uint dwdatalen, uint dwflags);
-    [DllImport("advapi32.dll", EntryPoint="CryptDestroyHash", CharSet=CharSet.Unicode)]
-    public static extern short __PBExternal_cryptdestroyhash(uint hhash);
-    [DllImport("advapi32.dll", EntryPoint="CryptGetHashParam", CharSet=CharSet.Ansi)]
-    public static extern short __PBExternal_cryptgethashparam(uint hhash, uint dwparam, [In, Out] byte[] pbdata, ref uint pdwdatalen, uint dwflags);
-
-    [DllImport("kernel32.dll", EntryPoint="GetLastError", CharSet=CharSet.Unicode)]
-    public static extern uint __PBExternal_getlasterror();
+    // The advapi32 CryptoAPI MD5 and kernel32 GetLastError externals are done through .NET here: see
+    // gaps/c__n_internal_licensing.cryptoapi.cs (no Windows DLLs on Mono).
 
     [PBFunction("cryptacquirecontexta", new string[] {"ref ulong","ref string","ref string","ulong","ulong"}, PBModifier.Public, PBFunctionType.DLL, "advapi32.dll")]
         public virtual PBBoolean cryptacquirecontexta(ref PBULong hprov, ref PBString pszcontainer, ref PBString pszprovider, PBULong dwprovtype, PBULong dwflags)

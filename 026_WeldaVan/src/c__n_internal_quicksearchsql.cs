@@ -1,4 +1,5 @@
 using Sybase.PowerBuilder;
+using Sybase.PowerBuilder.Win;
 
 [PBGroup("n_internal_quicksearchsql", PBGroupType.UOContains, "", "c:\\users\\administrator\\desktop\\powerbuilder repositories\\7.02.000\\7.02.000000 2017-10-02 abc 2. full build\\intnlobj.pbl", null, "dotnetxmlapi")]
 internal class c__n_internal_quicksearchsql : c__n_internalobject

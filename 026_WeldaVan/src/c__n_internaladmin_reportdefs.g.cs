@@ -1,5 +1,5 @@
 [Sybase.PowerBuilder.PBGroupAttribute("n_internaladmin_reportdefs", (Sybase.PowerBuilder.PBGroupType)2, "", "c:\\users\\administrator\\desktop\\powerbuilder repositories\\7.02.000\\7.02.000000 2017-10-02 plj 2. full build\\adminobj.pbl", (string)null, "dotnetxmlapi")]
-internal class c__n_internaladmin_reportdefs : WeldaVan.VersionSpecific.c__n_internaldataobj_admin
+internal class c__n_internaladmin_reportdefs : c__n_internaldataobj_admin
 {	
 
 #region Instance Variable Declarations
@@ -95,7 +95,7 @@ public virtual Sybase.PowerBuilder.PBString getdefaultruntimelibrary ()
 	Sybase.PowerBuilder.PBEnvironment env = (Sybase.PowerBuilder.PBEnvironment)((Sybase.PowerBuilder.IPBSession)Sybase.PowerBuilder.PBSessionBase.GetCurrentSession()).CreateInstance( typeof( Sybase.PowerBuilder.PBEnvironment ) );
 	Sybase.PowerBuilder.PBInt li_rc = Sybase.PowerBuilder.PBInt.DefaultValue;
 	
-	li_rc = Sybase.PowerBuilder.Win.PBSystemFunctions.GetEnvironment<Sybase.PowerBuilder.PBEnvironment>( ref env );
+	li_rc = Sybase.PowerBuilder.PBSystemFunctions.GetEnvironment<Sybase.PowerBuilder.PBEnvironment>( ref env );
 	if ((bool)(li_rc != new Sybase.PowerBuilder.PBInt(1)))
 	{
 		return new Sybase.PowerBuilder.PBString("");
@@ -163,7 +163,7 @@ public virtual Sybase.PowerBuilder.PBInt libraryexport (Sybase.PowerBuilder.PBLo
 			app_images_path = getappobj().getinstallation().getinstallationstringbyname(new Sybase.PowerBuilder.PBString("appimagespath"));
 			xmlapi_images_path = getappobj().getinstallation().getinstallationstringbyname(new Sybase.PowerBuilder.PBString("xmlapiimagespath"));
 			full_reportlibrary_path = this.of_fullreportlibrarypath(reportlibrary);
-			if ((bool)(Sybase.PowerBuilder.Win.PBSystemFunctions.FileExists(full_reportlibrary_path)))
+			if ((bool)(Sybase.PowerBuilder.PBSystemFunctions.FileExists(full_reportlibrary_path)))
 			{
 				//Get the last update time of the library
 				rccode = (Sybase.PowerBuilder.PBLong)(filesrv.of_getlastwritedatetime(full_reportlibrary_path, ref lastwritedate, ref lastwritetime));
@@ -176,7 +176,7 @@ public virtual Sybase.PowerBuilder.PBInt libraryexport (Sybase.PowerBuilder.PBLo
 			else
 			{
 				//Create a new, empty library
-				rccode = (Sybase.PowerBuilder.PBLong)(Sybase.PowerBuilder.Win.PBSystemFunctions.LibraryCreate(full_reportlibrary_path));
+				rccode = (Sybase.PowerBuilder.PBLong)(Sybase.PowerBuilder.PBSystemFunctions.LibraryCreate(full_reportlibrary_path));
 				if ((bool)(Sybase.PowerBuilder.PBSystemFunctions.IsNull(rccode)))
 				{
 					rccode = new Sybase.PowerBuilder.PBInt(-1);
@@ -248,15 +248,15 @@ public virtual Sybase.PowerBuilder.PBInt libraryexport (Sybase.PowerBuilder.PBLo
 							}
 							reportdef = cstr_str.of_globalreplace(reportdef, app_images_path_keyword, app_images_path);
 							reportdef = cstr_str.of_globalreplace(reportdef, xmlapi_images_path_keyword, xmlapi_images_path);
-							if ((bool)(!Sybase.PowerBuilder.PBSystemFunctions.IsNull(new Sybase.PowerBuilder.PBAny((Sybase.PowerBuilder.PBPowerObject)(WeldaVan.VersionSpecific.c__n_abs_uifeedbackcontroller)(Sybase.PowerBuilder.PBSystemFunctions.PBCheckNull(getappobj().getuifeedbackcontroller()))))))
+							if ((bool)(!Sybase.PowerBuilder.PBSystemFunctions.IsNull(new Sybase.PowerBuilder.PBAny((Sybase.PowerBuilder.PBPowerObject)(c__n_abs_uifeedbackcontroller)(Sybase.PowerBuilder.PBSystemFunctions.PBCheckNull(getappobj().getuifeedbackcontroller()))))))
 							{
 								getappobj().getuifeedbackcontroller().of_setmicrohelp((Sybase.PowerBuilder.PBString)(new Sybase.PowerBuilder.PBString("Exporting report ") + Sybase.PowerBuilder.PBSystemFunctions.String((Sybase.PowerBuilder.PBAny)rlrow)) + new Sybase.PowerBuilder.PBString(" of ") + Sybase.PowerBuilder.PBSystemFunctions.String((Sybase.PowerBuilder.PBAny)rowend) + new Sybase.PowerBuilder.PBString(": ") + reportid);
 							}
 							do
 							{
 							}
-							while ((bool)Sybase.PowerBuilder.Win.PBSystemFunctions.Yield());
-							rccode = (Sybase.PowerBuilder.PBLong)(Sybase.PowerBuilder.Win.PBSystemFunctions.LibraryImport(full_reportlibrary_path, reportid, new Sybase.PowerBuilder.PBLibImportTypeValue(Sybase.PowerBuilder.PBLibImportType.ImportDataWindow), reportdef, ref retrc, comment));
+							while ((bool)Sybase.PowerBuilder.PBSystemFunctions.Yield());
+							rccode = (Sybase.PowerBuilder.PBLong)(Sybase.PowerBuilder.PBSystemFunctions.LibraryImport(full_reportlibrary_path, reportid, new Sybase.PowerBuilder.PBLibImportTypeValue(Sybase.PowerBuilder.PBLibImportType.ImportDataWindow), reportdef, ref retrc, comment));
 							if ((bool)(Sybase.PowerBuilder.PBSystemFunctions.IsNull(rccode)))
 							{
 								rccode = new Sybase.PowerBuilder.PBInt(-1);
@@ -268,7 +268,7 @@ public virtual Sybase.PowerBuilder.PBInt libraryexport (Sybase.PowerBuilder.PBLo
 							if ((bool)(Sybase.PowerBuilder.PBSystemFunctions.Pos(reportid, new Sybase.PowerBuilder.PBString("@")) > (Sybase.PowerBuilder.PBLong)new Sybase.PowerBuilder.PBInt(0)))
 							{
 								reportdef = cstr_str.of_globalreplace(reportdef, new Sybase.PowerBuilder.PBString("detail("), new Sybase.PowerBuilder.PBString("detail(height.autosize=yes "));
-								rccode = (Sybase.PowerBuilder.PBLong)(Sybase.PowerBuilder.Win.PBSystemFunctions.LibraryImport(full_reportlibrary_path, 
+								rccode = (Sybase.PowerBuilder.PBLong)(Sybase.PowerBuilder.PBSystemFunctions.LibraryImport(full_reportlibrary_path, 
 									(Sybase.PowerBuilder.PBString)(Sybase.PowerBuilder.PBSystemFunctions.Left(reportid, Sybase.PowerBuilder.PBSystemFunctions.Len(reportid) - (Sybase.PowerBuilder.PBLong)new Sybase.PowerBuilder.PBInt(2))) , new Sybase.PowerBuilder.PBLibImportTypeValue(Sybase.PowerBuilder.PBLibImportType.ImportDataWindow), reportdef, ref retrc, comment));
 							}
 						}
@@ -327,7 +327,7 @@ public virtual Sybase.PowerBuilder.PBString librarygetreport (Sybase.PowerBuilde
 	}
 	//Add full path to library
 	reportlibrary = this.of_fullreportlibrarypath(reportlibrary);
-	reportdef = Sybase.PowerBuilder.Win.PBSystemFunctions.LibraryExport(reportlibrary, reportname, new Sybase.PowerBuilder.PBLibExportTypeValue(Sybase.PowerBuilder.PBLibExportType.ExportDataWindow));
+	reportdef = Sybase.PowerBuilder.PBSystemFunctions.LibraryExport(reportlibrary, reportname, new Sybase.PowerBuilder.PBLibExportTypeValue(Sybase.PowerBuilder.PBLibExportType.ExportDataWindow));
 	return reportdef;
 }
 [Sybase.PowerBuilder.PBFunctionAttribute("librarysetreport"
@@ -352,17 +352,17 @@ public virtual Sybase.PowerBuilder.PBInt librarysetreport (Sybase.PowerBuilder.P
 	}
 	//Add full path to library
 	reportlibrary = this.of_fullreportlibrarypath(reportlibrary);
-	if ((bool)(Sybase.PowerBuilder.Win.PBSystemFunctions.FileExists(reportlibrary)))
+	if ((bool)(Sybase.PowerBuilder.PBSystemFunctions.FileExists(reportlibrary)))
 	{
 		libcode = new Sybase.PowerBuilder.PBInt(1);
 	}
 	else
 	{
-		libcode = Sybase.PowerBuilder.Win.PBSystemFunctions.LibraryCreate(reportlibrary);
+		libcode = Sybase.PowerBuilder.PBSystemFunctions.LibraryCreate(reportlibrary);
 	}
 	if ((bool)(libcode == new Sybase.PowerBuilder.PBInt(1)))
 	{
-		libcode = Sybase.PowerBuilder.Win.PBSystemFunctions.LibraryImport(reportlibrary, reportname, new Sybase.PowerBuilder.PBLibImportTypeValue(Sybase.PowerBuilder.PBLibImportType.ImportDataWindow), reportdefinition, ref errors, comments);
+		libcode = Sybase.PowerBuilder.PBSystemFunctions.LibraryImport(reportlibrary, reportname, new Sybase.PowerBuilder.PBLibImportTypeValue(Sybase.PowerBuilder.PBLibImportType.ImportDataWindow), reportdefinition, ref errors, comments);
 	}
 	return libcode;
 }
@@ -419,7 +419,7 @@ public virtual Sybase.PowerBuilder.PBString librarygetcomment (Sybase.PowerBuild
 	}
 	//Add full path to library
 	reportlibrary = this.of_fullreportlibrarypath(reportlibrary);
-	ls_entry = Sybase.PowerBuilder.Win.PBSystemFunctions.LibraryDirectoryEx(reportlibrary, new Sybase.PowerBuilder.PBLibDirTypeValue(Sybase.PowerBuilder.PBLibDirType.DirDataWindow));
+	ls_entry = Sybase.PowerBuilder.PBSystemFunctions.LibraryDirectoryEx(reportlibrary, new Sybase.PowerBuilder.PBLibDirTypeValue(Sybase.PowerBuilder.PBLibDirType.DirDataWindow));
 	this.of_parsetoarray_4_345252223_4_877135576(lo_strings, ls_entry, new Sybase.PowerBuilder.PBString("\n"), ref reportlist, new Sybase.PowerBuilder.PBBoolean(false));
 	for (li_reports = new Sybase.PowerBuilder.PBInt(1); (bool)(li_reports <= Sybase.PowerBuilder.PBSystemFunctions.UpperBound(reportlist)); li_reports += (Sybase.PowerBuilder.PBLong)new Sybase.PowerBuilder.PBInt(1))
 	{
@@ -479,14 +479,14 @@ public virtual Sybase.PowerBuilder.PBString movetooltiptags (Sybase.PowerBuilder
 	return reportdef;
 }
 
-public Sybase.PowerBuilder.PBInt of_getobjects_4_345252223_4_pf2020001210(WeldaVan.VersionSpecific.c__pfc_n_cst_dssrv this__object, ref Sybase.PowerBuilder.PBArray as_objlist, Sybase.PowerBuilder.PBString as_objtype, Sybase.PowerBuilder.PBString as_band, Sybase.PowerBuilder.PBBoolean ab_visibleonly)
+public Sybase.PowerBuilder.PBInt of_getobjects_4_345252223_4_pf2020001210(c__pfc_n_cst_dssrv this__object, ref Sybase.PowerBuilder.PBArray as_objlist, Sybase.PowerBuilder.PBString as_objtype, Sybase.PowerBuilder.PBString as_band, Sybase.PowerBuilder.PBBoolean ab_visibleonly)
 {
 	Sybase.PowerBuilder.PBInt li_result = this__object.of_getobjects_4_345252223( ref as_objlist, as_objtype, as_band, ab_visibleonly );
 	
 	return li_result;
 }
 
-public Sybase.PowerBuilder.PBLong of_arraytostring_3_345252223_31881964709(WeldaVan.VersionSpecific.c__pfc_n_cst_string this__object, Sybase.PowerBuilder.PBArray as_source, Sybase.PowerBuilder.PBString as_delimiter, ref Sybase.PowerBuilder.PBString as_ref_string)
+public Sybase.PowerBuilder.PBLong of_arraytostring_3_345252223_31881964709(c__pfc_n_cst_string this__object, Sybase.PowerBuilder.PBArray as_source, Sybase.PowerBuilder.PBString as_delimiter, ref Sybase.PowerBuilder.PBString as_ref_string)
 {
 	Sybase.PowerBuilder.PBArray la_source = new Sybase.PowerBuilder.PBUnboundedStringArray();
 	la_source.AssignFrom(as_source);
@@ -495,7 +495,7 @@ public Sybase.PowerBuilder.PBLong of_arraytostring_3_345252223_31881964709(Welda
 	return ll_result;
 }
 
-public Sybase.PowerBuilder.PBLong of_parsetoarray_4_345252223_4_877135576(WeldaVan.VersionSpecific.c__pfc_n_cst_string this__object, Sybase.PowerBuilder.PBString as_source, Sybase.PowerBuilder.PBString as_delimiter, ref Sybase.PowerBuilder.PBArray as_array, Sybase.PowerBuilder.PBBoolean ab_casesensitive)
+public Sybase.PowerBuilder.PBLong of_parsetoarray_4_345252223_4_877135576(c__pfc_n_cst_string this__object, Sybase.PowerBuilder.PBString as_source, Sybase.PowerBuilder.PBString as_delimiter, ref Sybase.PowerBuilder.PBArray as_array, Sybase.PowerBuilder.PBBoolean ab_casesensitive)
 {
 	Sybase.PowerBuilder.PBLong ll_result = this__object.of_parsetoarray_4_345252223( as_source, as_delimiter, ref as_array, ab_casesensitive );
 	

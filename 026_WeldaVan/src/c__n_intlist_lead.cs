@@ -5,7 +5,7 @@ using Sybase.PowerBuilder.Win;
 using pfc; 
 
 [Sybase.PowerBuilder.PBGroupAttribute("n_intlist_lead", /*PBGroupType*/Sybase.PowerBuilder.PBGroupType.n_class, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 dev 2. full build\intnlobj.pbl", null, "dotnetxmlapi")]
-internal partial class c__n_intlist_lead : pfc.c__n_internaldataobj_list
+internal partial class c__n_intlist_lead : c__n_internaldataobj_list
 {
 
 	[Sybase.PowerBuilder.PBEventAttribute("create")]

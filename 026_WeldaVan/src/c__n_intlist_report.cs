@@ -47,7 +47,7 @@ internal class c__n_intlist_report : c__n_internaldataobj_list {
 		if (new Sybase.PowerBuilder.PBBoolean(PBSystemFunctions.Pos(reportlibrary, new Sybase.PowerBuilder.PBString("\\")) == new Sybase.PowerBuilder.PBInt(0))) {
 			reportlibrary = getappobj().getinstallation().getinstallationstringbyname(new Sybase.PowerBuilder.PBString("AppDataPath")) + reportlibrary;
 		}
-		synerrors = Sybase.PowerBuilder.Win.PBSystemFunctions.LibraryExport(reportlibrary, report, new Sybase.PowerBuilder.PBLibExportTypeValue(Sybase.PowerBuilder.PBLibExportType.ExportDataWindow));
+		synerrors = Sybase.PowerBuilder.PBSystemFunctions.LibraryExport(reportlibrary, report, new Sybase.PowerBuilder.PBLibExportTypeValue(Sybase.PowerBuilder.PBLibExportType.ExportDataWindow));
 		// An empty or null export result means the library yielded no layout, so the definition is
 		// loaded from the stored report definitions instead, taking the first definition.
 		if (new Sybase.PowerBuilder.PBBoolean((synerrors == new Sybase.PowerBuilder.PBString("")) | PBSystemFunctions.IsNull(synerrors))) {

@@ -111,7 +111,7 @@ partial class c__n_internal_profile : c__n_internalobject
 	{
 		PBString ls_profileIni = PBString.DefaultValue;
 		ls_profileIni = getappobj().getinstallation().getinstallationstringbyname("ProfileIni");
-		Sybase.PowerBuilder.Win.PBSystemFunctions.SetProfileString(ls_profileIni, section, name, value);
+		Sybase.PowerBuilder.PBSystemFunctions.SetProfileString(ls_profileIni, section, name, value);
 		return new PBInt(1);
 	}
 
@@ -122,7 +122,7 @@ partial class c__n_internal_profile : c__n_internalobject
 		PBString ls_return = PBString.DefaultValue;
 		ls_profileIni = getappobj().getinstallation().getinstallationstringbyname("profileini");
 		// ProfileString returns the given default when the section or key is absent.
-		ls_return = Sybase.PowerBuilder.Win.PBSystemFunctions.ProfileString(ls_profileIni, section, name, @default);
+		ls_return = Sybase.PowerBuilder.PBSystemFunctions.ProfileString(ls_profileIni, section, name, @default);
 		return ls_return;
 	}
 
@@ -186,16 +186,16 @@ partial class c__n_internal_profile : c__n_internalobject
 	{
 		// If the root folder already exists, the method returns at once. Cache, Reports or
 		// Settings folders missing under an existing root are then never created.
-		if (((bool)Sybase.PowerBuilder.Win.PBSystemFunctions.DirectoryExists(as_rootdir)))
+		if (((bool)Sybase.PowerBuilder.PBSystemFunctions.DirectoryExists(as_rootdir)))
 		{
 			return new PBInt(1);
 		}
 		// The root is created before its subfolders because they are created inside it. The result
 		// is 1 whether or not each creation succeeded.
-		Sybase.PowerBuilder.Win.PBSystemFunctions.CreateDirectory(as_rootdir);
-		Sybase.PowerBuilder.Win.PBSystemFunctions.CreateDirectory(as_rootdir + "\\Cache\\");
-		Sybase.PowerBuilder.Win.PBSystemFunctions.CreateDirectory(as_rootdir + "\\Reports\\");
-		Sybase.PowerBuilder.Win.PBSystemFunctions.CreateDirectory(as_rootdir + "\\Settings\\");
+		Sybase.PowerBuilder.PBSystemFunctions.CreateDirectory(as_rootdir);
+		Sybase.PowerBuilder.PBSystemFunctions.CreateDirectory(as_rootdir + "\\Cache\\");
+		Sybase.PowerBuilder.PBSystemFunctions.CreateDirectory(as_rootdir + "\\Reports\\");
+		Sybase.PowerBuilder.PBSystemFunctions.CreateDirectory(as_rootdir + "\\Settings\\");
 		return new PBInt(1);
 	}
 

@@ -21,6 +21,9 @@ Public Interface IProfileHandler
     Sub UpdateStunnelConfig()
 
     <OperationContract()> _
+    Function Ping(profile As Integer, database As Database, force As Boolean) As PingResult
+
+    <OperationContract()> _
     Sub ClearPingCache()
 
     <OperationContract()> _

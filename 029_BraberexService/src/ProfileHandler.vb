@@ -425,6 +425,9 @@ Public Class ProfileHandler
     Friend Shared Function CreateProfileClient() As Profiles.IProfiles
         Dim profileHostname As String = "ws." & WeldaVan.App.SharedInstance.GetInstallation.Get365Domain
         Dim profileServiceAddress As String = "https://" & profileHostname & "/BraberexManagementService.Controller.svc"
+        ' An installation may point the client at another address of the service (setting ManagementServiceAddress).
+        Dim configuredAddress As String = Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan", "ManagementServiceAddress", "")
+        If Not String.IsNullOrEmpty(configuredAddress) Then profileServiceAddress = configuredAddress
 
         Dim systemProxy As String = Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan", "SystemProxy", "")
 
@@ -477,7 +480,7 @@ Public Class ProfileHandler
 
         ' BasicHttpsBinding uses the default web proxy unless told otherwise, which is how the
         ' choice above reaches the channel.
-        Dim httpsBinding = New BasicHttpsBinding
+        Dim httpsBinding As HttpBindingBase = If(profileServiceAddress.StartsWith("http:", StringComparison.OrdinalIgnoreCase), CType(New BasicHttpBinding, HttpBindingBase), New BasicHttpsBinding)
 
         ' 6553600 is 100 times the 65536 default. Under buffered transfer MaxBufferSize must equal
         ' MaxReceivedMessageSize, so both are raised together.

@@ -39,10 +39,8 @@ Public Class ProfileServiceWorker
             _host = New ServiceHost(_profileHandler, New Uri() {})
         End If
 
-        Dim npb As New NetNamedPipeBinding
-        npb.Security.Mode = NetNamedPipeSecurityMode.None
-        npb.HostNameComparisonMode = HostNameComparisonMode.Exact
-        _host.AddServiceEndpoint(GetType(IProfileHandler), npb, "net.pipe://WeldaVan/ClientProfileHandler")
+        ' The one address and binding of IProfileHandler that every client uses (006 Database.Utility).
+        _host.AddServiceEndpoint(GetType(IProfileHandler), WeldaVan.Database.Utility.CreateProfileHandlerBinding(), WeldaVan.Database.Utility.ProfileHandlerAddress)
         _host.Description.Behaviors.OfType(Of ServiceDebugBehavior).First.IncludeExceptionDetailInFaults = True
         _host.Open()
 

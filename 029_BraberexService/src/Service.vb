@@ -49,7 +49,21 @@ Public Class Service
     ' The main entry point for the process
     <MTAThread()> _
     <System.Diagnostics.DebuggerNonUserCode()> _
-    Shared Sub Main()
+    Shared Sub Main(args As String())
+        ' --console runs the service in this process until Ctrl-C (tests and the suite's start).
+        If args.Contains("--console") Then
+            Dim service As New Service
+            Dim stopRequested As New ManualResetEvent(False)
+            AddHandler Console.CancelKeyPress, Sub(sender, e)
+                                                   e.Cancel = True
+                                                   stopRequested.Set()
+                                               End Sub
+            service.OnStart(args)
+            Console.WriteLine(service.ServiceName & " running; Ctrl-C stops it.")
+            stopRequested.WaitOne()
+            service.OnStop()
+            Return
+        End If
         Dim ServicesToRun() As System.ServiceProcess.ServiceBase
         ServicesToRun = New System.ServiceProcess.ServiceBase() {New Service}
         System.ServiceProcess.ServiceBase.Run(ServicesToRun)

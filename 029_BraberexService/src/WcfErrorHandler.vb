@@ -8,7 +8,8 @@ Public Class WcfErrorHandler
     Implements IErrorHandler
 
     Public Sub ProvideFault(ByVal [error] As System.Exception, ByVal version As System.ServiceModel.Channels.MessageVersion, ByRef fault As System.ServiceModel.Channels.Message) Implements System.ServiceModel.Dispatcher.IErrorHandler.ProvideFault
-        Dim fe As New FaultException([error].ToString)
+        ' The fault code is named (Sender, the .NET default): Mono leaves it empty and cannot write the fault.
+        Dim fe As New FaultException([error].ToString, New FaultCode("Sender"))
         Dim mf As MessageFault = fe.CreateMessageFault()
         fault = Message.CreateMessage(version, mf, fe.Action)
     End Sub

@@ -21,3 +21,46 @@ create table dba.homecurrency (
   opco_code varchar(30) primary key,
   opco_desc varchar(128)
 );
+-- Plug-ins per application, served by the OData API as SystemExtensions (006 Extensibility.ExtensionFactory)
+create table dba.system_extensions (
+  extensionid varchar(128) primary key,
+  applicationname varchar(128) not null,
+  initialisationobject varchar(255),
+  description varchar(255),
+  dictionarycode varchar(30),
+  cacheid varchar(128),
+  sequence integer default 0,
+  obsolete integer default 0
+);
+-- Outgoing e-mail/SMS queue (006 Messaging); the message sender service sends the 'P' (pending) rows.
+create table dba.system_messagequeue (
+  itemid integer primary key,
+  type varchar(10) not null,
+  fromaddress varchar(255),
+  fromname varchar(255),
+  toaddresses text,
+  ccaddresses text,
+  bccaddresses text,
+  subject varchar(255),
+  stddocument varchar(30),
+  bodycontent text,
+  mergefieldsobjtype varchar(30),
+  mergefieldsobjid varchar(30),
+  documentid integer,
+  sendattemptsremaining integer,
+  statusflag char(1),
+  priority integer,
+  mergedata text
+);
+-- SQL Anywhere's catalog views that 006 reads (DataStoreFactory: a table's columns, defaults and key columns).
+create view sys.systable as
+  select c.oid::bigint as table_id, c.relname::varchar(128) as table_name, n.nspname::varchar(128) as creator
+    from pg_class c join pg_namespace n on n.oid = c.relnamespace
+   where c.relkind in ('r', 'v') and n.nspname = 'dba';
+create view sys.syscolumn as
+  select a.attrelid::bigint as table_id, a.attnum::integer as column_id, a.attname::varchar(128) as column_name,
+         pg_get_expr(d.adbin, d.adrelid)::varchar(255) as "default",
+         (case when exists (select 1 from pg_index i where i.indrelid = a.attrelid and i.indisprimary and a.attnum = any (i.indkey))
+               then 'Y' else 'N' end)::char(1) as pkey
+    from pg_attribute a left join pg_attrdef d on d.adrelid = a.attrelid and d.adnum = a.attnum
+   where a.attnum > 0 and not a.attisdropped;

@@ -38,12 +38,6 @@ namespace Sybase.DataWindow
 
         public DataStore() { }
 
-        public DataStore(string libraryList, string dataWindowObject)
-        {
-            LibraryList = libraryList;
-            DataWindowObject = dataWindowObject;
-        }
-
         // ---------------------------------------------------------------- definition
 
         /// <summary>Libraries separated by ';' or ','. A library is a folder (or the folder named like a .pbl/.pbd file)
@@ -186,6 +180,7 @@ namespace Sybase.DataWindow
                     case "destroycolumn": error = Definition.Destroy(a.path, true); break;
                     default:
                         error = Definition.ModifyOne(a.path, a.value);
+                        if (a.path.IndexOf(".dddw.name", StringComparison.OrdinalIgnoreCase) > 0) _children.Clear();
                         break;
                 }
                 if (error != "") return error;
@@ -266,8 +261,27 @@ namespace Sybase.DataWindow
             if (!string.IsNullOrWhiteSpace(SortText)) SortRows(SortText);
             Data.CurrentRow = Data.Primary.Count > 0 ? 1 : 0;
             Data.Version++;
+            RetrieveDropDowns(transaction);
             OnEndRetrieve(new EndRetrieveEventArgs(Data.Primary.Count));
             return Data.Primary.Count;
+        }
+
+        /// <summary>Drop-down DataWindows (dddw.autoretrieve not "no") without rows and arguments are retrieved with
+        /// the parent's transaction, so their display values are there; a failing one stays empty.</summary>
+        private void RetrieveDropDowns(Transaction transaction)
+        {
+            foreach (var node in Definition.Nodes.Where(n => n.Statement == null && n.Get("dddw.name") != null && n.Name != null).ToList())
+            {
+                if (string.Equals(node.Get("dddw.autoretrieve"), "no", StringComparison.OrdinalIgnoreCase)) continue;
+                try
+                {
+                    var child = GetChild(node.Name);
+                    if (child.CurrentTransaction == null) child.SetTransaction(transaction);
+                    child.EnsureCreated();
+                    if (child.RowCount == 0 && child.Definition.Arguments.Count == 0) child.Retrieve();
+                }
+                catch (Exception ex) when (ex is DbErrorException || ex is DataWindowLoadFailedException || ex is TransactionException || ex is MethodFailureException || ex is OdbcException) { }
+            }
         }
 
         /// <summary>Fills the primary buffer from a DataTable whose columns are in result-set order.</summary>
@@ -328,6 +342,12 @@ namespace Sybase.DataWindow
                                 parameters.Add(items[k]);
                             }
                         }
+                        else if (System.Text.RegularExpressions.Regex.IsMatch(sql.Substring(j), @"^\s+is\s+(not\s+)?null\b", System.Text.RegularExpressions.RegexOptions.IgnoreCase))
+                        {
+                            // ":arg IS NULL" gives the parameter no type the server could infer: take the declared one.
+                            sb.Append("CAST(? AS ").Append(SqlType(declared[index].Value)).Append(')');
+                            parameters.Add(value);
+                        }
                         else
                         {
                             sb.Append('?');
@@ -342,9 +362,21 @@ namespace Sybase.DataWindow
             return sb.ToString();
         }
 
+        private static string SqlType(string argumentType)
+        {
+            switch (argumentType)
+            {
+                case "number": case "decimal": case "long": case "ulong": case "real": case "numberlist": return "NUMERIC";
+                case "date": case "datelist": return "DATE";
+                case "datetime": case "datetimelist": return "TIMESTAMP";
+                case "time": case "timelist": return "TIME";
+                default: return "VARCHAR";
+            }
+        }
+
         internal static OdbcParameter NewParameter(object value)
         {
-            if (value == null || value is DBNull) return new OdbcParameter { Value = DBNull.Value };
+            if (value == null || value is DBNull) return new OdbcParameter { OdbcType = OdbcType.VarChar, Value = DBNull.Value };
             if (value is SqlDateTime sdt) value = sdt.IsNull ? (object)DBNull.Value : sdt.Value;
             if (value is bool b) value = b ? 1 : 0;
             if (value is DateTime d) return new OdbcParameter { OdbcType = OdbcType.DateTime, Value = d };
@@ -475,6 +507,8 @@ namespace Sybase.DataWindow
 
         public int GetRow() => Data.CurrentRow;
 
+        public int CurrentRow => Data.CurrentRow;
+
         public virtual void SetRow(int row)
         {
             if (row < 0 || row > RowCount) throw new InvalidRowNumberException(row);
@@ -483,7 +517,6 @@ namespace Sybase.DataWindow
 
         private int _currentColumn;
 
-        public short GetColumn() => (short)_currentColumn;
         public short GetColumnNumber() => (short)_currentColumn;
 
         public short GetColumnNumber(string column)
@@ -527,9 +560,11 @@ namespace Sybase.DataWindow
             }
             var rows = Data.Primary;
             Data.Version++;
-            if (beforeRow <= 0 || beforeRow > rows.Count) { rows.Add(row); return rows.Count; }
-            rows.Insert(beforeRow - 1, row);
-            return beforeRow;
+            int number = beforeRow <= 0 || beforeRow > rows.Count ? rows.Count + 1 : beforeRow;
+            rows.Insert(number - 1, row);
+            // With no current row the new row becomes current; otherwise the current row does not change.
+            if (Data.CurrentRow == 0) Data.CurrentRow = number;
+            return number;
         }
 
         public bool DeleteRow(int row)
@@ -663,7 +698,7 @@ namespace Sybase.DataWindow
             return original ? (r.IsNew && !r.Modified[column] ? r.Values[column] : r.Original[column]) : r.Values[column];
         }
 
-        public object GetItemObject(int row, string column) => Value(row, ColumnIndex(column), DataBuffer.Primary, false);
+        internal object GetItemObject(int row, string column) => Value(row, ColumnIndex(column), DataBuffer.Primary, false);
         public object GetItemObject(int row, string column, DataBuffer buffer, bool original) => Value(row, ColumnIndex(column), buffer, original);
 
         public string GetItemString(int row, string column) => GetItemString(row, column, DataBuffer.Primary, false);
@@ -726,8 +761,6 @@ namespace Sybase.DataWindow
         public void SetItemDateTime(int row, short column, DateTime value) => Set(row, ColumnIndex(column), value);
         public void SetItemDate(int row, string column, DateTime value) => Set(row, ColumnIndex(column), value.Date);
         public void SetItemDate(int row, short column, DateTime value) => Set(row, ColumnIndex(column), value.Date);
-        public void SetItemTime(int row, string column, DateTime value) => Set(row, ColumnIndex(column), value);
-        public void SetItemTime(int row, short column, DateTime value) => Set(row, ColumnIndex(column), value);
         public void SetItemSqlDateTime(int row, string column, SqlDateTime value) => Set(row, ColumnIndex(column), value.IsNull ? null : (object)value.Value);
         public void SetItemSqlDateTime(int row, short column, SqlDateTime value) => Set(row, ColumnIndex(column), value.IsNull ? null : (object)value.Value);
         public void SetItemNull(int row, string column) => Set(row, ColumnIndex(column), null);
@@ -814,22 +847,21 @@ namespace Sybase.DataWindow
         private void SortRows(string sort)
         {
             var keys = new List<(DwExpression expression, bool descending)>();
+            // "col A, col2 D" (SetSort) or "col A col2 D" (as the painter stores it)
             foreach (string part in SplitTopLevel(sort))
             {
-                string text = part.Trim();
-                if (text == "") continue;
-                bool descending = false;
-                int space = text.LastIndexOf(' ');
-                if (space > 0)
+                var expression = new List<string>();
+                foreach (string word in DwSyntaxParser.SplitDescribe(part))
                 {
-                    string dir = text.Substring(space + 1).ToLowerInvariant();
-                    if (dir == "a" || dir == "asc" || dir == "d" || dir == "desc")
+                    string dir = word.ToLowerInvariant();
+                    if (expression.Count > 0 && (dir == "a" || dir == "asc" || dir == "d" || dir == "desc"))
                     {
-                        descending = dir.StartsWith("d");
-                        text = text.Substring(0, space).Trim();
+                        keys.Add((new DwExpression(string.Join(" ", expression)), dir.StartsWith("d")));
+                        expression.Clear();
                     }
+                    else expression.Add(word);
                 }
-                keys.Add((new DwExpression(text), descending));
+                if (expression.Count > 0) keys.Add((new DwExpression(string.Join(" ", expression)), false));
             }
             if (keys.Count == 0) return;
             var rows = Data.Primary;
@@ -923,6 +955,48 @@ namespace Sybase.DataWindow
                     if (code == text || (value != null && DwExpression.IsNumber(value) && DwExpression.Compare(value, code) == 0))
                         return pair.Substring(0, tab);
                 }
+            var node = Definition.ColumnNode(column);
+            string dataColumn = node?.Get("dddw.datacolumn"), displayColumn = node?.Get("dddw.displaycolumn");
+            if (value != null && dataColumn != null && displayColumn != null && node.Name != null)
+            {
+                try
+                {
+                    var child = GetChild(node.Name);
+                    if (child.IsCreated)
+                        for (int row = 1; row <= child.RowCount; row++)
+                        {
+                            object code = child.GetItemObject(row, dataColumn);
+                            if (code != null && DwExpression.Compare(code, value) == 0) return child.GetItemString(row, displayColumn) ?? "";
+                        }
+                }
+                catch (Exception ex) when (ex is ChildNotFoundException || ex is InvalidColumnException) { }
+            }
+            return text;
+        }
+
+        /// <summary>The stored value behind a shown text (code table or drop-down display value); the text itself otherwise.</summary>
+        internal object DataValueOf(int column, string text)
+        {
+            string values = Definition.Columns[column].Get("values") ?? Definition.ColumnNode(column)?.Get("values");
+            if (!string.IsNullOrEmpty(values))
+                foreach (string pair in values.Split('/'))
+                {
+                    int tab = pair.IndexOf('\t');
+                    if (tab >= 0 && pair.Substring(0, tab) == text) return pair.Substring(tab + 1);
+                }
+            var node = Definition.ColumnNode(column);
+            string dataColumn = node?.Get("dddw.datacolumn"), displayColumn = node?.Get("dddw.displaycolumn");
+            if (dataColumn != null && displayColumn != null && node.Name != null)
+            {
+                try
+                {
+                    var child = GetChild(node.Name);
+                    if (child.IsCreated)
+                        for (int row = 1; row <= child.RowCount; row++)
+                            if (child.GetItemString(row, displayColumn) == text) return child.GetItemObject(row, dataColumn);
+                }
+                catch (Exception ex) when (ex is ChildNotFoundException || ex is InvalidColumnException) { }
+            }
             return text;
         }
 
@@ -983,10 +1057,6 @@ namespace Sybase.DataWindow
             EnsureCreated();
             return DwExport.Import(this, text, type);
         }
-
-        public int ImportFile(string fileName) => ImportString(File.ReadAllText(fileName),
-            fileName.EndsWith(".csv", StringComparison.OrdinalIgnoreCase) ? FileSaveAsType.CSV :
-            fileName.EndsWith(".xml", StringComparison.OrdinalIgnoreCase) ? FileSaveAsType.XML : FileSaveAsType.Text);
 
         public int SaveAs(string fileName, FileSaveAsType type, bool headings)
         {

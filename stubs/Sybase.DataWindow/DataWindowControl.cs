@@ -26,6 +26,20 @@ namespace Sybase.DataWindow
         private readonly List<(int column, DwNode node)> _shown = new List<(int, DwNode)>();
         private readonly HashSet<DwRow> _selected = new HashSet<DwRow>();
         private DwDefinition _shownDefinition;
+        private string _shownLayout;
+
+        /// <summary>What the grid's columns are made from, so a Modify that changes none of it keeps the grid as it is.</summary>
+        private string LayoutSignature()
+        {
+            var definition = Store.Definition;
+            if (definition == null) return "";
+            var sb = new StringBuilder(definition.DataWindowNode?.Get("readonly"));
+            foreach (var n in definition.Nodes)
+                if (n.Statement == null && n.Name != null)
+                    sb.Append('|').Append(n.Kind).Append(n.Name).Append(n.Get("band")).Append(n.Get("id")).Append(n.Get("visible")).Append(n.Get("x"))
+                      .Append(n.Get("width")).Append(n.Get("text")).Append(n.Get("tabsequence")).Append(n.Get("protect"));
+            return sb.ToString();
+        }
         private DwData _shownData;
         private int _shownVersion = -1;
         private bool _redraw = true;
@@ -104,8 +118,10 @@ namespace Sybase.DataWindow
         internal void Changed()
         {
             if (!_redraw || IsDisposed) return;
-            if (Store.Definition != _shownDefinition) BuildColumns();
-            int count = Store.Definition == null ? 0 : Store.RowCount;
+            // Rows retrieved on a worker thread are shown by the control's own thread.
+            if (IsHandleCreated && InvokeRequired) { BeginInvoke((Action)Changed); return; }
+            if (Store.Definition != _shownDefinition || LayoutSignature() != _shownLayout) BuildColumns();
+            int count = Store.Definition == null || _grid.ColumnCount == 0 ? 0 : Store.RowCount;
             _syncing = true;
             try
             {
@@ -118,11 +134,21 @@ namespace Sybase.DataWindow
             }
             finally { _syncing = false; }
             _grid.Invalidate();
+            // A new current row (after a retrieve, SetRow, InsertRow ...) is reported like one the user picks.
+            int row = Store.GetRow();
+            if (row != _reportedRow)
+            {
+                _reportedRow = row;
+                if (row > 0) OnRowFocusChanged(new RowFocusChangedEventArgs(row));
+            }
         }
+
+        private int _reportedRow;
 
         private void BuildColumns()
         {
             _shownDefinition = Store.Definition;
+            _shownLayout = LayoutSignature();
             _grid.Columns.Clear();
             _shown.Clear();
             var definition = Store.Definition;
@@ -179,29 +205,13 @@ namespace Sybase.DataWindow
             {
                 string display = Store.DisplayValue(column, value);
                 if (display != (DwExpression.ToText(value) ?? "")) return display;
-                string dataColumn = node?.Get("dddw.datacolumn"), displayColumn = node?.Get("dddw.displaycolumn");
-                if (dataColumn != null && displayColumn != null)
-                {
-                    try
-                    {
-                        var child = Store.GetChild(node.Name);
-                        if (child.IsCreated)
-                        {
-                            int found = child.FindRow(dataColumn + " = " + Literal(value), 1, child.RowCount);
-                            if (found > 0) return child.GetItemString(found, displayColumn) ?? "";
-                        }
-                    }
-                    catch (Exception) { }
-                }
             }
             string format = node?.Get("format");
-            if (string.IsNullOrEmpty(format) || format == "[general]") return DwExpression.ToText(value) is string t && value is DateTime d ? (d.TimeOfDay == TimeSpan.Zero ? d.ToShortDateString() : d.ToString()) : Convert.ToString(value, CultureInfo.CurrentCulture);
+            if (string.IsNullOrEmpty(format) || format == "[general]")
+                return value is DateTime d ? (d.TimeOfDay == TimeSpan.Zero ? d.ToShortDateString() : d.ToString()) : Convert.ToString(value, CultureInfo.CurrentCulture);
             var type = value is DateTime ? MaskDataType.DateTimeMask : DwExpression.IsNumber(value) ? MaskDataType.NumericMask : MaskDataType.StringMask;
             return MaskBase.ParseMask(type, format.Split('\t')[0], CultureInfo.CurrentCulture, false).Format(value);
         }
-
-        private static string Literal(object value) =>
-            DwExpression.IsNumber(value) ? DwExpression.ToText(value) : "'" + (DwExpression.ToText(value) ?? "").Replace("'", "~'") + "'";
 
         private void Grid_CellFormatting(object sender, DataGridViewCellFormattingEventArgs e)
         {
@@ -225,10 +235,16 @@ namespace Sybase.DataWindow
             if (args.Action != ItemChangedAction.Accept) { _grid.InvalidateCell(e.ColumnIndex, e.RowIndex); return; }
             try
             {
-                object value = text;
-                if (Store.Definition.Columns[column].ValueType == typeof(DateTime) && DateTime.TryParse(text, CultureInfo.CurrentCulture, DateTimeStyles.None, out DateTime d)) value = d;
-                else if (Store.Definition.Columns[column].ValueType != typeof(string) && decimal.TryParse(text, NumberStyles.Any, CultureInfo.CurrentCulture, out decimal n)) value = n;
-                Store.Set(e.RowIndex + 1, column, text == "" && Store.Definition.Columns[column].ValueType != typeof(string) ? null : value);
+                object value = Store.DataValueOf(column, text);
+                var type = Store.Definition.Columns[column].ValueType;
+                if (value is string shown && type != typeof(string))
+                {
+                    // typed in the user's culture
+                    if (shown == "") value = null;
+                    else if (type == typeof(DateTime) && DateTime.TryParse(shown, CultureInfo.CurrentCulture, DateTimeStyles.None, out DateTime d)) value = d;
+                    else if (type != typeof(DateTime) && decimal.TryParse(shown, NumberStyles.Any, CultureInfo.CurrentCulture, out decimal n)) value = n;
+                }
+                Store.Set(e.RowIndex + 1, column, value);
                 _lastAccept = 1;
             }
             catch (MethodFailureException) { _lastAccept = -1; }
@@ -254,6 +270,7 @@ namespace Sybase.DataWindow
                     return;
                 }
                 Store.SetRow(newRow);
+                _reportedRow = newRow;
                 OnRowFocusChanged(new RowFocusChangedEventArgs(newRow));
             }
             if (_grid.CurrentCell.ColumnIndex != _focusColumn)
@@ -355,10 +372,11 @@ namespace Sybase.DataWindow
             get
             {
                 var hit = _grid.HitTest(_mouse.X, _mouse.Y);
-                if (hit.ColumnIndex < 0 || hit.ColumnIndex >= _shown.Count) return new ObjectAtPointer(null, 0);
+                if (hit.ColumnIndex < 0 || hit.ColumnIndex >= _shown.Count)
+                    return new ObjectAtPointer(new GraphicObject("datawindow", "datawindow"), hit.RowIndex + 1, hit.RowIndex >= 0 ? BandType.Detail : BandType.Header);
                 string name = _grid.Columns[hit.ColumnIndex].Name;
-                if (hit.Type == DataGridViewHitTestType.ColumnHeader) return new ObjectAtPointer(new GraphicObject(name + "_t", "text"), 0);
-                return new ObjectAtPointer(new GraphicObject(name, _shown[hit.ColumnIndex].column >= 0 ? "column" : "compute"), hit.RowIndex + 1);
+                if (hit.Type == DataGridViewHitTestType.ColumnHeader) return new ObjectAtPointer(new GraphicObject(name + "_t", "text"), 0, BandType.Header);
+                return new ObjectAtPointer(new GraphicObject(name, _shown[hit.ColumnIndex].column >= 0 ? "column" : "compute"), hit.RowIndex + 1, BandType.Detail);
             }
         }
 
@@ -449,7 +467,6 @@ namespace Sybase.DataWindow
         public string Modify(string modifyText)
         {
             string result = Store.Modify(modifyText);
-            _shownDefinition = null;
             Changed();
             return result;
         }
@@ -501,7 +518,6 @@ namespace Sybase.DataWindow
         public string Syntax => Store.Syntax;
         public bool IsCreated => Store.IsCreated;
         public int RowCount => Store.RowCount;
-        public int FilteredCount => Store.FilteredCount;
         public int DeletedCount => Store.DeletedCount;
         public int ModifiedCount => Store.ModifiedCount;
 
@@ -514,7 +530,6 @@ namespace Sybase.DataWindow
         public void DbCancel() => Store.DbCancel();
         public void ResetUpdateStatus() { Store.ResetUpdateStatus(); Changed(); }
         public void Reset() { Store.Reset(); Changed(); }
-        public short GetColumn() => Store.GetColumn();
         public short GetColumnNumber() => Store.GetColumnNumber();
         public short GetColumnNumber(string column) => Store.GetColumnNumber(column);
         public GraphicObjectColumn GetColumnObjectByNumber(short column) => Store.GetColumnObjectByNumber(column);
@@ -525,8 +540,6 @@ namespace Sybase.DataWindow
         public int RowsDiscard(int startRow, int endRow, DataBuffer buffer) { var result = Store.RowsDiscard(startRow, endRow, buffer); Changed(); return result; }
         public int ShareData(IDataWindowBase secondary) { var result = Store.ShareData(secondary); Changed(); return result; }
         public int ShareDataOff() { var result = Store.ShareDataOff(); Changed(); return result; }
-        public object GetItemObject(int row, string column) => Store.GetItemObject(row, column);
-        public object GetItemObject(int row, string column, DataBuffer buffer, bool original) => Store.GetItemObject(row, column, buffer, original);
         public string GetItemString(int row, string column) => Store.GetItemString(row, column);
         public string GetItemString(int row, short column) => Store.GetItemString(row, column);
         public string GetItemString(int row, string column, DataBuffer buffer, bool original) => Store.GetItemString(row, column, buffer, original);
@@ -560,8 +573,6 @@ namespace Sybase.DataWindow
         public void SetItemDateTime(int row, short column, DateTime value) { Store.SetItemDateTime(row, column, value); Changed(); }
         public void SetItemDate(int row, string column, DateTime value) { Store.SetItemDate(row, column, value); Changed(); }
         public void SetItemDate(int row, short column, DateTime value) { Store.SetItemDate(row, column, value); Changed(); }
-        public void SetItemTime(int row, string column, DateTime value) { Store.SetItemTime(row, column, value); Changed(); }
-        public void SetItemTime(int row, short column, DateTime value) { Store.SetItemTime(row, column, value); Changed(); }
         public void SetItemSqlDateTime(int row, string column, SqlDateTime value) { Store.SetItemSqlDateTime(row, column, value); Changed(); }
         public void SetItemSqlDateTime(int row, short column, SqlDateTime value) { Store.SetItemSqlDateTime(row, column, value); Changed(); }
         public void SetItemNull(int row, string column) { Store.SetItemNull(row, column); Changed(); }
@@ -581,8 +592,6 @@ namespace Sybase.DataWindow
         public void SetFullState(DataWindowFullState state) { Store.SetFullState(state); Changed(); }
         public int ImportString(string text) { var result = Store.ImportString(text); Changed(); return result; }
         public int ImportString(string text, FileSaveAsType type) { var result = Store.ImportString(text, type); Changed(); return result; }
-        public int ImportFile(string fileName) { var result = Store.ImportFile(fileName); Changed(); return result; }
         public int SaveAs(string fileName, FileSaveAsType type, bool headings) => Store.SaveAs(fileName, type, headings);
-        public int SaveAs(string fileName, FileSaveAsType type, bool headings, Encoding encoding) => Store.SaveAs(fileName, type, headings, encoding);
     }
 }

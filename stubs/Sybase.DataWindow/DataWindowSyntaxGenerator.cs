@@ -42,7 +42,10 @@ namespace Sybase.DataWindow
             {
                 throw new DbErrorException(ex.Message, Transaction.NativeCode(ex), ex.Message, sql, 0, DataBuffer.Primary);
             }
-            return Write(columns, sql, style);
+            // A SELECT from one table is updatable: that table, its columns, its primary key.
+            string updateTable = OnlyTable(sql);
+            var keys = updateTable == null ? new List<string>() : PrimaryKey(transaction, updateTable);
+            return Write(columns, sql, style, updateTable, keys);
         }
 
         private static string Unique(IEnumerable<string> taken, string name)
@@ -95,6 +98,36 @@ namespace Sybase.DataWindow
             return (dot >= 0 ? table.Substring(dot + 1) : table).ToLowerInvariant();
         }
 
+        /// <summary>The FROM clause's table as written when it is the only one (no join, no sys.dummy).</summary>
+        private static string OnlyTable(string sql)
+        {
+            var m = Regex.Match(sql, @"\sfrom\s+(?<from>.*?)(\swhere\s|\sorder\s+by\s|\sgroup\s+by\s|\shaving\s|$)", RegexOptions.IgnoreCase | RegexOptions.Singleline);
+            if (!m.Success) return null;
+            var tables = DataStore.SplitTopLevel(m.Groups["from"].Value).Select(t => t.Trim()).ToList();
+            if (tables.Count != 1 || !Regex.IsMatch(tables[0], @"^[\w.""]+(\s+\w+)?$") || Regex.IsMatch(tables[0], @"\sjoin\s", RegexOptions.IgnoreCase)) return null;
+            return tables[0].Split(' ')[0].Replace("\"", "");
+        }
+
+        /// <summary>The primary-key columns of a table, from the standard information schema.</summary>
+        private static List<string> PrimaryKey(Transaction transaction, string table)
+        {
+            int dot = table.LastIndexOf('.');
+            string owner = dot < 0 ? null : table.Substring(0, dot).ToLowerInvariant(), name = table.Substring(dot + 1).ToLowerInvariant();
+            var keys = new List<string>();
+            using (var command = transaction.CreateCommand(
+                "SELECT k.column_name FROM information_schema.table_constraints c JOIN information_schema.key_column_usage k " +
+                "ON k.constraint_name = c.constraint_name AND k.table_schema = c.table_schema AND k.table_name = c.table_name " +
+                "WHERE c.constraint_type = 'PRIMARY KEY' AND lower(c.table_name) = ?" + (owner == null ? "" : " AND lower(c.table_schema) = ?") +
+                " ORDER BY k.ordinal_position", false))
+            {
+                command.Parameters.Add(DataStore.NewParameter(name));
+                if (owner != null) command.Parameters.Add(DataStore.NewParameter(owner));
+                using (var reader = command.ExecuteReader())
+                    while (reader.Read()) keys.Add(reader.GetString(0).ToLowerInvariant());
+            }
+            return keys;
+        }
+
         /// <summary>table.column gives name table_column and dbname table.column; an alias keeps the table prefix.</summary>
         private static (string name, string dbname) NameOf(string item, string singleTable, int index)
         {
@@ -113,7 +146,7 @@ namespace Sybase.DataWindow
             return (alias ?? "compute_" + (index + 1).ToString("0000", CultureInfo.InvariantCulture), null);
         }
 
-        private static string Write(List<(string name, string type, string dbname)> columns, string sql, DataWindowStyle style)
+        private static string Write(List<(string name, string type, string dbname)> columns, string sql, DataWindowStyle style, string updateTable, List<string> keys)
         {
             var sb = new StringBuilder();
             sb.Append("release 12;\r\n");
@@ -123,11 +156,19 @@ namespace Sybase.DataWindow
             sb.Append("table(");
             foreach (var c in columns)
             {
-                sb.Append("column=(type=").Append(c.type).Append(" updatewhereclause=yes name=").Append(c.name);
+                sb.Append("column=(type=").Append(c.type);
+                if (updateTable != null && c.dbname != null)
+                {
+                    sb.Append(" update=yes");
+                    if (keys.Contains(c.dbname.Substring(c.dbname.LastIndexOf('.') + 1))) sb.Append(" key=yes");
+                }
+                sb.Append(" updatewhereclause=yes name=").Append(c.name);
                 if (c.dbname != null) sb.Append(" dbname=").Append(DwSyntaxParser.Quote(c.dbname));
                 sb.Append(" )\r\n ");
             }
-            sb.Append("retrieve=").Append(DwSyntaxParser.Quote(sql)).Append(" )\r\n");
+            sb.Append("retrieve=").Append(DwSyntaxParser.Quote(sql));
+            if (updateTable != null) sb.Append(" update=").Append(DwSyntaxParser.Quote(updateTable)).Append(" updatewhere=0 updatekeyinplace=no");
+            sb.Append(" )\r\n");
             int x = 9;
             for (int i = 0; i < columns.Count; i++)
             {

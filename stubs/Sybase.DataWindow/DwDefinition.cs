@@ -75,9 +75,12 @@ namespace Sybase.DataWindow
         public DwNode DataWindowNode => Node("datawindow");
         public DwNode Node(string kind) => Nodes.FirstOrDefault(n => n.Statement == null && n.Kind.Equals(kind, StringComparison.OrdinalIgnoreCase));
 
+        private List<DwColumn> _columns;
+
+        /// <summary>The result-set columns (kept until a column is destroyed).</summary>
         public List<DwColumn> Columns =>
-            Table.Items.Where(i => string.Equals(i.Key, "column", StringComparison.OrdinalIgnoreCase) && i.Value.List != null)
-                .Select(i => new DwColumn(i.Value.List)).ToList();
+            _columns ?? (_columns = Table.Items.Where(i => string.Equals(i.Key, "column", StringComparison.OrdinalIgnoreCase) && i.Value.List != null)
+                .Select(i => new DwColumn(i.Value.List)).ToList());
 
         public string Syntax => DwSyntaxParser.Write(Nodes);
 
@@ -333,6 +336,7 @@ namespace Sybase.DataWindow
                 {
                     var item = Table.Items.Where(i => string.Equals(i.Key, "column", StringComparison.OrdinalIgnoreCase)).ElementAt(index);
                     Table.Items.Remove(item);
+                    _columns = null;
                     removed++;
                 }
             }

@@ -34,6 +34,9 @@ namespace Sybase.DataWindow
                 case FileSaveAsType.Excel8:
                     // Spreadsheet programs open an HTML table saved under an .xls name.
                     File.WriteAllText(fileName, "<html><body>" + HtmlTable(store) + "</body></html>", encoding); break;
+                case FileSaveAsType.XLSX:
+                case FileSaveAsType.XLSB:
+                    File.WriteAllBytes(fileName, Xlsx(store, headings)); break;
                 case FileSaveAsType.SQLInsert:
                     File.WriteAllText(fileName, SqlInserts(store), encoding); break;
                 case FileSaveAsType.PDF:
@@ -60,14 +63,9 @@ namespace Sybase.DataWindow
             var root = new XElement(RootName(store),
                 store.Data.Primary.Select(row => new XElement(RootName(store) + "_row",
                     columns.Select((c, i) => new XElement(XmlConvert.EncodeLocalName(c.Name), Text(row.Values[i]))))));
-            var doc = new XDocument(new XDeclaration("1.0", "UTF-8", null));
-            if (withSchema) doc.Add(XDocument.Parse(XmlSchema(store)).Root);
-            doc.Add(root);
-            if (withSchema)
-            {
-                var wrapper = new XElement("DataWindowData", doc.Elements().ToList());
-                doc = new XDocument(new XDeclaration("1.0", "UTF-8", null), wrapper);
-            }
+            // With the schema, both go inside one DataWindowData element.
+            XElement top = withSchema ? new XElement("DataWindowData", XElement.Parse(XmlSchema(store)), root) : root;
+            var doc = new XDocument(new XDeclaration("1.0", "UTF-8", null), top);
             return doc.Declaration + Environment.NewLine + doc.Root;
         }
 
@@ -122,6 +120,44 @@ namespace Sybase.DataWindow
                   .Append(string.Join(", ", row.Values.Select(v => v == null ? "NULL" : DwExpression.IsNumber(v) ? Text(v) : "'" + Text(v).Replace("'", "''") + "'")))
                   .Append(");\r\n");
             return sb.ToString();
+        }
+
+        /// <summary>A one-sheet workbook (Office Open XML) with the rows as inline strings and numbers.</summary>
+        private static byte[] Xlsx(DataStore store, bool headings)
+        {
+            XNamespace ns = "http://schemas.openxmlformats.org/spreadsheetml/2006/main";
+            XNamespace rel = "http://schemas.openxmlformats.org/officeDocument/2006/relationships";
+            XNamespace pkg = "http://schemas.openxmlformats.org/package/2006/relationships";
+            var rows = new List<XElement>();
+            var columns = store.Definition.Columns;
+            XElement Cell(object v) => DwExpression.IsNumber(v)
+                ? new XElement(ns + "c", new XElement(ns + "v", DwExpression.ToText(v)))
+                : new XElement(ns + "c", new XAttribute("t", "inlineStr"), new XElement(ns + "is", new XElement(ns + "t", Text(v))));
+            if (headings) rows.Add(new XElement(ns + "row", columns.Select(c => Cell(Heading(store, c)))));
+            foreach (var row in store.Data.Primary) rows.Add(new XElement(ns + "row", row.Values.Select(Cell)));
+            var parts = new Dictionary<string, XDocument>
+            {
+                ["[Content_Types].xml"] = new XDocument(new XElement((XNamespace)"http://schemas.openxmlformats.org/package/2006/content-types" + "Types",
+                    new XElement((XNamespace)"http://schemas.openxmlformats.org/package/2006/content-types" + "Default", new XAttribute("Extension", "rels"), new XAttribute("ContentType", "application/vnd.openxmlformats-package.relationships+xml")),
+                    new XElement((XNamespace)"http://schemas.openxmlformats.org/package/2006/content-types" + "Default", new XAttribute("Extension", "xml"), new XAttribute("ContentType", "application/xml")),
+                    new XElement((XNamespace)"http://schemas.openxmlformats.org/package/2006/content-types" + "Override", new XAttribute("PartName", "/xl/workbook.xml"), new XAttribute("ContentType", "application/vnd.openxmlformats-officedocument.spreadsheetml.sheet.main+xml")),
+                    new XElement((XNamespace)"http://schemas.openxmlformats.org/package/2006/content-types" + "Override", new XAttribute("PartName", "/xl/worksheets/sheet1.xml"), new XAttribute("ContentType", "application/vnd.openxmlformats-officedocument.spreadsheetml.worksheet+xml")))),
+                ["_rels/.rels"] = new XDocument(new XElement(pkg + "Relationships", new XElement(pkg + "Relationship", new XAttribute("Id", "rId1"),
+                    new XAttribute("Type", "http://schemas.openxmlformats.org/officeDocument/2006/relationships/officeDocument"), new XAttribute("Target", "xl/workbook.xml")))),
+                ["xl/workbook.xml"] = new XDocument(new XElement(ns + "workbook", new XAttribute(XNamespace.Xmlns + "r", rel.NamespaceName),
+                    new XElement(ns + "sheets", new XElement(ns + "sheet", new XAttribute("name", "Sheet1"), new XAttribute("sheetId", 1), new XAttribute(rel + "id", "rId1"))))),
+                ["xl/_rels/workbook.xml.rels"] = new XDocument(new XElement(pkg + "Relationships", new XElement(pkg + "Relationship", new XAttribute("Id", "rId1"),
+                    new XAttribute("Type", "http://schemas.openxmlformats.org/officeDocument/2006/relationships/worksheet"), new XAttribute("Target", "worksheets/sheet1.xml")))),
+                ["xl/worksheets/sheet1.xml"] = new XDocument(new XElement(ns + "worksheet", new XElement(ns + "sheetData", rows))),
+            };
+            using (var ms = new MemoryStream())
+            {
+                using (var zip = new System.IO.Compression.ZipArchive(ms, System.IO.Compression.ZipArchiveMode.Create, true))
+                    foreach (var part in parts)
+                        using (var w = new StreamWriter(zip.CreateEntry(part.Key).Open(), new UTF8Encoding(false)))
+                            part.Value.Save(w);
+                return ms.ToArray();
+            }
         }
 
         /// <summary>A plain PDF listing the rows in a monospaced font, one page per 60 lines.</summary>

@@ -72,7 +72,7 @@ namespace Sybase.DataWindow
                         Pos = end < 0 ? _s.Length : end + 2;
                         continue;
                     }
-                    if (_s[Pos] == '$' && _s.IndexOf("$PBExportHeader$", Pos, StringComparison.Ordinal) == Pos)
+                    if (_s[Pos] == '$' && string.CompareOrdinal(_s, Pos, "$PBExport", 0, 9) == 0) // $PBExportHeader$ / $PBExportComments$ lines
                     {
                         int end = _s.IndexOf('\n', Pos);
                         Pos = end < 0 ? _s.Length : end + 1;

@@ -19,7 +19,7 @@ namespace Sybase.DataWindow
 
     public enum DataWindowStyle { TabularForm = 0, Grid = 1, Freeform = 2 }
 
-    public enum FileSaveAsType { Excel = 0, Text = 1, CSV = 2, SYLK = 3, WKS = 4, WK1 = 5, DIF = 6, dBASE2 = 7, dBASE3 = 8, SQLInsert = 9, Clipboard = 10, PSReport = 11, WMF = 12, HTMLTable = 13, Excel5 = 14, XML = 15, XSLFO = 16, PDF = 17, Excel8 = 18, EMF = 19, XMLWithSchema = 20, HTML = 21 }
+    public enum FileSaveAsType { Excel = 0, Text = 1, CSV = 2, SYLK = 3, WKS = 4, WK1 = 5, DIF = 6, dBASE2 = 7, dBASE3 = 8, SQLInsert = 9, Clipboard = 10, PSReport = 11, WMF = 12, HTMLTable = 13, HTML40Table = 13, Excel5 = 14, XML = 15, XSLFO = 16, PDF = 17, Excel8 = 18, EMF = 19, XLSX = 20, XLSB = 21, XMLWithSchema = 22, HTML = 23 }
 
     public enum UpdateType { KeyColumnsOnly = 0, KeyAndUpdatable = 1, KeyAndModified = 2, KeyOnly = 0, KeyAndTimestamp = 2, KeySearchOnly = 0 }
 

@@ -191,18 +191,27 @@ namespace Sybase.DataWindow
     /// <summary>What lies under the mouse pointer of a DataWindowControl.</summary>
     public class ObjectAtPointer
     {
-        internal ObjectAtPointer(GraphicObject gob, int rowNumber) { Gob = gob; RowNumber = rowNumber; }
+        internal ObjectAtPointer(GraphicObject gob, int rowNumber, BandType band)
+        {
+            Gob = gob; RowNumber = rowNumber; Band = new DataWindowBand(band);
+        }
         public GraphicObject Gob { get; }
         public int RowNumber { get; }
+        public DataWindowBand Band { get; }
+    }
+
+    /// <summary>A band of the DataWindow (header, detail ...).</summary>
+    public class DataWindowBand
+    {
+        internal DataWindowBand(BandType type) { Type = type; }
+        public BandType Type { get; }
     }
 
     /// <summary>One DataWindow object held by a library.</summary>
     public class DataWindowObjectEntry
     {
-        internal DataWindowObjectEntry(string name, DateTime modified) { Name = name; ModifiedDate = modified; }
+        internal DataWindowObjectEntry(string name) { Name = name; }
         public string Name { get; }
-        public DateTime ModifiedDate { get; }
-        public string Comments => "";
     }
 
     public static class Utility
@@ -223,7 +232,7 @@ namespace Sybase.DataWindow
             foreach (string folder in new[] { entry, Path.ChangeExtension(entry, null) })
                 if (!string.IsNullOrEmpty(folder) && Directory.Exists(folder))
                     return Directory.EnumerateFiles(folder, "*.srd")
-                        .Select(f => new DataWindowObjectEntry(Path.GetFileNameWithoutExtension(f), File.GetLastWriteTime(f))).ToArray();
+                        .Select(f => new DataWindowObjectEntry(Path.GetFileNameWithoutExtension(f))).ToArray();
             return new DataWindowObjectEntry[0];
         }
     }

@@ -15,7 +15,10 @@ namespace Sybase.DataWindow
         {
             if (!IsPbSelect(retrieve)) return retrieve;
             var nodes = DwSyntaxParser.Parse(retrieve);
-            var items = nodes.Count > 0 ? nodes[0].Items : new List<DwItem>();
+            // ORDER(...) or ARG(...) written after PBSELECT's closing bracket count as its own entries.
+            var items = nodes.Count > 0 ? new List<DwItem>(nodes[0].Items) : new List<DwItem>();
+            foreach (var node in nodes.Skip(1))
+                items.Add(new DwItem { Key = node.Kind, IsNode = true, Value = new DwValue { List = node.Items } });
             var tables = new List<string>();
             var columns = new List<string>();
             var joins = new List<List<DwItem>>();

@@ -85,7 +85,40 @@ namespace Sybase.PowerBuilder
             items[i] = Convert(value);
         }
         public object this[PBLong index] { get { return GetItem((int)index); } set { SetItem((int)index, value); } }
-        public object this[int index] { get { return GetItem(index); } set { SetItem(index, value); } }
+        public object this[PBLong index, bool extend] { get { if (extend) Extend(index); return GetItem((int)index); } set { SetItem((int)index, value); } }
+        public int GetSize() { return items.Count; }
+        /// <summary>Sets the element at the index to null.</summary>
+        public void SetNull(params object[] index)
+        {
+            object i = index.Length == 1 && index[0] is Array ? ((Array)index[0]).GetValue(0) : index[0];
+            int k = (int)new PBLong(i);
+            Extend(k);
+            var e = GetItem(k) as IPBValue;
+            if (e != null) { e = e.Clone(); e.SetNull(); SetItem(k, e); } else SetItem(k, null);
+        }
+        /// <summary>A bounded copy with the given element type and bounds.</summary>
+        public PBArray ToBounded(Type elementType, ArrayBounds bounds)
+        {
+            PBArray r = elementType == typeof(PBChar) ? new PBBoundedCharArray(bounds) : elementType == typeof(PBString) ? new PBBoundedStringArray(bounds)
+                : elementType == typeof(PBLong) ? new PBBoundedLongArray(bounds) : elementType == typeof(PBAny) ? (PBArray)new PBBoundedAnyArray(bounds) : new PBBoundedArray(elementType, bounds);
+            r.AssignFrom(this);
+            return r;
+        }
+        public void SetNull() { items.Clear(); }
+        public PBAny ToAny() { return new PBAny(this); }
+        /// <summary>Fills the array from a .NET array (the wrappers hand arrays in and out this way).</summary>
+        public void AssignTranspose(Array values, bool unused) { if (upper < 0) items.Clear(); int k = 0; foreach (var v in values) { if (upper >= 0 && k >= items.Count) break; items.SetOrAdd(k++, Convert(v), this); } }
+        public void SetExplicit(Array values) { AssignTranspose(values, false); }
+        /// <summary>Copies the elements into a .NET array as .NET values.</summary>
+        public void ExportTranspose(Array target, bool unused)
+        {
+            var et = target.GetType().GetElementType();
+            for (int i = 0; i < target.Length && i < items.Count; i++)
+            {
+                var raw = PBSystemFunctions.Raw(items[i]);
+                target.SetValue(raw == null ? null : et.IsInstanceOfType(raw) ? raw : System.Convert.ChangeType(raw, et, System.Globalization.CultureInfo.InvariantCulture), i);
+            }
+        }
 
         /// <summary>Makes room for element index and returns it (used before an assignment).</summary>
         public int Extend(PBLong index) { int i = Slot((int)index); while (items.Count <= i) items.Add(NewElement()); return (int)index; }
@@ -107,7 +140,13 @@ namespace Sybase.PowerBuilder
                 k++;
             }
         }
-        public PBArray ToUnbounded(Type elementType) { var r = new PBUnboundedArray(elementType); r.AssignFrom(this); return r; }
+        public PBArray ToUnbounded(Type elementType)
+        {
+            PBArray r = elementType == typeof(PBAny) ? new PBUnboundedAnyArray() : elementType == typeof(PBString) ? new PBUnboundedStringArray()
+                : elementType == typeof(PBLong) ? (PBArray)new PBUnboundedLongArray() : new PBUnboundedArray(elementType);
+            r.AssignFrom(this);
+            return r;
+        }
         public PBArray ToUnbounded() { return ToUnbounded(ElementType); }
         public virtual object Clone() { var r = (PBArray)MemberwiseClone(); r.items = new List<object>(items); return r; }
         public IEnumerator GetEnumerator() { return items.GetEnumerator(); }
@@ -128,58 +167,57 @@ namespace Sybase.PowerBuilder
     public class PBUnboundedAnyArray : PBUnboundedArray
     {
         public PBUnboundedAnyArray() : base(typeof(PBAny)) { }
-        public PBUnboundedAnyArray(PBAny[] values) : base(typeof(PBAny), values) { }
         public PBUnboundedAnyArray(params object[] values) : base(typeof(PBAny), values) { }
     }
     public class PBUnboundedStringArray : PBUnboundedArray
     {
         public PBUnboundedStringArray() : base(typeof(PBString)) { }
-        public PBUnboundedStringArray(IEnumerable values) : base(typeof(PBString), values) { }
+        public PBUnboundedStringArray(params object[] values) : base(typeof(PBString), values) { }
     }
     public class PBUnboundedLongArray : PBUnboundedArray
     {
         public PBUnboundedLongArray() : base(typeof(PBLong)) { }
-        public PBUnboundedLongArray(IEnumerable values) : base(typeof(PBLong), values) { }
+        public PBUnboundedLongArray(params object[] values) : base(typeof(PBLong), values) { }
     }
     public class PBUnboundedIntArray : PBUnboundedArray
     {
         public PBUnboundedIntArray() : base(typeof(PBInt)) { }
-        public PBUnboundedIntArray(IEnumerable values) : base(typeof(PBInt), values) { }
+        public PBUnboundedIntArray(params object[] values) : base(typeof(PBInt), values) { }
     }
     public class PBUnboundedDecimalArray : PBUnboundedArray
     {
         public PBUnboundedDecimalArray() : base(typeof(PBDecimal)) { }
-        public PBUnboundedDecimalArray(IEnumerable values) : base(typeof(PBDecimal), values) { }
+        public PBUnboundedDecimalArray(params object[] values) : base(typeof(PBDecimal), values) { }
     }
     public class PBUnboundedDoubleArray : PBUnboundedArray
     {
         public PBUnboundedDoubleArray() : base(typeof(PBDouble)) { }
-        public PBUnboundedDoubleArray(IEnumerable values) : base(typeof(PBDouble), values) { }
+        public PBUnboundedDoubleArray(params object[] values) : base(typeof(PBDouble), values) { }
     }
     public class PBUnboundedDateArray : PBUnboundedArray
     {
         public PBUnboundedDateArray() : base(typeof(PBDate)) { }
-        public PBUnboundedDateArray(IEnumerable values) : base(typeof(PBDate), values) { }
+        public PBUnboundedDateArray(params object[] values) : base(typeof(PBDate), values) { }
     }
     public class PBUnboundedDateTimeArray : PBUnboundedArray
     {
         public PBUnboundedDateTimeArray() : base(typeof(PBDateTime)) { }
-        public PBUnboundedDateTimeArray(IEnumerable values) : base(typeof(PBDateTime), values) { }
+        public PBUnboundedDateTimeArray(params object[] values) : base(typeof(PBDateTime), values) { }
     }
     public class PBUnboundedTimeArray : PBUnboundedArray
     {
         public PBUnboundedTimeArray() : base(typeof(PBTime)) { }
-        public PBUnboundedTimeArray(IEnumerable values) : base(typeof(PBTime), values) { }
+        public PBUnboundedTimeArray(params object[] values) : base(typeof(PBTime), values) { }
     }
     public class PBUnboundedBooleanArray : PBUnboundedArray
     {
         public PBUnboundedBooleanArray() : base(typeof(PBBoolean)) { }
-        public PBUnboundedBooleanArray(IEnumerable values) : base(typeof(PBBoolean), values) { }
+        public PBUnboundedBooleanArray(params object[] values) : base(typeof(PBBoolean), values) { }
     }
     public class PBUnboundedLongLongArray : PBUnboundedArray
     {
         public PBUnboundedLongLongArray() : base(typeof(PBLongLong)) { }
-        public PBUnboundedLongLongArray(IEnumerable values) : base(typeof(PBLongLong), values) { }
+        public PBUnboundedLongLongArray(params object[] values) : base(typeof(PBLongLong), values) { }
     }
     public class PBBoundedArray : PBArray
     {
@@ -189,21 +227,21 @@ namespace Sybase.PowerBuilder
     public class PBBoundedStringArray : PBBoundedArray
     {
         public PBBoundedStringArray(ArrayBounds bounds) : base(typeof(PBString), bounds) { }
-        public PBBoundedStringArray(ArrayBounds bounds, IEnumerable values) : base(typeof(PBString), bounds, values) { }
+        public PBBoundedStringArray(ArrayBounds bounds, params object[] values) : base(typeof(PBString), bounds, values) { }
     }
     public class PBBoundedLongArray : PBBoundedArray
     {
         public PBBoundedLongArray(ArrayBounds bounds) : base(typeof(PBLong), bounds) { }
-        public PBBoundedLongArray(ArrayBounds bounds, IEnumerable values) : base(typeof(PBLong), bounds, values) { }
+        public PBBoundedLongArray(ArrayBounds bounds, params object[] values) : base(typeof(PBLong), bounds, values) { }
     }
     public class PBBoundedCharArray : PBBoundedArray
     {
         public PBBoundedCharArray(ArrayBounds bounds) : base(typeof(PBChar), bounds) { }
-        public PBBoundedCharArray(ArrayBounds bounds, IEnumerable values) : base(typeof(PBChar), bounds, values) { }
+        public PBBoundedCharArray(ArrayBounds bounds, params object[] values) : base(typeof(PBChar), bounds, values) { }
     }
     public class PBBoundedAnyArray : PBBoundedArray
     {
         public PBBoundedAnyArray(ArrayBounds bounds) : base(typeof(PBAny), bounds) { }
-        public PBBoundedAnyArray(ArrayBounds bounds, IEnumerable values) : base(typeof(PBAny), bounds, values) { }
+        public PBBoundedAnyArray(ArrayBounds bounds, params object[] values) : base(typeof(PBAny), bounds, values) { }
     }
 }

@@ -3,6 +3,7 @@
 // SQL Anywhere syntax rewritten by WeldaVan.SqlTranslation.
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using System.Data;
 using System.Data.Odbc;
 using System.Reflection;
@@ -32,6 +33,14 @@ namespace Sybase.PowerBuilder
         public PBString SQLReturnData = new PBString("");
 
         internal Sybase.DataWindow.Transaction dw;
+        public PBTransaction() { }
+        /// <summary>A transaction object on the same connection as another.</summary>
+        public PBTransaction(PBTransaction other)
+        {
+            if (other == null) return;
+            dw = other.dw; DBMS = other.DBMS; Database = other.Database; DBParm = other.DBParm; AutoCommit = other.AutoCommit;
+            LogID = other.LogID; LogPass = other.LogPass; UserID = other.UserID; DBPass = other.DBPass; ServerName = other.ServerName;
+        }
         /// <summary>The DataWindow stand-in's transaction this one runs on (for DataStores bound to it).</summary>
         public Sybase.DataWindow.Transaction DataWindowTransaction { get { return dw; } }
         internal static PBTransaction LastConnected;
@@ -51,7 +60,7 @@ namespace Sybase.PowerBuilder
         {
             string parm = DBParm;
             var m = Regex.Match(parm ?? "", @"ConnectString\s*=\s*'([^']*)'", RegexOptions.IgnoreCase);
-            string cs = m.Success ? m.Groups[1].Value : ("DSN=" + (string)Database);
+            string cs = m.Success ? m.Groups[1].Value : (parm ?? "").Contains("=") ? (string)parm : ("DSN=" + (string)Database);
             if (!Regex.IsMatch(cs, @"(^|;)\s*(UID|LogId)\s*=", RegexOptions.IgnoreCase) && !string.IsNullOrEmpty(LogID)) cs += ";UID=" + (string)LogID;
             if (!Regex.IsMatch(cs, @"(^|;)\s*(PWD|Password)\s*=", RegexOptions.IgnoreCase) && !string.IsNullOrEmpty(LogPass)) cs += ";PWD=" + (string)LogPass;
             return cs;
@@ -111,6 +120,10 @@ namespace Sybase.PowerBuilder
         internal bool Run(string sql, object[] args, bool query, Action<IDataReader> reader)
         {
             if (!IsConnected) { SetResult(-1, -1, "Transaction not connected", 0); return false; }
+            // SQL Anywhere keeps a transaction usable after a failed statement; PostgreSQL aborts it. Each statement
+            // in a transaction therefore runs after a savepoint that a failure rolls back to.
+            bool savepoint = !(bool)AutoCommit;
+            if (savepoint) Plain("SAVEPOINT pbsql_statement");
             try
             {
                 using (var cmd = Command(sql, !query))
@@ -126,6 +139,7 @@ namespace Sybase.PowerBuilder
                         SetResult(n == 0 && Regex.IsMatch(sql, @"^\s*(update|delete)\b", RegexOptions.IgnoreCase) ? 100 : 0, 0, "", Math.Max(n, 0));
                     }
                 }
+                if (savepoint) Plain("RELEASE SAVEPOINT pbsql_statement");
                 return true;
             }
             catch (Exception ex)
@@ -134,8 +148,37 @@ namespace Sybase.PowerBuilder
                 var oe = inner as OdbcException;
                 var te = inner as Sybase.DataWindow.TransactionException;
                 SetResult(-1, oe != null && oe.Errors.Count > 0 ? oe.Errors[0].NativeError : te != null ? te.SqlDbCode : -1, inner.Message, 0);
+                if (savepoint) Plain("ROLLBACK TO SAVEPOINT pbsql_statement");
                 return false;
             }
+        }
+
+        void Plain(string sql)
+        {
+            try { using (var cmd = Command(sql, true)) cmd.ExecuteNonQuery(); } catch (Exception) { }
+        }
+
+        /// <summary>
+        /// As PowerBuilder's SyntaxFromSQL does for a SELECT from one table: that table becomes the update table and its
+        /// primary-key columns (read from the catalog) the key columns.
+        /// </summary>
+        string UpdatableSyntax(string syntax)
+        {
+            if (syntax == null || syntax.Contains(" update=\"")) return syntax;
+            var tables = new HashSet<string>();
+            foreach (Match m in Regex.Matches(syntax, @"dbname=""(\w+)\.\w+""")) tables.Add(m.Groups[1].Value.ToLowerInvariant());
+            if (tables.Count != 1) return syntax;
+            string table = tables.First();
+            var keys = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+            Run("select kcu.column_name from information_schema.table_constraints tc join information_schema.key_column_usage kcu " +
+                "on kcu.constraint_name = tc.constraint_name and kcu.table_schema = tc.table_schema and kcu.table_name = tc.table_name " +
+                "where tc.constraint_type = 'PRIMARY KEY' and tc.table_schema = 'dba' and tc.table_name = ?", new object[] { table }, true,
+                r => { while (r.Read()) keys.Add(r.GetString(0)); });
+            syntax = Regex.Replace(syntax, @"(column=\(type=\S+) (updatewhereclause=yes name=\w+ dbname=""" + table + @"\.(\w+)"")",
+                m => m.Groups[1].Value + " update=yes" + (keys.Contains(m.Groups[3].Value) ? " key=yes" : "") + " " + m.Groups[2].Value, RegexOptions.IgnoreCase);
+            var rm = Regex.Match(syntax, @"retrieve=""(?:[^""~]|~.)*""");
+            if (rm.Success) syntax = syntax.Insert(rm.Index + rm.Length, " update=\"" + table + "\" updatewhere=0 updatekeyinplace=no");
+            return syntax;
         }
 
         /// <summary>Builds DataWindow source for a SELECT (the columns' types are read from the result).</summary>
@@ -146,7 +189,7 @@ namespace Sybase.PowerBuilder
             try
             {
                 if (!IsConnected) throw new InvalidOperationException("Transaction not connected");
-                syntax = Sybase.DataWindow.DataWindowSyntaxGenerator.DataWindowSyntaxFromSql(dw, sql, Sybase.DataWindow.DataWindowStyle.Grid);
+                syntax = UpdatableSyntax(Sybase.DataWindow.DataWindowSyntaxGenerator.DataWindowSyntaxFromSql(dw, sql, Sybase.DataWindow.DataWindowStyle.Grid));
             }
             catch (Exception ex) { err = (ex.InnerException ?? ex).Message; }
             if (err != null) { errors = new PBString(err); return new PBString(""); }
@@ -184,7 +227,7 @@ namespace Sybase.PowerBuilder.DB
     public class DBOutputVarInfo
     {
         public bool HasIndicator;
-        public DBOutputVarInfo(bool hasIndicator) { HasIndicator = hasIndicator; }
+        public DBOutputVarInfo(bool includeNullInfo) { HasIndicator = includeNullInfo; }
         public DBOutputVarInfo() { }
     }
 
@@ -198,6 +241,7 @@ namespace Sybase.PowerBuilder.DB
         public DBFetchDirection Direction;
         public DBStatement(string[] parts, IPBValue[] hostVariables) { Parts = parts ?? new string[0]; HostVariables = hostVariables ?? new IPBValue[0]; }
         public DBStatement(string[] parts) : this(parts, null) { }
+        public DBStatement(string text, IPBValue[] hostVariables) : this(new[] { text }, hostVariables) { }
         public DBStatement(string text) { Parts = new[] { text ?? "" }; HostVariables = new IPBValue[0]; CursorName = text; }
         public DBStatement(string cursor, DBFetchDirection direction) : this(cursor) { Direction = direction; }
         public DBStatement(DBStatement inner, DBOutputVarInfo[] outputs) { Parts = inner.Parts; HostVariables = inner.HostVariables; Outputs = outputs; }
@@ -257,6 +301,8 @@ namespace Sybase.PowerBuilder.DB
             foreach (var r in rest) if (r is IPBValue[]) arrays.Add((IPBValue[])r);
             IPBValue[] inputs = arrays.Count >= 2 ? arrays[0] : null;
             IPBValue[] outputs = arrays.Count >= 1 ? arrays[arrays.Count - 1] : new IPBValue[0];
+            PBDataType[] types = null;
+            foreach (var r in rest) if (r is PBDataType[]) types = (PBDataType[])r;
             object[] args;
             string sql = statement.Sql(inputs, out args);
             if (tr == null) return;
@@ -266,12 +312,31 @@ namespace Sybase.PowerBuilder.DB
                 for (int i = 0; i < outputs.Length && i < reader.FieldCount; i++)
                 {
                     object v = reader.IsDBNull(i) ? null : reader.GetValue(i);
-                    var target = outputs[i] != null ? (IPBValue)Activator.CreateInstance(outputs[i].GetType()) : new PBAny();
+                    var target = outputs[i] != null ? (IPBValue)Activator.CreateInstance(outputs[i].GetType()) : OfType(types, i);
                     target.AssignFrom(v);
                     outputs[i] = target;
                 }
                 tr.SetResult(0, 0, "", 1);
             });
+        }
+
+        /// <summary>An empty output variable of the declared type (when the caller left the slot empty).</summary>
+        static IPBValue OfType(PBDataType[] types, int i)
+        {
+            var t = types != null && i < types.Length ? types[i] : PBDataType.Any;
+            switch (t)
+            {
+                case PBDataType.String: return new PBString();
+                case PBDataType.Int: return new PBInt();
+                case PBDataType.Long: return new PBLong();
+                case PBDataType.Decimal: return new PBDecimal();
+                case PBDataType.Date: return new PBDate();
+                case PBDataType.DateTime: return new PBDateTime();
+                case PBDataType.Time: return new PBTime();
+                case PBDataType.Double: return new PBDouble();
+                case PBDataType.Boolean: return new PBBoolean();
+                default: return new PBAny();
+            }
         }
 
         static void Exec(DBStatement statement, object[] rest)

@@ -50,12 +50,22 @@ namespace Sybase.PowerBuilder.WinWebDataWindowCommon
             var session = PBSessionBase.GetCurrentSession();
             try
             {
-                dw.LibraryList = session != null ? session.LibraryList : "";
+                dw.LibraryList = LibraryFolders(session != null ? session.LibraryList : "");
                 dw.DataWindowObject = name;
                 return dw.Syntax;
             }
             catch (Exception) { }
             return ReportDefinitions.Load(tr != null && tr.IsConnected ? tr : PBTransaction.LastConnected, name);
+        }
+
+        /// <summary>The session's libraries, relative ones taken beside the application's assembly.</summary>
+        internal static string LibraryFolders(string list)
+        {
+            var asm = PBSessionBase.MainAssembly;
+            string dir = asm != null && !string.IsNullOrEmpty(asm.Location) ? System.IO.Path.GetDirectoryName(asm.Location) : AppDomain.CurrentDomain.BaseDirectory;
+            return string.Join(";", (list ?? "").Split(new[] { ';', ',' }, StringSplitOptions.RemoveEmptyEntries)
+                .Select(l => l.Trim().Replace('\\', System.IO.Path.DirectorySeparatorChar))
+                .SelectMany(l => new[] { l, System.IO.Path.Combine(dir, System.IO.Path.GetFileName(l)) }));
         }
 
         public PBInt Create(PBString syntax) { PBString e = null; return Create(syntax, ref e); }
@@ -67,6 +77,9 @@ namespace Sybase.PowerBuilder.WinWebDataWindowCommon
         public PBString Describe(PBString properties) { try { return new PBString(dw.Describe(properties)); } catch (Exception) { return new PBString("!"); } }
         public PBString Modify(PBString modify) { try { return new PBString(dw.Modify(modify)); } catch (Exception ex) { return new PBString(ex.Message); } }
         public PBString GetSQLSelect() { try { return new PBString(dw.GetSqlSelect()); } catch (Exception) { return new PBString(""); } }
+        string sqlPreview;
+        /// <summary>Replaces the statement about to run (in sqlpreview).</summary>
+        public PBInt SetSQLPreview(PBString sql) { sqlPreview = sql; return new PBInt(1); }
         public virtual PBInt SetSQLSelect(PBString sql) { try { dw.SetSqlSelect(sql); return new PBInt(1); } catch (Exception) { return new PBInt(-1); } }
 
         // ---- transaction, retrieve, update
@@ -126,12 +139,16 @@ namespace Sybase.PowerBuilder.WinWebDataWindowCommon
 
         // ---- rows
         public PBLong RowCount() { return new PBLong(dw.IsCreated ? dw.RowCount : 0); }
-        public PBLong FilteredCount() { return new PBLong(dw.IsCreated ? dw.FilteredCount : 0); }
         public PBLong DeletedCount() { return new PBLong(dw.IsCreated ? dw.DeletedCount : 0); }
         public PBLong ModifiedCount() { return new PBLong(dw.IsCreated ? dw.ModifiedCount : 0); }
         public PBLong GetRow() { return new PBLong(dw.IsCreated ? dw.GetRow() : 0); }
         public PBInt SetRow(PBLong row) { try { dw.SetRow((int)row); return new PBInt(1); } catch (Exception) { return new PBInt(-1); } }
-        public PBLong InsertRow(PBLong before) { try { return new PBLong(dw.InsertRow((int)before)); } catch (Exception) { return new PBLong(-1); } }
+        /// <summary>Inserts a row; the first row of an empty DataStore becomes the current row.</summary>
+        public PBLong InsertRow(PBLong before)
+        {
+            try { bool first = dw.GetRow() == 0; int r = dw.InsertRow((int)before); if (first) dw.SetRow(r); return new PBLong(r); }
+            catch (Exception) { return new PBLong(-1); }
+        }
         public PBInt DeleteRow(PBLong row) { try { return new PBInt(dw.DeleteRow((int)row) ? 1 : -1); } catch (Exception) { return new PBInt(-1); } }
         public PBLong Find(PBString expression, PBLong start, PBLong end) { try { return new PBLong(dw.FindRow(expression, (int)start, (int)end)); } catch (Exception) { return new PBLong(-1); } }
         public PBInt SetFilter(PBString f) { try { dw.SetFilter(f); return new PBInt(1); } catch (Exception) { return new PBInt(-1); } }
@@ -155,9 +172,18 @@ namespace Sybase.PowerBuilder.WinWebDataWindowCommon
             if (n <= 0) return "0";
             return dw.Describe("#" + n + ".Name");
         }
-        object Get(PBLong row, object column, PBDWBufferValue buffer, PBBoolean original)
+        object Get(PBLong row, object column, PBDWBufferValue buffer, PBBoolean original) { return Value((int)row, Col(column), Buf(buffer), (object)original != null && (bool)original); }
+
+        /// <summary>The item as a .NET value of its column's type (null for a null item).</summary>
+        object Value(int row, string c, DataBuffer b, bool o)
         {
-            return dw.GetItemObject((int)row, Col(column), Buf(buffer), (object)original != null && (bool)original);
+            if (dw.IsItemNull(row, c, b, o)) return null;
+            string t = (dw.Describe(c + ".ColType") ?? "").ToLowerInvariant();
+            if (t == "date" || t == "datetime" || t == "timestamp") return dw.GetItemDateTime(row, c, b, o);
+            if (t == "time") return dw.GetItemDateTime(row, c, b, o).TimeOfDay;
+            if (t.StartsWith("decimal") || t.StartsWith("number") || t == "long" || t == "ulong" || t == "int" || t.StartsWith("real") || t == "double")
+                return dw.GetItemDecimal(row, c, b, o);
+            return dw.GetItemString(row, c, b, o);
         }
         public PBString GetItemString(PBLong row, object column) { return GetItemString(row, column, null, false); }
         public PBString GetItemString(PBLong row, object column, PBDWBufferValue buffer, PBBoolean original)
@@ -206,7 +232,7 @@ namespace Sybase.PowerBuilder.WinWebDataWindowCommon
         public PBInt SaveAs(PBString file, PBSaveAsTypeValue type, PBBoolean headings) { return SaveAs(file, type, headings, new PBEncodingValue(PBEncoding.UTF8)); }
         public PBInt SaveAs(PBString file, PBSaveAsTypeValue type, PBBoolean headings, PBEncodingValue enc)
         {
-            try { return new PBInt((short)dw.SaveAs(file, SaveType(type), (bool)headings, PBSystemFunctions.EncodingOf(enc))); } catch (Exception) { return new PBInt(-1); }
+            try { return new PBInt((short)dw.SaveAs(file, SaveType(type), (bool)headings)); } catch (Exception) { return new PBInt(-1); }
         }
         static FileSaveAsType SaveType(PBSaveAsTypeValue t)
         {
@@ -228,8 +254,7 @@ namespace Sybase.PowerBuilder.WinWebDataWindowCommon
         internal PBAny GetDot(string column, PBArray rows)
         {
             int row = rows != null && rows.Count > 0 ? (int)new PBLong(rows.GetItem(1)) : 1;
-            var v = dw.GetItemObject(row, column);
-            return new PBAny(v);
+            return new PBAny(Value(row, column, DataBuffer.Primary, false));
         }
         internal void SetDot(string column, PBArray rows, object value)
         {
@@ -242,11 +267,27 @@ namespace Sybase.PowerBuilder.WinWebDataWindowCommon
     public class PBDWObject : PBExtObject
     {
         readonly PBDataStore ds;
-        public PBDWObject(PBDataStore ds) { this.ds = ds; }
+        readonly string path;
+        public PBDWObject(PBDataStore ds) : this(ds, "") { }
+        public PBDWObject(PBDataStore ds, string path) { this.ds = ds; this.path = path ?? ""; }
         public override PBAny this[PBString name, PBUInt kind, PBArray rows]
         {
             get { return ds.GetDot(name, rows); }
             set { ds.SetDot(name, rows, value); }
+        }
+        /// <summary>A property: "name" of a column object, nested objects (datawindow.data ...), else Describe of the path.</summary>
+        public override PBAny this[PBString name, PBBoolean flag]
+        {
+            get
+            {
+                string n = name;
+                if (path != "" && string.Equals(n, "name", StringComparison.OrdinalIgnoreCase) && path.IndexOf('.') < 0) return new PBAny(new PBString(path));
+                string full = path == "" ? n : path + "." + n;
+                if (string.Equals(n, "datawindow", StringComparison.OrdinalIgnoreCase) || string.Equals(n, "data", StringComparison.OrdinalIgnoreCase))
+                    return new PBAny(new PBDWObject(ds, full));
+                return new PBAny(ds.Describe(full));
+            }
+            set { ds.Modify((path == "" ? (string)name : path + "." + (string)name) + "='" + PBSystemFunctions.ToText(value) + "'"); }
         }
     }
 

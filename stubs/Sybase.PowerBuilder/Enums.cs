@@ -324,7 +324,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBDWBufferValue(PBAny a) { var r = new PBDWBufferValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBDWBufferValue a, PBDWBufferValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBDWBufferValue a, PBDWBufferValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBDWBufferValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBDWBufferValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
     public sealed class PBDWItemStatusValue : PBEnumValue<PBDWItemStatus>
@@ -335,7 +335,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBDWItemStatusValue(PBAny a) { var r = new PBDWItemStatusValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBDWItemStatusValue a, PBDWItemStatusValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBDWItemStatusValue a, PBDWItemStatusValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBDWItemStatusValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBDWItemStatusValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
     public sealed class PBRegistryValueTypeValue : PBEnumValue<PBRegistryValueType>
@@ -346,7 +346,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBRegistryValueTypeValue(PBAny a) { var r = new PBRegistryValueTypeValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBRegistryValueTypeValue a, PBRegistryValueTypeValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBRegistryValueTypeValue a, PBRegistryValueTypeValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBRegistryValueTypeValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBRegistryValueTypeValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
     public sealed class PBSaveAsTypeValue : PBEnumValue<PBSaveAsType>
@@ -357,7 +357,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBSaveAsTypeValue(PBAny a) { var r = new PBSaveAsTypeValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBSaveAsTypeValue a, PBSaveAsTypeValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBSaveAsTypeValue a, PBSaveAsTypeValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBSaveAsTypeValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBSaveAsTypeValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
     public sealed class PBSQLPreviewTypeValue : PBEnumValue<PBSQLPreviewType>
@@ -368,7 +368,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBSQLPreviewTypeValue(PBAny a) { var r = new PBSQLPreviewTypeValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBSQLPreviewTypeValue a, PBSQLPreviewTypeValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBSQLPreviewTypeValue a, PBSQLPreviewTypeValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBSQLPreviewTypeValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBSQLPreviewTypeValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
     public sealed class PBSQLPreviewFunctionValue : PBEnumValue<PBSQLPreviewFunction>
@@ -379,7 +379,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBSQLPreviewFunctionValue(PBAny a) { var r = new PBSQLPreviewFunctionValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBSQLPreviewFunctionValue a, PBSQLPreviewFunctionValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBSQLPreviewFunctionValue a, PBSQLPreviewFunctionValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBSQLPreviewFunctionValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBSQLPreviewFunctionValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
     public sealed class PBParmTypeValue : PBEnumValue<PBParmType>
@@ -390,7 +390,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBParmTypeValue(PBAny a) { var r = new PBParmTypeValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBParmTypeValue a, PBParmTypeValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBParmTypeValue a, PBParmTypeValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBParmTypeValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBParmTypeValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
     public sealed class PBIconValue : PBEnumValue<PBIcon>
@@ -401,7 +401,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBIconValue(PBAny a) { var r = new PBIconValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBIconValue a, PBIconValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBIconValue a, PBIconValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBIconValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBIconValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
     public sealed class PBLibImportTypeValue : PBEnumValue<PBLibImportType>
@@ -412,7 +412,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBLibImportTypeValue(PBAny a) { var r = new PBLibImportTypeValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBLibImportTypeValue a, PBLibImportTypeValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBLibImportTypeValue a, PBLibImportTypeValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBLibImportTypeValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBLibImportTypeValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
     public sealed class PBFileModeValue : PBEnumValue<PBFileMode>
@@ -423,7 +423,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBFileModeValue(PBAny a) { var r = new PBFileModeValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBFileModeValue a, PBFileModeValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBFileModeValue a, PBFileModeValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBFileModeValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBFileModeValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
     public sealed class PBFileAccessValue : PBEnumValue<PBFileAccess>
@@ -434,7 +434,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBFileAccessValue(PBAny a) { var r = new PBFileAccessValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBFileAccessValue a, PBFileAccessValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBFileAccessValue a, PBFileAccessValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBFileAccessValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBFileAccessValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
     public sealed class PBEncodingValue : PBEnumValue<PBEncoding>
@@ -445,7 +445,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBEncodingValue(PBAny a) { var r = new PBEncodingValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBEncodingValue a, PBEncodingValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBEncodingValue a, PBEncodingValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBEncodingValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBEncodingValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
     public sealed class PBWriteModeValue : PBEnumValue<PBWriteMode>
@@ -456,7 +456,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBWriteModeValue(PBAny a) { var r = new PBWriteModeValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBWriteModeValue a, PBWriteModeValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBWriteModeValue a, PBWriteModeValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBWriteModeValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBWriteModeValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
     public sealed class PBFileLockValue : PBEnumValue<PBFileLock>
@@ -467,7 +467,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBFileLockValue(PBAny a) { var r = new PBFileLockValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBFileLockValue a, PBFileLockValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBFileLockValue a, PBFileLockValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBFileLockValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBFileLockValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
     public sealed class PBLibExportTypeValue : PBEnumValue<PBLibExportType>
@@ -478,7 +478,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBLibExportTypeValue(PBAny a) { var r = new PBLibExportTypeValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBLibExportTypeValue a, PBLibExportTypeValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBLibExportTypeValue a, PBLibExportTypeValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBLibExportTypeValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBLibExportTypeValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
     public sealed class PBSQLFunctionValue : PBEnumValue<PBSQLFunction>
@@ -489,7 +489,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBSQLFunctionValue(PBAny a) { var r = new PBSQLFunctionValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBSQLFunctionValue a, PBSQLFunctionValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBSQLFunctionValue a, PBSQLFunctionValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBSQLFunctionValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBSQLFunctionValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
     public sealed class PBLibDirTypeValue : PBEnumValue<PBLibDirType>
@@ -500,7 +500,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBLibDirTypeValue(PBAny a) { var r = new PBLibDirTypeValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBLibDirTypeValue a, PBLibDirTypeValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBLibDirTypeValue a, PBLibDirTypeValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBLibDirTypeValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBLibDirTypeValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
     public sealed class PBObjectTypeValue : PBEnumValue<PBObjectType>
@@ -511,7 +511,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBObjectTypeValue(PBAny a) { var r = new PBObjectTypeValue(); r.AssignFrom(a); return r; }
         public static PBBoolean operator ==(PBObjectTypeValue a, PBObjectTypeValue b) { return new PBBoolean(Equals(a, b)); }
         public static PBBoolean operator !=(PBObjectTypeValue a, PBObjectTypeValue b) { return new PBBoolean(!Equals(a, b)); }
-        public override bool Equals(object o) { var x = o as PBObjectTypeValue; return x != null && x.v.Equals(v) && x.isNull == isNull; }
+        public override bool Equals(object o) { var x = o as PBObjectTypeValue; return (object)x != null && x.v.Equals(v) && x.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
 }

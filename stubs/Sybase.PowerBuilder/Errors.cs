@@ -48,6 +48,14 @@ namespace Sybase.PowerBuilder
         }
 
         /// <summary>Throws the runtime error that belongs to the code as a PBRuntimeErrorE.</summary>
+        public static void Throw(RuntimeErrorCode code, params object[] args)
+        {
+            var e = new PBRuntimeError();
+            e.Number = new PBInt((short)code);
+            e.Text = new PBString(TextOf(code) + (args != null && args.Length > 0 ? ": " + string.Join(", ", args) : ""));
+            throw new PBRuntimeErrorE(e);
+        }
+
         public static void Throw(RuntimeErrorCode code)
         {
             var e = new PBRuntimeError();
@@ -60,19 +68,20 @@ namespace Sybase.PowerBuilder
     public class PBThrowableE : Exception
     {
         public PBThrowable T;
+        public PBThrowable E { get { return T; } }
         public PBThrowableE(PBThrowable t) : base(t == null ? "" : (string)t.Text) { T = t; }
     }
 
     /// <summary>The .NET exception that carries a PowerScript RuntimeError (member E).</summary>
     public class PBRuntimeErrorE : PBThrowableE
     {
-        public PBRuntimeError E { get { return (PBRuntimeError)T; } }
+        public new PBRuntimeError E { get { return (PBRuntimeError)T; } }
         public PBRuntimeErrorE(PBRuntimeError e) : base(e) { }
     }
 
     public class PBExceptionE : PBThrowableE
     {
-        public PBException E { get { return (PBException)T; } }
+        public new PBException E { get { return (PBException)T; } }
         public PBExceptionE(PBException e) : base(e) { }
     }
 }

@@ -11,11 +11,14 @@ namespace Sybase.PowerBuilder
     public class PBExtObject : PBNonVisualObject
     {
         public virtual PBAny this[PBString name, PBUInt kind, PBArray rows] { get { return new PBAny(); } set { } }
+        public PBAny this[PBString name, PBUInt kind, PBArray rows, PBBoolean flag] { get { return this[name, kind, rows]; } set { this[name, kind, rows] = value; } }
+        /// <summary>A property of the object by name (dot notation).</summary>
+        public virtual PBAny this[PBString name, PBBoolean flag] { get { return new PBAny(); } set { } }
 
         protected object target;
 
         /// <summary>Calls the named method of the connected object with the arguments of the any array.</summary>
-        public virtual PBAny __invoke_method(PBString name, PBUInt argc, PBUnboundedAnyArray args, PBBoolean isEvent)
+        public virtual PBAny __invoke_method(PBString name, PBUInt argc, PBArray args, PBBoolean isEvent)
         {
             if (target == null) throw new PBRuntimeErrorE(new PBRuntimeError { Text = new PBString("Null object reference: " + (string)name) });
             var values = new object[(int)(ushort)argc];
@@ -51,7 +54,10 @@ namespace Sybase.PowerBuilder
     }
 
     /// <summary>PowerScript OLEObject.</summary>
-    public class PBOleObject : PBExtObject
+    public class PBOleObject : PBOmObject { }
+
+    /// <summary>PowerScript OLEObject / OMObject.</summary>
+    public class PBOmObject : PBExtObject
     {
         public object Target { get { return target; } }
 

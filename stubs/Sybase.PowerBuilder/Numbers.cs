@@ -19,14 +19,8 @@ namespace Sybase.PowerBuilder
         public PBByte(PBString value) { AssignFrom(value); }
         public PBByte(PBAny value) { AssignFrom(value); }
         public PBByte(PBBoolean value) { AssignFrom(value); }
-        public PBByte(PBInt value) { AssignFrom(value); }
-        public PBByte(PBUInt value) { AssignFrom(value); }
-        public PBByte(PBLong value) { AssignFrom(value); }
-        public PBByte(PBULong value) { AssignFrom(value); }
-        public PBByte(PBLongLong value) { AssignFrom(value); }
-        public PBByte(PBDecimal value) { AssignFrom(value); }
-        public PBByte(PBReal value) { AssignFrom(value); }
-        public PBByte(PBDouble value) { AssignFrom(value); }
+        public PBByte(PBNumber value) { AssignFrom(value); }
+        public PBByte(PBByte value) { AssignFrom(value); }
         public byte Value { get { return v; } set { v = value; isNull = false; } }
         public override object ObjectValue { get { return isNull ? null : (object)v; } }
         public override void SetValue(object o) { var x = ToNumeric(o); v = x is double && ((double)x > (double)byte.MaxValue || (double)x < (double)byte.MinValue) ? (byte)0 : (byte)Convert.ChangeType(x is decimal || x is double || x is float ? (object)(Math.Truncate(Convert.ToDecimal(x, CultureInfo.InvariantCulture))) : x, typeof(byte), CultureInfo.InvariantCulture); }
@@ -240,26 +234,26 @@ namespace Sybase.PowerBuilder
         public static implicit operator PBByte(double x) { return new PBByte(unchecked((byte)x)); }
         public static implicit operator PBByte(decimal x) { return new PBByte(unchecked((byte)x)); }
         public static implicit operator PBByte(byte x) { return new PBByte(x); }
-        public static implicit operator byte(PBByte x) { return (object)x == null || x.isNull ? (byte)0 : unchecked((byte)x.v); }
+        public static explicit operator byte(PBByte x) { return (object)x == null || x.isNull ? (byte)0 : unchecked((byte)x.v); }
         public static explicit operator sbyte(PBByte x) { return (object)x == null || x.isNull ? (sbyte)0 : unchecked((sbyte)x.v); }
         public static explicit operator short(PBByte x) { return (object)x == null || x.isNull ? (short)0 : unchecked((short)x.v); }
         public static explicit operator ushort(PBByte x) { return (object)x == null || x.isNull ? (ushort)0 : unchecked((ushort)x.v); }
-        public static implicit operator int(PBByte x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
+        public static explicit operator int(PBByte x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
         public static explicit operator uint(PBByte x) { return (object)x == null || x.isNull ? (uint)0 : unchecked((uint)x.v); }
-        public static implicit operator long(PBByte x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
+        public static explicit operator long(PBByte x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
         public static explicit operator ulong(PBByte x) { return (object)x == null || x.isNull ? (ulong)0 : unchecked((ulong)x.v); }
         public static explicit operator float(PBByte x) { return (object)x == null || x.isNull ? (float)0 : unchecked((float)x.v); }
-        public static implicit operator double(PBByte x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
-        public static implicit operator decimal(PBByte x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
-        public static implicit operator byte?(PBByte x) { return (object)x == null || x.isNull ? (byte?)null : x.v; }
+        public static explicit operator double(PBByte x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
+        public static explicit operator decimal(PBByte x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
+        public static explicit operator byte?(PBByte x) { return (object)x == null || x.isNull ? (byte?)null : x.v; }
         public static implicit operator PBByte(PBInt x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (byte)0 : unchecked((byte)x.v)); }
         public static implicit operator PBByte(PBUInt x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (byte)0 : unchecked((byte)x.v)); }
         public static implicit operator PBByte(PBLong x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (byte)0 : unchecked((byte)x.v)); }
         public static implicit operator PBByte(PBULong x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (byte)0 : unchecked((byte)x.v)); }
         public static implicit operator PBByte(PBLongLong x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (byte)0 : unchecked((byte)x.v)); }
-        public static implicit operator PBByte(PBDecimal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (byte)0 : unchecked((byte)Math.Round(x.v))); }
-        public static implicit operator PBByte(PBReal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (byte)0 : unchecked((byte)Math.Round(x.v))); }
-        public static implicit operator PBByte(PBDouble x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (byte)0 : unchecked((byte)Math.Round(x.v))); }
+        public static implicit operator PBByte(PBDecimal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (byte)0 : unchecked((byte)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
+        public static implicit operator PBByte(PBReal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (byte)0 : unchecked((byte)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
+        public static implicit operator PBByte(PBDouble x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (byte)0 : unchecked((byte)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
         public static explicit operator PBByte(PBAny x) { return (object)x == null ? null : new PBByte(x.Value); }
         public static explicit operator PBByte(PBString x) { return (object)x == null ? null : new PBByte((object)x); }
         public static implicit operator PBByte(PBBoolean x) { return (object)x == null ? null : Of(x.isNull, (byte)(x.v ? 1 : 0)); }
@@ -275,14 +269,8 @@ namespace Sybase.PowerBuilder
         public PBInt(PBString value) { AssignFrom(value); }
         public PBInt(PBAny value) { AssignFrom(value); }
         public PBInt(PBBoolean value) { AssignFrom(value); }
-        public PBInt(PBByte value) { AssignFrom(value); }
-        public PBInt(PBUInt value) { AssignFrom(value); }
-        public PBInt(PBLong value) { AssignFrom(value); }
-        public PBInt(PBULong value) { AssignFrom(value); }
-        public PBInt(PBLongLong value) { AssignFrom(value); }
-        public PBInt(PBDecimal value) { AssignFrom(value); }
-        public PBInt(PBReal value) { AssignFrom(value); }
-        public PBInt(PBDouble value) { AssignFrom(value); }
+        public PBInt(PBNumber value) { AssignFrom(value); }
+        public PBInt(PBInt value) { AssignFrom(value); }
         public short Value { get { return v; } set { v = value; isNull = false; } }
         public override object ObjectValue { get { return isNull ? null : (object)v; } }
         public override void SetValue(object o) { var x = ToNumeric(o); v = x is double && ((double)x > (double)short.MaxValue || (double)x < (double)short.MinValue) ? (short)0 : (short)Convert.ChangeType(x is decimal || x is double || x is float ? (object)(Math.Truncate(Convert.ToDecimal(x, CultureInfo.InvariantCulture))) : x, typeof(short), CultureInfo.InvariantCulture); }
@@ -498,24 +486,24 @@ namespace Sybase.PowerBuilder
         public static implicit operator PBInt(short x) { return new PBInt(x); }
         public static explicit operator byte(PBInt x) { return (object)x == null || x.isNull ? (byte)0 : unchecked((byte)x.v); }
         public static explicit operator sbyte(PBInt x) { return (object)x == null || x.isNull ? (sbyte)0 : unchecked((sbyte)x.v); }
-        public static implicit operator short(PBInt x) { return (object)x == null || x.isNull ? (short)0 : unchecked((short)x.v); }
+        public static explicit operator short(PBInt x) { return (object)x == null || x.isNull ? (short)0 : unchecked((short)x.v); }
         public static explicit operator ushort(PBInt x) { return (object)x == null || x.isNull ? (ushort)0 : unchecked((ushort)x.v); }
-        public static implicit operator int(PBInt x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
+        public static explicit operator int(PBInt x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
         public static explicit operator uint(PBInt x) { return (object)x == null || x.isNull ? (uint)0 : unchecked((uint)x.v); }
-        public static implicit operator long(PBInt x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
+        public static explicit operator long(PBInt x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
         public static explicit operator ulong(PBInt x) { return (object)x == null || x.isNull ? (ulong)0 : unchecked((ulong)x.v); }
         public static explicit operator float(PBInt x) { return (object)x == null || x.isNull ? (float)0 : unchecked((float)x.v); }
-        public static implicit operator double(PBInt x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
-        public static implicit operator decimal(PBInt x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
-        public static implicit operator short?(PBInt x) { return (object)x == null || x.isNull ? (short?)null : x.v; }
+        public static explicit operator double(PBInt x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
+        public static explicit operator decimal(PBInt x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
+        public static explicit operator short?(PBInt x) { return (object)x == null || x.isNull ? (short?)null : x.v; }
         public static implicit operator PBInt(PBByte x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (short)0 : unchecked((short)x.v)); }
         public static implicit operator PBInt(PBUInt x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (short)0 : unchecked((short)x.v)); }
         public static implicit operator PBInt(PBLong x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (short)0 : unchecked((short)x.v)); }
         public static implicit operator PBInt(PBULong x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (short)0 : unchecked((short)x.v)); }
         public static implicit operator PBInt(PBLongLong x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (short)0 : unchecked((short)x.v)); }
-        public static implicit operator PBInt(PBDecimal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (short)0 : unchecked((short)Math.Round(x.v))); }
-        public static implicit operator PBInt(PBReal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (short)0 : unchecked((short)Math.Round(x.v))); }
-        public static implicit operator PBInt(PBDouble x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (short)0 : unchecked((short)Math.Round(x.v))); }
+        public static implicit operator PBInt(PBDecimal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (short)0 : unchecked((short)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
+        public static implicit operator PBInt(PBReal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (short)0 : unchecked((short)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
+        public static implicit operator PBInt(PBDouble x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (short)0 : unchecked((short)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
         public static explicit operator PBInt(PBAny x) { return (object)x == null ? null : new PBInt(x.Value); }
         public static explicit operator PBInt(PBString x) { return (object)x == null ? null : new PBInt((object)x); }
         public static implicit operator PBInt(PBBoolean x) { return (object)x == null ? null : Of(x.isNull, (short)(x.v ? 1 : 0)); }
@@ -531,14 +519,8 @@ namespace Sybase.PowerBuilder
         public PBUInt(PBString value) { AssignFrom(value); }
         public PBUInt(PBAny value) { AssignFrom(value); }
         public PBUInt(PBBoolean value) { AssignFrom(value); }
-        public PBUInt(PBByte value) { AssignFrom(value); }
-        public PBUInt(PBInt value) { AssignFrom(value); }
-        public PBUInt(PBLong value) { AssignFrom(value); }
-        public PBUInt(PBULong value) { AssignFrom(value); }
-        public PBUInt(PBLongLong value) { AssignFrom(value); }
-        public PBUInt(PBDecimal value) { AssignFrom(value); }
-        public PBUInt(PBReal value) { AssignFrom(value); }
-        public PBUInt(PBDouble value) { AssignFrom(value); }
+        public PBUInt(PBNumber value) { AssignFrom(value); }
+        public PBUInt(PBUInt value) { AssignFrom(value); }
         public ushort Value { get { return v; } set { v = value; isNull = false; } }
         public override object ObjectValue { get { return isNull ? null : (object)v; } }
         public override void SetValue(object o) { var x = ToNumeric(o); v = x is double && ((double)x > (double)ushort.MaxValue || (double)x < (double)ushort.MinValue) ? (ushort)0 : (ushort)Convert.ChangeType(x is decimal || x is double || x is float ? (object)(Math.Truncate(Convert.ToDecimal(x, CultureInfo.InvariantCulture))) : x, typeof(ushort), CultureInfo.InvariantCulture); }
@@ -755,23 +737,23 @@ namespace Sybase.PowerBuilder
         public static explicit operator byte(PBUInt x) { return (object)x == null || x.isNull ? (byte)0 : unchecked((byte)x.v); }
         public static explicit operator sbyte(PBUInt x) { return (object)x == null || x.isNull ? (sbyte)0 : unchecked((sbyte)x.v); }
         public static explicit operator short(PBUInt x) { return (object)x == null || x.isNull ? (short)0 : unchecked((short)x.v); }
-        public static implicit operator ushort(PBUInt x) { return (object)x == null || x.isNull ? (ushort)0 : unchecked((ushort)x.v); }
-        public static implicit operator int(PBUInt x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
+        public static explicit operator ushort(PBUInt x) { return (object)x == null || x.isNull ? (ushort)0 : unchecked((ushort)x.v); }
+        public static explicit operator int(PBUInt x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
         public static explicit operator uint(PBUInt x) { return (object)x == null || x.isNull ? (uint)0 : unchecked((uint)x.v); }
-        public static implicit operator long(PBUInt x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
+        public static explicit operator long(PBUInt x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
         public static explicit operator ulong(PBUInt x) { return (object)x == null || x.isNull ? (ulong)0 : unchecked((ulong)x.v); }
         public static explicit operator float(PBUInt x) { return (object)x == null || x.isNull ? (float)0 : unchecked((float)x.v); }
-        public static implicit operator double(PBUInt x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
-        public static implicit operator decimal(PBUInt x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
-        public static implicit operator ushort?(PBUInt x) { return (object)x == null || x.isNull ? (ushort?)null : x.v; }
+        public static explicit operator double(PBUInt x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
+        public static explicit operator decimal(PBUInt x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
+        public static explicit operator ushort?(PBUInt x) { return (object)x == null || x.isNull ? (ushort?)null : x.v; }
         public static implicit operator PBUInt(PBByte x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (ushort)0 : unchecked((ushort)x.v)); }
         public static implicit operator PBUInt(PBInt x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (ushort)0 : unchecked((ushort)x.v)); }
         public static implicit operator PBUInt(PBLong x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (ushort)0 : unchecked((ushort)x.v)); }
         public static implicit operator PBUInt(PBULong x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (ushort)0 : unchecked((ushort)x.v)); }
         public static implicit operator PBUInt(PBLongLong x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (ushort)0 : unchecked((ushort)x.v)); }
-        public static implicit operator PBUInt(PBDecimal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (ushort)0 : unchecked((ushort)Math.Round(x.v))); }
-        public static implicit operator PBUInt(PBReal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (ushort)0 : unchecked((ushort)Math.Round(x.v))); }
-        public static implicit operator PBUInt(PBDouble x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (ushort)0 : unchecked((ushort)Math.Round(x.v))); }
+        public static implicit operator PBUInt(PBDecimal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (ushort)0 : unchecked((ushort)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
+        public static implicit operator PBUInt(PBReal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (ushort)0 : unchecked((ushort)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
+        public static implicit operator PBUInt(PBDouble x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (ushort)0 : unchecked((ushort)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
         public static explicit operator PBUInt(PBAny x) { return (object)x == null ? null : new PBUInt(x.Value); }
         public static explicit operator PBUInt(PBString x) { return (object)x == null ? null : new PBUInt((object)x); }
         public static implicit operator PBUInt(PBBoolean x) { return (object)x == null ? null : Of(x.isNull, (ushort)(x.v ? 1 : 0)); }
@@ -787,14 +769,8 @@ namespace Sybase.PowerBuilder
         public PBLong(PBString value) { AssignFrom(value); }
         public PBLong(PBAny value) { AssignFrom(value); }
         public PBLong(PBBoolean value) { AssignFrom(value); }
-        public PBLong(PBByte value) { AssignFrom(value); }
-        public PBLong(PBInt value) { AssignFrom(value); }
-        public PBLong(PBUInt value) { AssignFrom(value); }
-        public PBLong(PBULong value) { AssignFrom(value); }
-        public PBLong(PBLongLong value) { AssignFrom(value); }
-        public PBLong(PBDecimal value) { AssignFrom(value); }
-        public PBLong(PBReal value) { AssignFrom(value); }
-        public PBLong(PBDouble value) { AssignFrom(value); }
+        public PBLong(PBNumber value) { AssignFrom(value); }
+        public PBLong(PBLong value) { AssignFrom(value); }
         public int Value { get { return v; } set { v = value; isNull = false; } }
         public override object ObjectValue { get { return isNull ? null : (object)v; } }
         public override void SetValue(object o) { var x = ToNumeric(o); v = x is double && ((double)x > (double)int.MaxValue || (double)x < (double)int.MinValue) ? (int)0 : (int)Convert.ChangeType(x is decimal || x is double || x is float ? (object)(Math.Truncate(Convert.ToDecimal(x, CultureInfo.InvariantCulture))) : x, typeof(int), CultureInfo.InvariantCulture); }
@@ -1012,22 +988,22 @@ namespace Sybase.PowerBuilder
         public static explicit operator sbyte(PBLong x) { return (object)x == null || x.isNull ? (sbyte)0 : unchecked((sbyte)x.v); }
         public static explicit operator short(PBLong x) { return (object)x == null || x.isNull ? (short)0 : unchecked((short)x.v); }
         public static explicit operator ushort(PBLong x) { return (object)x == null || x.isNull ? (ushort)0 : unchecked((ushort)x.v); }
-        public static implicit operator int(PBLong x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
+        public static explicit operator int(PBLong x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
         public static explicit operator uint(PBLong x) { return (object)x == null || x.isNull ? (uint)0 : unchecked((uint)x.v); }
-        public static implicit operator long(PBLong x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
+        public static explicit operator long(PBLong x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
         public static explicit operator ulong(PBLong x) { return (object)x == null || x.isNull ? (ulong)0 : unchecked((ulong)x.v); }
         public static explicit operator float(PBLong x) { return (object)x == null || x.isNull ? (float)0 : unchecked((float)x.v); }
-        public static implicit operator double(PBLong x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
-        public static implicit operator decimal(PBLong x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
-        public static implicit operator int?(PBLong x) { return (object)x == null || x.isNull ? (int?)null : x.v; }
+        public static explicit operator double(PBLong x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
+        public static explicit operator decimal(PBLong x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
+        public static explicit operator int?(PBLong x) { return (object)x == null || x.isNull ? (int?)null : x.v; }
         public static implicit operator PBLong(PBByte x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (int)0 : unchecked((int)x.v)); }
         public static implicit operator PBLong(PBInt x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (int)0 : unchecked((int)x.v)); }
         public static implicit operator PBLong(PBUInt x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (int)0 : unchecked((int)x.v)); }
         public static implicit operator PBLong(PBULong x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (int)0 : unchecked((int)x.v)); }
         public static implicit operator PBLong(PBLongLong x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (int)0 : unchecked((int)x.v)); }
-        public static implicit operator PBLong(PBDecimal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (int)0 : unchecked((int)Math.Round(x.v))); }
-        public static implicit operator PBLong(PBReal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (int)0 : unchecked((int)Math.Round(x.v))); }
-        public static implicit operator PBLong(PBDouble x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (int)0 : unchecked((int)Math.Round(x.v))); }
+        public static implicit operator PBLong(PBDecimal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (int)0 : unchecked((int)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
+        public static implicit operator PBLong(PBReal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (int)0 : unchecked((int)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
+        public static implicit operator PBLong(PBDouble x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (int)0 : unchecked((int)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
         public static explicit operator PBLong(PBAny x) { return (object)x == null ? null : new PBLong(x.Value); }
         public static explicit operator PBLong(PBString x) { return (object)x == null ? null : new PBLong((object)x); }
         public static implicit operator PBLong(PBBoolean x) { return (object)x == null ? null : Of(x.isNull, (int)(x.v ? 1 : 0)); }
@@ -1043,14 +1019,8 @@ namespace Sybase.PowerBuilder
         public PBULong(PBString value) { AssignFrom(value); }
         public PBULong(PBAny value) { AssignFrom(value); }
         public PBULong(PBBoolean value) { AssignFrom(value); }
-        public PBULong(PBByte value) { AssignFrom(value); }
-        public PBULong(PBInt value) { AssignFrom(value); }
-        public PBULong(PBUInt value) { AssignFrom(value); }
-        public PBULong(PBLong value) { AssignFrom(value); }
-        public PBULong(PBLongLong value) { AssignFrom(value); }
-        public PBULong(PBDecimal value) { AssignFrom(value); }
-        public PBULong(PBReal value) { AssignFrom(value); }
-        public PBULong(PBDouble value) { AssignFrom(value); }
+        public PBULong(PBNumber value) { AssignFrom(value); }
+        public PBULong(PBULong value) { AssignFrom(value); }
         public uint Value { get { return v; } set { v = value; isNull = false; } }
         public override object ObjectValue { get { return isNull ? null : (object)v; } }
         public override void SetValue(object o) { var x = ToNumeric(o); v = x is double && ((double)x > (double)uint.MaxValue || (double)x < (double)uint.MinValue) ? (uint)0 : (uint)Convert.ChangeType(x is decimal || x is double || x is float ? (object)(Math.Truncate(Convert.ToDecimal(x, CultureInfo.InvariantCulture))) : x, typeof(uint), CultureInfo.InvariantCulture); }
@@ -1268,22 +1238,22 @@ namespace Sybase.PowerBuilder
         public static explicit operator sbyte(PBULong x) { return (object)x == null || x.isNull ? (sbyte)0 : unchecked((sbyte)x.v); }
         public static explicit operator short(PBULong x) { return (object)x == null || x.isNull ? (short)0 : unchecked((short)x.v); }
         public static explicit operator ushort(PBULong x) { return (object)x == null || x.isNull ? (ushort)0 : unchecked((ushort)x.v); }
-        public static implicit operator int(PBULong x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
-        public static implicit operator uint(PBULong x) { return (object)x == null || x.isNull ? (uint)0 : unchecked((uint)x.v); }
-        public static implicit operator long(PBULong x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
+        public static explicit operator int(PBULong x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
+        public static explicit operator uint(PBULong x) { return (object)x == null || x.isNull ? (uint)0 : unchecked((uint)x.v); }
+        public static explicit operator long(PBULong x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
         public static explicit operator ulong(PBULong x) { return (object)x == null || x.isNull ? (ulong)0 : unchecked((ulong)x.v); }
         public static explicit operator float(PBULong x) { return (object)x == null || x.isNull ? (float)0 : unchecked((float)x.v); }
-        public static implicit operator double(PBULong x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
-        public static implicit operator decimal(PBULong x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
-        public static implicit operator uint?(PBULong x) { return (object)x == null || x.isNull ? (uint?)null : x.v; }
+        public static explicit operator double(PBULong x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
+        public static explicit operator decimal(PBULong x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
+        public static explicit operator uint?(PBULong x) { return (object)x == null || x.isNull ? (uint?)null : x.v; }
         public static implicit operator PBULong(PBByte x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (uint)0 : unchecked((uint)x.v)); }
         public static implicit operator PBULong(PBInt x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (uint)0 : unchecked((uint)x.v)); }
         public static implicit operator PBULong(PBUInt x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (uint)0 : unchecked((uint)x.v)); }
         public static implicit operator PBULong(PBLong x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (uint)0 : unchecked((uint)x.v)); }
         public static implicit operator PBULong(PBLongLong x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (uint)0 : unchecked((uint)x.v)); }
-        public static implicit operator PBULong(PBDecimal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (uint)0 : unchecked((uint)Math.Round(x.v))); }
-        public static implicit operator PBULong(PBReal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (uint)0 : unchecked((uint)Math.Round(x.v))); }
-        public static implicit operator PBULong(PBDouble x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (uint)0 : unchecked((uint)Math.Round(x.v))); }
+        public static implicit operator PBULong(PBDecimal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (uint)0 : unchecked((uint)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
+        public static implicit operator PBULong(PBReal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (uint)0 : unchecked((uint)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
+        public static implicit operator PBULong(PBDouble x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (uint)0 : unchecked((uint)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
         public static explicit operator PBULong(PBAny x) { return (object)x == null ? null : new PBULong(x.Value); }
         public static explicit operator PBULong(PBString x) { return (object)x == null ? null : new PBULong((object)x); }
         public static implicit operator PBULong(PBBoolean x) { return (object)x == null ? null : Of(x.isNull, (uint)(x.v ? 1 : 0)); }
@@ -1299,14 +1269,8 @@ namespace Sybase.PowerBuilder
         public PBLongLong(PBString value) { AssignFrom(value); }
         public PBLongLong(PBAny value) { AssignFrom(value); }
         public PBLongLong(PBBoolean value) { AssignFrom(value); }
-        public PBLongLong(PBByte value) { AssignFrom(value); }
-        public PBLongLong(PBInt value) { AssignFrom(value); }
-        public PBLongLong(PBUInt value) { AssignFrom(value); }
-        public PBLongLong(PBLong value) { AssignFrom(value); }
-        public PBLongLong(PBULong value) { AssignFrom(value); }
-        public PBLongLong(PBDecimal value) { AssignFrom(value); }
-        public PBLongLong(PBReal value) { AssignFrom(value); }
-        public PBLongLong(PBDouble value) { AssignFrom(value); }
+        public PBLongLong(PBNumber value) { AssignFrom(value); }
+        public PBLongLong(PBLongLong value) { AssignFrom(value); }
         public long Value { get { return v; } set { v = value; isNull = false; } }
         public override object ObjectValue { get { return isNull ? null : (object)v; } }
         public override void SetValue(object o) { var x = ToNumeric(o); v = x is double && ((double)x > (double)long.MaxValue || (double)x < (double)long.MinValue) ? (long)0 : (long)Convert.ChangeType(x is decimal || x is double || x is float ? (object)(Math.Truncate(Convert.ToDecimal(x, CultureInfo.InvariantCulture))) : x, typeof(long), CultureInfo.InvariantCulture); }
@@ -1524,22 +1488,22 @@ namespace Sybase.PowerBuilder
         public static explicit operator sbyte(PBLongLong x) { return (object)x == null || x.isNull ? (sbyte)0 : unchecked((sbyte)x.v); }
         public static explicit operator short(PBLongLong x) { return (object)x == null || x.isNull ? (short)0 : unchecked((short)x.v); }
         public static explicit operator ushort(PBLongLong x) { return (object)x == null || x.isNull ? (ushort)0 : unchecked((ushort)x.v); }
-        public static implicit operator int(PBLongLong x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
+        public static explicit operator int(PBLongLong x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
         public static explicit operator uint(PBLongLong x) { return (object)x == null || x.isNull ? (uint)0 : unchecked((uint)x.v); }
-        public static implicit operator long(PBLongLong x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
+        public static explicit operator long(PBLongLong x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
         public static explicit operator ulong(PBLongLong x) { return (object)x == null || x.isNull ? (ulong)0 : unchecked((ulong)x.v); }
         public static explicit operator float(PBLongLong x) { return (object)x == null || x.isNull ? (float)0 : unchecked((float)x.v); }
-        public static implicit operator double(PBLongLong x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
-        public static implicit operator decimal(PBLongLong x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
-        public static implicit operator long?(PBLongLong x) { return (object)x == null || x.isNull ? (long?)null : x.v; }
+        public static explicit operator double(PBLongLong x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
+        public static explicit operator decimal(PBLongLong x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
+        public static explicit operator long?(PBLongLong x) { return (object)x == null || x.isNull ? (long?)null : x.v; }
         public static implicit operator PBLongLong(PBByte x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (long)0 : unchecked((long)x.v)); }
         public static implicit operator PBLongLong(PBInt x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (long)0 : unchecked((long)x.v)); }
         public static implicit operator PBLongLong(PBUInt x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (long)0 : unchecked((long)x.v)); }
         public static implicit operator PBLongLong(PBLong x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (long)0 : unchecked((long)x.v)); }
         public static implicit operator PBLongLong(PBULong x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (long)0 : unchecked((long)x.v)); }
-        public static implicit operator PBLongLong(PBDecimal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (long)0 : unchecked((long)Math.Round(x.v))); }
-        public static implicit operator PBLongLong(PBReal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (long)0 : unchecked((long)Math.Round(x.v))); }
-        public static implicit operator PBLongLong(PBDouble x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (long)0 : unchecked((long)Math.Round(x.v))); }
+        public static implicit operator PBLongLong(PBDecimal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (long)0 : unchecked((long)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
+        public static implicit operator PBLongLong(PBReal x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (long)0 : unchecked((long)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
+        public static implicit operator PBLongLong(PBDouble x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (long)0 : unchecked((long)Math.Round(x.v, MidpointRounding.AwayFromZero))); }
         public static explicit operator PBLongLong(PBAny x) { return (object)x == null ? null : new PBLongLong(x.Value); }
         public static explicit operator PBLongLong(PBString x) { return (object)x == null ? null : new PBLongLong((object)x); }
         public static implicit operator PBLongLong(PBBoolean x) { return (object)x == null ? null : Of(x.isNull, (long)(x.v ? 1 : 0)); }
@@ -1555,14 +1519,8 @@ namespace Sybase.PowerBuilder
         public PBDecimal(PBString value) { AssignFrom(value); }
         public PBDecimal(PBAny value) { AssignFrom(value); }
         public PBDecimal(PBBoolean value) { AssignFrom(value); }
-        public PBDecimal(PBByte value) { AssignFrom(value); }
-        public PBDecimal(PBInt value) { AssignFrom(value); }
-        public PBDecimal(PBUInt value) { AssignFrom(value); }
-        public PBDecimal(PBLong value) { AssignFrom(value); }
-        public PBDecimal(PBULong value) { AssignFrom(value); }
-        public PBDecimal(PBLongLong value) { AssignFrom(value); }
-        public PBDecimal(PBReal value) { AssignFrom(value); }
-        public PBDecimal(PBDouble value) { AssignFrom(value); }
+        public PBDecimal(PBNumber value) { AssignFrom(value); }
+        public PBDecimal(PBDecimal value) { AssignFrom(value); }
         public decimal Value { get { return v; } set { v = value; isNull = false; } }
         public override object ObjectValue { get { return isNull ? null : (object)v; } }
         public override void SetValue(object o) { var x = ToNumeric(o); v = x is double && ((double)x > (double)decimal.MaxValue || (double)x < (double)decimal.MinValue) ? (decimal)0 : (decimal)Convert.ChangeType(x is decimal || x is double || x is float ? (object)(x) : x, typeof(decimal), CultureInfo.InvariantCulture); }
@@ -1770,14 +1728,14 @@ namespace Sybase.PowerBuilder
         public static explicit operator sbyte(PBDecimal x) { return (object)x == null || x.isNull ? (sbyte)0 : unchecked((sbyte)x.v); }
         public static explicit operator short(PBDecimal x) { return (object)x == null || x.isNull ? (short)0 : unchecked((short)x.v); }
         public static explicit operator ushort(PBDecimal x) { return (object)x == null || x.isNull ? (ushort)0 : unchecked((ushort)x.v); }
-        public static implicit operator int(PBDecimal x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
+        public static explicit operator int(PBDecimal x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
         public static explicit operator uint(PBDecimal x) { return (object)x == null || x.isNull ? (uint)0 : unchecked((uint)x.v); }
-        public static implicit operator long(PBDecimal x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
+        public static explicit operator long(PBDecimal x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
         public static explicit operator ulong(PBDecimal x) { return (object)x == null || x.isNull ? (ulong)0 : unchecked((ulong)x.v); }
         public static explicit operator float(PBDecimal x) { return (object)x == null || x.isNull ? (float)0 : unchecked((float)x.v); }
-        public static implicit operator double(PBDecimal x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
-        public static implicit operator decimal(PBDecimal x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
-        public static implicit operator decimal?(PBDecimal x) { return (object)x == null || x.isNull ? (decimal?)null : x.v; }
+        public static explicit operator double(PBDecimal x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
+        public static explicit operator decimal(PBDecimal x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
+        public static explicit operator decimal?(PBDecimal x) { return (object)x == null || x.isNull ? (decimal?)null : x.v; }
         public static implicit operator PBDecimal(PBByte x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (decimal)0 : unchecked((decimal)x.v)); }
         public static implicit operator PBDecimal(PBInt x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (decimal)0 : unchecked((decimal)x.v)); }
         public static implicit operator PBDecimal(PBUInt x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (decimal)0 : unchecked((decimal)x.v)); }
@@ -1801,14 +1759,8 @@ namespace Sybase.PowerBuilder
         public PBReal(PBString value) { AssignFrom(value); }
         public PBReal(PBAny value) { AssignFrom(value); }
         public PBReal(PBBoolean value) { AssignFrom(value); }
-        public PBReal(PBByte value) { AssignFrom(value); }
-        public PBReal(PBInt value) { AssignFrom(value); }
-        public PBReal(PBUInt value) { AssignFrom(value); }
-        public PBReal(PBLong value) { AssignFrom(value); }
-        public PBReal(PBULong value) { AssignFrom(value); }
-        public PBReal(PBLongLong value) { AssignFrom(value); }
-        public PBReal(PBDecimal value) { AssignFrom(value); }
-        public PBReal(PBDouble value) { AssignFrom(value); }
+        public PBReal(PBNumber value) { AssignFrom(value); }
+        public PBReal(PBReal value) { AssignFrom(value); }
         public float Value { get { return v; } set { v = value; isNull = false; } }
         public override object ObjectValue { get { return isNull ? null : (object)v; } }
         public override void SetValue(object o) { var x = ToNumeric(o); v = x is double && ((double)x > (double)float.MaxValue || (double)x < (double)float.MinValue) ? (float)0 : (float)Convert.ChangeType(x is decimal || x is double || x is float ? (object)(x) : x, typeof(float), CultureInfo.InvariantCulture); }
@@ -2016,14 +1968,14 @@ namespace Sybase.PowerBuilder
         public static explicit operator sbyte(PBReal x) { return (object)x == null || x.isNull ? (sbyte)0 : unchecked((sbyte)x.v); }
         public static explicit operator short(PBReal x) { return (object)x == null || x.isNull ? (short)0 : unchecked((short)x.v); }
         public static explicit operator ushort(PBReal x) { return (object)x == null || x.isNull ? (ushort)0 : unchecked((ushort)x.v); }
-        public static implicit operator int(PBReal x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
+        public static explicit operator int(PBReal x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
         public static explicit operator uint(PBReal x) { return (object)x == null || x.isNull ? (uint)0 : unchecked((uint)x.v); }
-        public static implicit operator long(PBReal x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
+        public static explicit operator long(PBReal x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
         public static explicit operator ulong(PBReal x) { return (object)x == null || x.isNull ? (ulong)0 : unchecked((ulong)x.v); }
-        public static implicit operator float(PBReal x) { return (object)x == null || x.isNull ? (float)0 : unchecked((float)x.v); }
-        public static implicit operator double(PBReal x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
-        public static implicit operator decimal(PBReal x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
-        public static implicit operator float?(PBReal x) { return (object)x == null || x.isNull ? (float?)null : x.v; }
+        public static explicit operator float(PBReal x) { return (object)x == null || x.isNull ? (float)0 : unchecked((float)x.v); }
+        public static explicit operator double(PBReal x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
+        public static explicit operator decimal(PBReal x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
+        public static explicit operator float?(PBReal x) { return (object)x == null || x.isNull ? (float?)null : x.v; }
         public static implicit operator PBReal(PBByte x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (float)0 : unchecked((float)x.v)); }
         public static implicit operator PBReal(PBInt x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (float)0 : unchecked((float)x.v)); }
         public static implicit operator PBReal(PBUInt x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (float)0 : unchecked((float)x.v)); }
@@ -2047,14 +1999,8 @@ namespace Sybase.PowerBuilder
         public PBDouble(PBString value) { AssignFrom(value); }
         public PBDouble(PBAny value) { AssignFrom(value); }
         public PBDouble(PBBoolean value) { AssignFrom(value); }
-        public PBDouble(PBByte value) { AssignFrom(value); }
-        public PBDouble(PBInt value) { AssignFrom(value); }
-        public PBDouble(PBUInt value) { AssignFrom(value); }
-        public PBDouble(PBLong value) { AssignFrom(value); }
-        public PBDouble(PBULong value) { AssignFrom(value); }
-        public PBDouble(PBLongLong value) { AssignFrom(value); }
-        public PBDouble(PBDecimal value) { AssignFrom(value); }
-        public PBDouble(PBReal value) { AssignFrom(value); }
+        public PBDouble(PBNumber value) { AssignFrom(value); }
+        public PBDouble(PBDouble value) { AssignFrom(value); }
         public double Value { get { return v; } set { v = value; isNull = false; } }
         public override object ObjectValue { get { return isNull ? null : (object)v; } }
         public override void SetValue(object o) { var x = ToNumeric(o); v = x is double && ((double)x > (double)double.MaxValue || (double)x < (double)double.MinValue) ? (double)0 : (double)Convert.ChangeType(x is decimal || x is double || x is float ? (object)(x) : x, typeof(double), CultureInfo.InvariantCulture); }
@@ -2262,14 +2208,14 @@ namespace Sybase.PowerBuilder
         public static explicit operator sbyte(PBDouble x) { return (object)x == null || x.isNull ? (sbyte)0 : unchecked((sbyte)x.v); }
         public static explicit operator short(PBDouble x) { return (object)x == null || x.isNull ? (short)0 : unchecked((short)x.v); }
         public static explicit operator ushort(PBDouble x) { return (object)x == null || x.isNull ? (ushort)0 : unchecked((ushort)x.v); }
-        public static implicit operator int(PBDouble x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
+        public static explicit operator int(PBDouble x) { return (object)x == null || x.isNull ? (int)0 : unchecked((int)x.v); }
         public static explicit operator uint(PBDouble x) { return (object)x == null || x.isNull ? (uint)0 : unchecked((uint)x.v); }
-        public static implicit operator long(PBDouble x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
+        public static explicit operator long(PBDouble x) { return (object)x == null || x.isNull ? (long)0 : unchecked((long)x.v); }
         public static explicit operator ulong(PBDouble x) { return (object)x == null || x.isNull ? (ulong)0 : unchecked((ulong)x.v); }
         public static explicit operator float(PBDouble x) { return (object)x == null || x.isNull ? (float)0 : unchecked((float)x.v); }
-        public static implicit operator double(PBDouble x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
-        public static implicit operator decimal(PBDouble x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
-        public static implicit operator double?(PBDouble x) { return (object)x == null || x.isNull ? (double?)null : x.v; }
+        public static explicit operator double(PBDouble x) { return (object)x == null || x.isNull ? (double)0 : unchecked((double)x.v); }
+        public static explicit operator decimal(PBDouble x) { return (object)x == null || x.isNull ? (decimal)0 : unchecked((decimal)x.v); }
+        public static explicit operator double?(PBDouble x) { return (object)x == null || x.isNull ? (double?)null : x.v; }
         public static implicit operator PBDouble(PBByte x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (double)0 : unchecked((double)x.v)); }
         public static implicit operator PBDouble(PBInt x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (double)0 : unchecked((double)x.v)); }
         public static implicit operator PBDouble(PBUInt x) { return (object)x == null ? null : Of(x.isNull, x.isNull ? (double)0 : unchecked((double)x.v)); }

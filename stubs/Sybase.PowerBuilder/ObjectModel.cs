@@ -6,10 +6,12 @@ using System.Reflection;
 
 namespace Sybase.PowerBuilder
 {
-    public class PBPowerObject : ICloneable
+    public class PBPowerObject : PBObject, ICloneable
     {
         internal bool destroyed;
         public IPBSession Session { get; set; }
+        protected IPBSession SessionInstance { get { return Session; } }
+        protected bool IsSharedObject { get { return false; } }
         public PBPowerObject() { Session = Win.PBSession.CurrentSession; }
 
         protected void _init() { }
@@ -123,7 +125,9 @@ namespace Sybase.PowerBuilder
         public PBApplication Application;
         public string LibraryList = "";
         public PBApplication CurrentApplication { get { return Application; } }
-        public object RTThis { get; set; }
+        public IntPtr RTThis { get { return IntPtr.Zero; } }
+        /// <summary>Calls the method later in PowerScript; here it runs at once.</summary>
+        public void PostMethod(object target, string name, PBArgument[] args) { PBMethod.InvokeDynamic(target, name, ref args); }
 
         internal static PBSessionBase Current { get { return current ?? lastCreated; } set { current = value; } }
         public static PBSessionBase GetCurrentSession() { return Current; }

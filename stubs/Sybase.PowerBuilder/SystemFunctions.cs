@@ -76,7 +76,7 @@ namespace Sybase.PowerBuilder
             return new PBBoolean(pv != null && pv.IsNullValue);
         }
         public static PBBoolean IsValid(object o) { if (o is PBAny) o = ((PBAny)o).Value; return new PBBoolean(PBSessionBase.IsLive(o)); }
-        public static PBBoolean PBCheckNull(object o) { return IsValid(o); }
+        public static object PBCheckNull(object o) { return o; }
         public static object PBClone(object o) { var c = o as ICloneable; return c != null ? c.Clone() : o; }
         public static PBLong UpperBound(object a) { if (a is PBAny) a = ((PBAny)a).Value; var arr = a as PBArray; return new PBLong(arr == null ? -1 : arr.UpperBoundValue); }
         public static PBLong LowerBound(object a) { if (a is PBAny) a = ((PBAny)a).Value; var arr = a as PBArray; return new PBLong(arr == null ? -1 : arr.LowerBound); }
@@ -258,8 +258,203 @@ namespace Sybase.PowerBuilder
             b.v[p] = value.v; return new PBInt(1);
         }
 
+        // ---- files (PowerScript file numbers)
+        sealed class OpenFile { public FileStream Stream; public bool Line; public Encoding Enc; }
+        static readonly Dictionary<int, OpenFile> files = new Dictionary<int, OpenFile>();
+        static int nextFile = 1;
+        static string Native(string path) { return Path.DirectorySeparatorChar == '/' ? (path ?? "").Replace('\\', '/') : path; }
+
+        public static PBInt FileOpen(PBString name) { return FileOpen(name, new PBFileModeValue(PBFileMode.LineMode), new PBFileAccessValue(PBFileAccess.Read)); }
+        public static PBInt FileOpen(PBString name, PBFileMode mode) { return FileOpen(name, new PBFileModeValue(mode), new PBFileAccessValue(PBFileAccess.Read)); }
+        public static PBInt FileOpen(PBString name, PBFileModeValue mode) { return FileOpen(name, mode, new PBFileAccessValue(PBFileAccess.Read)); }
+        public static PBInt FileOpen(PBString name, PBFileModeValue mode, PBFileAccessValue access) { return FileOpen(name, mode, access, new PBFileLockValue(PBFileLock.LockReadWrite), new PBWriteModeValue(PBWriteMode.Replace)); }
+        public static PBInt FileOpen(PBString name, PBFileModeValue mode, PBFileAccessValue access, PBFileLockValue lck) { return FileOpen(name, mode, access, lck, new PBWriteModeValue(PBWriteMode.Replace)); }
+        public static PBInt FileOpen(PBString name, PBFileModeValue mode, PBFileAccessValue access, PBFileLockValue lck, PBWriteModeValue write) { return FileOpen(name, mode, access, lck, write, new PBEncodingValue(PBEncoding.EncodingANSI)); }
+        public static PBInt FileOpen(PBString name, PBFileModeValue mode, PBFileAccessValue access, PBFileLockValue lck, PBWriteModeValue write, PBEncodingValue enc)
+        {
+            if (NullArg(name)) return new PBInt();
+            try
+            {
+                bool w = (PBFileAccess)access == PBFileAccess.Write;
+                var fs = w ? new FileStream(Native(name), (PBWriteMode)write == PBWriteMode.Append ? FileMode.Append : FileMode.Create, FileAccess.Write, FileShare.ReadWrite)
+                           : new FileStream(Native(name), FileMode.Open, FileAccess.Read, FileShare.ReadWrite);
+                lock (files) { int n = nextFile++; files[n] = new OpenFile { Stream = fs, Line = (PBFileMode)mode == PBFileMode.LineMode, Enc = EncodingOf(enc) }; return new PBInt((short)n); }
+            }
+            catch (Exception) { return new PBInt(-1); }
+        }
+        static OpenFile FileOf(object n) { lock (files) { OpenFile f; return files.TryGetValue((int)Num(n), out f) ? f : null; } }
+        public static PBInt FileClose(object n)
+        {
+            var f = FileOf(n); if (f == null) return new PBInt(-1);
+            f.Stream.Dispose(); lock (files) files.Remove((int)Num(n)); return new PBInt(1);
+        }
+        /// <summary>Writes text (a line in line mode) or a blob; returns the bytes written.</summary>
+        public static PBLong FileWrite(object n, object data)
+        {
+            var f = FileOf(n); if (f == null || NullArg(data)) return new PBLong(-1);
+            var raw = Raw(data);
+            byte[] b = raw is byte[] ? (byte[])raw : f.Enc.GetBytes(ToText(raw) + (f.Line ? "\r\n" : ""));
+            f.Stream.Write(b, 0, b.Length); f.Stream.Flush();
+            return new PBLong(b.Length);
+        }
+        public static PBLong FileRead(object n, ref PBBlob data)
+        {
+            var f = FileOf(n); if (f == null) return new PBLong(-1);
+            var buf = new byte[32765]; int k = f.Stream.Read(buf, 0, buf.Length);
+            if (k <= 0) return new PBLong(-100);
+            Array.Resize(ref buf, k); data = new PBBlob(buf); return new PBLong(k);
+        }
+        public static PBLong FileRead(object n, ref PBString data)
+        {
+            var f = FileOf(n); if (f == null) return new PBLong(-1);
+            var sb = new List<byte>(); int c;
+            while ((c = f.Stream.ReadByte()) >= 0) { if (f.Line && c == '\n') break; if (!(f.Line && c == '\r')) sb.Add((byte)c); if (!f.Line && sb.Count >= 32765) break; }
+            if (c < 0 && sb.Count == 0) return new PBLong(-100);
+            data = new PBString(f.Enc.GetString(sb.ToArray())); return new PBLong(sb.Count);
+        }
+        public static PBLong FileReadEx(object n, ref PBBlob data)
+        {
+            var f = FileOf(n); if (f == null) return new PBLong(-1);
+            var ms = new MemoryStream(); f.Stream.CopyTo(ms);
+            if (ms.Length == 0) return new PBLong(-100);
+            data = new PBBlob(ms.ToArray()); return new PBLong((int)ms.Length);
+        }
+        public static PBLong FileReadEx(object n, ref PBString data)
+        {
+            var f = FileOf(n); if (f == null) return new PBLong(-1);
+            var ms = new MemoryStream(); f.Stream.CopyTo(ms);
+            if (ms.Length == 0) return new PBLong(-100);
+            data = new PBString(f.Enc.GetString(ms.ToArray())); return new PBLong((int)ms.Length);
+        }
+        public static PBLong FileLength(PBString name) { try { return new PBLong((int)new FileInfo(Native(name)).Length); } catch (Exception) { return new PBLong(-1); } }
+        public static PBBoolean FileExists(PBString name) { return new PBBoolean(!NullArg(name) && File.Exists(Native(name))); }
+        public static PBBoolean FileDelete(PBString name) { try { File.Delete(Native(name)); return new PBBoolean(true); } catch (Exception) { return new PBBoolean(false); } }
+        public static PBInt FileCopy(PBString source, PBString target, PBBoolean replace)
+        {
+            try { if (!File.Exists(Native(source))) return new PBInt(-1); if (!(bool)replace && File.Exists(Native(target))) return new PBInt(-2); File.Copy(Native(source), Native(target), true); return new PBInt(1); }
+            catch (Exception) { return new PBInt(-1); }
+        }
+        public static PBBoolean DirectoryExists(PBString name) { return new PBBoolean(!NullArg(name) && Directory.Exists(Native(name))); }
+        public static PBInt CreateDirectory(PBString name) { try { Directory.CreateDirectory(Native(name)); return new PBInt(1); } catch (Exception) { return new PBInt(-1); } }
+
+        // ---- profile (.ini) files
+        public static PBString ProfileString(PBString file, PBString section, PBString key, PBString def)
+        {
+            if (NullArg(file, section, key)) return new PBString();
+            try
+            {
+                string cur = null;
+                foreach (var raw in File.ReadAllLines(Native(file)))
+                {
+                    var l = raw.Trim();
+                    if (l.StartsWith("[") && l.EndsWith("]")) { cur = l.Substring(1, l.Length - 2).Trim(); continue; }
+                    int eq = l.IndexOf('=');
+                    if (eq > 0 && string.Equals(cur, section, StringComparison.OrdinalIgnoreCase) && string.Equals(l.Substring(0, eq).Trim(), key, StringComparison.OrdinalIgnoreCase))
+                        return new PBString(l.Substring(eq + 1).Trim());
+                }
+            }
+            catch (Exception) { }
+            return def;
+        }
+        public static PBInt SetProfileString(PBString file, PBString section, PBString key, PBString value)
+        {
+            if (NullArg(file, section, key, value)) return new PBInt(-1);
+            try
+            {
+                var path = Native(file);
+                var lines = File.Exists(path) ? File.ReadAllLines(path).ToList() : new List<string>();
+                string cur = null; int sectionEnd = -1;
+                for (int i = 0; i < lines.Count; i++)
+                {
+                    var l = lines[i].Trim();
+                    if (l.StartsWith("[") && l.EndsWith("]")) { if (sectionEnd >= 0 && !string.Equals(cur, section, StringComparison.OrdinalIgnoreCase)) { } cur = l.Substring(1, l.Length - 2).Trim(); if (string.Equals(cur, section, StringComparison.OrdinalIgnoreCase)) sectionEnd = i + 1; continue; }
+                    if (!string.Equals(cur, section, StringComparison.OrdinalIgnoreCase)) continue;
+                    sectionEnd = i + 1;
+                    int eq = l.IndexOf('=');
+                    if (eq > 0 && string.Equals(l.Substring(0, eq).Trim(), key, StringComparison.OrdinalIgnoreCase)) { lines[i] = (string)key + "=" + (string)value; File.WriteAllLines(path, lines); return new PBInt(1); }
+                }
+                if (sectionEnd < 0) { lines.Add("[" + (string)section + "]"); sectionEnd = lines.Count; }
+                lines.Insert(sectionEnd, (string)key + "=" + (string)value);
+                File.WriteAllLines(path, lines);
+                return new PBInt(1);
+            }
+            catch (Exception) { return new PBInt(-1); }
+        }
+
+        // ---- registry (Mono keeps it in files)
+        static Microsoft.Win32.RegistryKey OpenKey(string path, bool write)
+        {
+            int i = path.IndexOf('\\');
+            string hive = i < 0 ? path : path.Substring(0, i), sub = i < 0 ? "" : path.Substring(i + 1);
+            Microsoft.Win32.RegistryKey root;
+            switch (hive.ToUpperInvariant())
+            {
+                case "HKEY_LOCAL_MACHINE": case "HKLM": root = Microsoft.Win32.Registry.LocalMachine; break;
+                case "HKEY_CURRENT_USER": case "HKCU": root = Microsoft.Win32.Registry.CurrentUser; break;
+                case "HKEY_CLASSES_ROOT": root = Microsoft.Win32.Registry.ClassesRoot; break;
+                case "HKEY_USERS": root = Microsoft.Win32.Registry.Users; break;
+                default: return null;
+            }
+            return write ? root.CreateSubKey(sub) : root.OpenSubKey(sub);
+        }
+        public static PBInt RegistryGet(PBString key, PBString name, PBRegistryValueTypeValue type, ref PBString value)
+        {
+            try { using (var k = OpenKey(key, false)) { var v = k == null ? null : k.GetValue(name); if (v == null) return new PBInt(-1); value = new PBString(ToText(v)); return new PBInt(1); } }
+            catch (Exception) { return new PBInt(-1); }
+        }
+        public static PBInt RegistryGet(PBString key, PBString name, ref PBString value) { return RegistryGet(key, name, new PBRegistryValueTypeValue(PBRegistryValueType.RegString), ref value); }
+        public static PBInt RegistryGet(PBString key, PBString name, PBRegistryValueTypeValue type, ref PBLong value)
+        {
+            PBString s = new PBString(); var r = RegistryGet(key, name, type, ref s); if ((short)r == 1) value = new PBLong(s); return r;
+        }
+        public static PBInt RegistrySet(PBString key, PBString name, PBRegistryValueTypeValue type, object value)
+        {
+            try { using (var k = OpenKey(key, true)) { if (k == null) return new PBInt(-1); k.SetValue(name, ToText(value)); return new PBInt(1); } }
+            catch (Exception) { return new PBInt(-1); }
+        }
+
+        // ---- library list and report libraries (a library is a folder of DataWindow sources name.srd)
+        public static PBString GetLibraryList() { var s = PBSessionBase.GetCurrentSession(); return new PBString(s == null ? "" : s.LibraryList); }
+        public static PBInt SetLibraryList(PBString list) { var s = PBSessionBase.GetCurrentSession(); if (s == null || NullArg(list)) return new PBInt(-1); s.LibraryList = list; return new PBInt(1); }
+        static string LibFolder(string lib) { return Path.ChangeExtension(Native(lib), null); }
+        public static PBInt LibraryCreate(PBString lib) { return LibraryCreate(lib, new PBString("")); }
+        public static PBInt LibraryCreate(PBString lib, PBString comments)
+        {
+            if (NullArg(lib)) return new PBInt(-1);
+            try { Directory.CreateDirectory(LibFolder(lib)); return new PBInt(1); } catch (Exception) { return new PBInt(-1); }
+        }
+        public static PBString LibraryExport(PBString lib, PBString name, PBLibExportTypeValue type)
+        {
+            if (NullArg(lib, name)) return new PBString();
+            var f = Path.Combine(LibFolder(lib), (string)name + ".srd");
+            try { return new PBString(File.Exists(f) ? File.ReadAllText(f) : ""); } catch (Exception) { return new PBString(""); }
+        }
+        public static PBInt LibraryImport(PBString lib, PBString name, PBLibImportTypeValue type, PBString syntax, ref PBString errors) { return LibraryImport(lib, name, type, syntax, ref errors, new PBString("")); }
+        public static PBInt LibraryImport(PBString lib, PBString name, PBLibImportTypeValue type, PBString syntax, ref PBString errors, PBString comments)
+        {
+            errors = new PBString("");
+            if (NullArg(lib, name, syntax)) return new PBInt(-1);
+            try
+            {
+                if (!Directory.Exists(LibFolder(lib))) { errors = new PBString("Library not found"); return new PBInt(-1); }
+                new Sybase.DataWindow.DataStore().Create(syntax);
+                File.WriteAllText(Path.Combine(LibFolder(lib), (string)name + ".srd"), syntax);
+                return new PBInt(1);
+            }
+            catch (Exception ex) { errors = new PBString(ex.Message); return new PBInt(-1); }
+        }
+        /// <summary>The DataWindows of a library: one line each, "name\tdate time\tcomment".</summary>
+        public static PBString LibraryDirectoryEx(PBString lib, PBLibDirTypeValue type)
+        {
+            if (NullArg(lib)) return new PBString();
+            var dir = LibFolder(lib);
+            if (!Directory.Exists(dir)) return new PBString("");
+            return new PBString(string.Join("\n", Directory.GetFiles(dir, "*.srd").Select(f => Path.GetFileNameWithoutExtension(f) + "\t" + File.GetLastWriteTime(f).ToString("yyyy-MM-dd HH:mm:ss", Inv) + "\t")));
+        }
+        public static PBInt GetFileOpenName(PBString title, ref PBString path, ref PBString file) { return new PBInt(0); }
+
         // ---- environment
-        public static void Yield() { }
+        public static PBBoolean Yield() { return new PBBoolean(false); }
         public static PBInt MessageBox(PBString title, PBString text) { Console.Error.WriteLine(title + ": " + text); return new PBInt(1); }
         public static PBInt MessageBox(PBString title, PBString text, object icon) { return MessageBox(title, text); }
         public static PBInt MessageBox(PBString title, PBString text, object icon, object button) { return MessageBox(title, text); }
@@ -273,6 +468,8 @@ namespace Sybase.PowerBuilder
         public PBInt OSMajorRevision = new PBInt((short)Environment.OSVersion.Version.Major);
         public PBInt OSMinorRevision = new PBInt((short)Environment.OSVersion.Version.Minor);
         public PBInt PBMajorRevision = new PBInt(16);
+        public PBInt pbMajorRevision = new PBInt(16);
+        public PBBoolean Win16 = new PBBoolean(false);
         public PBInt PBMinorRevision = new PBInt(0);
         public PBInt PBFixesRevision = new PBInt(0);
         public PBInt ProcessBitness = new PBInt((short)(IntPtr.Size * 8));

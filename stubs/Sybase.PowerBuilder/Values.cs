@@ -16,7 +16,10 @@ namespace Sybase.PowerBuilder
         IPBValue Clone();
     }
 
-    public abstract class PBValue : IPBValue
+    /// <summary>Base of everything the runtime holds (values and objects).</summary>
+    public abstract class PBObject { }
+
+    public abstract class PBValue : PBObject, IPBValue
     {
         internal bool isNull = true;
         public abstract object ObjectValue { get; }
@@ -26,7 +29,7 @@ namespace Sybase.PowerBuilder
         protected virtual object DefaultObject() { return 0; }
         public abstract void SetValue(object o);
         public abstract IPBValue Clone();
-        public static PBValue Declare(Type t) { return (PBValue)Activator.CreateInstance(t); }
+        public static T Declare<T>(T initial) where T : IPBValue { return initial; }
 
         /// <summary>Takes the value of o (a PB value, a .NET value, or null for a null value).</summary>
         public virtual void AssignFrom(object o)
@@ -44,6 +47,10 @@ namespace Sybase.PowerBuilder
         public PBDecimal ToPBDecimal() { return new PBDecimal(this); }
         public PBBlob ToPBBlob() { return new PBBlob(this); }
         public PBDouble AsNumber() { return new PBDouble(this); }
+
+        // The generated code also names PBBoolean's truth test by its method name (PBBoolean.op_True(x)).
+        public static bool op_True(PBBoolean b) { return (object)b != null && !b.isNull && b.v; }
+        public static bool op_False(PBBoolean b) { return (object)b == null || b.isNull || !b.v; }
 
         internal static bool N(PBValue a, PBValue b) { return (object)a == null || (object)b == null || a.isNull || b.isNull; }
 
@@ -103,6 +110,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBBoolean(PBAny a) { return (object)a == null ? null : new PBBoolean(a.Value); }
         public static bool operator true(PBBoolean b) { return (object)b != null && !b.isNull && b.v; }
         public static bool operator false(PBBoolean b) { return (object)b == null || b.isNull || !b.v; }
+        public static explicit operator PBBoolean(int i) { return new PBBoolean(i != 0); }
         public static PBBoolean operator !(PBBoolean b) { return N(b, b) ? new PBBoolean() : new PBBoolean(!b.v); }
         // PowerScript AND/OR: a false (AND) or true (OR) side decides even when the other side is null.
         public static PBBoolean operator &(PBBoolean a, PBBoolean b)
@@ -135,7 +143,8 @@ namespace Sybase.PowerBuilder
         public override IPBValue Clone() { var r = new PBString(); r.v = v; r.isNull = isNull; return r; }
         public static PBString DefaultValue { get { return new PBString(""); } }
         public static PBString NullValue { get { return new PBString(); } }
-        public static PBString Null { get { return new PBString(); } }
+        /// <summary>Whether this value is null.</summary>
+        public bool Null { get { return isNull; } }
         public static PBString Empty { get { return new PBString(""); } }
         public int Length { get { return isNull ? 0 : v.Length; } }
         public override string ToString() { return isNull ? null : v; }
@@ -180,7 +189,7 @@ namespace Sybase.PowerBuilder
         public static explicit operator PBChar(PBAny a) { return (object)a == null ? null : new PBChar(a.Value); }
         public static PBBoolean operator ==(PBChar a, PBChar b) { if ((object)a == null || (object)b == null) return new PBBoolean((object)a == (object)b); return N(a, b) ? new PBBoolean() : new PBBoolean(a.v == b.v); }
         public static PBBoolean operator !=(PBChar a, PBChar b) { if ((object)a == null || (object)b == null) return new PBBoolean((object)a != (object)b); return N(a, b) ? new PBBoolean() : new PBBoolean(a.v != b.v); }
-        public override bool Equals(object o) { var c = o as PBChar; return c != null && c.v == v && c.isNull == isNull; }
+        public override bool Equals(object o) { var c = o as PBChar; return (object)c != null && c.v == v && c.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
     }
 
@@ -234,6 +243,9 @@ namespace Sybase.PowerBuilder
         public static implicit operator PBAny(PBBlob v) { return new PBAny(v); }
         public static implicit operator PBAny(PBArray v) { return new PBAny(v); }
         public static implicit operator PBAny(PBPowerObject v) { return new PBAny(v); }
+        public static implicit operator PBAny(PBIconValue v) { return new PBAny(v); }
+        public static explicit operator PBPowerObject(PBAny a) { return (object)a == null ? null : (PBPowerObject)a.val; }
+        public static explicit operator PBArray(PBAny a) { return (object)a == null ? null : (PBArray)a.val; }
         public static explicit operator string(PBAny a) { return (object)a == null ? null : (string)new PBString(a.val); }
         public static explicit operator int(PBAny a) { return (int)new PBLong(a.val); }
         public static explicit operator bool(PBAny a) { return (bool)new PBBoolean(a.val); }
@@ -266,7 +278,7 @@ namespace Sybase.PowerBuilder
         public static PBDate DefaultValue { get { return new PBDate(new DateTime(1900, 1, 1)); } }
         public static PBDate NullValue { get { return new PBDate(); } }
         public override string ToString() { return isNull ? null : v.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture); }
-        public override bool Equals(object o) { var d = o as PBDate; return d != null && d.v == v && d.isNull == isNull; }
+        public override bool Equals(object o) { var d = o as PBDate; return (object)d != null && d.v == v && d.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
         public static implicit operator PBDate(DateTime d) { return new PBDate(d); }
         public static implicit operator DateTime(PBDate d) { return (object)d == null ? DateTime.MinValue : d.v; }
@@ -296,7 +308,7 @@ namespace Sybase.PowerBuilder
         public override IPBValue Clone() { var r = new PBTime(); r.v = v; r.isNull = isNull; return r; }
         public static PBTime DefaultValue { get { return new PBTime(TimeSpan.Zero); } }
         public override string ToString() { return isNull ? null : new DateTime(1900, 1, 1).Add(v).ToString("HH:mm:ss", CultureInfo.InvariantCulture); }
-        public override bool Equals(object o) { var d = o as PBTime; return d != null && d.v == v && d.isNull == isNull; }
+        public override bool Equals(object o) { var d = o as PBTime; return (object)d != null && d.v == v && d.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
         public static implicit operator PBTime(TimeSpan t) { return new PBTime(t); }
         public static implicit operator PBTime(DateTime t) { return new PBTime(t); }
@@ -326,7 +338,7 @@ namespace Sybase.PowerBuilder
         public static PBDateTime DefaultValue { get { return new PBDateTime(new DateTime(1900, 1, 1)); } }
         public static PBDateTime NullValue { get { return new PBDateTime(); } }
         public override string ToString() { return isNull ? null : v.ToString("yyyy-MM-dd HH:mm:ss", CultureInfo.InvariantCulture); }
-        public override bool Equals(object o) { var d = o as PBDateTime; return d != null && d.v == v && d.isNull == isNull; }
+        public override bool Equals(object o) { var d = o as PBDateTime; return (object)d != null && d.v == v && d.isNull == isNull; }
         public override int GetHashCode() { return v.GetHashCode(); }
         public static implicit operator PBDateTime(DateTime d) { return new PBDateTime(d); }
         public static implicit operator DateTime(PBDateTime d) { return (object)d == null ? DateTime.MinValue : d.v; }
@@ -345,6 +357,8 @@ namespace Sybase.PowerBuilder
         internal byte[] v = new byte[0];
         public PBBlob() { }
         public PBBlob(byte[] b) { if (b != null) { v = b; isNull = false; } }
+        /// <summary>A blob of the given length (zero bytes).</summary>
+        public PBBlob(int length) { v = new byte[length]; isNull = false; }
         public PBBlob(IPBValue value) { AssignFrom(value); }
         public PBBlob(object value) { AssignFrom(value); }
         public byte[] Value { get { return isNull ? null : v; } set { v = value ?? new byte[0]; isNull = value == null; } }

@@ -1,7 +1,8 @@
 // Stands in for Telerik.WinControls.NativeMethods, the core's Win32 GDI/user32 wrappers. There are no Windows DLLs
 // here: device contexts, bitmaps and brushes are handles in a small table; InvertRect fills the rectangle on the
 // Graphics behind the DC; PatBlt with PATINVERT XORs the rectangle on screen through ControlPaint; glyph lookups
-// report the glyph as missing (0xFFFF), as GDI does for a font without it.
+// report the glyph as missing (0xFFFF), as GDI does for a font without it. Internal: only 001 (a friend assembly) calls
+// it, and a public one would make the parts' own NativeMethods ambiguous where they import Telerik.WinControls.
 using System;
 using System.Collections.Generic;
 using System.Drawing;
@@ -10,7 +11,7 @@ using System.Windows.Forms;
 
 namespace Telerik.WinControls
 {
-    public static class NativeMethods
+    internal static class NativeMethods
     {
         public const int BS_PATTERN = 3;
         public const int DCX_CACHE = 0x2;

@@ -237,7 +237,43 @@ namespace Telerik.WinControls.UI
             if (e.Button == MouseButtons.Left && owner != null && this.Enabled && !this.buttonsPanel.CloseButton.IsMouseOver)
             {
                 owner.SelectItem(this);
+                if (owner.ItemDragMode != PageViewItemDragMode.None && this.Page != null)
+                {
+                    this.Capture = true;
+                }
             }
+        }
+
+        /// <summary>While dragged, the item's page moves to the place of the item under the mouse.</summary>
+        protected override void OnMouseMove(MouseEventArgs e)
+        {
+            base.OnMouseMove(e);
+            RadPageViewElement owner = this.Owner;
+            if (!this.Capture || owner == null || (Control.MouseButtons & MouseButtons.Left) == 0 || this.Parent == null)
+            {
+                return;
+            }
+
+            foreach (RadElement sibling in this.Parent.Children)
+            {
+                RadPageViewItem other = sibling as RadPageViewItem;
+                if (other != null && other != this && other.Page != null && other.ControlBoundingRectangle.Contains(e.Location))
+                {
+                    RadPageView view = this.Page.Owner;
+                    if (view != null)
+                    {
+                        view.ChangePageIndex(this.Page, view.Pages.IndexOf(other.Page));
+                    }
+
+                    break;
+                }
+            }
+        }
+
+        protected override void OnMouseUp(MouseEventArgs e)
+        {
+            base.OnMouseUp(e);
+            this.Capture = false;
         }
     }
 

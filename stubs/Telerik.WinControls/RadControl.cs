@@ -272,6 +272,12 @@ namespace Telerik.WinControls
             }
 
             this.SelectedElement = over;
+            RadControl radControl = this.OwnerControl as RadControl;
+            if (radControl != null)
+            {
+                radControl.ShowElementToolTip(over);
+            }
+
             List<RadElement> chain = new List<RadElement>();
             for (RadElement e = over; e != null; e = e.Parent)
             {
@@ -656,10 +662,47 @@ namespace Telerik.WinControls
             base.OnDoubleClick(e);
         }
 
+        private ToolTip toolTip;
+
+        /// <summary>Shows the ToolTipText of the element under the mouse (or of its nearest ancestor that has one).</summary>
+        internal void ShowElementToolTip(RadElement element)
+        {
+            string text = null;
+            for (RadElement e = element; e != null && string.IsNullOrEmpty(text); e = e.Parent)
+            {
+                text = e.ToolTipText;
+            }
+
+            if (string.IsNullOrEmpty(text))
+            {
+                if (this.toolTip != null)
+                {
+                    this.toolTip.SetToolTip(this, null);
+                }
+
+                return;
+            }
+
+            if (this.toolTip == null)
+            {
+                this.toolTip = new ToolTip();
+            }
+
+            if (this.toolTip.GetToolTip(this) != text)
+            {
+                this.toolTip.SetToolTip(this, text);
+            }
+        }
+
         protected override void Dispose(bool disposing)
         {
             if (disposing)
             {
+                if (this.toolTip != null)
+                {
+                    this.toolTip.Dispose();
+                }
+
                 this.RootElement.Dispose();
             }
 

@@ -825,7 +825,9 @@ namespace Telerik.WinControls
             {
                 if (this.ShouldArrangeChild(child))
                 {
-                    child.Arrange(client);
+                    // A child that does not size itself keeps the place and size it was given.
+                    Padding m = child.Margin;
+                    child.Arrange(child.AutoSize ? client : new RectangleF(child.Location.X - m.Left, child.Location.Y - m.Top, child.Size.Width + m.Horizontal, child.Size.Height + m.Vertical));
                 }
             }
 

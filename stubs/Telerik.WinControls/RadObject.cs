@@ -133,14 +133,35 @@ namespace Telerik.WinControls
 
         public override string ToString() { return this.Name; }
 
-        // Numbers registered as int for a double property (0 for 0.0) read back as the property's type.
-        private static object Coerce(object value, Type type)
+        /// <summary>A value of another type than the property's is converted when it can be: numbers (0 for a double
+        /// property) and types with a conversion operator (a System.Drawing.Color for a property of another colour type).</summary>
+        internal static object Coerce(object value, Type type)
         {
+            if (value == null || type == null || type.IsInstanceOfType(value))
+            {
+                return value;
+            }
+
             try
             {
                 if (value is IConvertible && typeof(IConvertible).IsAssignableFrom(type) && !type.IsEnum)
                 {
                     return Convert.ChangeType(value, type, System.Globalization.CultureInfo.InvariantCulture);
+                }
+
+                foreach (Type owner in new[] { type, value.GetType() })
+                {
+                    foreach (System.Reflection.MethodInfo m in owner.GetMethods(System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Static))
+                    {
+                        if ((m.Name == "op_Implicit" || m.Name == "op_Explicit") && m.ReturnType == type)
+                        {
+                            System.Reflection.ParameterInfo[] p = m.GetParameters();
+                            if (p.Length == 1 && p[0].ParameterType.IsInstanceOfType(value))
+                            {
+                                return m.Invoke(null, new[] { value });
+                            }
+                        }
+                    }
                 }
             }
             catch (Exception)
@@ -212,6 +233,7 @@ namespace Telerik.WinControls
 
         public virtual ValueUpdateResult SetValue(RadProperty property, object value)
         {
+            value = RadProperty.Coerce(value, property.PropertyType);
             object oldValue = this.GetValue(property);
             bool hadLocal = this.localValues.ContainsKey(property);
             if (hadLocal && object.Equals(oldValue, value))

@@ -6,6 +6,7 @@ Imports System.Threading
 Public Class MessageQueueTests
 
     Private Const EventsKey = "Software\WeldaVanCRM\Events"
+    Private ReadOnly _launched As New List(Of Process)
 
     Private Shared Function ReadEvent(name As String) As String
         Using key = Registry.CurrentUser.OpenSubKey(EventsKey)
@@ -13,40 +14,53 @@ Public Class MessageQueueTests
         End Using
     End Function
 
-    ''' <summary>Waits until Update changes from its value before the step, then returns Request|Action|Method.</summary>
+    ''' <summary>Waits until Update changes from its value before the work, then returns Request|Action|Method.</summary>
     Private Shared Function AfterUpdate(work As Action) As String
         Dim before = ReadEvent("Update")
         work()
         Dim deadline = DateTime.Now.AddSeconds(30)
-        While ReadEvent("Update") = before
+        ' Mono rewrites the registry file per value: a read during a rewrite gives no values at all.
+        While ReadEvent("Update") = before OrElse ReadEvent("Update") Is Nothing
             If DateTime.Now > deadline Then Throw New TimeoutException("Events\Update was not written")
             Thread.Sleep(100)
         End While
         Return ReadEvent("Request") & "|" & ReadEvent("Action") & "|" & ReadEvent("Method")
     End Function
 
-    Private Shared Function Launch(ParamArray args As String()) As Process
+    Private Function Launch(ParamArray args As String()) As Process
         Dim exe = GetType(QueueManager).Assembly.Location
         Dim info As New ProcessStartInfo("mono", """" & exe & """ " & String.Join(" ", args)) With {.UseShellExecute = False}
-        Return Process.Start(info)
+        Dim started = Process.Start(info)
+        _launched.Add(started)
+        Return started
     End Function
+
+    ''' <summary>A later launch hands its arguments to the running instance and exits.</summary>
+    Private Sub Forward(ParamArray args As String())
+        Assert.True(Launch(args).WaitForExit(30000), "a later launch kept running")
+    End Sub
 
     <Fact>
     Public Sub Program_QueuesForwardedRequests_DequeuesToTheRegistry_AndCloses()
-        ' The first launch is the one instance; later launches hand their arguments to it and exit.
-        Dim first As Process = Nothing
         Try
-            Assert.Equal("||", AfterUpdate(Sub() first = Launch("-dequeue")))
-            Launch("-postaction", "req-1", "openwindow", "0").WaitForExit()
-            Launch("-postaction", "req-2", "openwindow", "notanumber").WaitForExit()
+            Dim first As Process = Nothing
+            Try
+                Assert.Equal("||", AfterUpdate(Sub() first = Launch("-dequeue")))
+            Catch ex As TimeoutException
+                Throw New Exception("DBG exited=" & first.HasExited & " env=" & Environment.GetEnvironmentVariable("DISPLAY") & " " & ReadEvent("Update") & " " & IO.File.ReadAllText("/root/.mono/registry/CurrentUser/software/weldavancrm/events/values.xml"))
+            End Try
+            Forward("-postaction", "req-1", "openwindow", "0")
+            Forward("-postaction", "req-2", "openwindow", "notanumber")
             Thread.Sleep(1000)
-            Assert.Equal("req-1|openwindow|postaction", AfterUpdate(Sub() Launch("-dequeue").WaitForExit()))
+            Assert.Equal("req-1|openwindow|postaction", AfterUpdate(Sub() Forward("-dequeue")))
             ' The request with a non-numeric handle was dropped.
-            Assert.Equal("||", AfterUpdate(Sub() Launch("-dequeue").WaitForExit()))
-            Launch("-close").WaitForExit()
+            Assert.Equal("||", AfterUpdate(Sub() Forward("-dequeue")))
+            Forward("-close")
             Assert.True(first.WaitForExit(30000), "-close did not end the running instance")
         Finally
-            If first IsNot Nothing AndAlso Not first.HasExited Then first.Kill()
+            For Each started In _launched
+                If Not started.HasExited Then started.Kill()
+            Next
         End Try
     End Sub
 

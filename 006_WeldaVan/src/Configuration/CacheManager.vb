@@ -630,6 +630,11 @@ Namespace Configuration
         End Function
 
         <ComVisible(False)>
+        Public Function LoadCachedReport(as_reportName As String, as_libraryLocation As String) As PsDataWindow.DataStore
+            Return LoadCachedReport(as_reportName, as_libraryLocation, LoadCachedMode.WhenUnchanged, "")
+        End Function
+
+        <ComVisible(False)>
         Public Function LoadCachedReport(as_reportName As String, as_libraryLocation As String, ai_loadType As LoadCachedMode, dependantSection As String, ParamArray ao_args() As Object) As PsDataWindow.DataStore
             Return LoadCachedReport(as_reportName, as_libraryLocation, ai_loadType, {dependantSection}, ao_args)
         End Function
@@ -689,6 +694,17 @@ Namespace Configuration
             WhenUnchanged = 1
             Never = 2
             WhenValid = 3 ' Means that they have a new version downloading from the server, drop everything else to pick that up as the master
+            ' Names the callers also use.
+            Generate = Never
+            ObtainFromDatabase = Never
+            ApplyCache = WhenUnchanged
+            User_Cache = WhenUnchanged
+            CreateAndLoadIfNotFound = WhenUnchanged
+            LoadedFromCombinationAllowRefresh = WhenUnchanged
+            BypassCache = Never
+            UpdateCache = Never
+            Force = Never
+            LoadedFromCombinationForceRefresh = Never
         End Enum
 
         <Flags>
@@ -696,7 +712,16 @@ Namespace Configuration
             None = 0
             AutoRetrieve = 1
             LoadDropDowns = 2
-            StandardAll = AutoRetrieve Or LoadDropDowns
+            RetrieveData = AutoRetrieve
+            ' Standard behaviours the callers' own code reads; they switch them off with RemoveFlag.
+            UpdateToolbar = 4
+            CreateRuntimeLibrary = 8
+            MarkAsTopLevel = 16
+            ForceReload = 32
+            SuppressExtendedTransForUser = 128
+            ' The report is saved to the local cache after it is loaded.
+            CacheReport = 64
+            StandardAll = AutoRetrieve Or LoadDropDowns Or UpdateToolbar Or CreateRuntimeLibrary Or MarkAsTopLevel Or ForceReload Or CacheReport Or SuppressExtendedTransForUser
         End Enum
 
         Public Class LoadCachedReportParameters
@@ -839,10 +864,12 @@ Namespace Configuration
                 Next
 
 
-                _appObject.GetLogger.WriteLine("About to save cached report", LOG_SECTION)
-                SaveCachedReport(parameters.ReportName, parameters.LibraryList, referenceReport)
-                _appObject.GetLogger.WriteLine("About to store report hash", LOG_SECTION)
-                SetStoredReportHash(parameters.ReportName, parameters.LibraryList, parameters.Context, md5)
+                If parameters.IsFlagSet(LoadCachedReportFlags.CacheReport) Then
+                    _appObject.GetLogger.WriteLine("About to save cached report", LOG_SECTION)
+                    SaveCachedReport(parameters.ReportName, parameters.LibraryList, referenceReport)
+                    _appObject.GetLogger.WriteLine("About to store report hash", LOG_SECTION)
+                    SetStoredReportHash(parameters.ReportName, parameters.LibraryList, parameters.Context, md5)
+                End If
 
             End If
 

@@ -6,8 +6,8 @@ Imports Microsoft.ApplicationInsights.Channel
 
 Namespace Configuration
 ''' <summary>
-''' ClassInterfaceType.None suppresses the automatic class interface, so COM clients see only the
-''' interface that ComClass generates from these GUIDs.
+''' ClassInterfaceType.None suppresses the automatic class interface. (ComClass, which clashes
+''' with Guid and ClassInterface in the compiler, is left off.)
 ''' </summary>
 <ClassInterface(ClassInterfaceType.None)> _
 <Guid("f334cbef-4a95-4c99-89ea-ec056b0094c0")> _

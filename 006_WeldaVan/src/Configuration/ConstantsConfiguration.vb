@@ -59,6 +59,7 @@ Public Enum InstallationString
 	LoginSettingsKey = 30
 	AppSystemDataPath = 31
 	XMLAPIExtensionCommonFilesPath = 32
+	CRMCore = 33
 End Enum
 
 Public Enum BraberexDomain

@@ -288,6 +288,9 @@ Namespace Configuration
                     Return IO.Path.Combine(GetInstallationString(InstallationString.AppDataPath), "System Data")
                 Case InstallationString.None
                     Return ""
+                Case InstallationString.CRMCore
+                    ' The CRM core is installed with the CRM program.
+                    Return GetInstallationString(InstallationString.AppProgramFilesPath)
                 ' Reached by any InstallationString value without a Case above, so a new member
                 ' needs its own Case.
                 Case Else

@@ -19,5 +19,25 @@ Public Enum ControlType
 	RoundRectangle = 2048
 	TableBlob = 4096
 	Text = 8192
+	' Names the callers also use for the kinds above.
+	ColumnControl = Column
+	ComputedColumn = Compute
+	ComputedField = Compute
+	ComputedFieldControl = Compute
+	TextControl = Text
+	DataWindowChild = Report
+	' Column controls of any edit style (DWColumn.GetEditStyle tells the styles apart).
+	TextBox = Column
+	CheckBox = Column
+	ListBox = Column
+	DropDownListBox = Column
+	DropDownDataWindow = Column
+	dwColumnDDDW = Column
+	EditMask = Column
+	' Selections of several kinds for GetControlObjects.
+	Columns = Column
+	AllEnterableField = Column
+	Grid = Column Or Compute Or Text
+	GraphicObjects = Bitmap Or Groupbox Or Line Or Ellipse Or Rectangle Or RoundRectangle
 End Enum
 End Namespace

@@ -190,6 +190,7 @@ Namespace DataWindow
             End Sub
         End Class
 
+        <Serializable()>
         Public Class TableToUpdate
             Public Property TableName As String
             Public Property PKFields As New HashSet(Of String)

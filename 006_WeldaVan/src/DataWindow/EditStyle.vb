@@ -10,5 +10,7 @@ Public Enum EditStyle
 	EditMask = 5
 	RadioButton = 6
 	InkEdit = 7
+	DDDW = DropDownDataWindow
+	DDLB = DropDownListBox
 End Enum
 End Namespace

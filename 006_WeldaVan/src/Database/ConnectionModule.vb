@@ -2,6 +2,7 @@ Namespace Database
 <Flags()>
 Public Enum ConnectionModule As Short
 	WeldaVanCrm = &H0
+	CRM = WeldaVanCrm
 	ProductsAndPricing = &H1
 	PurchaseLedger = &H2
 	PurchaseHistory = &H4

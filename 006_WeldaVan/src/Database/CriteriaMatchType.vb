@@ -9,6 +9,7 @@ Public Enum CriteriaMatchType
 	LessThanOrEqual = 7
 	[In] = 8
 	[Is] = 9
+	StartsWith = 10
 	''' <summary>
 	''' The join kinds are kept at 98 and 99, apart from the comparison kinds.
 	''' </summary>

@@ -91,7 +91,11 @@ Public Class Utility
 
 
     Friend Shared Function CreateHostedManagementService() As BraberexHostedManagementService.IProfiles
-        Dim channelFactory As New ChannelFactory(Of BraberexHostedManagementService.IProfiles)(New BasicHttpsBinding(), New EndpointAddress("https://ws." + WeldaVan.Configuration.InstallationShared.Get365Domain() + "/BraberexManagementService.Controller.svc"))
+        ' The installation setting ManagementServiceAddress points the client at another host (as 029 does).
+        Dim address As String = CStr(Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan", "ManagementServiceAddress", ""))
+        If String.IsNullOrEmpty(address) Then address = "https://ws." + WeldaVan.Configuration.InstallationShared.Get365Domain() + "/BraberexManagementService.Controller.svc"
+        Dim binding As Channels.Binding = If(address.StartsWith("http:", StringComparison.OrdinalIgnoreCase), New BasicHttpBinding(), New BasicHttpsBinding())
+        Dim channelFactory As New ChannelFactory(Of BraberexHostedManagementService.IProfiles)(binding, New EndpointAddress(address))
         Return channelFactory.CreateChannel()
     End Function
 

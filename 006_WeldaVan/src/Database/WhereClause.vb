@@ -86,6 +86,8 @@ Public Class WhereClause
             Else
                 ls_rightSide = Me.is_rightSide
             End If
+            ' StartsWith matches the right side followed by anything.
+            If Me.io_matchType = CriteriaMatchType.StartsWith Then ls_rightSide &= " || '%'"
             Debug.WriteLine("Left side" & ls_leftSide)
             Debug.WriteLine("Match Type" & Me.GetMatchOperator(Me.io_matchType))
             Debug.WriteLine("Right side" & ls_rightSide)
@@ -169,7 +171,7 @@ Public Class WhereClause
         Select Case ao_matchType
             Case CriteriaMatchType.Exact
                 ls_temp = " = "
-            Case CriteriaMatchType.Pattern
+            Case CriteriaMatchType.Pattern, CriteriaMatchType.StartsWith
                 ls_temp = " LIKE "
             Case CriteriaMatchType.SoundsLike
                 ls_temp = " SOUNDEX "

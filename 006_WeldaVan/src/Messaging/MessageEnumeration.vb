@@ -8,6 +8,7 @@ End Enum
 Public Enum MessageType
 	Email = 0
 	SMS = 1
+	Fax = 2
 End Enum
 
 ''' <summary>

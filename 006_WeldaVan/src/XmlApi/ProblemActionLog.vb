@@ -58,5 +58,15 @@ Public Class ProblemActionLog
 	Public Overloads Function SetProblemStatus(row As Int32, probno As Int32, statuscode As String, statusdetailcode As String) As Int32
 		Return Me.GetInternalObject.setproblemstatus(row, probno, statuscode, statusdetailcode)
 	End Function
+
+	''' <summary>NewRecord's answer when the record was created.</summary>
+	Public Enum Status
+		Success = 1
+	End Enum
+
+	''' <summary>The row a status change is recorded on: the log's new record.</summary>
+	Public Enum ChangeStatusAction
+		ProblemStatusChange = 1
+	End Enum
 End Class
 End Namespace

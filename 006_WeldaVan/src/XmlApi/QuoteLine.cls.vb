@@ -83,6 +83,14 @@ Public Class QuoteLine
         Return GetInternalObject.setitemcurrency(row, column, currencyvalue, currencycode, formatstyle, roundingstyle)
     End Function
 
+    ''' <summary>
+    ''' Sets an amount given in the base currency, unformatted, rounded to the nearest unit.
+    ''' </summary>
+    <ComVisible(False)>
+    Public Function SetItemCurrency(row As Integer, column As String, currencyvalue As String) As Integer
+        Return SetItemCurrency(row, column, currencyvalue, "", Enumerations.CurrencyFormatStyle.Native, Enumerations.RoundingStyle.RoundNearest)
+    End Function
+
     <DispId(11)>
     Public Function SetItemQuantity(row As Integer, column As String, formattedquantity As String, formatstyle As Enumerations.QuantityFormatStyle, roundingstyle As Enumerations.RoundingStyle) As Integer
         Return GetInternalObject.setitemquantity(row, column, formattedquantity, formatstyle, roundingstyle)

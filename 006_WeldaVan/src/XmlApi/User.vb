@@ -24,6 +24,8 @@ Public Class User
     <ComVisible(False)> Public Enum UserRole
         CRM_USER = 1
         CRM_ADMINISTRATOR = 2
+        Administrator = CRM_ADMINISTRATOR
+        CrmAdministrator = CRM_ADMINISTRATOR
         CRM_DELETE = 3
         CRM_GENERAL = 4
         CRM_READONLY = 5

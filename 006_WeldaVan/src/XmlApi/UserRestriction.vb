@@ -130,6 +130,7 @@ Public Class UserRestriction
         [ReadOnly] = 1
         OpenAndModify = 2
         OpenModifyAndCreate = 3
+        AllowNewRecords = OpenModifyAndCreate
     End Enum
 
     ''' <summary>

@@ -9,7 +9,6 @@ using System.Runtime.ExceptionServices;
 using WeldaVan.BusinessObjects.Attributes;
 using WeldaVan.BusinessObjects.Logic;
 using System.Resources;
-using WeldaVan.UI.PsResources;
 using System.Collections.Concurrent;
 
 namespace WeldaVan.BusinessObjects.Data

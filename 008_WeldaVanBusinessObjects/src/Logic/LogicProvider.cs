@@ -6,7 +6,7 @@ using System.Linq;
 using System.Reflection;
 using System.Runtime.ExceptionServices;
 using WeldaVan.BusinessObjects.Extensions;
-using iAnywhere.Data.SQLAnywhere;
+using System.Data.Common;
 using WeldaVan.OData.Configuration;
 
 namespace WeldaVan.BusinessObjects.Logic
@@ -99,7 +99,7 @@ namespace WeldaVan.BusinessObjects.Logic
             // for type Order, only when the provider class carries the cascade attribute.
             if (ReflectionCache.Get(this).GetAttribute<CascadeDeleteAttribute>().Any())
             {
-                using (SACommand command = (SACommand)((SAConnection)Entity.Context.Database.Connection).CreateCommand())
+                using (DbCommand command = Entity.Context.Database.Connection.CreateCommand())
                 {
                     command.Parameters.AddWithValue("", Entity.Configuration.GetKey(Entity, true));
                     command.CommandText = $"CALL DBA.cascade_{Entity.Configuration.RealType.Name.ToLower()}_children(?)";

@@ -114,5 +114,11 @@ Namespace Braberex
         <System.Runtime.Serialization.EnumMemberAttribute()>
         Inactive = 5
 
+        ''' <summary>
+        ''' The database is locked: like Unavailable, it can be neither selected nor switched.
+        ''' </summary>
+        <System.Runtime.Serialization.EnumMemberAttribute()>
+        Locked = 6
+
     End Enum
 End Namespace

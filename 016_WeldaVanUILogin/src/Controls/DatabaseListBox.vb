@@ -138,7 +138,7 @@ Partial Friend Class DatabaseListBox
 
         _profile = profile.Id
 
-        For Each database In profile.Databases _
+        For Each database As Braberex.Database In profile.Databases _
                                 .OrderBy(Function(db)
                                              Select Case db.Type
                                                  Case "C" : Return 0
@@ -281,7 +281,7 @@ Partial Friend Class DatabaseListBox
         End Sub
         Public Sub Start()
 
-            For Each database In _databases
+            For Each database As Braberex.Database In _databases
                 Dim db = database
                 Dim task = PingManager.Ping(_profile, db, _force)
                 _tasks.Add(task)

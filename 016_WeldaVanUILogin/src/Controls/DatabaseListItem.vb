@@ -17,7 +17,7 @@ Friend Class DatabaseListItem
     Private _message As String
     Private _result As PingResult
     Private _state As PingStatus = PingStatus.Loading
-    Private _database As Database
+    Private _database As Braberex.Database
 
     Public Overloads Property Message As String
         Get
@@ -126,11 +126,11 @@ Friend Class DatabaseListItem
 
     Public Overloads Property Profile As Profile
 
-    Public Overloads Property Database As Database
+    Public Overloads Property Database As Braberex.Database
         Get
             Return _database
         End Get
-        Set(ByVal value As Database)
+        Set(ByVal value As Braberex.Database)
             _database = value
             Dim textInfo As TextInfo = CultureInfo.CurrentCulture.TextInfo
 
@@ -148,7 +148,7 @@ Friend Class DatabaseListItem
         InitializeComponent()
     End Sub
 
-    Public Sub New(ByVal ao_database As Database, ByVal ao_profile As Profile, ByVal ao_client As STS.ClientInfo, ByVal ao_dbList As DatabaseListBox)
+    Public Sub New(ByVal ao_database As Braberex.Database, ByVal ao_profile As Profile, ByVal ao_client As STS.ClientInfo, ByVal ao_dbList As DatabaseListBox)
         InitializeComponent()
 
         Database = ao_database

@@ -38,6 +38,28 @@ Partial Class LoginBrowser
   Private CRM_CLIENT_INFO_RESPONSE_PAGE As String
   Private CRM_CLIENT_INFO_LOGOUT_PAGE As String
 
+  ''' <summary>
+  ''' The sign-in addresses are built from the installation's domain (EnvironmentDomain): the STS on
+  ''' login.&lt;domain&gt;, the CRM client login pages on crm.&lt;domain&gt;. The page loads once the
+  ''' control gets its back colour.
+  ''' </summary>
+  Public Sub New()
+    InitializeComponent()
+
+    Using install As New Global.WeldaVan.Configuration.Installation(Global.WeldaVan.App.SharedInstance)
+      _365domain = install.Get365Domain()
+    End Using
+    STS_BASE_URL = "https://login." & _365domain & "/"
+    PS365_SIGNIN_URL = STS_BASE_URL & "account/signin"
+    PS365_LOGOUT_URL = STS_BASE_URL & "account/signout"
+    PS365_REDIRECT_URL = STS_BASE_URL & "account/redirect"
+    CRM_BASE_CLIENT_LOGIN_URL = "https://crm." & _365domain & "/clientlogin/"
+    CRM_CLIENT_INFO_PAGE = CRM_BASE_CLIENT_LOGIN_URL & "clientinfo"
+    CRM_CLIENT_INFO_RESPONSE_PAGE = CRM_BASE_CLIENT_LOGIN_URL & "clientinforesponse"
+    CRM_CLIENT_INFO_LOGOUT_PAGE = CRM_BASE_CLIENT_LOGIN_URL & "logout?wreply=" & Uri.EscapeDataString(PS365_LOGOUT_URL)
+    _load = True
+  End Sub
+
 #End Region
 
 #Region " Events "

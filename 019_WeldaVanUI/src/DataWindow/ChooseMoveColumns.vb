@@ -4,7 +4,6 @@ Imports WeldaVan.UI.Forms
 Imports WeldaVan.DataWindow
 Imports WeldaVan.UI.ErrorHandler
 Imports WeldaVan.Configuration
-Imports WeldaVan.Constants
 Imports WeldaVan.UI.DataWindow.Styles
 Imports System.ComponentModel
 

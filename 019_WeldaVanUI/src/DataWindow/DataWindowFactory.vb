@@ -123,15 +123,15 @@ Namespace DataWindow
                     For i As Integer = 1 To .RowCount
                         r.Add(New DwAdditionalColumn With {
                                     .DwName = dwName,
-                                    .FieldName = .GetItem(i, "fieldname"),
-                                    .FieldType = IIf(UCase(.GetItem(i, "fieldtype")) = "R", FieldType.Retrieve, FieldType.Computed),
-                                    .Definition = .GetItem(i, "definition"),
-                                    .Updateable = (.GetItem(i, "updateable") = 1),
-                                    .TableName = .GetItem(i, "t_name"),
-                                    .ColumnName = .GetItem(i, "c_name"),
-                                    .DomainName = .GetItem(i, "domain_name"),
-                                    .Width = IIf(.GetItem(i, "width") = "", 0, .GetItem(i, "width")),
-                                    .FriendlyName = .GetItem(i, "friendlyname")
+                                    .FieldName = DwAdditionalColumns.GetItem(i, "fieldname"),
+                                    .FieldType = IIf(UCase(DwAdditionalColumns.GetItem(i, "fieldtype")) = "R", FieldType.Retrieve, FieldType.Computed),
+                                    .Definition = DwAdditionalColumns.GetItem(i, "definition"),
+                                    .Updateable = (DwAdditionalColumns.GetItem(i, "updateable") = 1),
+                                    .TableName = DwAdditionalColumns.GetItem(i, "t_name"),
+                                    .ColumnName = DwAdditionalColumns.GetItem(i, "c_name"),
+                                    .DomainName = DwAdditionalColumns.GetItem(i, "domain_name"),
+                                    .Width = IIf(DwAdditionalColumns.GetItem(i, "width") = "", 0, DwAdditionalColumns.GetItem(i, "width")),
+                                    .FriendlyName = DwAdditionalColumns.GetItem(i, "friendlyname")
                                 })
                     Next
                 End With

@@ -13,7 +13,7 @@ Namespace DataWindow
     Partial Public Class ReportViewer
         Implements IDataWindow, IControl
 
-        Public Event RowFocusChanged As System.EventHandler(Of RowFocusChangedEventArgs)
+        Public Event RowFocusChanged As System.EventHandler(Of Sybase.DataWindow.RowFocusChangedEventArgs)
         Public Event DrillDown As System.EventHandler
         Public Event EndRetrieve As System.EventHandler(Of EndRetrieveEventArgs)
         Public Event FailedRetrieve As System.EventHandler(Of System.IO.ErrorEventArgs)
@@ -28,8 +28,8 @@ Namespace DataWindow
         Private _appObject As App
 
 #Region "Clicked"
-        Public Event ClickedBefore As CancelEventHandler
-        Public Event ClickedAfter As EventHandler
+        Public Event ClickedBefore As CancelEventHandler Implements IControl.ClickedBefore
+        Public Event ClickedAfter As EventHandler Implements IControl.ClickedAfter
         Private _eventHandler As PsReportViewerEventHandler
 
         ''' <summary>
@@ -150,7 +150,7 @@ Namespace DataWindow
 #Region "CompatibilityName"
         Private _compatibilityName As String
 
-        Public Property CompatibilityName As String
+        Public Property CompatibilityName As String Implements IControl.CompatibilityName
             Get
                 Return _compatibilityName
             End Get
@@ -163,7 +163,7 @@ Namespace DataWindow
 #Region "FullName"
         Private _fullName As String
 
-        Public Property FullName As String
+        Public Property FullName As String Implements IControl.FullName
             Get
                 ' An empty name counts as unset, so assigning "" makes the next read generate a
                 ' fresh name.
@@ -259,19 +259,19 @@ Namespace DataWindow
             io_contextMenu = io_dataWindowControl.ContextMenuStrip
         End Sub
 
-        Public Sub SetSortString(sortString As String)
+        Public Sub SetSortString(sortString As String) Implements IDataWindow.SetSortString
             io_dataWindowControl.SetSortString(sortString)
         End Sub
 
-        Public Function Describe(syntax As String) As String
+        Public Function Describe(syntax As String) As String Implements IDataWindow.Describe
             Describe = io_dataWindowControl.Describe(syntax)
         End Function
 
-        Public Overloads Sub Modify(syntax As String)
+        Public Overloads Sub Modify(syntax As String) Implements IDataWindow.Modify
             io_dataWindowControl.Modify(syntax)
         End Sub
 
-        Public Function GetControlObject(Of T)(ByVal objectName As String) As T
+        Public Function GetControlObject(Of T)(ByVal objectName As String) As T Implements IDataWindow.GetControlObject
             ' The cache is filled lazily. An empty cache is reloaded on every call, so a report
             ' with no objects runs Describe each time. A name that is not present makes the
             ' dictionary indexer throw.
@@ -280,7 +280,7 @@ Namespace DataWindow
             Return _controlObjects(objectName)
         End Function
 
-        Public Function GetChildControls() As Dictionary(Of String, Object)
+        Public Function GetChildControls() As Dictionary(Of String, Object) Implements IDataWindow.GetChildControls
             If _controlObjects Is Nothing OrElse _controlObjects.Count = 0 Then LoadControls()
 
             Return _controlObjects
@@ -585,7 +585,7 @@ Namespace DataWindow
             End Try
         End Sub
 
-        Private Sub io_dataWindowControl_RowFocusChanged(sender As Object, e As RowFocusChangedEventArgs) Handles io_dataWindowControl.RowFocusChanged
+        Private Sub io_dataWindowControl_RowFocusChanged(sender As Object, e As Sybase.DataWindow.RowFocusChangedEventArgs) Handles io_dataWindowControl.RowFocusChanged
             Try
                 OnRowFocusChanged(e)
             Catch ex As Exception
@@ -838,7 +838,7 @@ Namespace DataWindow
             Return 1
         End Function
 
-        Protected Sub OnRowFocusChanged(e As RowFocusChangedEventArgs)
+        Protected Sub OnRowFocusChanged(e As Sybase.DataWindow.RowFocusChangedEventArgs)
             RaiseEvent RowFocusChanged(Me, e)
         End Sub
     End Class

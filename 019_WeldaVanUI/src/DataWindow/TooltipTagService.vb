@@ -668,7 +668,7 @@ Namespace DataWindow
                 ErrorHandler.ExceptionManager.HandleError(ex)
             End Try
         End Sub
-        Private Sub _dataWindow_ItemChanged(ByVal sender As System.Object, e As ItemChangedEventArgs) Handles _dataWindow.ItemChanged
+        Private Sub _dataWindow_ItemChanged(ByVal sender As System.Object, e As Sybase.DataWindow.ItemChangedEventArgs) Handles _dataWindow.ItemChanged
             Try
                 ' The changed row is taken from CurrentRow.
                 ItemChanged(DataWindow.CurrentRow, e.ColumnName)

@@ -45,7 +45,7 @@ Namespace ErrorHandler
    ' Repeated calls keep the first App and logger. Only the application name can change, and only
    ' until LockConfig is called.
    If so_app Is Nothing Then
-    so_app = vcl.App.SharedInstance
+    so_app = App.SharedInstance
     sb_initialised = True
    End If
 

@@ -192,8 +192,8 @@ Public Class BaseForm
     End Function
 
 #Region "Clicked Management"
-    Public Event ClickedBefore As CancelEventHandler
-    Public Event ClickedAfter As EventHandler
+    Public Event ClickedBefore As CancelEventHandler Implements IControl.ClickedBefore
+    Public Event ClickedAfter As EventHandler Implements IControl.ClickedAfter
 
     ''' <summary>
     ''' A handler can set Cancel in ClickedBefore. Then neither the base Click event nor
@@ -260,7 +260,7 @@ Public Class BaseForm
     End Property
     Private _eventHandler As New PsFormEventHandler(Me)
 
-    Public Property FullName() As String
+    Public Property FullName() As String Implements IControl.FullName
         Get
             ' The name is generated on first read. Assigning an empty value makes the next read
             ' generate it again.
@@ -275,7 +275,7 @@ Public Class BaseForm
     End Property
     Private _fullName As String
 
-    Public Property CompatibilityName() As String
+    Public Property CompatibilityName() As String Implements IControl.CompatibilityName
         Get
             Return _compatibilityName
         End Get

@@ -25,7 +25,7 @@ Namespace Forms
 #Region "Click events"
 #Region "Click before event"
 
-        Public Event ClickedBefore As CancelEventHandler
+        Public Event ClickedBefore As CancelEventHandler Implements IControl.ClickedBefore
         ''' <exclude />
         Protected Overloads Overrides Sub OnClick(ByVal e As System.EventArgs)
             Dim args As New CancelEventArgs()
@@ -44,7 +44,7 @@ Namespace Forms
 #End Region
 #Region "Click after event"
 
-        Public Event ClickedAfter As EventHandler
+        Public Event ClickedAfter As EventHandler Implements IControl.ClickedAfter
         ''' <exclude />
         Protected Overridable Overloads Sub OnClickAfter(ByVal e As System.EventArgs)
             RaiseEvent ClickedAfter(Me, e)
@@ -139,9 +139,9 @@ Namespace Forms
 
         End Property
 
-        Public Property CompatibilityName() As String
+        Public Property CompatibilityName() As String Implements IControl.CompatibilityName
 
-        Public Property FullName() As String
+        Public Property FullName() As String Implements IControl.FullName
             Get
                 ' Generated from the parent chain on first read and then cached, so reparenting
                 ' later does not change it. Assigning an empty string makes the next read

@@ -9,7 +9,7 @@ Namespace Forms
 	''' Represents an embedded controller for editing HTML content.
 	''' </summary>
 	Public Class EmbeddedHtmlEditor
-		Inherits UserControl
+		Inherits System.Windows.Forms.UserControl
 
 #Region "Private Constants"
 

@@ -4,8 +4,8 @@ Namespace Forms
 Public Class TabControl
     Implements IControl
 
-    Public Event ClickedBefore As CancelEventHandler
-    Public Event ClickedAfter As EventHandler
+    Public Event ClickedBefore As CancelEventHandler Implements IControl.ClickedBefore
+    Public Event ClickedAfter As EventHandler Implements IControl.ClickedAfter
 
     Private _eventHandler As PsControlEventHandler
     Private _customisationVisible As Boolean = True
@@ -69,7 +69,7 @@ Public Class TabControl
         End Get
     End Property
 
-    Public Property CompatibilityName As String
+    Public Property CompatibilityName As String Implements IControl.CompatibilityName
         Get
             Return _compatibilityName
         End Get
@@ -78,7 +78,7 @@ Public Class TabControl
         End Set
     End Property
 
-    Public Property FullName As String
+    Public Property FullName As String Implements IControl.FullName
         Get
             ' The name is generated on first read and cached, and an empty value regenerates it.
             If String.IsNullOrEmpty(_fullName) Then

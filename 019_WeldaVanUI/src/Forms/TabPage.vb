@@ -15,8 +15,8 @@ Public Class TabPage
 
 #Region "Fields"
 
-    Public Event ClickedBefore As CancelEventHandler
-    Public Event ClickedAfter As EventHandler
+    Public Event ClickedBefore As CancelEventHandler Implements IControl.ClickedBefore
+    Public Event ClickedAfter As EventHandler Implements IControl.ClickedAfter
     Private _eventHandler As PsControlEventHandler
     Private _customisationVisible As Boolean = True
     Private _visible As Boolean
@@ -100,7 +100,7 @@ Public Class TabPage
         End Get
     End Property
 
-    Property CompatibilityName() As String
+    Property CompatibilityName() As String Implements IControl.CompatibilityName
         Get
             Return _compatibilityName
         End Get
@@ -112,7 +112,7 @@ Public Class TabPage
     ''' <summary>
     ''' Represents Form.Control.Name
     ''' </summary>
-    Property FullName() As String
+    Property FullName() As String Implements IControl.FullName
         Get
             ' An empty or Nothing name is regenerated on the next read.
             If String.IsNullOrEmpty(_fullName) Then

@@ -47,8 +47,8 @@ Public Partial Class UserControl
         OnClickAfter(EventArgs.Empty)
     End Sub
 
-    Public Event ClickedBefore As CancelEventHandler
-    Public Event ClickedAfter As EventHandler
+    Public Event ClickedBefore As CancelEventHandler Implements IControl.ClickedBefore
+    Public Event ClickedAfter As EventHandler Implements IControl.ClickedAfter
 
     Protected Overridable Sub OnClickBefore(ByVal e As CancelEventArgs)
         RaiseEvent ClickedBefore(Me, e)
@@ -90,7 +90,7 @@ Public Partial Class UserControl
 #End Region
 
 #Region "IControl members"
-	Public Property CompatibilityName As String
+	Public Property CompatibilityName As String Implements IControl.CompatibilityName
 		Get
 			Return _compatibilityName
 		End Get
@@ -99,7 +99,7 @@ Public Partial Class UserControl
 		End Set
 	End Property
 
-    Public Property FullName As String
+    Public Property FullName As String Implements IControl.FullName
 		Get
             ' The name is generated on first read and cached. If it is later set to empty, it is
             ' generated again on the next read.

@@ -88,6 +88,11 @@ Namespace Notifications
 
         End Sub
 
+        ''' <summary>A notification with an image only: no icon, the service's default duration, no action.</summary>
+        Public Sub ShowNotification(title As String, text As String, imagePath As String)
+            ShowNotification(title, text, imagePath, "", 0, New EmptyNotifyAction())
+        End Sub
+
         Public Sub ShowNotification(title As String, text As String, imagePath As String, iconPath As String, duration As Integer, command As WeldaVan.UI.Notifications.NotifyAction) Implements INotificationService.ShowNotification
 
             Try

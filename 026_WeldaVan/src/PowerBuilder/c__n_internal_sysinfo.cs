@@ -3,9 +3,6 @@ using System.Text;
 using System.Runtime.InteropServices;
 using Sybase.PowerBuilder;
 using Sybase.PowerBuilder.Win;
-using PowerBuilder;
-namespace PowerBuilder
-{
 	[PBGroup("n_internal_sysinfo", PBGroupType.CLASS_C_sp, "", "c:\\users\\administrator\\desktop\\powerbuilder repositories\\7.02.000\\7.02.000000 2017-10-02 plj 2. full build\\intnlobj.pbl", null, "dotnetxmlapi")]
 	internal partial class c__n_internal_sysinfo : c__n_internalobject
 	{
@@ -245,4 +242,4 @@ namespace PowerBuilder
 			return (c__n_internal_sysinfo)v.Value;
 		}
 	}
-}
+

@@ -1,9 +1,6 @@
 using System;
 using Sybase.PowerBuilder;
 using Sybase.PowerBuilder.Win;
-using PowerBuilder;
-namespace PowerBuilder
-{
 	[PBGroup("n_internal_versionmanager", PBGroupType.CLASS_C_sp, "", "c:\\users\\administrator\\desktop\\powerbuilder repositories\\7.02.000\\7.02.000000 2017-10-02 plj 2. full build\\intnlobj.pbl", null, "dotnetxmlapi")]
 	internal partial class c__n_internal_versionmanager : c__n_internalobject
 	{
@@ -118,4 +115,4 @@ namespace PowerBuilder
 		[PBConstant]
 		protected static PBTime it_buildtime = PBSystemFunctions.Now();
 	}
-}
+

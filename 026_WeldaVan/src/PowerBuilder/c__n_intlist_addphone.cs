@@ -1,8 +1,5 @@
 using Sybase.PowerBuilder;
 using Sybase.PowerBuilder.Win;
-using PowerBuilder;
-namespace PowerBuilder
-{
 	[PBGroup("n_intlist_addphone", PBGroupType.CLASS_C_sp, "", "c:\\users\\administrator\\desktop\\powerbuilder repositories\\7.02.000\\7.02.000000 2017-10-02 plj 2. full build\\intnlobj.pbl", null, "dotnetxmlapi")]
 	internal partial class c__n_intlist_addphone : c__n_internaldataobj_list
 	{
@@ -50,4 +47,4 @@ namespace PowerBuilder
 			return (c__n_intlist_addphone)v.Value;
 		}
 	}
-}
+

@@ -1,8 +1,6 @@
 using System.Windows.Forms;
 using Sybase.PowerBuilder;
 
-namespace SOD
-{
     #pragma warning disable 626, 1634, 1522
 
 /* 
@@ -750,4 +748,4 @@ namespace SOD
             return (c__n_intlist_divisionbudget)v.Value;
         }
 	}
-}
+

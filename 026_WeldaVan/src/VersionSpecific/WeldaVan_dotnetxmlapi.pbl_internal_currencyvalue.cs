@@ -1,4 +1,3 @@
-namespace VersionSpecific {
     using NVOCS;
     using Sybase.PowerBuilder;
     using Sybase.PowerBuilder.DB;
@@ -475,4 +474,4 @@ namespace VersionSpecific {
             }
         }
     }
-}
+

@@ -1,7 +1,6 @@
 using Sybase.PowerBuilder;
 using Sybase.PowerBuilder.DB;
 
-namespace WeldaVan {
 	partial class c__n_intdata_quotelne : c__n_internaldataobj_detail
 	{ 
 		[global::Sybase.PowerBuilder.PBFunction("calculatediscount",new string[] { },global::Sybase.PowerBuilder.PBModifier.Public,global::Sybase.PowerBuilder.PBFunctionType.kUserFunction)]
@@ -9,11 +8,11 @@ namespace WeldaVan {
 		{
 			global::Sybase.PowerBuilder.PBInt li_return;
 			li_return = global::Sybase.PowerBuilder.PBInt.DefaultValue;
-			global::WeldaVan.c__n_comdata_proditem lnv_proditem;
+			c__n_comdata_proditem lnv_proditem;
 			lnv_proditem = null;
-			global::WeldaVan.c__n_intdata_prodcatg luo_prodcateg;
+			c__n_intdata_prodcatg luo_prodcateg;
 			luo_prodcateg = null;
-			global::WeldaVan.c__n_intdata_discmatrix luo_discmatrix;
+			c__n_intdata_discmatrix luo_discmatrix;
 			luo_discmatrix = null;
 			global::Sybase.PowerBuilder.PBDecimal lc_quantity;
 			lc_quantity = new global::Sybase.PowerBuilder.PBDecimal(new decimal(0));
@@ -189,10 +188,10 @@ namespace WeldaVan {
 				// round trip.
 				if (ib_allowlinediscount & ii_exists_disctypes + ii_exists_disctypeg + ii_exists_disctypea > new global::Sybase.PowerBuilder.PBInt(0))
 				{
-					luo_discmatrix = (global::WeldaVan.c__n_intdata_discmatrix)this.CreateInstance(typeof(global::WeldaVan.c__n_intdata_discmatrix), new object[]{}
+					luo_discmatrix = (c__n_intdata_discmatrix)this.CreateInstance(typeof(c__n_intdata_discmatrix), new object[]{}
 					);
 					luo_discmatrix.setapplication(getappobj());
-					luo_prodcateg = (global::WeldaVan.c__n_intdata_prodcatg)this.CreateInstance(typeof(global::WeldaVan.c__n_intdata_prodcatg), new object[]{}
+					luo_prodcateg = (c__n_intdata_prodcatg)this.CreateInstance(typeof(c__n_intdata_prodcatg), new object[]{}
 					);
 					luo_prodcateg.setapplication(getappobj());
 					ls_prodcateg = lnv_proditem.getitem(new global::Sybase.PowerBuilder.PBLong(1),new global::Sybase.PowerBuilder.PBString("proditem_prodcateg"));
@@ -396,4 +395,4 @@ namespace WeldaVan {
 			return new global::Sybase.PowerBuilder.PBInt(1);
 		}
 	}
-}
+

@@ -1,11 +1,10 @@
-namespace WeldaVan {
 using System;
 using Sybase.PowerBuilder;
 using PowerObjects = Sybase.PowerBuilder.PowerObjects;
 using Sybase.PowerBuilder.DB;
 using Sybase.PowerBuilder.Win;
 
-partial class c__n_intdata_quotelne : WeldaVan.c__n_internaldataobj_detail
+partial class c__n_intdata_quotelne : c__n_internaldataobj_detail
 {
 	/// <summary>
 	/// Returns the line's 1-based position among the quote's active lines ('A' status), counted by
@@ -42,7 +41,7 @@ partial class c__n_intdata_quotelne : WeldaVan.c__n_internaldataobj_detail
 				ll_position = (Sybase.PowerBuilder.PBLong)la_into[0];}
 
 			}
-			while (!WeldaVan.c__f_validateconnection.f_validateconnection(ids_data.itr_object));
+			while (!c__f_validateconnection.f_validateconnection(ids_data.itr_object));
 		}
 
 		return ll_position;
@@ -57,7 +56,7 @@ partial class c__n_intdata_quotelne : WeldaVan.c__n_internaldataobj_detail
 		// Variables
 		Sybase.PowerBuilder.PBInt li_result = Sybase.PowerBuilder.PBInt.DefaultValue;
 		Sybase.PowerBuilder.PBString ls_formattedqty = Sybase.PowerBuilder.PBString.DefaultValue;
-		WeldaVan.c__n_com_proditemquantity ln_qty = null;
+		c__n_com_proditemquantity ln_qty = null;
 		Sybase.PowerBuilder.PBString ls_value = Sybase.PowerBuilder.PBString.DefaultValue;
 
 		ls_value = getitem(row, column);
@@ -91,7 +90,7 @@ partial class c__n_intdata_quotelne : WeldaVan.c__n_internaldataobj_detail
 		// Variables
 		Sybase.PowerBuilder.PBInt li_result = Sybase.PowerBuilder.PBInt.DefaultValue;
 		Sybase.PowerBuilder.PBString ls_value = Sybase.PowerBuilder.PBString.DefaultValue;
-		WeldaVan.c__n_com_proditemquantity ln_qty = null;
+		c__n_com_proditemquantity ln_qty = null;
 		Sybase.PowerBuilder.PBString ls_formattedqty = Sybase.PowerBuilder.PBString.DefaultValue;
 
 		if (rowcount() != 1)
@@ -119,7 +118,7 @@ partial class c__n_intdata_quotelne : WeldaVan.c__n_internaldataobj_detail
 	/// next call for another row.
 	/// </summary>
 	[Sybase.PowerBuilder.PBFunctionAttribute("getquantityobject", new string[] {"long"}, Sybase.PowerBuilder.PBModifier.Public, Sybase.PowerBuilder.PBFunctionType.Function)]
-	public virtual WeldaVan.c__n_com_proditemquantity getquantityobject(Sybase.PowerBuilder.PBLong row)
+	public virtual c__n_com_proditemquantity getquantityobject(Sybase.PowerBuilder.PBLong row)
 	{
 		// Variables
 		Sybase.PowerBuilder.PBInt li_result = Sybase.PowerBuilder.PBInt.DefaultValue;
@@ -151,7 +150,7 @@ partial class c__n_intdata_quotelne : WeldaVan.c__n_internaldataobj_detail
 	/// use.
 	/// </summary>
 	[Sybase.PowerBuilder.PBFunctionAttribute("getcurrencyobject", new string[] {"long"}, Sybase.PowerBuilder.PBModifier.Public, Sybase.PowerBuilder.PBFunctionType.Function)]
-	public virtual WeldaVan.c__n_com_currencyvalue getcurrencyobject(Sybase.PowerBuilder.PBLong row)
+	public virtual c__n_com_currencyvalue getcurrencyobject(Sybase.PowerBuilder.PBLong row)
 	{
 		if (!PBSystemFunctions.IsValid(io_currencyvalue))
 		{
@@ -180,7 +179,7 @@ partial class c__n_intdata_quotelne : WeldaVan.c__n_internaldataobj_detail
 		Sybase.PowerBuilder.PBLong ll_selectedcol = Sybase.PowerBuilder.PBLong.DefaultValue;
 		Sybase.PowerBuilder.PBLong ll_quoteno = Sybase.PowerBuilder.PBLong.DefaultValue;
 		Sybase.PowerBuilder.PBLong ll_dbdecimals = Sybase.PowerBuilder.PBLong.DefaultValue;
-		WeldaVan.c__n_com_currencyvalue ln_currencyvalue = null;
+		c__n_com_currencyvalue ln_currencyvalue = null;
 
 		// Column names are compared in lower case and currency codes in upper case, so callers may
 		// pass either case.
@@ -228,7 +227,7 @@ partial class c__n_intdata_quotelne : WeldaVan.c__n_internaldataobj_detail
 				ls_dbdecimal = (Sybase.PowerBuilder.PBString)la_into[0];}
 
 			}
-			while (!WeldaVan.c__f_validateconnection.f_validateconnection(ids_data.itr_object));
+			while (!c__f_validateconnection.f_validateconnection(ids_data.itr_object));
 		}
 		else
 		{
@@ -258,4 +257,4 @@ partial class c__n_intdata_quotelne : WeldaVan.c__n_internaldataobj_detail
 		return ls_mask;
 	}
 }
-}
+

@@ -3,8 +3,6 @@ using Sybase.PowerBuilder.DB;
 using Sybase.PowerBuilder.Win;
 
 // ReSharper disable InconsistentNaming
-namespace WeldaVan
-{
 	internal partial class c__n_internal_licensing : c__n_internalobject
 	{
 		#region User Methods
@@ -207,4 +205,4 @@ namespace WeldaVan
 		}
 		#endregion PB Events
 	}
-}
+

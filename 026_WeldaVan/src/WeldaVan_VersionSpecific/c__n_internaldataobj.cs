@@ -2,8 +2,6 @@ using Sybase.PowerBuilder;
 using Sybase.PowerBuilder.Common;
 using Sybase.PowerBuilder.Win;
 using Sybase.PowerBuilder.WinWebDataWindowCommon;
-namespace WeldaVan_VersionSpecific
-{
 	[PBGroup("n_internaldataobj", PBGroupType.NonVisualObject, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 plj 2. full build\intnlobj.pbl", null, "dotnetxmlapi")]
 	internal partial class c__n_internaldataobj : @c__n_internalobject
 	{
@@ -699,4 +697,4 @@ namespace WeldaVan_VersionSpecific
 
 	}
 
-}
+

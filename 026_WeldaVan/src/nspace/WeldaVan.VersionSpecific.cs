@@ -10,7 +10,6 @@ using Sybase.PowerBuilder.DB;
 using EnumSys = Sybase.PowerBuilder;
 
 
-namespace nspace{
 	#region UserObject
 	[Sybase.PowerBuilder.PBGroup("n_intdata_lead",Sybase.PowerBuilder.PBGroupType.PowerObject,"","c:\\users\\administrator\\desktop\\powerbuilder repositories\\7.02.000\\7.02.000000 2017-10-02 xyz 2. full build\\intnlobj.pbl",null,"dotnetxmlapi")]
 	partial class c__n_intdata_lead : c__n_internaldataobj_detail
@@ -503,4 +502,4 @@ namespace nspace{
 		#endregion
 	}
 	#endregion
-}
+

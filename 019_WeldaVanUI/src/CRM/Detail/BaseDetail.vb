@@ -791,8 +791,8 @@ Namespace CRM.Detail
                 _tabItems = GetNewTabItems()
 
 
-                For Each tab In _tabItems
-                    tab.Initialise(Me)
+                For Each tabItem In _tabItems
+                    tabItem.Initialise(Me)
                 Next
             End If
 

@@ -6,7 +6,6 @@ Imports WeldaVan.Configuration
 Imports WeldaVan.CaseManager
 Imports System.Collections
 Imports WeldaVan.XmlApi
-Imports WeldaVan.Constants
 Imports WeldaVan.Core
 
 Namespace CRM.Detail
@@ -29,7 +28,7 @@ Namespace CRM.Detail
 
 			' A new division starts with one blank address row. Marking it NewModified makes Save
 			' treat it as a new address and give it a number.
-			Dim addressCache As DataWindow.DataStore = GetNewDetail2Report()
+			Dim addressCache As WeldaVan.DataWindow.DataStore = GetNewDetail2Report()
 			addressCache.InsertRow()
 			addressCache.SetRowStatus( 1, Sybase.DataWindow.DataBuffer.Primary, Sybase.DataWindow.RowStatus.NewModified )
 			SetDetail2Report( addressCache )
@@ -55,7 +54,7 @@ Namespace CRM.Detail
 			' Save the Address DataStore
 			Dim retVal As Integer
 			' Save the address DataStore first if dealing with a new division, as the address number may change
-			Dim address As DataWindow.DataStore = Me.GetDetail2Report
+			Dim address As WeldaVan.DataWindow.DataStore = Me.GetDetail2Report
 			address.SetFullState( fullStates(1) )
 			Dim addrno As String
 			' Only a new address row is given a number. A non-numeric addrno or one below 1, such
@@ -77,7 +76,7 @@ Namespace CRM.Detail
 			End If
 
 			' Save Main DataStore
-			Dim detail As DataWindow.DataStore = Me.GetDetailReport
+			Dim detail As WeldaVan.DataWindow.DataStore = Me.GetDetailReport
 			detail.SetFullState( fullStates(0) )
 			If detail.GetRowStatus( 1, Sybase.DataWindow.DataBuffer.Primary ) = Sybase.DataWindow.RowStatus.NewModified Then
 				Me.SetPrimaryKeys() ' Primary Key fields need to be set prior to save
@@ -112,7 +111,7 @@ Namespace CRM.Detail
 		''' Loads the address report through the cache manager with retrieval arguments -1, -1,
 		''' together with the country list it depends on.
 		''' </summary>
-		Protected Overrides Function GetNewDetail2Report() As DataWindow.DataStore
+		Protected Overrides Function GetNewDetail2Report() As WeldaVan.DataWindow.DataStore
 			Dim params As New CacheManager.LoadCachedReportParameters
 			With params
 				.ReportName = "d_detail_address_division"

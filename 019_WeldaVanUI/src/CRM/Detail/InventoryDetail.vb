@@ -6,7 +6,6 @@ Imports WeldaVan.Configuration
 Imports WeldaVan.CaseManager
 Imports System.Collections
 Imports WeldaVan.XmlApi
-Imports WeldaVan.Constants
 Imports WeldaVan.UI.CrmCore.Dialog
 Imports WeldaVan.DataWindow
 Imports WeldaVan.Core

@@ -5,7 +5,6 @@ Imports WeldaVan.Configuration
 Imports WeldaVan.CaseManager
 Imports System.Collections
 Imports WeldaVan.XmlApi
-Imports WeldaVan.Constants
 Imports WeldaVan.Core
 
 Namespace CRM.Detail
@@ -94,7 +93,7 @@ Namespace CRM.Detail
 		''' <summary>
 		''' An empty salesperson is stored as null rather than "", before the base save logic runs.
 		''' </summary>
-		Protected Overloads Overrides Sub BeforeSave(detail As DataWindow.DataStore)
+		Protected Overloads Overrides Sub BeforeSave(detail As WeldaVan.DataWindow.DataStore)
 			Dim value As String = detail.GetItem(1, "lead_salesperson")
 			If value = "" Then
 				detail.SetItemNull(1, "lead_salesperson")

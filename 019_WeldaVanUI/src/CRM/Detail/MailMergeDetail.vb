@@ -5,7 +5,6 @@ Imports WeldaVan.Configuration
 Imports WeldaVan.CaseManager
 Imports System.Collections
 Imports WeldaVan.XmlApi
-Imports WeldaVan.Constants
 Imports WeldaVan.Core
 
 Namespace CRM.Detail

@@ -59,8 +59,8 @@ Public Class ProditemForSearchDetail
     ''' tabposition. OrderBy is stable, so on a tie a built-in tab stays ahead of a user tab. Hidden
     ''' tabs are removed after sorting.
     ''' </summary>
-    Protected Overrides Function GetNewTabItems() As System.Collections.Generic.List(Of DetailTabItems.BaseDetailTabItem)
-        Dim result As List(Of DetailTabItems.BaseDetailTabItem) = MyBase.GetNewTabItems
+    Protected Overrides Function GetNewTabItems() As System.Collections.Generic.List(Of BaseDetailTabItem)
+        Dim result As List(Of BaseDetailTabItem) = MyBase.GetNewTabItems
         'Add all tabs
         result.Add(New AvailableStockTabItem With {.Sequence = 1})
         result.Add(New HistoryTabItem("Quote History", "d_list_quotehistory_quoteline", "tabpage_quotehistory") With {.Sequence = 2})
@@ -104,7 +104,7 @@ Public Class ProditemForSearchDetail
         Return result
     End Function
 
-    Private Function GetNewUserDefinedTabItems() As IEnumerable(Of DetailTabItems.BaseDetailTabItem)
+    Private Function GetNewUserDefinedTabItems() As IEnumerable(Of BaseDetailTabItem)
         'Value from db
         Dim result As IEnumerable(Of BaseDetailTabItem)
         If _userDefinedTabs Is Nothing Then

@@ -15,7 +15,7 @@ Namespace CRM.Detail
 		Protected Overrides Sub SetParentRecordIds(parentAncestorDataStore As XmlApi.Ancestor)
 		End Sub
 
-		Protected Overrides Function GetNewDetailObject() As XmlApi.DetailObject
+		Protected Overrides Function GetNewDetailObject() As DetailObject
 			Return New XmlApi.ProductItem(Me.AppObject)
 		End Function
 

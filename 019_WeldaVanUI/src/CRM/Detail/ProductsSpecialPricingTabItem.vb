@@ -27,7 +27,7 @@ Public Class ProductsSpecialPricingTabItem
         MyBase.New("Special Pricing", "d_list_proditem_specialpricing", "tabpage_specialpricing")
     End Sub
     Public Overrides Function GetNewVisualControl() As DetailTabPageControl
-        Return New CRM.ProductsSpecialPricingTabItemControl
+        Return New ProductsSpecialPricingTabItemControl
     End Function
     Protected Sub OnQuantityChanged(ByVal sender As Object, ByVal e As ProductSpecialPricingQuantityChangedEventArgs)
         RaiseEvent QuantityChanged(sender, e)

@@ -2,7 +2,6 @@ Imports System.ServiceModel
 Imports WeldaVan.CaseManager
 Imports WeldaVan.DataWindow
 Imports WeldaVan.Configuration
-Imports WeldaVan.Constants
 Imports WeldaVan.Core
 Imports WeldaVan.IntegratedAccounts
 Imports WeldaVan.Resources
@@ -45,7 +44,7 @@ Namespace CRM.Detail
 		''' <summary>
 		''' An empty salesperson is stored as null rather than "", before the base save logic runs.
 		''' </summary>
-		Protected Overloads Overrides Sub BeforeSave(detail As DataWindow.DataStore)
+		Protected Overloads Overrides Sub BeforeSave(detail As WeldaVan.DataWindow.DataStore)
 			Dim value As String = detail.GetItem(1, "quotehdr_salesperson")
 			If value = "" Then
 				detail.SetItemNull(1, "quotehdr_salesperson")
@@ -138,7 +137,7 @@ Namespace CRM.Detail
 				.LoadType = CacheManager.LoadCachedMode.ObtainFromDatabase
 				.RemoveFlag( CacheManager.LoadCachedReportFlags.UpdateToolbar )
 			End With
-			Using list As DataWindow.DataStore = App.SharedInstance.GetCacheManager.LoadCachedReport(  op )
+			Using list As WeldaVan.DataWindow.DataStore = App.SharedInstance.GetCacheManager.LoadCachedReport(  op )
 				rowCount = list.Retrieve(parentDivno)
 				' One ledger is taken directly. With several, the user picks one, and cancelling
 				' throws UserCancelledException. With none, the user picks an operating company,

@@ -26,7 +26,7 @@ Public Class DocumentTypeSelection
 
         pbDocumentIcon.Image = UI.Resources.PSCRM32.icons_objects_document_32_document_png
         IsNewFormat = False
-        DocumentType = Messaging.MessageType.Fax
+        DocumentType = WeldaVan.Messaging.MessageType.Fax
     End Sub
 
 #Region " Class Variables"
@@ -50,7 +50,7 @@ Public Class DocumentTypeSelection
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Property DocumentType As Messaging.MessageType
+    Public Property DocumentType As WeldaVan.Messaging.MessageType
 
 #End Region
 
@@ -63,9 +63,9 @@ Public Class DocumentTypeSelection
             ' Email alone filters to email = 1 and Fax alone to email = 0. Both flags or neither
             ' add no email clause. The constructor defaults to Fax, so set DocumentType before the
             ' form loads.
-            If DocumentType.HasFlag(Messaging.MessageType.Email) And Not DocumentType.HasFlag(Messaging.MessageType.Fax) Then
+            If DocumentType.HasFlag(WeldaVan.Messaging.MessageType.Email) And Not DocumentType.HasFlag(WeldaVan.Messaging.MessageType.Fax) Then
                 _baseFilter = "email = 1"
-            ElseIf DocumentType.HasFlag(Messaging.MessageType.Fax) And Not DocumentType.HasFlag(Messaging.MessageType.Email) Then
+            ElseIf DocumentType.HasFlag(WeldaVan.Messaging.MessageType.Fax) And Not DocumentType.HasFlag(WeldaVan.Messaging.MessageType.Email) Then
                 _baseFilter = "email = 0"
             End If
 

@@ -68,9 +68,9 @@ Public MustInherit Class SearchBase
         Return _searchItems
     End Function
 
-    Private _opcoItems As List(Of Configuration.OperatingCompany)
+    Private _opcoItems As List(Of WeldaVan.Configuration.OperatingCompany)
 
-    Public Function GetOpCoItems() As List(Of Configuration.OperatingCompany)
+    Public Function GetOpCoItems() As List(Of WeldaVan.Configuration.OperatingCompany)
         If _opcoItems Is Nothing Then
             _opcoItems = GetNewOpCoItems()
         End If
@@ -78,11 +78,11 @@ Public MustInherit Class SearchBase
         Return _opcoItems
     End Function
 
-    Protected Overridable Function GetNewOpCoItems() As List(Of Configuration.OperatingCompany)
-        Dim opcoItems As New List(Of Configuration.OperatingCompany)
+    Protected Overridable Function GetNewOpCoItems() As List(Of WeldaVan.Configuration.OperatingCompany)
+        Dim opcoItems As New List(Of WeldaVan.Configuration.OperatingCompany)
 
         ' A catch-all entry is always first, ahead of the companies returned by the system.
-        opcoItems.Add(New Configuration.OperatingCompany With {
+        opcoItems.Add(New WeldaVan.Configuration.OperatingCompany With {
                       .Code = "",
                       .Description = "All Operating Companies"})
 

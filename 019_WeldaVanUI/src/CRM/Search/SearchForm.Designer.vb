@@ -1,7 +1,7 @@
 Namespace CRM.Search
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class SearchForm
-    Inherits WeldaVan.UI.CRM.ReportDialog
+    Inherits WeldaVan.UI.CRM.Search.ReportDialog
 
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _

@@ -4,8 +4,6 @@ using Sybase.PowerBuilder.DB;
 using Sybase.PowerBuilder.Win;
 using Sybase.PowerBuilder.WinWebDataWindowCommon;
 
-namespace WeldaVan.Common
-{
 	#pragma warning disable CS1591
 	
 	[PBGroup("n_intdata_company_xtra", PBGroupType.UserObject, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 xyz 2. full build\intnlobj.pbl", null, "dotnetxmlapi")]
@@ -121,4 +119,4 @@ namespace WeldaVan.Common
 	    }
 	}
 	#pragma warning restore CS1591
-}
+

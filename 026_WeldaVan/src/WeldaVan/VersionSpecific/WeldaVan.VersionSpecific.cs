@@ -1,26 +1,6 @@
 using System;
 using Sybase.PowerBuilder;
 using PBSession = Sybase.PowerBuilder.Win.PBSession;
-using c__dotnetxmlapi = WeldaVan.VersionSpecific.Nativize.c__dotnetxmlapi;
-using c__n_comdata_lactnlog = WeldaVan.VersionSpecific.Nativize.c__n_comdata_lactnlog;
-using c__n_comdata_lead = WeldaVan.VersionSpecific.Nativize.c__n_comdata_lead;
-using c__n_comdata_lead_xtra = WeldaVan.VersionSpecific.Nativize.c__n_comdata_lead_xtra;
-using c__n_comdata_mailmerge = WeldaVan.VersionSpecific.Nativize.c__n_comdata_mailmerge;
-using c__n_comdata_mailmerge_xtra = WeldaVan.VersionSpecific.Nativize.c__n_comdata_mailmerge_xtra;
-using c__n_comdata_notepad = WeldaVan.VersionSpecific.Nativize.c__n_comdata_notepad;
-using c__n_comdata_pactnlog = WeldaVan.VersionSpecific.Nativize.c__n_comdata_pactnlog;
-using c__n_comdata_paymentreceipt = WeldaVan.VersionSpecific.Nativize.c__n_comdata_paymentreceipt;
-using c__n_comdata_pledger = WeldaVan.VersionSpecific.Nativize.c__n_comdata_pledger;
-using c__n_comdata_problem = WeldaVan.VersionSpecific.Nativize.c__n_comdata_problem;
-using c__n_comdata_problem_xtra = WeldaVan.VersionSpecific.Nativize.c__n_comdata_problem_xtra;
-using c__n_comdata_problemproduct = WeldaVan.VersionSpecific.Nativize.c__n_comdata_problemproduct;
-using c__n_comdata_prodcatg_offline = WeldaVan.VersionSpecific.Nativize.c__n_comdata_prodcatg_offline;
-using c__n_comdata_job = WeldaVan.VersionSpecific.Nativize.c__n_comdata_job;
-using c__n_comdata_job_xtra = WeldaVan.VersionSpecific.Nativize.c__n_comdata_job_xtra;
-using c__n_comdata_integrationschedule = WeldaVan.VersionSpecific.Nativize.c__n_comdata_integrationschedule;
-using c__n_comdata_integrationschedulerun = WeldaVan.VersionSpecific.Nativize.c__n_comdata_integrationschedulerun;
-using c__n_comdata_inventory = WeldaVan.VersionSpecific.Nativize.c__n_comdata_inventory;
-using c__n_comdata_inventory_xtra = WeldaVan.VersionSpecific.Nativize.c__n_comdata_inventory_xtra;
 
 namespace WeldaVan.VersionSpecific
 {

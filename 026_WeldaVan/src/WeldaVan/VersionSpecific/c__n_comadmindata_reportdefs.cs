@@ -1,7 +1,5 @@
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific
-{
     [PBGroup("n_comadmindata_reportdefs", PBGroupType.application, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 dev 2. full build\adminobj.pbl", null, "dotnetxmlapi")]
     internal partial class c__n_comadmindata_reportdefs : c__n_comdataobj_detail
     {
@@ -123,4 +121,4 @@ namespace WeldaVan.VersionSpecific
         }
 
     }
-}
+

@@ -1,5 +1,4 @@
 using Sybase.PowerBuilder;   
-namespace WeldaVan.VersionSpecific {
 [PBGroup("n_comdata_campaignactivity_xtra", PBGroupType.DATAWINDOW, "", "c:\\users\\administrator\\desktop\\powerbuilder repositories\\7.02.000\\7.02.000000 2017-10-02 abc 2. full build\\prospcom.pbl", null, "dotnetxmlapi")]
 internal partial class c__n_comdata_campaignactivity_xtra : c__n_comdataobj_detail
 {
@@ -79,4 +78,4 @@ internal partial class c__n_comdata_campaignactivity_xtra : c__n_comdataobj_deta
 		}	
 	}
 }
-}
+

@@ -1,7 +1,6 @@
 using System;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific {
 	/// <summary>
 	/// Wrapper that forwards every call to a contract schedule internal object, which it creates on
 	/// first use.
@@ -74,4 +73,4 @@ namespace WeldaVan.VersionSpecific {
         	return (c__n_comdata_contractschedule)v.Value;
     	}
 	}
-}
+

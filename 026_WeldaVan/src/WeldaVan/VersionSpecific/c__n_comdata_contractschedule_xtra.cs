@@ -1,7 +1,6 @@
 using System;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific {
 	/// <summary>
 	/// Wrapper for the extra fields of a contract schedule, handing work to its own internal
 	/// object.
@@ -65,4 +64,4 @@ namespace WeldaVan.VersionSpecific {
         	return (c__n_comdata_contractschedule_xtra)v.Value;
     	}
 	}
-}
+

@@ -1,7 +1,6 @@
 using System;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific {
 	/// <summary>
 	/// Wrapper over a custom table; it must be initialised with syntax or a table and report name
 	/// before loading.
@@ -96,4 +95,4 @@ namespace WeldaVan.VersionSpecific {
         	return (c__n_comdata_custom)v.Value;
     	}
 	}
-}
+

@@ -1,7 +1,6 @@
 using System;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific {
 	/// <summary>
 	/// Wrapper for delivery locations, forwarding loads by location id to its internal object.
 	/// </summary>
@@ -64,4 +63,4 @@ namespace WeldaVan.VersionSpecific {
         	return (c__n_comdata_deliverylocations)v.Value;
     	}
 	}
-}
+

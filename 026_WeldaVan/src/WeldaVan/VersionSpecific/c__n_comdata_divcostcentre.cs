@@ -1,7 +1,6 @@
 using System;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific {
 	/// <summary>
 	/// Wrapper for a division cost centre, identified by division number and cost centre code
 	/// together.
@@ -66,4 +65,4 @@ namespace WeldaVan.VersionSpecific {
         	return (c__n_comdata_divcostcentre)v.Value;
     	}
 	}
-}
+

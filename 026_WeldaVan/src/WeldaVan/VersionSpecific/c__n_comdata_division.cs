@@ -1,7 +1,6 @@
 using System;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific {
 	/// <summary>
 	/// Wrapper for a division; loads and notes go through one shared internal object.
 	/// </summary>
@@ -67,4 +66,4 @@ namespace WeldaVan.VersionSpecific {
         	return (c__n_comdata_division)v.Value;
     	}
 	}
-}
+

@@ -1,7 +1,6 @@
 using System;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific {
 	/// <summary>
 	/// Wrapper for a division budget; unlike its siblings it declares no getnewinternalobjectname
 	/// override here.
@@ -64,4 +63,4 @@ namespace WeldaVan.VersionSpecific {
         	return (c__n_comdata_divisionbudget)v.Value;
     	}
 	}
-}
+

@@ -1,5 +1,4 @@
 using Sybase.PowerBuilder;
-namespace WeldaVan.VersionSpecific {
     /// <summary>Group n_comdata_inventory in prospcom.pbl.</summary>
     // IL variable types: long:PBLong
     [PBGroup("n_comdata_inventory", PBGroupType.NonVisualObjectType, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 plj 2. full build\prospcom.pbl", null, "dotnetxmlapi")]
@@ -89,4 +88,4 @@ namespace WeldaVan.VersionSpecific {
                 return (c__n_comdata_inventory)(v.Value);
         }
     }
-}
+

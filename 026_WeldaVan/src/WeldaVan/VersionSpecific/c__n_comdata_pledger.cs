@@ -1,8 +1,6 @@
 using WeldaVan.Framework;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific
-{
     // n_comdata_pledger
 
 
@@ -96,4 +94,4 @@ namespace WeldaVan.VersionSpecific
             }
         }
     }
-}
+

@@ -1,8 +1,6 @@
 using WeldaVan.Framework;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific
-{
     // n_comdata_problem
 
 
@@ -118,4 +116,4 @@ namespace WeldaVan.VersionSpecific
             }
         }
     }
-}
+

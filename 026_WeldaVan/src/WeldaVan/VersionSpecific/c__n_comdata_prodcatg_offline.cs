@@ -1,8 +1,6 @@
 using WeldaVan.Framework;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific
-{
     // n_comdata_prodcatg_offline
 
 
@@ -83,4 +81,4 @@ namespace WeldaVan.VersionSpecific
             }
         }
     }
-}
+

@@ -1,8 +1,6 @@
 using WeldaVan.Framework;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific
-{
     // n_comdata_prodcatg_offline_xtra
 
 
@@ -82,4 +80,4 @@ namespace WeldaVan.VersionSpecific
             }
         }
     }
-}
+

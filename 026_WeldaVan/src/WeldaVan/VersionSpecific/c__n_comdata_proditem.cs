@@ -1,8 +1,6 @@
 using WeldaVan.Framework;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific
-{
     // n_comdata_proditem
 
 
@@ -125,4 +123,4 @@ namespace WeldaVan.VersionSpecific
             }
         }
     }
-}
+

@@ -1,7 +1,5 @@
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific
-{
     [PBGroup("n_comdataobj_admin", PBGroupType.application, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 dev 2. full build\adminobj.pbl", null, "dotnetxmlapi")]
     internal partial class c__n_comdataobj_admin : c__n_comdataobj_update
     {
@@ -130,4 +128,4 @@ namespace WeldaVan.VersionSpecific
         }
 
     }
-}
+

@@ -1,7 +1,5 @@
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific
-{
     [PBGroup("n_comdataobj_detail", PBGroupType.application, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 dev 2. full build\prospcom.pbl", null, "dotnetxmlapi")]
     internal partial class c__n_comdataobj_detail : c__n_comdataobj_update
     {
@@ -71,4 +69,4 @@ namespace WeldaVan.VersionSpecific
         }
 
     }
-}
+

@@ -1,7 +1,5 @@
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific
-{
 	[PBGroup("n_comlist_contract", PBGroupType.UserObject, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 xyz 2. full build\galdavex.pbl", null, "dotnetxmlapi")]
 	internal partial class c__n_comlist_contract : c__n_comdataobj_list
 	{
@@ -85,4 +83,4 @@ namespace WeldaVan.VersionSpecific
 			return (c__n_comlist_contract)(object)v.Value;
 		}
 	}
-}
+

@@ -1,4 +1,3 @@
-namespace WeldaVan.VersionSpecific {
 	using Sybase.PowerBuilder;
 	using WeldaVan;
 	using WeldaVan.DotNetXmlApi;
@@ -7,7 +6,7 @@ namespace WeldaVan.VersionSpecific {
 /// Exposes the internal mail merge list to outside callers, creating that list on first use.
 /// </summary>
 [PBGroup("n_comlist_mailmerge", PBGroupType.NonVisual, "", "c:\\users\\administrator\\desktop\\powerbuilder repositories\\7.02.000\\7.02.000000 2017-10-02 plj 2. full build\\prospcom.pbl", null, "dotnetxmlapi")]
-internal class c__n_comlist_mailmerge : WeldaVan.c__n_comdataobj_list {
+internal class c__n_comlist_mailmerge : c__n_comdataobj_list {
     [PBFunction("getinternaldescendentlist", new string[]{}, PBModifier.Protected, PBFunctionType.Function)]
     public virtual c__n_intlist_mailmerge getinternaldescendentlist(){
 	    // The cast holds because getbaseinternalobject here only ever creates a
@@ -19,7 +18,7 @@ internal class c__n_comlist_mailmerge : WeldaVan.c__n_comdataobj_list {
         return new PBString("n_intlist_mailmerge");
     }
     [PBFunction("getbaseinternalobject", new string[]{}, PBModifier.Public, PBFunctionType.Function)]
-    public override WeldaVan.c__n_internalobject getbaseinternalobject(){
+    public override c__n_internalobject getbaseinternalobject(){
 	    // Creates the internal list only when none exists yet or the held one is no longer valid,
 	    // so later calls reuse the same instance.
 	    if( !PBSystemFunctions.IsValid(io_baseinternalobject) ){
@@ -57,4 +56,4 @@ internal class c__n_comlist_mailmerge : WeldaVan.c__n_comdataobj_list {
         return (c__n_comlist_mailmerge)v.Value;
     }
 }
-}
+

@@ -1,4 +1,3 @@
-namespace WeldaVan.VersionSpecific {
 	using Sybase.PowerBuilder;
 	using WeldaVan;
 	using WeldaVan.DotNetXmlApi;
@@ -8,7 +7,7 @@ namespace WeldaVan.VersionSpecific {
 /// through to it.
 /// </summary>
 [PBGroup("n_comlist_probtypematrix", PBGroupType.NonVisual, "", "c:\\users\\administrator\\desktop\\powerbuilder repositories\\7.02.000\\7.02.000000 2017-10-02 plj 2. full build\\prospcom.pbl", null, "dotnetxmlapi")]
-internal class c__n_comlist_probtypematrix : WeldaVan.c__n_comdataobj_list {
+internal class c__n_comlist_probtypematrix : c__n_comdataobj_list {
     /// <summary>
     /// Passes the caller's level array to the internal list and returns its answer unchanged.
     /// </summary>
@@ -72,7 +71,7 @@ internal class c__n_comlist_probtypematrix : WeldaVan.c__n_comdataobj_list {
         return new PBString("n_intlist_probtypematrix");
     }
     [PBFunction("getbaseinternalobject", new string[]{}, PBModifier.Public, PBFunctionType.Function)]
-    public override WeldaVan.c__n_internalobject getbaseinternalobject(){
+    public override c__n_internalobject getbaseinternalobject(){
 	    // Creates the internal list only when none exists yet or the held one is no longer valid,
 	    // so later calls reuse the same instance.
 	    if( !PBSystemFunctions.IsValid(io_baseinternalobject) ){
@@ -110,4 +109,4 @@ internal class c__n_comlist_probtypematrix : WeldaVan.c__n_comdataobj_list {
         return (c__n_comlist_probtypematrix)v.Value;
     }
 }
-}
+

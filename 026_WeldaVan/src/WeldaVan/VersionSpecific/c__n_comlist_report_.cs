@@ -1,5 +1,3 @@
-namespace WeldaVan.VersionSpecific
-{
     using Sybase.PowerBuilder;
 
     [PBGroup("n_comlist_report", PBGroupType.n_standalone_attribute, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 plj 2. full build\prospcom.pbl", null, "dotnetxmlapi")]
@@ -192,4 +190,4 @@ namespace WeldaVan.VersionSpecific
             return (c__n_comlist_report) v.Value;
         }
     }
-}
+

@@ -1,8 +1,6 @@
 using System;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific
-{
 	[PBGroup("n_cst_dssrv", PBGroupType.Nonvisual, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 jdx 2. full build\combase.pbl", null, "dotnetxmlapi")]
 	internal partial class c__n_cst_dssrv : c__pfc_n_cst_dssrv
 	{
@@ -415,4 +413,4 @@ namespace WeldaVan.VersionSpecific
 			return (c__n_cst_dssrv)v.Value;
 		}
 	}
-}
+

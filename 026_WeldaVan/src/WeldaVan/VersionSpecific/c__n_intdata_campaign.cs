@@ -2,9 +2,8 @@ using System;
 using Sybase.PowerBuilder;
 using Sybase.PowerBuilder.DB;
 
-namespace WeldaVan.VersionSpecific {
 	[PBGroup(@"n_intdata_campaign", PBGroupType.FormTabUserType, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 plj 2. full build\intnlobj.pbl", null, @"dotnetxmlapi")]
-	internal partial class c__n_intdata_campaign : global::WeldaVan.VersionSpecific.c__n_internaldataobj_detail {
+	internal partial class c__n_intdata_campaign : c__n_internaldataobj_detail {
 		[PBFunction(@"load", new string[] {@"long"}, PBModifier.None, PBFunctionType.User)]
 		public virtual PBLong load(PBLong id) {
 			// The id is sent as a one-element string array, so the retrieve argument for the
@@ -87,4 +86,4 @@ namespace WeldaVan.VersionSpecific {
 			return (c__n_intdata_campaign) v.Value;
 		}
 	}
-}
+

@@ -2,9 +2,8 @@ using System;
 using Sybase.PowerBuilder;
 using Sybase.PowerBuilder.DB;
 
-namespace WeldaVan.VersionSpecific {
 	[PBGroup(@"n_intdata_campaignactivity", PBGroupType.FormTabUserType, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 plj 2. full build\intnlobj.pbl", null, @"dotnetxmlapi")]
-	internal partial class c__n_intdata_campaignactivity : global::WeldaVan.VersionSpecific.c__n_internaldataobj_detail {
+	internal partial class c__n_intdata_campaignactivity : c__n_internaldataobj_detail {
 		[PBFunction(@"load", new string[] {@"long"}, PBModifier.None, PBFunctionType.User)]
 		public virtual PBLong load(PBLong id) {
 			var data = this.ids_data;
@@ -83,4 +82,4 @@ namespace WeldaVan.VersionSpecific {
 			return (c__n_intdata_campaignactivity) v.Value;
 		}
 	}
-}
+

@@ -1,9 +1,8 @@
 using System;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific {
 	[PBGroup(@"n_intdata_campaignactivitycontact", PBGroupType.FormTabUserType, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 plj 2. full build\intnlobj.pbl", null, @"dotnetxmlapi")]
-	internal partial class c__n_intdata_campaignactivitycontact : global::WeldaVan.VersionSpecific.c__n_internaldataobj_detail {
+	internal partial class c__n_intdata_campaignactivitycontact : c__n_internaldataobj_detail {
 		[PBFunction(@"load", new string[] {@"long", @"long"}, PBModifier.None, PBFunctionType.User)]
 		public virtual PBLong load(PBLong campaignactivityid, PBLong contactid) {
 			var data = this.ids_data;
@@ -59,4 +58,4 @@ namespace WeldaVan.VersionSpecific {
 			return (c__n_intdata_campaignactivitycontact) v.Value;
 		}
 	}
-}
+

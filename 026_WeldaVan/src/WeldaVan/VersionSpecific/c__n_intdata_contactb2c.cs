@@ -8,14 +8,11 @@ using Sybase.PowerBuilder;
 using Sybase.PowerBuilder.Win;
 using Dw = Sybase.PowerBuilder.WinWebDataWindowCommon;
 using Dwc = Sybase.PowerBuilder.WinWebDataWindowCommon;
-using EA = Sybase.PowerBuilder.WinWebDataWindowCommon.PBExtObject;
 using P = Sybase.PowerBuilder.WinWebDataWindowCommon.PBDWObject;
 using Menu = System.Windows.Forms.Menu;
 using pbdwe160_tlb;
 using Sybase.PowerBuilder.DB;
 using pbdwe165_tlb;
-namespace WeldaVan.VersionSpecific
-{
     [PBGroup("n_intdata_contactb2c", PBGroupType.UserObject, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 plj 2. full build\intnlobj.pbl", null, "dotnetxmlapi")]
     internal partial class c__n_intdata_contactb2c : c__n_internaldataobj_detail
     {
@@ -33,7 +30,7 @@ namespace WeldaVan.VersionSpecific
         }, PBModifier.Public, PBFunctionType.Function)]
         public virtual PBLong load(PBLong contactid)
         {
-            // TRANSLATOR WeldaVan.VersionSpecific.c__n_intdata_contactb2c - Processing function load()
+            // TRANSLATOR c__n_intdata_contactb2c - Processing function load()
             PBArray notes_1;
             PBArray args_2;
             notes_1 = new PBUnboundedStringArray();
@@ -56,7 +53,7 @@ namespace WeldaVan.VersionSpecific
         }, PBModifier.Public, PBFunctionType.Function)]
         public virtual PBInt addnote(PBString note)
         {
-            // TRANSLATOR WeldaVan.VersionSpecific.c__n_intdata_contactb2c - Processing function addnote()
+            // TRANSLATOR c__n_intdata_contactb2c - Processing function addnote()
             if (note > new PBString(
                 ""))
             {
@@ -81,7 +78,7 @@ namespace WeldaVan.VersionSpecific
         }, PBModifier.Public, PBFunctionType.Function)]
         public virtual PBString getnotepad()
         {
-            // TRANSLATOR WeldaVan.VersionSpecific.c__n_intdata_contactb2c - Processing function getnotepad()
+            // TRANSLATOR c__n_intdata_contactb2c - Processing function getnotepad()
             return new PBString(
                 "ONLY IMPLEMENTED IN VERSIONLESS WRAPPER");
         }
@@ -90,7 +87,7 @@ namespace WeldaVan.VersionSpecific
         }, PBModifier.Public, PBFunctionType.Function)]
         public override PBInt save(PBBoolean autocommit)
         {
-            // TRANSLATOR WeldaVan.VersionSpecific.c__n_intdata_contactb2c - Processing function save()
+            // TRANSLATOR c__n_intdata_contactb2c - Processing function save()
             PBInt l_rc_2;
             PBLong l_contactno_3;
             PBDWItemStatusValue l_cs_3;
@@ -430,7 +427,7 @@ namespace WeldaVan.VersionSpecific
         }, PBModifier.Protected, PBFunctionType.Function)]
         public override PBInt setprimarykey(PBBoolean state)
         {
-            // TRANSLATOR WeldaVan.VersionSpecific.c__n_intdata_contactb2c - Processing function setprimarykey()
+            // TRANSLATOR c__n_intdata_contactb2c - Processing function setprimarykey()
             c__n_autoincrement l_auto_3;
             PBLong l_contno_3;
             PBLong l_comp_3;
@@ -540,7 +537,7 @@ namespace WeldaVan.VersionSpecific
         }, PBModifier.Public, PBFunctionType.Function)]
         public override PBInt @new()
         {
-            // TRANSLATOR WeldaVan.VersionSpecific.c__n_intdata_contactb2c - Processing function new()
+            // TRANSLATOR c__n_intdata_contactb2c - Processing function new()
             PBArray notes_2;
             notes_2 = new PBUnboundedStringArray();
             // Queued notes are discarded whenever a new record is started, so notes never carry
@@ -553,7 +550,7 @@ namespace WeldaVan.VersionSpecific
         }, PBModifier.Public, PBFunctionType.Function)]
         public override PBInt cleardata()
         {
-            // TRANSLATOR WeldaVan.VersionSpecific.c__n_intdata_contactb2c - Processing function cleardata()
+            // TRANSLATOR c__n_intdata_contactb2c - Processing function cleardata()
             PBArray notes_2;
             notes_2 = new PBUnboundedStringArray();
             // Clearing the data also drops the queued notes and resets their count.
@@ -564,20 +561,20 @@ namespace WeldaVan.VersionSpecific
         [PBEvent("create")]
         public override void create()
         {
-            // TRANSLATOR WeldaVan.VersionSpecific.c__n_intdata_contactb2c - Processing event create()
+            // TRANSLATOR c__n_intdata_contactb2c - Processing event create()
             base.create();
         }
         [PBEvent("destroy")]
         public override void destroy()
         {
-            // TRANSLATOR WeldaVan.VersionSpecific.c__n_intdata_contactb2c - Processing event destroy()
+            // TRANSLATOR c__n_intdata_contactb2c - Processing event destroy()
             base.destroy();
         }
         [PBEvent("constructor")]
         [PBEventToken(PBEventTokens.ac_constructor)]
         public override PBLong constructor()
         {
-            // TRANSLATOR WeldaVan.VersionSpecific.c__n_intdata_contactb2c - Processing event constructor()
+            // TRANSLATOR c__n_intdata_contactb2c - Processing event constructor()
             PBLong l_rtn_2;
             l_rtn_2 = PBLong.DefaultValue;
             l_rtn_2 = base.constructor();
@@ -636,4 +633,4 @@ namespace WeldaVan.VersionSpecific
             }
         }
     }
-}
+

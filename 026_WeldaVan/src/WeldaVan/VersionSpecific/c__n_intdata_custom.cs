@@ -1,8 +1,6 @@
 using System;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific
-{
     [PBGroup("n_intdata_custom", PBGroupType.User, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 dev 2. full build\intnlobj.pbl", null, "dotnetxmlapi")]
     class c__n_intdata_custom : c__n_internaldataobj_detail
     {
@@ -309,4 +307,4 @@ namespace WeldaVan.VersionSpecific
             return (c__n_intdata_custom)val;
         }
     }
-}
+

@@ -6,8 +6,6 @@ using Sybase.PowerBuilder.RichTextEdit;
 using Sybase.PowerBuilder.Win;
 using Sybase.PowerBuilder.WinWebDataWindowCommon;
 
-namespace WeldaVan.VersionSpecific
-{
 	[Sybase.PowerBuilder.PBGroupAttribute("n_intdata_division", Sybase.PowerBuilder.PBGroupType.ExpressionService, "", "PL\\intnlOBJ.PBL", null, "dotnetxmlapi")]
 	class c__n_intdata_division : c__n_internaldataobj_detail
 	{
@@ -250,4 +248,4 @@ namespace WeldaVan.VersionSpecific
 				return (c__n_intdata_division) v.Value;
 		}
 	}
-}
+

@@ -6,8 +6,6 @@ using Sybase.PowerBuilder.RichTextEdit;
 using Sybase.PowerBuilder.Win;
 using Sybase.PowerBuilder.WinWebDataWindowCommon;
 
-namespace WeldaVan.VersionSpecific
-{
 	[Sybase.PowerBuilder.PBGroupAttribute("n_intdata_division_xtra", Sybase.PowerBuilder.PBGroupType.ExpressionService, "", "PL\\intnlOBJ.PBL", null, "dotnetxmlapi")]
 	[PBFieldInfoCollectionAttribute(new object[] {"is_maintablename", "company_xtra", typeof (Sybase.PowerBuilder.PBString)})]
 	class c__n_intdata_division_xtra : c__n_internaldataobj_detail_xtra
@@ -118,4 +116,4 @@ namespace WeldaVan.VersionSpecific
 				return (c__n_intdata_division_xtra) v.Value;
 		}
 	}
-}
+

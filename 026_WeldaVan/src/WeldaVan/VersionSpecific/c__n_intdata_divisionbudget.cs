@@ -4,8 +4,6 @@ using Sybase.PowerBuilder.Inet;
 using Sybase.PowerBuilder.RichTextEdit;
 using Sybase.PowerBuilder.WinWebDataWindowCommon;
 
-namespace WeldaVan.VersionSpecific
-{
 	
 	[Sybase.PowerBuilder.PBGroupAttribute("n_intdata_divisionbudget", Sybase.PowerBuilder.PBGroupType.ExpressionService, "", "PL\\intnlOBJ.PBL", null, "dotnetxmlapi")]
 	class c__n_intdata_divisionbudget : c__n_internaldataobj_detail
@@ -61,4 +59,4 @@ namespace WeldaVan.VersionSpecific
 				return (c__n_intdata_divisionbudget) v.Value;
 		}
 	}
-}
+

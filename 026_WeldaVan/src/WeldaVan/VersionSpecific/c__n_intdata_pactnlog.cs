@@ -2,7 +2,6 @@ using System;
 using Sybase.PowerBuilder;
 using PowerBuilder = Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific {
 	[PBGroupAttribute("n_intdata_pactnlog", (PBGroupType)2, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 abc 2. full build\intnlobj.pbl", null, "dotnetxmlapi")]
 	internal class c__n_intdata_pactnlog : c__n_internaldataobj_detail {
 
@@ -123,4 +122,4 @@ namespace WeldaVan.VersionSpecific {
 		}
 	}
 
-}
+

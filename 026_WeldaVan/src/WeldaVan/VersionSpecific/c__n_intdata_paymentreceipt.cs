@@ -1,6 +1,5 @@
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific {
 	[PBGroupAttribute("n_intdata_paymentreceipt", (PBGroupType)2, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 abc 2. full build\intnlobj.pbl", null, "dotnetxmlapi")]
 	internal class c__n_intdata_paymentreceipt : c__n_internaldataobj_detail {
 
@@ -69,4 +68,4 @@ namespace WeldaVan.VersionSpecific {
 		}
 	}
 
-}
+

@@ -4,8 +4,6 @@ using System.Windows.Forms;
 using System.Runtime.CompilerServices;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific
-{
 	[PBGroup("n_intdata_pricelist", PBGroupType.NonVisual, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 dev 2. full build\intnlobj.pbl", null, "dotnetxmlapi")]
 	internal partial class c__n_intdata_pricelist : c__n_internaldataobj_detail
 	{
@@ -150,4 +148,4 @@ namespace WeldaVan.VersionSpecific
 		}
 		
 	}
-}
+

@@ -5,7 +5,6 @@ using Sybase.PowerBuilder.Win;
 using Sybase.PowerBuilder.WinWebDataWindowCommon;
 using Sybase.PowerBuilder.DB;
 
-namespace WeldaVan.VersionSpecific {
 	[PBFieldInfoCollectionAttribute(new Object[] {"is_maintablename", "quote_xtra", typeof(Sybase.PowerBuilder.PBString)}),
 	PBGroupAttribute("n_intdata_quoteline_xtra", PBGroupType.Non_Visual_Object, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 dev 2. full build\intnlobj.pbl", null,
 		"dotnetxmlapi")]
@@ -127,4 +126,4 @@ namespace WeldaVan.VersionSpecific {
 		#endregion
 
 	}
-}
+

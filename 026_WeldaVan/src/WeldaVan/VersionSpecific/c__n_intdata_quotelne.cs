@@ -2,7 +2,6 @@ using Sybase.PowerBuilder;
 using Sybase.PowerBuilder.DB;
 using Sybase.PowerBuilder.Win;
 
-namespace WeldaVan.VersionSpecific {
 	
 internal partial class c__n_intdata_quotelne : c__n_internaldataobj_detail {
 
@@ -272,4 +271,4 @@ internal partial class c__n_intdata_quotelne : c__n_internaldataobj_detail {
 	}
 	#endregion	// Functions
 }
-}
+

@@ -3,7 +3,6 @@ using Sybase.PowerBuilder.DB;
 using Sybase.PowerBuilder.Win;
 using System.Windows.Forms;
 
-namespace WeldaVan.VersionSpecific {
 [PBGroupAttribute("n_internal_accsysdisctype", PBGroupType.UserObject, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 plj 2. full build\intnlobj.pbl", null, "dotnetxmlapi")]
 partial class c__n_internal_accsysdisctype : c__n_internalobject
 {
@@ -20,6 +19,7 @@ partial class c__n_internal_accsysdisctype : c__n_internalobject
 
 			PBString ls_dataSource=PBString.DefaultValue;
 			PBLong ll_cnt=PBLong.DefaultValue;
+			PBLong procstatus;
 
 
 
@@ -98,4 +98,3 @@ partial class c__n_internal_accsysdisctype : c__n_internalobject
 			}
 		}
 }
-} // close namespace

@@ -8,8 +8,6 @@ using Sybase.PowerBuilder.WinWebDataWindow;
 //$<autowire:Sybase.PowerBuilder.Win.Enumerations>
 using Sybase.PowerBuilder.Win;
 
-namespace WeldaVan.VersionSpecific
-{
 	[Sybase.PowerBuilder.PBGroupAttribute("n_internal_addinregister", Sybase.PowerBuilder.PBGroupType.PowerObject, @"", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 plj 2. full build\intnlobj.pbl", null, "dotnetxmlapi")]
 	internal class c__n_internal_addinregister : c__n_internalobject
 	{
@@ -180,4 +178,4 @@ namespace WeldaVan.VersionSpecific
 		//$</prototype:n_internal_addinregister:manual>
 		#endregion "Conversion operators"
 	}
-}
+

@@ -1,4 +1,3 @@
-namespace WeldaVan.VersionSpecific;
 
 using System;
 using Sybase.PowerBuilder;
@@ -170,7 +169,7 @@ internal partial class c__n_internal_application : PBNonVisualObject {
 		writelogentry(new PBString("Set Password: ") + PBSystemFunctions.String(ib_locklogin), log_section);
 		// A registry value can turn the lock check off. A missing or blank value reads as "0",
 		// which keeps the lock enforced.
-		Sybase.PowerBuilder.Win.PBSystemFunctions.RegistryGet(new PBString("HKEY_LOCAL_MACHINE\\SOFTWARE\\WeldaVan\\CRMDevelopment"), new PBString("DisableLockLogin"), new Sybase.PowerBuilder.PBRegistryValueTypeValue(Sybase.PowerBuilder.PBRegistryValueType.RegString), ref lockout);
+		Sybase.PowerBuilder.PBSystemFunctions.RegistryGet(new PBString("HKEY_LOCAL_MACHINE\\SOFTWARE\\WeldaVan\\CRMDevelopment"), new PBString("DisableLockLogin"), new Sybase.PowerBuilder.PBRegistryValueTypeValue(Sybase.PowerBuilder.PBRegistryValueType.RegString), ref lockout);
 		if(PBSystemFunctions.IsNull(lockout) | PBSystemFunctions.Trim(lockout) == new PBString("")) {
 			lockout = new PBString("0");
 		}
@@ -537,7 +536,7 @@ internal partial class c__n_internal_application : PBNonVisualObject {
 		AppINIPath = getinstallation().getinstallationstringbyname("AppIni");
 
 		// The caller's default is returned when the section or key is missing from the INI file.
-		data = Sybase.PowerBuilder.Win.PBSystemFunctions.ProfileString(AppINIPath, section, name, @default);
+		data = Sybase.PowerBuilder.PBSystemFunctions.ProfileString(AppINIPath, section, name, @default);
 
 		return data;
 	}
@@ -652,7 +651,7 @@ internal partial class c__n_internal_application : PBNonVisualObject {
 		// The INI path is looked up on every call, so a change to the installation setting takes
 		// effect at once.
 		AppINIPath = getinstallation().getinstallationstringbyname("appini");
-		Sybase.PowerBuilder.Win.PBSystemFunctions.SetProfileString(AppINIPath, section, name, value);
+		Sybase.PowerBuilder.PBSystemFunctions.SetProfileString(AppINIPath, section, name, value);
 
 		return new PBInt(1);
 	}
@@ -1630,7 +1629,7 @@ internal partial class c__n_internal_application : PBNonVisualObject {
 		LibList = LibList + PBDpathWithFile + "compfc.pbd";
 
 		// If the runtime already has this exact list, it is not set again.
-		if(Sybase.PowerBuilder.Win.PBSystemFunctions.GetLibraryList() == LibList) {
+		if(Sybase.PowerBuilder.PBSystemFunctions.GetLibraryList() == LibList) {
 			ret = new PBInt(1);
 		} else {
 			ret = new PBInt(-1);
@@ -1638,7 +1637,7 @@ internal partial class c__n_internal_application : PBNonVisualObject {
 			// SetLibraryList is tried up to 100 times, 10 ms apart, about one second in all. The
 			// loop stops at the first result of 1.
 			for(I = new PBInt(1); I <= new PBInt(100); I += (PBInt)(short)1) {
-				ret = Sybase.PowerBuilder.Win.PBSystemFunctions.SetLibraryList(LibList);
+				ret = Sybase.PowerBuilder.PBSystemFunctions.SetLibraryList(LibList);
 				if(ret == new PBInt(1)) {
 					break;
 				}

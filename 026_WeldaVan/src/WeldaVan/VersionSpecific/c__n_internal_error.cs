@@ -1,10 +1,8 @@
 using System;
 using Sybase.PowerBuilder;
 using Sybase.PowerBuilder.DB;
-using WinFunctions = Sybase.PowerBuilder.Win.PBSystemFunctions;
+using WinFunctions = Sybase.PowerBuilder.PBSystemFunctions;
 
-namespace WeldaVan.VersionSpecific
-{
 	[PBGroup("n_internal_error", PBGroupType.NVO, "", "c:\\users\\administrator\\desktop\\powerbuilder repositories\\7.02.000\\7.02.000000 2017-10-02 plj 2. full build\\intnlobj.pbl", null, "dotnetxmlapi")]
 	internal partial class c__n_internal_error : c__n_internalobject
 	{
@@ -430,4 +428,4 @@ namespace WeldaVan.VersionSpecific
 		[PBConstant]
 		public static PBLong _u0023_error_mode_throw = 4;
 	}
-}
+

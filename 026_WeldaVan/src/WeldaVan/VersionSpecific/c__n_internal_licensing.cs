@@ -4,8 +4,7 @@ using System.Data;
 using Sybase.PowerBuilder;
 using Sybase.PowerBuilder.DB;
 using Sybase.PowerBuilder.Win;
-namespace WeldaVan.VersionSpecific {
-  internal partial class c__n_internal_licensing : WeldaVan.VersionSpecific.c__n_internalobject {
+  internal partial class c__n_internal_licensing : c__n_internalobject {
     [PBFunction(@"of_gethashedmoboserialno", new string[] {}, PBModifier.Protected, PBFunctionType.Function)]
     public virtual PBString of_gethashedmoboserialno() {
       // The fixed text before and after the serial number is part of the hashed input, so changing
@@ -221,4 +220,4 @@ namespace WeldaVan.VersionSpecific {
       return new PBLong(0);
     }
   }
-}
+

@@ -1,9 +1,8 @@
 using System.Runtime.InteropServices;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific {
 	[PBGroup(@"n_internaldataobj_detail_xtra", PBGroupType.FormTabUserType, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 plj 2. full build\intnlobj.pbl", null, @"dotnetxmlapi")]
-	internal partial class c__n_internaldataobj_detail_xtra : global::WeldaVan.VersionSpecific.c__n_internaldataobj_detail {
+	internal partial class c__n_internaldataobj_detail_xtra : c__n_internaldataobj_detail {
 		[PBFunction(@"setconnection", new string[] {@"n_tr"}, PBModifier.None, PBFunctionType.User)]
 		public override PBInt setconnection(c__n_tr ao_transobject) {
 			PBString ls_errors = PBString.DefaultValue;
@@ -38,7 +37,7 @@ namespace WeldaVan.VersionSpecific {
 		[PBFunction(@"load", new string[] {@"long"}, PBModifier.None, PBFunctionType.User)]
 		public virtual PBLong load(PBLong id) {
 			// Returns -1 here; types built on this one provide their own load.
-			return (PBLong)-1;
+			return (PBLong)(-1);
 		}
 		
 		/// <summary>
@@ -107,7 +106,7 @@ namespace WeldaVan.VersionSpecific {
 		
 		[PBFunction(@"overrideinsert", new string[] {}, PBModifier.None, PBFunctionType.User)]
 		public virtual PBLong overrideinsert() {
-			return (PBLong)-1;
+			return (PBLong)(-1);
 		}
 		
 		[PBEvent(@"create")]
@@ -130,4 +129,4 @@ namespace WeldaVan.VersionSpecific {
 			return (c__n_internaldataobj_detail_xtra) v.Value;
 		}
 	}
-}
+

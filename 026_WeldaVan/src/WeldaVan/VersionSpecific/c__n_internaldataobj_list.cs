@@ -4,7 +4,6 @@ using Sybase.PowerBuilder.DB;
 using Sybase.PowerBuilder.Win;
 using System.Windows.Forms;
 
-namespace WeldaVan.VersionSpecific {
 [PBGroupAttribute("n_internaldataobj_list", PBGroupType.UserObject, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 plj 2. full build\intnlobj.pbl", null, "dotnetxmlapi")]
 partial class c__n_internaldataobj_list : c__n_internaldataobj
 {
@@ -34,6 +33,7 @@ partial class c__n_internaldataobj_list : c__n_internaldataobj
 		{
 			PBString ls_defaultexclusion=PBString.DefaultValue;
 			PBInt li_rowcount=PBInt.DefaultValue;
+			PBLong procstatus;
 
 
 			// Without a main table name there is nothing to check for the status flag, so an error
@@ -333,4 +333,3 @@ partial class c__n_internaldataobj_list : c__n_internaldataobj
 		}
 
 }
-} // close namespace

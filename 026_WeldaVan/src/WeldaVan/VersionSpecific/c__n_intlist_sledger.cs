@@ -1,6 +1,5 @@
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific {
 [PBGroup("n_intlist_sledger", PBGroupType.PBOBJECT, "", "c:\\users\\administrator\\desktop\\powerbuilder repositories\\7.02.000\\7.02.000000 2017-10-02 usr 2. full build\\intnlobj.pbl", null, "dotnetxmlapi")]
 internal partial class c__n_intlist_sledger:c__n_internaldataobj_list {
 
@@ -61,4 +60,4 @@ internal partial class c__n_intlist_sledger:c__n_internaldataobj_list {
 		}
 	}
 }
-}
+

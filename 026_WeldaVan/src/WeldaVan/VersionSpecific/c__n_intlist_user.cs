@@ -1,7 +1,6 @@
 using System;
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific {
 
 [PBGroup("n_intlist_user", PBGroupType.PBOBJECT, "", "c:\\users\\administrator\\desktop\\powerbuilder repositories\\7.02.000\\7.02.000000 2017-10-02 usr 2. full build\\intnlobj.pbl", null, "dotnetxmlapi")]
 [PBFieldInfoCollection("is_maintablename", "company", typeof(PBString))]
@@ -81,4 +80,4 @@ internal partial class c__n_intlist_user:c__n_internaldataobj_list {
 		}
 	}
 }
-}
+

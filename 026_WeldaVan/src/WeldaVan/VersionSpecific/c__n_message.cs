@@ -1,6 +1,5 @@
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific {
 [PBGroup("n_message", PBGroupType.PBOBJECT, "", "c:\\users\\administrator\\desktop\\powerbuilder repositories\\7.02.000\\7.02.000000 2017-10-02 usr 2. full build\\intnlobj.pbl", null, "dotnetxmlapi")]
 internal partial class c__n_message:c__n_abs_message {
 
@@ -33,4 +32,4 @@ internal partial class c__n_message:c__n_abs_message {
 		}
 	}
 }
-}
+

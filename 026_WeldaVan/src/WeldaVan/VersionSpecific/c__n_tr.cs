@@ -5,9 +5,8 @@ using Sybase.PowerBuilder.DB;
 using Sybase.PowerBuilder.Win;
 using PowerBuilderArray = System.Collections.ArrayList;
 
-namespace WeldaVan.VersionSpecific {
 [Sybase.PowerBuilder.PBGroupAttribute ( "n_tr", Sybase.PowerBuilder.PBGroupType.Datastore, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 dev 2. full build\combase.pbl", null, "dotnetxmlapi" )]
-internal class c__n_tr : WeldaVan.VersionSpecific.c__pfc_n_tr {
+internal class c__n_tr : c__pfc_n_tr {
     [Sybase.PowerBuilder.PBVariableAttribute ( Sybase.PowerBuilder.VariableTypeKind.kInstanceVar, "it_lastquerytime", null, "n_tr", null, null, Sybase.PowerBuilder.PBModifier.Protected, "" )]
     protected Sybase.PowerBuilder.PBTime it_lastquerytime = Sybase.PowerBuilder.PBTime.DefaultValue; //Variables
 
@@ -341,17 +340,16 @@ internal class c__n_tr : WeldaVan.VersionSpecific.c__pfc_n_tr {
         _init();
     }
 
-    public static explicit operator WeldaVan.VersionSpecific.c__n_tr(Sybase.PowerBuilder.PBAny v) {
+    public static explicit operator c__n_tr(Sybase.PowerBuilder.PBAny v) {
         if (v.Value is Sybase.PowerBuilder.PBUnboundedAnyArray) {
             Sybase.PowerBuilder.PBUnboundedAnyArray la_array = (Sybase.PowerBuilder.PBUnboundedAnyArray)v.Value;
-            c__n_tr ltr_new = new WeldaVan.VersionSpecific.c__n_tr();
+            c__n_tr ltr_new = new c__n_tr();
             // An unbounded any array is rebuilt into a new instance; if that rebuild does not
             // report success the cast returns null instead of a half-filled object.
             return (((Sybase.PowerBuilder.PBNonVisualObject)ltr_new).FromUnboundedAnyArray((Sybase.PowerBuilder.PBUnboundedAnyArray)la_array) > 0 ? ltr_new : null);
         }
         // Any other value is cast directly and throws if it is not this type.
-        return ((WeldaVan.VersionSpecific.c__n_tr)v.Value);
+        return ((c__n_tr)v.Value);
     }
 } // End of class
 
-} // End of namespace

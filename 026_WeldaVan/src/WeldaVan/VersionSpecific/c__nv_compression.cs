@@ -4,10 +4,8 @@ using System.Runtime.InteropServices;
 using System.Windows.Forms;
 using Sybase.PowerBuilder;
 using Sybase.PowerBuilder.WinWebDataWindowCommon;
-using PBWinFunctions = Sybase.PowerBuilder.Win.PBSystemFunctions;
+using PBWinFunctions = Sybase.PowerBuilder.PBSystemFunctions;
 
-namespace WeldaVan.VersionSpecific
-{
 	[PBGroup("nv_compression", PBGroupType.UserObject, "", "c:\\users\\administrator\\desktop\\powerbuilder repositories\\7.02.000\\7.02.000000 2017-10-02 dev 2. full build\\combase.pbl", null, "dotnetxmlapi")]
 	internal class c__nv_compression : PBNonVisualObject
 	{
@@ -26,9 +24,9 @@ namespace WeldaVan.VersionSpecific
 				// the updated length and buffers are copied back afterwards. zlib reports success
 				// as 0.
 				byte[] dest2 = dest;
-				uint destlen2 = destlen;
+				uint destlen2 = (uint)destlen;
 				byte[] src2 = src;
-				uint srclen2 = srclen;
+				uint srclen2 = (uint)srclen;
 				short popRetValue = __PBExternal_compress(dest2, ref destlen2, src2, srclen2);
 				dest = dest2;
 				destlen = destlen2;
@@ -53,9 +51,9 @@ namespace WeldaVan.VersionSpecific
 			try
 			{
 				byte[] dest2 = dest;
-				uint destlen2 = destlen;
+				uint destlen2 = (uint)destlen;
 				byte[] src2 = src;
-				uint srclen2 = srclen;
+				uint srclen2 = (uint)srclen;
 				short popRetValue = __PBExternal_uncompress(dest2, ref destlen2, src2, srclen2);
 				dest = dest2;
 				destlen = destlen2;
@@ -346,4 +344,4 @@ namespace WeldaVan.VersionSpecific
 		}
 
 	}
-}
+

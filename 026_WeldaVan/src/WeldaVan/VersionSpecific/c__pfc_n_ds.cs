@@ -1,8 +1,6 @@
 using Sybase.PowerBuilder;
 using Sybase.PowerBuilder.Win;
 
-namespace WeldaVan.VersionSpecific
-{
     [PBGroup("pfc_n_ds", PBGroupType.PBObject, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 plj 2. full build\compfc.pbl", null, @"dotnetxmlapi")]
     internal partial class c__pfc_n_ds : Sybase.PowerBuilder.WinWebDataWindowCommon.PBDataStore
     {
@@ -247,4 +245,4 @@ namespace WeldaVan.VersionSpecific
         }
         #endregion    
     }
-}
+

@@ -24,7 +24,7 @@ namespace WeldaVan.VersionSpecific
 		/// <summary>
 		/// This constructor wraps an existing runtime object instead of creating one.
 		/// </summary>
-		internal n_com_accsysdisctype(WeldaVan.VersionSpecific.c__n_com_accsysdisctype nvo) 
+		internal n_com_accsysdisctype(c__n_com_accsysdisctype nvo) 
 		{
 			__nvo__ = nvo;
 		}

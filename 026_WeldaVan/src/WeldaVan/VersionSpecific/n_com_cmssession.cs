@@ -24,7 +24,7 @@ namespace WeldaVan.VersionSpecific
 		/// <summary>
 		/// This constructor adopts a runtime object that already exists.
 		/// </summary>
-		internal n_com_cmssession(WeldaVan.VersionSpecific.c__n_com_cmssession nvo) 
+		internal n_com_cmssession(c__n_com_cmssession nvo) 
 		{
 			__nvo__ = nvo;
 		}
@@ -49,7 +49,7 @@ namespace WeldaVan.VersionSpecific
 			// precision is lost to a floating-point type.
 			Sybase.PowerBuilder.PBDecimal local_requiredauthority = new Sybase.PowerBuilder.PBDecimal(requiredauthority);
 			Sybase.PowerBuilder.PBBoolean local_requirecrmuser = new Sybase.PowerBuilder.PBBoolean(requirecrmuser);
-			__pbreturnval = (short)((WeldaVan.VersionSpecific.c__n_com_cmssession)__nvo__).authenticatesession(local_sessionid, local_requiredauthority, local_requirecrmuser);
+			__pbreturnval = (short)((c__n_com_cmssession)__nvo__).authenticatesession(local_sessionid, local_requiredauthority, local_requirecrmuser);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (short)(__pbreturnval);
 		}
@@ -77,7 +77,7 @@ namespace WeldaVan.VersionSpecific
 			Sybase.PowerBuilder.PBString local_baskettype = new Sybase.PowerBuilder.PBString(baskettype);
 			Sybase.PowerBuilder.PBBoolean local_useshared = new Sybase.PowerBuilder.PBBoolean(useshared);
 			Sybase.PowerBuilder.PBString local_sessionid = new Sybase.PowerBuilder.PBString(sessionid);
-			__pbreturnval = (string)((WeldaVan.VersionSpecific.c__n_com_cmssession)__nvo__).getopenbasket(local_contno, local_opco, local_baskettype, local_useshared, local_sessionid);
+			__pbreturnval = (string)((c__n_com_cmssession)__nvo__).getopenbasket(local_contno, local_opco, local_baskettype, local_useshared, local_sessionid);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (string)(__pbreturnval);
 		}
@@ -97,7 +97,7 @@ namespace WeldaVan.VersionSpecific
 			c__dotnetxmlapi.InitSession(__nvo__.Session);
 			string __pbreturnval;
 			Sybase.PowerBuilder.PBString local_column = new Sybase.PowerBuilder.PBString(column);
-			__pbreturnval = (string)((WeldaVan.VersionSpecific.c__n_com_cmssession)__nvo__).getsessiondata(local_column);
+			__pbreturnval = (string)((c__n_com_cmssession)__nvo__).getsessiondata(local_column);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (string)(__pbreturnval);
 		}
@@ -117,7 +117,7 @@ namespace WeldaVan.VersionSpecific
 			c__dotnetxmlapi.InitSession(__nvo__.Session);
 			string __pbreturnval;
 			Sybase.PowerBuilder.PBString local_opco = new Sybase.PowerBuilder.PBString(opco);
-			__pbreturnval = (string)((WeldaVan.VersionSpecific.c__n_com_cmssession)__nvo__).getunidentifiedbasketcontact(local_opco);
+			__pbreturnval = (string)((c__n_com_cmssession)__nvo__).getunidentifiedbasketcontact(local_opco);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (string)(__pbreturnval);
 		}
@@ -147,7 +147,7 @@ namespace WeldaVan.VersionSpecific
 			Sybase.PowerBuilder.PBLong local_timeout = new Sybase.PowerBuilder.PBLong(timeout);
 			Sybase.PowerBuilder.PBString local_opco = new Sybase.PowerBuilder.PBString(opco);
 			Sybase.PowerBuilder.PBString local_sessionid = new Sybase.PowerBuilder.PBString(sessionid);
-			__pbreturnval = (short)((WeldaVan.VersionSpecific.c__n_com_cmssession)__nvo__).login(local_emailaddress, local_password, local_timeout, local_opco, local_sessionid);
+			__pbreturnval = (short)((c__n_com_cmssession)__nvo__).login(local_emailaddress, local_password, local_timeout, local_opco, local_sessionid);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (short)(__pbreturnval);
 		}
@@ -167,7 +167,7 @@ namespace WeldaVan.VersionSpecific
 			c__dotnetxmlapi.InitSession(__nvo__.Session);
 			short __pbreturnval;
 			Sybase.PowerBuilder.PBString local_sessionid = new Sybase.PowerBuilder.PBString(sessionid);
-			__pbreturnval = (short)((WeldaVan.VersionSpecific.c__n_com_cmssession)__nvo__).logout(local_sessionid);
+			__pbreturnval = (short)((c__n_com_cmssession)__nvo__).logout(local_sessionid);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (short)(__pbreturnval);
 		}
@@ -188,7 +188,7 @@ namespace WeldaVan.VersionSpecific
 			c__dotnetxmlapi.InitSession(__nvo__.Session);
 			string __pbreturnval;
 			Sybase.PowerBuilder.PBString local_sessionid = new Sybase.PowerBuilder.PBString(sessionid);
-			__pbreturnval = (string)((WeldaVan.VersionSpecific.c__n_com_cmssession)__nvo__).getsessionxml(local_sessionid);
+			__pbreturnval = (string)((c__n_com_cmssession)__nvo__).getsessionxml(local_sessionid);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (string)(__pbreturnval);
 		}
@@ -212,7 +212,7 @@ namespace WeldaVan.VersionSpecific
 			short __pbreturnval;
 			Sybase.PowerBuilder.PBString local_sessionid = new Sybase.PowerBuilder.PBString(sessionid);
 			Sybase.PowerBuilder.PBString local_sessionxml = new Sybase.PowerBuilder.PBString(sessionxml);
-			__pbreturnval = (short)((WeldaVan.VersionSpecific.c__n_com_cmssession)__nvo__).setsessionxml(local_sessionid, local_sessionxml);
+			__pbreturnval = (short)((c__n_com_cmssession)__nvo__).setsessionxml(local_sessionid, local_sessionxml);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (short)(__pbreturnval);
 		}
@@ -241,7 +241,7 @@ namespace WeldaVan.VersionSpecific
 			Sybase.PowerBuilder.PBString local_opco = new Sybase.PowerBuilder.PBString(opco);
 			Sybase.PowerBuilder.PBString local_sessionid = new Sybase.PowerBuilder.PBString(sessionid);
 			Sybase.PowerBuilder.PBString local_token = new Sybase.PowerBuilder.PBString(token);
-			__pbreturnval = (short)((WeldaVan.VersionSpecific.c__n_com_cmssession)__nvo__).login(local_emailaddress, local_password, local_timeout, local_opco, local_sessionid, local_token);
+			__pbreturnval = (short)((c__n_com_cmssession)__nvo__).login(local_emailaddress, local_password, local_timeout, local_opco, local_sessionid, local_token);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (short)(__pbreturnval);
 		}
@@ -263,7 +263,7 @@ namespace WeldaVan.VersionSpecific
 			short __pbreturnval;
 			Sybase.PowerBuilder.PBLong local_contno = new Sybase.PowerBuilder.PBLong(contno);
 			Sybase.PowerBuilder.PBString local_password = new Sybase.PowerBuilder.PBString(password);
-			__pbreturnval = (short)((WeldaVan.VersionSpecific.c__n_com_cmssession)__nvo__).alterpassword(local_contno, local_password);
+			__pbreturnval = (short)((c__n_com_cmssession)__nvo__).alterpassword(local_contno, local_password);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (short)(__pbreturnval);
 		}
@@ -285,7 +285,7 @@ namespace WeldaVan.VersionSpecific
 			short __pbreturnval;
 			Sybase.PowerBuilder.PBString local_sessionid = new Sybase.PowerBuilder.PBString(sessionid);
 			Sybase.PowerBuilder.PBLong local_targetcontact = new Sybase.PowerBuilder.PBLong(targetcontact);
-			__pbreturnval = (short)((WeldaVan.VersionSpecific.c__n_com_cmssession)__nvo__).setimpersonate(local_sessionid, local_targetcontact);
+			__pbreturnval = (short)((c__n_com_cmssession)__nvo__).setimpersonate(local_sessionid, local_targetcontact);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (short)(__pbreturnval);
 		}
@@ -307,7 +307,7 @@ namespace WeldaVan.VersionSpecific
 			short __pbreturnval;
 			Sybase.PowerBuilder.PBLong local_contno = new Sybase.PowerBuilder.PBLong(contno);
 			Sybase.PowerBuilder.PBString local_password = new Sybase.PowerBuilder.PBString(password);
-			__pbreturnval = (short)((WeldaVan.VersionSpecific.c__n_com_cmssession)__nvo__).verifypassword(local_contno, local_password);
+			__pbreturnval = (short)((c__n_com_cmssession)__nvo__).verifypassword(local_contno, local_password);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (short)(__pbreturnval);
 		}

@@ -24,7 +24,7 @@ namespace WeldaVan.VersionSpecific
 		/// <summary>
 		/// This constructor wraps an existing runtime object without creating one.
 		/// </summary>
-		internal n_com_currencyvalue(WeldaVan.VersionSpecific.c__n_com_currencyvalue nvo) 
+		internal n_com_currencyvalue(c__n_com_currencyvalue nvo) 
 		{
 			__nvo__ = nvo;
 		}

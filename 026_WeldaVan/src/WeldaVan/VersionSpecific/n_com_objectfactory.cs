@@ -8,7 +8,7 @@ namespace WeldaVan.VersionSpecific
     
     #pragma warning disable 108
 
-    public class n_com_objectfactory : n_comobj
+    public partial class n_com_objectfactory : n_comobj
     {
         
         #region Declarations 

@@ -6,7 +6,7 @@ namespace WeldaVan.VersionSpecific{
 	/// retrievequicksearch.
 	/// </summary>
 	[System.Diagnostics.DebuggerStepThrough]
-	public class n_comdataobj_list:WeldaVan.VersionSpecific.n_comdataobj
+	public partial class n_comdataobj_list:WeldaVan.VersionSpecific.n_comdataobj
 	{
 		public n_comdataobj_list()
 		{

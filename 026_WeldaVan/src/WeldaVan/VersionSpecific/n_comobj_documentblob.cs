@@ -27,7 +27,7 @@ namespace WeldaVan.VersionSpecific
 		/// This constructor wraps a runtime object that already exists and creates nothing, so its
 		/// session is whatever that object already belongs to.
 		/// </summary>
-		internal n_comobj_documentblob(WeldaVan.VersionSpecific.c__n_comobj_documentblob nvo) 
+		internal n_comobj_documentblob(c__n_comobj_documentblob nvo) 
 		{
 			__nvo__ = nvo;
 		}
@@ -51,7 +51,7 @@ namespace WeldaVan.VersionSpecific
 			Sybase.PowerBuilder.PBLong local_documentid = new Sybase.PowerBuilder.PBLong(documentid);
 			// The runtime result is narrowed to short, so any value outside the short range would
 			// wrap around silently.
-			__pbreturnval = (short)((WeldaVan.VersionSpecific.c__n_comobj_documentblob)__nvo__).load(local_documentid);
+			__pbreturnval = (short)((c__n_comobj_documentblob)__nvo__).load(local_documentid);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (short)(__pbreturnval);
 		}
@@ -70,7 +70,7 @@ namespace WeldaVan.VersionSpecific
 			int __pbreturnval;
 			Sybase.PowerBuilder.PBString local_sourcefilename = new Sybase.PowerBuilder.PBString(sourcefilename);
 			// The size comes back as a runtime long and is cast to a C# int.
-			__pbreturnval = (int)((WeldaVan.VersionSpecific.c__n_comobj_documentblob)__nvo__).getcompressedfilesize(local_sourcefilename);
+			__pbreturnval = (int)((c__n_comobj_documentblob)__nvo__).getcompressedfilesize(local_sourcefilename);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (int)(__pbreturnval);
 		}
@@ -88,7 +88,7 @@ namespace WeldaVan.VersionSpecific
 			c__dotnetxmlapi.InitSession(__nvo__.Session);
 			int __pbreturnval;
 			Sybase.PowerBuilder.PBString local_sourcefilename = new Sybase.PowerBuilder.PBString(sourcefilename);
-			__pbreturnval = (int)((WeldaVan.VersionSpecific.c__n_comobj_documentblob)__nvo__).getcompressedfilesizekb(local_sourcefilename);
+			__pbreturnval = (int)((c__n_comobj_documentblob)__nvo__).getcompressedfilesizekb(local_sourcefilename);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (int)(__pbreturnval);
 		}
@@ -108,7 +108,7 @@ namespace WeldaVan.VersionSpecific
 			// call.
 			c__dotnetxmlapi.InitSession(__nvo__.Session);
 			string __pbreturnval;
-			__pbreturnval = (string)((WeldaVan.VersionSpecific.c__n_comobj_documentblob)__nvo__).getdoctempdir();
+			__pbreturnval = (string)((c__n_comobj_documentblob)__nvo__).getdoctempdir();
 			c__dotnetxmlapi.RestoreOldSession();
 			return (string)(__pbreturnval);
 		}
@@ -128,7 +128,7 @@ namespace WeldaVan.VersionSpecific
 			Sybase.PowerBuilder.PBString local_filename = new Sybase.PowerBuilder.PBString(filename);
 			// The method returns the runtime's status code unchanged, and this wrapper does not
 			// interpret it.
-			__pbreturnval = (short)((WeldaVan.VersionSpecific.c__n_comobj_documentblob)__nvo__).opendocumentfile(local_filename);
+			__pbreturnval = (short)((c__n_comobj_documentblob)__nvo__).opendocumentfile(local_filename);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (short)(__pbreturnval);
 		}
@@ -156,7 +156,7 @@ namespace WeldaVan.VersionSpecific
 			Sybase.PowerBuilder.PBBoolean local_setfileextfield = new Sybase.PowerBuilder.PBBoolean(setfileextfield);
 			// Each of the three flags is passed through independently as a runtime boolean, in the
 			// same order as the parameters.
-			__pbreturnval = (short)((WeldaVan.VersionSpecific.c__n_comobj_documentblob)__nvo__).importfromfile(local_sourcefile, local_setfilenamefield, local_setfilepathfield, local_setfileextfield);
+			__pbreturnval = (short)((c__n_comobj_documentblob)__nvo__).importfromfile(local_sourcefile, local_setfilenamefield, local_setfilepathfield, local_setfileextfield);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (short)(__pbreturnval);
 		}
@@ -176,7 +176,7 @@ namespace WeldaVan.VersionSpecific
 			Sybase.PowerBuilder.PBString local_targetfile = new Sybase.PowerBuilder.PBString(targetfile);
 			// The target path is passed through as given, and this wrapper checks nothing about
 			// it.
-			__pbreturnval = (short)((WeldaVan.VersionSpecific.c__n_comobj_documentblob)__nvo__).exporttofile(local_targetfile);
+			__pbreturnval = (short)((c__n_comobj_documentblob)__nvo__).exporttofile(local_targetfile);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (short)(__pbreturnval);
 		}
@@ -195,7 +195,7 @@ namespace WeldaVan.VersionSpecific
 			string __pbreturnval;
 			// The temporary file name is whatever string the runtime returns, cast to a .NET
 			// string.
-			__pbreturnval = (string)((WeldaVan.VersionSpecific.c__n_comobj_documentblob)__nvo__).exporttotempfile();
+			__pbreturnval = (string)((c__n_comobj_documentblob)__nvo__).exporttotempfile();
 			c__dotnetxmlapi.RestoreOldSession();
 			return (string)(__pbreturnval);
 		}
@@ -215,7 +215,7 @@ namespace WeldaVan.VersionSpecific
 			Sybase.PowerBuilder.PBBoolean local_openreadonly = new Sybase.PowerBuilder.PBBoolean(openreadonly);
 			// The openreadonly flag is wrapped and passed through, and the wrapper adds no
 			// behaviour of its own.
-			__pbreturnval = (short)((WeldaVan.VersionSpecific.c__n_comobj_documentblob)__nvo__).viewdocument(local_openreadonly);
+			__pbreturnval = (short)((c__n_comobj_documentblob)__nvo__).viewdocument(local_openreadonly);
 			c__dotnetxmlapi.RestoreOldSession();
 			return (short)(__pbreturnval);
 		}

@@ -25,7 +25,7 @@ namespace WeldaVan.VersionSpecific
 		/// <summary>
 		/// This constructor wraps an existing runtime object and does not create a new one.
 		/// </summary>
-		internal n_comobj_profile(WeldaVan.VersionSpecific.c__n_comobj_profile nvo) 
+		internal n_comobj_profile(c__n_comobj_profile nvo) 
 		{
 			__nvo__ = nvo;
 		}
@@ -42,7 +42,7 @@ namespace WeldaVan.VersionSpecific
 			// The runtime object's session is made active before the call and restored after it.
 			c__dotnetxmlapi.InitSession(__nvo__.Session);
 			string __pbreturnval;
-			__pbreturnval = (string)((WeldaVan.VersionSpecific.c__n_comobj_profile)__nvo__).getprofilename();
+			__pbreturnval = (string)((c__n_comobj_profile)__nvo__).getprofilename();
 			c__dotnetxmlapi.RestoreOldSession();
 			return (string)(__pbreturnval);
 		}

@@ -1,6 +1,5 @@
 using Sybase.PowerBuilder;
 
-namespace WeldaVan.VersionSpecific {
 [PBGroup("n_internaladmindata_reportdefs", PBGroupType.UserObject, "", @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 abc 2. full build\adminobj.pbl", null, "dotnetxmlapi")]
 internal partial class c__n_internaladmindata_reportdefs : c__n_internaldataobj_detail {
 #region PB Constants
@@ -136,11 +135,11 @@ protected PBString is_reportname = PBString.DefaultValue;
 	[ PBFunction("exporttoreportlibrary", new string[] {"string", "string", "string", "ref string"}, PBModifier.Public, PBFunctionType.Function) ]
 	public virtual PBLong exporttoreportlibrary(PBString as_librarylocation, PBString as_reportname, PBString as_syntax, ref PBString as_errors) {
 
-		if ((bool)!Sybase.PowerBuilder.Win.PBSystemFunctions.FileExists(as_librarylocation)) {
-			Sybase.PowerBuilder.Win.PBSystemFunctions.LibraryCreate (as_librarylocation);
+		if ((bool)!Sybase.PowerBuilder.PBSystemFunctions.FileExists(as_librarylocation)) {
+			Sybase.PowerBuilder.PBSystemFunctions.LibraryCreate (as_librarylocation);
 		}
 		
-		return (PBLong)Sybase.PowerBuilder.Win.PBSystemFunctions.LibraryImport (as_librarylocation, as_reportname, new PBLibImportTypeValue(PBLibImportType.ImportDataWindow), as_syntax, ref as_errors, new PBString(""));
+		return (PBLong)Sybase.PowerBuilder.PBSystemFunctions.LibraryImport (as_librarylocation, as_reportname, new PBLibImportTypeValue(PBLibImportType.ImportDataWindow), as_syntax, ref as_errors, new PBString(""));
 	}
 
 	/// <summary>
@@ -453,4 +452,4 @@ internal partial class c__n_internaldataobj_admin : c__n_internaldataobj_update 
 	}
 }
 
-}
+

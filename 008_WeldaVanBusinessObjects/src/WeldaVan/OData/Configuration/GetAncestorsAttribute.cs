@@ -9,7 +9,7 @@ using System.ComponentModel.DataAnnotations.Schema;
 using System.Linq;
 using System.Reflection;
 using System.IO;
-using iAnywhere.Data.SQLAnywhere;
+using System.Data.Common;
 using System.Text.RegularExpressions;
 using System.Net;
 using Newtonsoft.Json;
@@ -85,11 +85,11 @@ namespace WeldaVan.OData.Configuration
         /// recursion into the parent found through the ancestor definitions, with sequence
         /// increasing by one per level.
         /// </summary>
-        private static List<Ancestor> GetAncestors(string tableOwner, string tableName, string objectId, Type entityType, SAConnection conn, HttpRequest request, int sequence)
+        private static List<Ancestor> GetAncestors(string tableOwner, string tableName, string objectId, Type entityType, DbConnection conn, HttpRequest request, int sequence)
         {
             ODataResponse objects;
             List<Ancestor> results = new List<Ancestor>();
-            using (SACommand command = conn.CreateCommand() as SACommand)
+            using (DbCommand command = conn.CreateCommand())
             {
                 command.CommandText = @"
                    select title1, desc1, title2, desc2, title3, desc3, title4, desc4, query, icon1616, o.objecttype
@@ -101,7 +101,7 @@ namespace WeldaVan.OData.Configuration
                 // of the ? markers.
                 command.Parameters.AddWithValue("", tableOwner);
                 command.Parameters.AddWithValue("", tableName);
-                using (SADataReader reader = command.ExecuteReader())
+                using (DbDataReader reader = command.ExecuteReader())
                 {
                     // Should only be one list as we are only getting a single object in the query 
                     if (reader.Read())
@@ -125,7 +125,7 @@ namespace WeldaVan.OData.Configuration
                         // used when building the icon path.
                         string curSize = "16";
                         string icon = reader.GetValue<string>("icon1616");
-                        icon = Resources.ResourceManager.ProcessSystemImagePath(icon, ref curSize);
+                        icon = UI.Resources.ResourceManager.ProcessSystemImagePath(icon, ref curSize);
                         record.Icon = Path.Combine(Path.GetDirectoryName(icon), curSize, Path.GetFileName(icon));
 
                         var query = reader.GetValue<string>("query");
@@ -183,7 +183,7 @@ namespace WeldaVan.OData.Configuration
                 }
             }
 
-            using (SACommand command = conn.CreateCommand() as SACommand)
+            using (DbCommand command = conn.CreateCommand())
             {
                 command.CommandText = @"
                     SELECT ancestortableowner, ancestortablename, d.columnname
@@ -194,7 +194,7 @@ namespace WeldaVan.OData.Configuration
                     ORDER by o2.hierarchysequence desc";
                 command.Parameters.AddWithValue("", tableOwner);
                 command.Parameters.AddWithValue("", tableName);
-                using (SADataReader reader = command.ExecuteReader())
+                using (DbDataReader reader = command.ExecuteReader())
                 {
                     while (reader.Read())
                     {
@@ -236,7 +236,7 @@ namespace WeldaVan.OData.Configuration
 
         public override object Invoke(Entity entity, object[] args)
         {
-            var connection = (SAConnection)entity.Context.Database.Connection;
+            var connection = entity.Context.Database.Connection;
             var type = entity.GetType();
             var attr = ReflectionCache.Get(type).GetAttribute<TableAttribute>().First();
 

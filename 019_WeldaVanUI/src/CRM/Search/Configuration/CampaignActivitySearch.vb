@@ -28,7 +28,7 @@ Public Class CampaignActivitySearch
         Return "system:Icons\Objects\Campaign-Activity\Campaign-Activity.png"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return New XmlApi.CampaignActivityList(AppObject)
     End Function
 

@@ -28,7 +28,7 @@ Public Class CampaignSearch
         Return "system:Icons\Objects\Campaign\Campaign.png"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return New XmlApi.CampaignList(AppObject)
     End Function
 

@@ -28,7 +28,7 @@ Public Class CompanySearch
         Return "system:Icons\Objects\Company\Company.png"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return New XmlApi.CompanyList(AppObject)
     End Function
 

@@ -24,7 +24,7 @@ Public Class ContactSearch
         Return "w_response_select_contact"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return new XmlApi.contactList(Me.AppObject)
     End Function
 

@@ -28,7 +28,7 @@ Public Class ContractScheduleSearch
         Return "system:Icons\Objects\Contract-Schedule\Contract-Schedule.png"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return New XmlApi.contractscheduleList(me.AppObject)
     End Function
 

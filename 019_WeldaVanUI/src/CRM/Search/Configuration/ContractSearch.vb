@@ -28,7 +28,7 @@ Public Class ContractSearch
         Return "system:Icons\Objects\Contract\Contract.png"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return New XmlApi.contractList(Me.AppObject)
     End Function
 

@@ -28,7 +28,7 @@ Public Class DivisionSearch
         Return "system:Icons\Objects\Division\Division.png"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return New XmlApi.DivisionList(AppObject)
     End Function
 

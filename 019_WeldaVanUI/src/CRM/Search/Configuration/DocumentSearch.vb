@@ -28,7 +28,7 @@ Public Class DocumentSearch
         Return "system:Icons\Objects\Document\Document.png"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return New XmlApi.documentList(Me.AppObject)
     End Function
 

@@ -28,7 +28,7 @@ Public Class InventorySearch
         Return "system:Icons\Objects\Inventory\Inventory.png"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return New XmlApi.InventoryList(Me.AppObject)
     End Function
 

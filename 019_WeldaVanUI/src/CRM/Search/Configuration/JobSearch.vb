@@ -28,7 +28,7 @@ Public Class JobSearch
         Return "system:Icons\Objects\Job\Job.png"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return New XmlApi.JobList(AppObject)
     End Function
 

@@ -28,7 +28,7 @@ Public Class LeadSearch
         Return "system:Icons\Objects\Lead\Lead.png"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return new XmlApi.LeadList(Me.AppObject)
     End Function
 

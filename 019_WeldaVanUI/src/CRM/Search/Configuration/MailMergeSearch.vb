@@ -28,7 +28,7 @@ Public Class MailMergeSearch
         Return "system:Icons\Objects\Mailmerge\Mailmerge.png"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return new XmlApi.MailMergeList(Me.AppObject)
     End Function
 

@@ -28,7 +28,7 @@ Public Class ProblemSearch
         Return "system:Icons\Objects\Problem\Problem.png"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return New XmlApi.ProblemList(Me.AppObject)
     End Function
 

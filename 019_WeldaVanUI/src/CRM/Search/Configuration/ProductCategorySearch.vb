@@ -26,7 +26,7 @@ Public Class ProductCategorySearch
         Return "system:Icons\Objects\Prodcateg\Prodcateg.png"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return New XmlApi.ProductCatgList(Me.AppObject)
     End Function
 

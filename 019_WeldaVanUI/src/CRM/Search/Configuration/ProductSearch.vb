@@ -26,7 +26,7 @@ Public Class ProductSearch
         Return "system:Icons\Objects\Product-Item\Product-Item.png"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return New XmlApi.ProductItemList(Me.AppObject)
     End Function
 

@@ -26,7 +26,7 @@ Public Class PurchaseLedgerSearch
         Return "system:Icons\Objects\Pledger\Pledger.png"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return New XmlApi.PurchaseLedgerList(Me.AppObject)
     End Function
 

@@ -28,7 +28,7 @@ Public Class QuoteSearch
         Return "system:Icons\Objects\Quote\Quote.png"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return New XmlApi.QuoteList(Me.AppObject)
     End Function
 

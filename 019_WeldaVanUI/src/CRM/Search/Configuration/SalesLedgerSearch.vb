@@ -26,7 +26,7 @@ Public Class SalesLedgerSearch
         Return "system:Icons\Objects\Sledger\Sledger.png"
     End Function
 
-    Public Overrides Function GetNewListObject() As XmlApi.ListObject
+    Public Overrides Function GetNewListObject() As ListObject
         Return New XmlApi.SalesLedgerList(Me.AppObject)
     End Function
 

@@ -70,7 +70,7 @@ Public Class AdvancedSearchType
 
         Dim crParams As New CacheManager.LoadCachedReportParameters
         With crParams
-            .ReportName = CustomSearch.MainReport
+            .ReportName = GetCustomSearch.MainReport
             .DependantSections = New String() {"datavalues\system_dwlayout"}
         End With
 

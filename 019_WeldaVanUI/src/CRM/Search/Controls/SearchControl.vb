@@ -200,7 +200,7 @@ Public Class SearchControl
             MyBase.OnParentChanged(e)
             If Not FindForm() Is Nothing Then
                 If Not _selectedSearchType Is Nothing Then
-                    _selectedSearchType.SearchService.Initialise(CType(FindForm(), WeldaVan.UI.CRM.ReportDialog))
+                    _selectedSearchType.SearchService.Initialise(CType(FindForm(), WeldaVan.UI.CRM.Search.ReportDialog))
                 End If
             End If
         End If
@@ -231,7 +231,7 @@ Public Class SearchControl
             objType.Initialise()
 
             If TypeOf FindForm() Is ReportDialog Then
-                objType.SearchService.Initialise(CType(FindForm(), WeldaVan.UI.CRM.ReportDialog))
+                objType.SearchService.Initialise(CType(FindForm(), WeldaVan.UI.CRM.Search.ReportDialog))
             End If
 
 

@@ -383,7 +383,7 @@ Public Class SearchDropDown
             Else
                 ' If Not QuickSearch, grab retrieval arguments,
                 ' and look to see if there's only one source column.
-                Using ds As New DataWindow.DataStore(SelectedSearch.MainReport, App.SharedInstance)
+                Using ds As New WeldaVan.DataWindow.DataStore(SelectedSearch.MainReport, App.SharedInstance)
                     Dim args As IList(Of Object) = ds.GetRetrievalArguments()
                     If args IsNot Nothing AndAlso args.Count = 1 Then
                         result = True

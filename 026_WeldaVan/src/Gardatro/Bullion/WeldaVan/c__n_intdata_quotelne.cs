@@ -4,8 +4,6 @@ using Sybase.PowerBuilder;
 using Sybase.PowerBuilder.DB;
 using Sybase.PowerBuilder.Win;
 
-namespace Gardatro.Bullion.WeldaVan
-{
 	internal partial class c__n_intdata_quotelne : c__n_internaldataobj_detail
 	{
 		[PBFunctionAttribute(
@@ -750,4 +748,4 @@ namespace Gardatro.Bullion.WeldaVan
 			return new PBInt( 1 );
 		}
 	}
-}
+

@@ -1,5 +1,3 @@
-namespace Sybase.PowerBuilder.NetGenerated
-{
 	using System;
 	using System.Runtime.CompilerServices;
 	using System.Windows.Forms;
@@ -143,14 +141,14 @@ namespace Sybase.PowerBuilder.NetGenerated
 			this._init();
 		}
 		
-		public static explicit operator Sybase.PowerBuilder.NetGenerated.c__n_intdata_campaignactivity_xtra(PBAny v)
+		public static explicit operator c__n_intdata_campaignactivity_xtra(PBAny v)
 		{
 			if (v.Value is PBUnboundedAnyArray)
 			{
 				PBUnboundedAnyArray args;
 				args = (PBUnboundedAnyArray)v.Value;
-				Sybase.PowerBuilder.NetGenerated.c__n_intdata_campaignactivity_xtra data;
-				data = new Sybase.PowerBuilder.NetGenerated.c__n_intdata_campaignactivity_xtra();
+				c__n_intdata_campaignactivity_xtra data;
+				data = new c__n_intdata_campaignactivity_xtra();
 				if (data.FromUnboundedAnyArray(args) > 0)
 				{
 					return data;
@@ -162,8 +160,8 @@ namespace Sybase.PowerBuilder.NetGenerated
 			}
 			else
 			{
-				return (Sybase.PowerBuilder.NetGenerated.c__n_intdata_campaignactivity_xtra)v.Value;
+				return (c__n_intdata_campaignactivity_xtra)v.Value;
 			}
 		}
 	}
-}
+

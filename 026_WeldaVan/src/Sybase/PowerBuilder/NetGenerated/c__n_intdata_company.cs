@@ -1,5 +1,3 @@
-namespace Sybase.PowerBuilder.NetGenerated
-{
 	using System;
 	using System.Runtime.CompilerServices;
 	using System.Windows.Forms;
@@ -26,8 +24,8 @@ namespace Sybase.PowerBuilder.NetGenerated
 		[PBFunction("setprimarykey", new string[] {"boolean"}, PBModifier.PROTECTED, PBFunctionType.USEREVENT)]
 		public override Sybase.PowerBuilder.PBInt setprimarykey(Sybase.PowerBuilder.PBBoolean state)
 		{
-			Sybase.PowerBuilder.NetGenerated.c__n_autoincrement lnv_pre_increment;
-			lnv_pre_increment = default(Sybase.PowerBuilder.NetGenerated.c__n_autoincrement);
+			c__n_autoincrement lnv_pre_increment;
+			lnv_pre_increment = default(c__n_autoincrement);
 			Sybase.PowerBuilder.PBLong l_autoincrement;
 			l_autoincrement = Sybase.PowerBuilder.PBLong.DefaultValue;
 			Sybase.PowerBuilder.PBLong l_rowcount;
@@ -41,7 +39,7 @@ namespace Sybase.PowerBuilder.NetGenerated
 			if ((bool)state)
 			{
 				lnv_pre_increment = this.getappobj().getautoincrement();
-				l_autoincrement = lnv_pre_increment.of_increment_2_1438818035<Sybase.PowerBuilder.NetGenerated.c__n_tr>(ref this.ids_data.itr_object, this.is_maintablename);
+				l_autoincrement = lnv_pre_increment.of_increment_2_1438818035<c__n_tr>(ref this.ids_data.itr_object, this.is_maintablename);
 			}
 			else
 			{
@@ -132,7 +130,7 @@ namespace Sybase.PowerBuilder.NetGenerated
 		/// Copies the arguments into an unbounded any array before passing them to the datastore's
 		/// retrieve.
 		/// </summary>
-		public Sybase.PowerBuilder.PBInt of_saferetrieve_1_1875022546_1583897533(Sybase.PowerBuilder.NetGenerated.c__n_ds this__object, Sybase.PowerBuilder.PBArray args)
+		public Sybase.PowerBuilder.PBInt of_saferetrieve_1_1875022546_1583897533(c__n_ds this__object, Sybase.PowerBuilder.PBArray args)
 		{
 			Sybase.PowerBuilder.PBArray l_args;
 			l_args = new Sybase.PowerBuilder.PBUnboundedAnyArray();
@@ -145,14 +143,14 @@ namespace Sybase.PowerBuilder.NetGenerated
 			this._init();
 		}
 		
-		public static explicit operator Sybase.PowerBuilder.NetGenerated.c__n_intdata_company(PBAny v)
+		public static explicit operator c__n_intdata_company(PBAny v)
 		{
 			if (v.Value is PBUnboundedAnyArray)
 			{
 				PBUnboundedAnyArray args;
 				args = (PBUnboundedAnyArray)v.Value;
-				Sybase.PowerBuilder.NetGenerated.c__n_intdata_company data;
-				data = new Sybase.PowerBuilder.NetGenerated.c__n_intdata_company();
+				c__n_intdata_company data;
+				data = new c__n_intdata_company();
 				if (data.FromUnboundedAnyArray(args) > 0)
 				{
 					return data;
@@ -164,8 +162,8 @@ namespace Sybase.PowerBuilder.NetGenerated
 			}
 			else
 			{
-				return (Sybase.PowerBuilder.NetGenerated.c__n_intdata_company)v.Value;
+				return (c__n_intdata_company)v.Value;
 			}
 		}
 	}
-}
+

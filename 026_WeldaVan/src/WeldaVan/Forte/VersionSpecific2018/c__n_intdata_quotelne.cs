@@ -4,8 +4,6 @@ using Sybase.PowerBuilder.WinWebDataWindowCommon;
 using static Sybase.PowerBuilder.PBRTL;
 using static Sybase.PowerBuilder.PBExtObjectExtensions;
 using static Sybase.PowerBuilder.PBSystemFunctions;
-namespace WeldaVan.Forte.VersionSpecific2018
-{
 	[PBGroupAttribute("n_intdata_quotelne","dotnetxmlapi","c:\\users\\administrator\\desktop\\powerbuilder repositories\\7.02.000\\7.02.000000 2017-10-02 dev 2. full build\\intnlobj.pbl")]
 	[PBFieldInfoCollectionAttribute("is_maintablename","quotelne",typeof(PBString))]
 	internal partial class c__n_intdata_quotelne : c__n_internaldataobj_detail
@@ -71,4 +69,4 @@ namespace WeldaVan.Forte.VersionSpecific2018
 	}
 
 }
-}
+

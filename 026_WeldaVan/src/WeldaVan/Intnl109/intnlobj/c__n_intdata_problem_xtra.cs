@@ -1,4 +1,3 @@
-namespace WeldaVan.Intnl109.intnlobj {
     using System;
     using Sybase.PowerBuilder;
     using System.Runtime.CompilerServices;
@@ -9,7 +8,7 @@ namespace WeldaVan.Intnl109.intnlobj {
     [PBFieldInfoCollection(new object[] {
         "is_maintablename", "quote_xtra", typeof(PBString)
     })]
-    internal class c__n_intdata_problem_xtra :WeldaVan.Intnl109.intnlobj.c__n_internaldataobj_detail_xtra {
+    internal class c__n_intdata_problem_xtra :c__n_internaldataobj_detail_xtra {
         // Loads the problem_xtra row for a problem number; when none exists but the problem itself
         // does, a blank row keyed on that number is added so the caller always gets one row to
         // edit.
@@ -36,7 +35,7 @@ namespace WeldaVan.Intnl109.intnlobj {
 			        PBSQL.Select((IntPtr) ((Sybase.PowerBuilder.PBSessionBase) PBSession.CurrentSession).RTThis, local_statement, new Sybase.PowerBuilder.IPBValue[] { (Sybase.PowerBuilder.IPBValue) (object) id }, local_outputs, new Sybase.PowerBuilder.PBDataType[] { Sybase.PowerBuilder.PBDataType.Int }, this.ids_data.itr_object);
 			        local_count = (Sybase.PowerBuilder.PBInt) (object) local_outputs[0];
                 }
-                while (!WeldaVan.Intnl109.intnlobj.c__f_validateconnection.f_validateconnection(this.ids_data.itr_object));
+                while (!c__f_validateconnection.f_validateconnection(this.ids_data.itr_object));
 
                 // With a count of zero no blank row is added and 0 is returned, meaning the
                 // problem does not exist.
@@ -69,7 +68,7 @@ namespace WeldaVan.Intnl109.intnlobj {
 	        do {
 		        Sybase.PowerBuilder.DB.DBStatement local_statement = new Sybase.PowerBuilder.DB.DBStatement(new string[] { "insert INTO \"dba\".\"problem_xtra\" (\"probno\")VALUES (", ")" }, new Sybase.PowerBuilder.IPBValue[] { (Sybase.PowerBuilder.IPBValue) (object) local_probno });
 		        PBSQL.Insert((IntPtr) ((Sybase.PowerBuilder.PBSessionBase) PBSession.CurrentSession).RTThis, local_statement, new Sybase.PowerBuilder.IPBValue[] { (Sybase.PowerBuilder.IPBValue) (object) local_probno }, this.ids_data.itr_object);
-	        } while(!WeldaVan.Intnl109.intnlobj.c__f_validateconnection.f_validateconnection(this.ids_data.itr_object));
+	        } while(!c__f_validateconnection.f_validateconnection(this.ids_data.itr_object));
 	        local_overrideinsertLong = this.ids_data.itr_object.SQLCode;
 	        // Any nonzero SQLCode is passed to dberror for row 1 of the primary buffer and -1 is
 	        // returned, so the key status stays unchanged.
@@ -118,4 +117,4 @@ namespace WeldaVan.Intnl109.intnlobj {
 	        return (c__n_intdata_problem_xtra) v.Value;
         }
     }
-}
+

@@ -1,4 +1,3 @@
-namespace WeldaVan.Intnl109.intnlobj {
     using System;
     using Sybase.PowerBuilder;
 
@@ -6,7 +5,7 @@ namespace WeldaVan.Intnl109.intnlobj {
     /// Data object for the problemproduct table, retrieving rows through the
     /// d_detail_problemproduct data object with the problem number as the only argument.
     /// </summary>
-    internal class c__n_intdata_problemproduct :WeldaVan.Intnl109.intnlobj.c__n_internaldataobj_detail
+    internal class c__n_intdata_problemproduct :c__n_internaldataobj_detail
     {
         [PBFunction("load", new string[] { "long" }, Sybase.PowerBuilder.PBModifier.Public, Sybase.PowerBuilder.PBFunctionType.User)]
         public virtual Sybase.PowerBuilder.PBLong load(Sybase.PowerBuilder.PBLong problemid)
@@ -14,7 +13,7 @@ namespace WeldaVan.Intnl109.intnlobj {
             // The problem number is converted to a string and passed as a one-element retrieval
             // argument array; the return value is the result of of_saferetrieve_1_1875022546 on
             // ids_data.
-            return ((Sybase.PowerBuilder.PBLong) this.of_saferetrieve_1_1875022546_1583897533((WeldaVan.Intnl109.intnlobj.c__n_ds_internalobj) base.ids_data, new Sybase.PowerBuilder.PBBoundedStringArray(new Sybase.PowerBuilder.PBArray.ArrayBounds(new int[] { 1, 1 }, false), new Sybase.PowerBuilder.PBString[] { Sybase.PowerBuilder.PBSystemFunctions.String(problemid) }).ToUnbounded(typeof(Sybase.PowerBuilder.PBAny))));
+            return ((Sybase.PowerBuilder.PBLong) this.of_saferetrieve_1_1875022546_1583897533((c__n_ds_internalobj) base.ids_data, new Sybase.PowerBuilder.PBBoundedStringArray(new Sybase.PowerBuilder.PBArray.ArrayBounds(new int[] { 1, 1 }, false), new Sybase.PowerBuilder.PBString[] { Sybase.PowerBuilder.PBSystemFunctions.String(problemid) }).ToUnbounded(typeof(Sybase.PowerBuilder.PBAny))));
         }
 
         /// <summary>
@@ -56,7 +55,7 @@ namespace WeldaVan.Intnl109.intnlobj {
         /// Copies args into an unbounded any array so the retrieval call receives that array type
         /// whatever bounds the caller used.
         /// </summary>
-        public Sybase.PowerBuilder.PBInt of_saferetrieve_1_1875022546_1583897533(WeldaVan.Intnl109.intnlobj.c__n_ds this__object, Sybase.PowerBuilder.PBArray args)
+        public Sybase.PowerBuilder.PBInt of_saferetrieve_1_1875022546_1583897533(c__n_ds this__object, Sybase.PowerBuilder.PBArray args)
         {
             Sybase.PowerBuilder.PBArray a = new Sybase.PowerBuilder.PBUnboundedAnyArray();
             a.AssignFrom(args);
@@ -82,4 +81,4 @@ namespace WeldaVan.Intnl109.intnlobj {
 	        return (c__n_intdata_problemproduct) v.Value;
         }
     }
-}
+

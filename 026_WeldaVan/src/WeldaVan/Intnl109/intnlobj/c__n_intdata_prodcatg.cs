@@ -1,11 +1,10 @@
-namespace WeldaVan.Intnl109.intnlobj {
     using Sybase.PowerBuilder;
 
     /// <summary>
     /// Data object for prodcatg, keyed by operating company and category code and read through the
     /// _offline variant of the detail data object.
     /// </summary>
-    internal class c__n_intdata_prodcatg :WeldaVan.Intnl109.intnlobj.c__n_internaldataobj_detail
+    internal class c__n_intdata_prodcatg :c__n_internaldataobj_detail
     {
         [PBFunction("setprimarykey", new string[] { "boolean" }, Sybase.PowerBuilder.PBModifier.Protected, Sybase.PowerBuilder.PBFunctionType.User)]
         public override Sybase.PowerBuilder.PBInt setprimarykey(Sybase.PowerBuilder.PBBoolean state)
@@ -19,7 +18,7 @@ namespace WeldaVan.Intnl109.intnlobj {
         {
             // Operating company goes first and category code second; the retrieval arguments must
             // follow this order.
-            return ((Sybase.PowerBuilder.PBLong) this.of_saferetrieve_1_1875022546_1583897533((WeldaVan.Intnl109.intnlobj.c__n_ds_internalobj) base.ids_data, new Sybase.PowerBuilder.PBBoundedStringArray(new Sybase.PowerBuilder.PBArray.ArrayBounds(new int[] { 1, 2 }, false), new Sybase.PowerBuilder.PBString[] { operatingcompany, categorycode }).ToUnbounded(typeof(Sybase.PowerBuilder.PBAny))));
+            return ((Sybase.PowerBuilder.PBLong) this.of_saferetrieve_1_1875022546_1583897533((c__n_ds_internalobj) base.ids_data, new Sybase.PowerBuilder.PBBoundedStringArray(new Sybase.PowerBuilder.PBArray.ArrayBounds(new int[] { 1, 2 }, false), new Sybase.PowerBuilder.PBString[] { operatingcompany, categorycode }).ToUnbounded(typeof(Sybase.PowerBuilder.PBAny))));
         }
 
         [PBEvent("create")]
@@ -53,7 +52,7 @@ namespace WeldaVan.Intnl109.intnlobj {
         /// Copies args into an unbounded any array so the retrieval call receives that array type
         /// whatever bounds the caller used.
         /// </summary>
-        public Sybase.PowerBuilder.PBInt of_saferetrieve_1_1875022546_1583897533(WeldaVan.Intnl109.intnlobj.c__n_ds this__object, Sybase.PowerBuilder.PBArray args)
+        public Sybase.PowerBuilder.PBInt of_saferetrieve_1_1875022546_1583897533(c__n_ds this__object, Sybase.PowerBuilder.PBArray args)
         {
             Sybase.PowerBuilder.PBArray a = new Sybase.PowerBuilder.PBUnboundedAnyArray();
             a.AssignFrom(args);
@@ -79,4 +78,4 @@ namespace WeldaVan.Intnl109.intnlobj {
 	        return (c__n_intdata_prodcatg) v.Value;
         }
     }
-}
+

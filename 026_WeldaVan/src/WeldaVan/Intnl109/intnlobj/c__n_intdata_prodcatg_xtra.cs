@@ -1,4 +1,3 @@
-namespace WeldaVan.Intnl109.intnlobj {
     using System;
     using Sybase.PowerBuilder;
     using System.Runtime.CompilerServices;
@@ -12,7 +11,7 @@ namespace WeldaVan.Intnl109.intnlobj {
     /// Extra-field data object for a product category, keyed on operating company plus category
     /// code.
     /// </summary>
-    internal class c__n_intdata_prodcatg_xtra :WeldaVan.Intnl109.intnlobj.c__n_internaldataobj_detail_xtra {
+    internal class c__n_intdata_prodcatg_xtra :c__n_internaldataobj_detail_xtra {
         /// <summary>
         /// A single numeric id cannot identify a row here, so this overload always returns -1.
         /// </summary>
@@ -52,7 +51,7 @@ namespace WeldaVan.Intnl109.intnlobj {
 				  PBSQL.Select((IntPtr) ((Sybase.PowerBuilder.PBSessionBase) PBSession.CurrentSession).RTThis, local_statement, new Sybase.PowerBuilder.IPBValue[] { (Sybase.PowerBuilder.IPBValue) (object) categorycode, (Sybase.PowerBuilder.IPBValue) (object) operatingcompany }, local_outputs, new Sybase.PowerBuilder.PBDataType[] { Sybase.PowerBuilder.PBDataType.Int }, this.ids_data.itr_object);
 				  local_count = (Sybase.PowerBuilder.PBInt) (object) local_outputs[0];
                 }
-                while (!WeldaVan.Intnl109.intnlobj.c__f_validateconnection.f_validateconnection(this.ids_data.itr_object));
+                while (!c__f_validateconnection.f_validateconnection(this.ids_data.itr_object));
 
 			    // With a count of zero no blank row is added and 0 is returned.
 			    if (local_count > new Sybase.PowerBuilder.PBInt(0)) {
@@ -92,7 +91,7 @@ namespace WeldaVan.Intnl109.intnlobj {
 		    do {
 		        Sybase.PowerBuilder.DB.DBStatement local_statement = new Sybase.PowerBuilder.DB.DBStatement(new string[] { "insert INTO \"dba\".\"prodcatg_xtra\" (\"opco_code\",\"prodcateg\")VALUES (", ",", ")" }, new Sybase.PowerBuilder.IPBValue[] { (Sybase.PowerBuilder.IPBValue) (object) local_oc, (Sybase.PowerBuilder.IPBValue) (object) local_pc });
 		        PBSQL.Insert((IntPtr) ((Sybase.PowerBuilder.PBSessionBase) PBSession.CurrentSession).RTThis, local_statement, new Sybase.PowerBuilder.IPBValue[] { (Sybase.PowerBuilder.IPBValue) (object) local_oc, (Sybase.PowerBuilder.IPBValue) (object) local_pc }, this.ids_data.itr_object);
-		    } while(!WeldaVan.Intnl109.intnlobj.c__f_validateconnection.f_validateconnection(this.ids_data.itr_object));
+		    } while(!c__f_validateconnection.f_validateconnection(this.ids_data.itr_object));
 		    local_overrideinsertLong = this.ids_data.itr_object.SQLCode;
 		    // Any nonzero SQLCode is passed to dberror for row 1 of the primary buffer and -1 is
 		    // returned, so the key statuses stay unchanged.
@@ -144,4 +143,4 @@ namespace WeldaVan.Intnl109.intnlobj {
 	        return (c__n_intdata_prodcatg_xtra) v.Value;
         }
     }
-}
+

@@ -8,8 +8,6 @@ using Sybase.PowerBuilder.Data;
 using Sybase.PowerBuilder.DB;
 using Sybase.PowerBuilder.Runtime;
 
-namespace WeldaVan.VersionSpecific.psg.objects.intnlobj
-{
 	internal partial class c__n_internal_licensing : c__n_internalobject
 	{
 		/// <summary>
@@ -310,4 +308,4 @@ namespace WeldaVan.VersionSpecific.psg.objects.intnlobj
 			}
 		} // of_insertcustomeridonlyintodb
 	}
-}
+

@@ -1,0 +1,7 @@
+// PFC service pfc_n_cst_conversion (compfc.pbl, not in the given code): the members 026 calls, written from its callers.
+using Sybase.PowerBuilder;
+
+[PBGroup("pfc_n_cst_conversion", PBGroupType.NonVisual, "", "compfc.pbl", null, "dotnetxmlapi")]
+internal partial class c__pfc_n_cst_conversion : PBNonVisualObject
+{
+}

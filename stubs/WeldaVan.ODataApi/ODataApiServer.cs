@@ -1,0 +1,305 @@
+// Stands in for the CRM's hosted OData API (https://api-batch-v1.<domain>/), which cannot be had here.
+// A small working replacement: JSON over HTTP on loopback (HttpListener), backed by the CRM database
+// through ODBC. Entity sets map to tables (property names = column names, matched without case):
+//   GET   <Set>[?$filter=a eq 'x' and b eq 1&$select=a,b&$orderby=a&$top=n]  -> {"value":[rows]}
+//   GET   <Set>(<key>) / <Set>(k1=v1,k2=v2)                                   -> {"value":[row]}
+//   POST  <Set>  body {..}                                                     -> the inserted row
+//   PATCH <Set>(<key>)  body {..}                                              -> the updated row
+//   GET   SystemOptions/GetSystemOption(option='X',operatingCompany='UK',userCode='') -> {"value":"..."}
+// Later parts add their entity sets to EntitySets.
+using System;
+using System.Collections.Generic;
+using System.Data.Odbc;
+using System.IO;
+using System.Linq;
+using System.Net;
+using System.Text;
+using System.Text.RegularExpressions;
+using System.Threading;
+using Newtonsoft.Json;
+using Newtonsoft.Json.Linq;
+
+namespace WeldaVan.ODataApi
+{
+    public sealed class ODataApiServer : IDisposable
+    {
+        /// <summary>Entity set -> (table, key columns).</summary>
+        public static readonly Dictionary<string, (string Table, string[] Keys)> EntitySets =
+            new Dictionary<string, (string, string[])>(StringComparer.OrdinalIgnoreCase)
+            {
+                { "SystemExtensions", ("dba.system_extensions", new[] { "extensionid" }) },
+                { "SystemOptions", ("dba.options", new[] { "option" }) },
+            };
+
+        private readonly HttpListener _listener = new HttpListener();
+        private readonly string _connectionString;
+
+        public ODataApiServer(string prefix, string connectionString)
+        {
+            _connectionString = connectionString;
+            _listener.Prefixes.Add(prefix.EndsWith("/") ? prefix : prefix + "/");
+        }
+
+        public void Start()
+        {
+            _listener.Start();
+            new Thread(Listen) { IsBackground = true, Name = "ODataApi" }.Start();
+        }
+
+        public void Dispose()
+        {
+            try { _listener.Stop(); _listener.Close(); } catch (ObjectDisposedException) { }
+        }
+
+        public static void Main(string[] args)
+        {
+            string prefix = args.Length > 0 ? args[0] : "http://localhost:8735/";
+            string cs = args.Length > 1 ? args[1] : "DSN=WeldaVanCRM;UID=dba;PWD=sql";
+            using (var server = new ODataApiServer(prefix, cs))
+            {
+                server.Start();
+                Console.WriteLine("OData API stand-in listening on " + prefix);
+                Thread.Sleep(Timeout.Infinite);
+            }
+        }
+
+        private void Listen()
+        {
+            while (_listener.IsListening)
+            {
+                HttpListenerContext context;
+                try { context = _listener.GetContext(); }
+                catch (Exception) { return; }
+                ThreadPool.QueueUserWorkItem(_ => Handle(context));
+            }
+        }
+
+        private void Handle(HttpListenerContext context)
+        {
+            int status = 200;
+            string body;
+            try
+            {
+                body = Dispatch(context.Request).ToString(Formatting.None);
+            }
+            catch (KeyNotFoundException ex) { status = 404; body = Error(ex.Message); }
+            catch (Exception ex) { status = 400; body = Error(ex.Message); }
+            try
+            {
+                byte[] bytes = Encoding.UTF8.GetBytes(body);
+                context.Response.StatusCode = status;
+                context.Response.ContentType = "application/json; charset=utf-8";
+                context.Response.ContentLength64 = bytes.Length;
+                context.Response.OutputStream.Write(bytes, 0, bytes.Length);
+                context.Response.Close();
+            }
+            catch (Exception) { }
+        }
+
+        private static string Error(string message) =>
+            new JObject { ["error"] = new JObject { ["message"] = message } }.ToString(Formatting.None);
+
+        private JToken Dispatch(HttpListenerRequest request)
+        {
+            string raw = request.RawUrl;
+            string path = raw, query = "";
+            int q = raw.IndexOf('?');
+            if (q >= 0) { path = raw.Substring(0, q); query = raw.Substring(q + 1); }
+            path = Uri.UnescapeDataString(path.TrimStart('/'));
+
+            var function = Regex.Match(path, @"^SystemOptions/GetSystemOption\((.*)\)$", RegexOptions.IgnoreCase);
+            if (function.Success)
+                return new JObject { ["@odata.context"] = "$metadata#Edm.String", ["value"] = GetSystemOption(ParseKeys(function.Groups[1].Value, null)) };
+
+            var m = Regex.Match(path, @"^([A-Za-z_]+)(?:\((.*)\))?$");
+            if (!m.Success || !EntitySets.TryGetValue(m.Groups[1].Value, out var set))
+                throw new KeyNotFoundException("Unknown resource: " + path);
+            var keys = m.Groups[2].Success ? ParseKeys(m.Groups[2].Value, set.Keys) : null;
+
+            using (var conn = new OdbcConnection(_connectionString))
+            {
+                conn.Open();
+                switch (request.HttpMethod.ToUpperInvariant())
+                {
+                    case "GET":
+                        var options = ParseQuery(query);
+                        return new JObject { ["@odata.context"] = "$metadata#" + m.Groups[1].Value, ["value"] = Select(conn, set.Table, keys, options) };
+                    case "POST":
+                        return Insert(conn, set.Table, set.Keys, ReadBody(request));
+                    case "PATCH":
+                    case "MERGE":
+                        if (keys == null) throw new ArgumentException("PATCH needs a key");
+                        Update(conn, set.Table, keys, ReadBody(request));
+                        var rows = Select(conn, set.Table, keys, new Dictionary<string, string>());
+                        if (rows.Count == 0) throw new KeyNotFoundException("No such entity");
+                        return rows[0];
+                    default:
+                        throw new ArgumentException("Method not supported: " + request.HttpMethod);
+                }
+            }
+        }
+
+        private static JObject ReadBody(HttpListenerRequest request)
+        {
+            using (var reader = new StreamReader(request.InputStream, Encoding.UTF8))
+                return JObject.Parse(reader.ReadToEnd());
+        }
+
+        private static Dictionary<string, string> ParseQuery(string query)
+        {
+            var result = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
+            foreach (var part in query.Split(new[] { '&' }, StringSplitOptions.RemoveEmptyEntries))
+            {
+                int eq = part.IndexOf('=');
+                string name = Uri.UnescapeDataString(eq < 0 ? part : part.Substring(0, eq));
+                string value = eq < 0 ? "" : Uri.UnescapeDataString(part.Substring(eq + 1).Replace('+', ' '));
+                result[name] = value;
+            }
+            return result;
+        }
+
+        /// <summary>"'A'" or "k1='a',k2=2" -> column/value pairs; a lone value goes to the first key column.</summary>
+        private static List<KeyValuePair<string, object>> ParseKeys(string text, string[] keyColumns)
+        {
+            var result = new List<KeyValuePair<string, object>>();
+            foreach (Match item in Regex.Matches(text, @"(?:([A-Za-z_]\w*)\s*=\s*)?('(?:[^']|'')*'|[^,]+)"))
+            {
+                string name = item.Groups[1].Success ? item.Groups[1].Value : keyColumns[result.Count];
+                result.Add(new KeyValuePair<string, object>(name, Literal(item.Groups[2].Value)));
+            }
+            return result;
+        }
+
+        /// <summary>An OData literal: 'text' (quotes doubled, values encoded up to three times by the client), number, true/false, null.</summary>
+        private static object Literal(string text)
+        {
+            text = text.Trim();
+            if (text.StartsWith("'") && text.EndsWith("'") && text.Length >= 2)
+            {
+                string s = text.Substring(1, text.Length - 2).Replace("''", "'");
+                for (int i = 0; i < 3 && s.Contains("%"); i++) s = Uri.UnescapeDataString(s);
+                return s;
+            }
+            if (text.Equals("null", StringComparison.OrdinalIgnoreCase)) return DBNull.Value;
+            if (text.Equals("true", StringComparison.OrdinalIgnoreCase)) return 1;
+            if (text.Equals("false", StringComparison.OrdinalIgnoreCase)) return 0;
+            if (long.TryParse(text, out long l)) return l;
+            if (decimal.TryParse(text, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, out decimal d)) return d;
+            throw new ArgumentException("Not a literal: " + text);
+        }
+
+        private static string[] Columns(OdbcConnection conn, string table)
+        {
+            using (var cmd = new OdbcCommand("select * from " + table + " where 1 = 0", conn))
+            using (var reader = cmd.ExecuteReader())
+                return Enumerable.Range(0, reader.FieldCount).Select(reader.GetName).ToArray();
+        }
+
+        private static string Column(string[] columns, string name) =>
+            columns.FirstOrDefault(c => c.Equals(name, StringComparison.OrdinalIgnoreCase))
+            ?? throw new ArgumentException("Unknown property: " + name);
+
+        private static string Quote(string column) => "\"" + column + "\"";
+
+        private static JArray Select(OdbcConnection conn, string table, List<KeyValuePair<string, object>> keys, Dictionary<string, string> options)
+        {
+            string[] columns = Columns(conn, table);
+            var where = new List<string>();
+            var args = new List<object>();
+            foreach (var k in keys ?? new List<KeyValuePair<string, object>>()) { where.Add(Quote(Column(columns, k.Key)) + " = ?"); args.Add(k.Value); }
+            if (options.TryGetValue("$filter", out string filter))
+            {
+                // Comparisons joined by "and": <property> eq|ne|gt|ge|lt|le <literal>
+                foreach (string term in Regex.Split(filter, @"\s+and\s+", RegexOptions.IgnoreCase))
+                {
+                    var t = Regex.Match(term.Trim(), @"^([A-Za-z_]\w*)\s+(eq|ne|gt|ge|lt|le)\s+(.+)$", RegexOptions.IgnoreCase);
+                    if (!t.Success) throw new ArgumentException("Filter not supported: " + term);
+                    object value = Literal(t.Groups[3].Value);
+                    string col = Quote(Column(columns, t.Groups[1].Value));
+                    string op = t.Groups[2].Value.ToLowerInvariant();
+                    if (value == DBNull.Value) { where.Add(col + (op == "ne" ? " is not null" : " is null")); continue; }
+                    where.Add(col + " " + new Dictionary<string, string> { { "eq", "=" }, { "ne", "<>" }, { "gt", ">" }, { "ge", ">=" }, { "lt", "<" }, { "le", "<=" } }[op] + " ?");
+                    args.Add(value);
+                }
+            }
+            string select = options.TryGetValue("$select", out string sel)
+                ? string.Join(", ", sel.Split(',').Select(s => Quote(Column(columns, s.Trim()))))
+                : "*";
+            string sql = "select " + select + " from " + table + (where.Count > 0 ? " where " + string.Join(" and ", where) : "");
+            if (options.TryGetValue("$orderby", out string order))
+                sql += " order by " + string.Join(", ", order.Split(',').Select(o =>
+                {
+                    var parts = o.Trim().Split(' ');
+                    return Quote(Column(columns, parts[0])) + (parts.Length > 1 && parts[1].Equals("desc", StringComparison.OrdinalIgnoreCase) ? " desc" : "");
+                }));
+            if (options.TryGetValue("$top", out string top)) sql += " limit " + int.Parse(top);
+
+            var rows = new JArray();
+            using (var cmd = new OdbcCommand(sql, conn))
+            {
+                foreach (var a in args) cmd.Parameters.AddWithValue("@p", a);
+                using (var reader = cmd.ExecuteReader())
+                    while (reader.Read())
+                    {
+                        var row = new JObject();
+                        for (int i = 0; i < reader.FieldCount; i++)
+                            row[reader.GetName(i)] = reader.IsDBNull(i) ? JValue.CreateNull() : JToken.FromObject(reader.GetValue(i));
+                        rows.Add(row);
+                    }
+            }
+            return rows;
+        }
+
+        private static JObject Insert(OdbcConnection conn, string table, string[] keyColumns, JObject body)
+        {
+            string[] columns = Columns(conn, table);
+            var props = body.Properties().Where(p => !p.Name.StartsWith("@")).ToList();
+            string sql = "insert into " + table + " (" + string.Join(", ", props.Select(p => Quote(Column(columns, p.Name)))) +
+                         ") values (" + string.Join(", ", props.Select(_ => "?")) + ")";
+            using (var cmd = new OdbcCommand(sql, conn))
+            {
+                foreach (var p in props) cmd.Parameters.AddWithValue("@p", Value(p.Value));
+                cmd.ExecuteNonQuery();
+            }
+            var keys = keyColumns.Select(k => new KeyValuePair<string, object>(k, Value(props.First(p => p.Name.Equals(k, StringComparison.OrdinalIgnoreCase)).Value))).ToList();
+            return (JObject)Select(conn, table, keys, new Dictionary<string, string>())[0];
+        }
+
+        private static void Update(OdbcConnection conn, string table, List<KeyValuePair<string, object>> keys, JObject body)
+        {
+            string[] columns = Columns(conn, table);
+            var props = body.Properties().Where(p => !p.Name.StartsWith("@")).ToList();
+            string sql = "update " + table + " set " + string.Join(", ", props.Select(p => Quote(Column(columns, p.Name)) + " = ?")) +
+                         " where " + string.Join(" and ", keys.Select(k => Quote(Column(columns, k.Key)) + " = ?"));
+            using (var cmd = new OdbcCommand(sql, conn))
+            {
+                foreach (var p in props) cmd.Parameters.AddWithValue("@p", Value(p.Value));
+                foreach (var k in keys) cmd.Parameters.AddWithValue("@p", k.Value);
+                if (cmd.ExecuteNonQuery() == 0) throw new KeyNotFoundException("No such entity");
+            }
+        }
+
+        private static object Value(JToken token) =>
+            token.Type == JTokenType.Null ? DBNull.Value : (object)((JValue)token).Value;
+
+        /// <summary>The operating company's value of a system option, else the general one, else "".</summary>
+        private string GetSystemOption(List<KeyValuePair<string, object>> args)
+        {
+            string Arg(string name) => args.FirstOrDefault(a => a.Key.Equals(name, StringComparison.OrdinalIgnoreCase)).Value as string ?? "";
+            using (var conn = new OdbcConnection(_connectionString))
+            {
+                conn.Open();
+                using (var cmd = new OdbcCommand(
+                    "select \"value\" from (select \"value\", 1 as rank from dba.options_homecurrency where lower(\"option\") = lower(?) and opco_code = ? " +
+                    "union all select \"value\", 2 from dba.options where lower(\"option\") = lower(?)) v order by rank", conn))
+                {
+                    cmd.Parameters.AddWithValue("@p", Arg("option"));
+                    cmd.Parameters.AddWithValue("@p", Arg("operatingCompany"));
+                    cmd.Parameters.AddWithValue("@p", Arg("option"));
+                    object value = cmd.ExecuteScalar();
+                    return value == null || value == DBNull.Value ? "" : value.ToString();
+                }
+            }
+        }
+    }
+}

@@ -1,0 +1,70 @@
+Imports System.Reflection
+Imports System.Threading
+Imports System.Windows.Forms
+
+''' <summary>
+''' Runs LoginProvider.ShowSplash on a thread of its own, as a client program calls it, and reaches into the
+''' splash form it shows (the form and its parts are the login's internals).
+''' </summary>
+Public Class SplashDriver
+    Public ReadOnly Provider As New LoginProvider()
+    Public ReadOnly Splash As Form
+
+    Public Sub New()
+        Dim target = GetType(SplashDriver).Assembly.Location
+        Dim t As New Thread(Sub() Provider.ShowSplash(False, target, "Tests")) With {.IsBackground = True}
+        t.Start()
+        Dim until = Date.Now.AddSeconds(30)
+        Do
+            Splash = CType(Member(Provider, "Splash"), Form)
+            If Splash IsNot Nothing AndAlso Splash.IsHandleCreated AndAlso Splash.Visible Then Exit Do
+            If Date.Now > until Then Throw New TimeoutException("the splash was not shown")
+            Thread.Sleep(100)
+        Loop
+    End Sub
+
+    ''' <summary>Runs code on the splash's UI thread.</summary>
+    Public Function OnUi(Of T)(f As Func(Of T)) As T
+        Return CType(Splash.Invoke(f), T)
+    End Function
+
+    Public Sub Close()
+        Splash.Invoke(Sub() Provider.CloseSplash())
+    End Sub
+
+    Public Shared Function Member(target As Object, name As String) As Object
+        Dim flags = BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public
+        Dim type = target.GetType()
+        Dim prop = type.GetProperty(name, flags)
+        If prop IsNot Nothing Then Return prop.GetValue(target)
+        Return type.GetField(name, flags).GetValue(target)
+    End Function
+
+    ''' <summary>Waits for the message box the login shows, closes it and returns its text.</summary>
+    Public Shared Function CloseMessageBox() As String
+        Dim until = Date.Now.AddSeconds(10)
+        Do
+            Dim box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name = "MessageBoxForm")
+            If box IsNot Nothing Then
+                Dim text = CStr(Member(box, "msgbox_text"))
+                box.Invoke(Sub() box.Close())
+                Return text
+            End If
+            If Date.Now > until Then Return Nothing
+            Thread.Sleep(100)
+        Loop
+    End Function
+
+    Public Shared Function SetField(target As Object, name As String, value As Object) As Object
+        target.GetType().GetField(name, BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(target, value)
+        Return value
+    End Function
+
+    Public Shared Function Descendants(root As Control) As IEnumerable(Of Control)
+        Return root.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Descendants(c)))
+    End Function
+
+    Public Shared Function Invoke(target As Object, name As String, ParamArray args As Object()) As Object
+        Return target.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(target, args)
+    End Function
+End Class

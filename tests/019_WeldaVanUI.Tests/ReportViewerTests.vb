@@ -1,0 +1,111 @@
+Imports WeldaVan.Database
+Imports WeldaVan.UI.DataWindow
+
+''' <summary>
+''' A list of contacts (DataWindow d_list_contact from the CRM database) in a ReportViewer: the
+''' grid's sort from the context menu, choosing the columns, export to CSV, and drill-down to a
+''' record, which asks the CRM's frame to open it through WindowAction.
+''' </summary>
+<Collection("WindowAction")>
+Public Class ReportViewerTests
+    Implements IDisposable
+
+    Private ReadOnly _app As App
+    Private ReadOnly _prefix As String = "rv" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Private ReadOnly _form As New Form()
+    Private ReadOnly _viewer As New ReportViewer()
+
+    Public Sub New()
+        _app = TestApp.Create()
+        TestApp.WatchDialogs()
+        Dim manager = _app.GetConnectionFactory().GetConnectionManager()
+        Dim names = {"Brown", "Adams", "Clark"}
+        For i = 0 To 2
+            manager.ExecuteNonQuery("insert into dba.contact (contno, forename, surname, email) values (?, ?, ?, ?)",
+                                    900000 + i + CInt(Rnd() * 90000) * 3, "Ann", _prefix & names(i), names(i).ToLower() & "@example.org")
+        Next
+        _viewer.Dock = DockStyle.Fill
+        _form.Controls.Add(_viewer)
+        _form.Show()
+        Dim list As New WeldaVan.DataWindow.DataStore("d_list_contact", _app)
+        _viewer.SetDataStore(list, True)
+        Assert.Equal(3, _viewer.Retrieve(_prefix & "%"))
+        TestApp.Pump()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        WindowAction.UnregisterReceiver()
+        _form.Dispose()
+        _app.GetConnectionFactory().GetConnectionManager().ExecuteNonQuery("delete from dba.contact where surname like ?", _prefix & "%")
+        TestApp.AssertNoErrorDialogs()
+    End Sub
+
+    Private Function Surnames() As String()
+        Return Enumerable.Range(1, _viewer.RowCount).Select(Function(r) _viewer.GetItem(r, "surname").Substring(_prefix.Length)).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub Sort_FromTheContextMenu_OrdersTheRowsByTheColumn()
+        Dim styles = _viewer.DataWindowControl.GetStyleService()
+        Assert.IsType(Of Styles.DwGridStyleService)(styles)
+
+        styles.Sort("surname", SortDirection.Ascending)
+        Assert.Equal({"Adams", "Brown", "Clark"}, Surnames())
+
+        styles.Sort("surname", SortDirection.Descending)
+        Assert.Equal({"Clark", "Brown", "Adams"}, Surnames())
+    End Sub
+
+    <Fact>
+    Public Sub ChooseColumns_HidesTheColumnsMovedOut()
+        Using dialog As New ChooseMoveColumns()
+            dialog.SetDataWindow(_viewer.DataWindowControl, "d_list_contact", "", "")
+            dialog.Show()
+            TestApp.Pump()
+            Dim visible = TestApp.Find(Of ListBox)(dialog, "lstVisibleItems")
+            Assert.Equal(5, visible.Items.Count)
+
+            visible.SelectedItem = visible.Items.Cast(Of Object).Single(Function(i) i.ColumnName = "email")
+            TestApp.Find(Of Button)(dialog, "btnLeft").PerformClick()
+            TestApp.Find(Of Button)(dialog, "cbOK").PerformClick()
+        End Using
+
+        Assert.Equal("0", _viewer.Describe("email.visible"))
+        Assert.Equal("1", _viewer.Describe("surname.visible"))
+        ' The user's layout is kept in the database for the next time the list opens.
+        Assert.True(CInt(_app.GetConnectionFactory().GetConnectionManager().ExecuteScalar(
+            "select count(*) from dba.system_dwlayout where dwname = 'd_list_contact' and objectname = 'surname'")) > 0)
+    End Sub
+
+    <Fact>
+    Public Sub SaveAs_Csv_WritesTheRows()
+        Dim file = IO.Path.Combine(IO.Path.GetTempPath(), _prefix & ".csv")
+        Try
+            Assert.Equal(1, _viewer.DataWindowControl.SaveAs(file, Sybase.DataWindow.FileSaveAsType.CSV))
+            Dim lines = IO.File.ReadAllLines(file)
+            Assert.Equal(4, lines.Length)
+            Assert.Contains(lines, Function(l) l.Contains(_prefix & "Adams") AndAlso l.Contains("adams@example.org"))
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DrillDown_AsksTheCrmToOpenTheRowsContact()
+        Dim received As WindowAction = Nothing
+        WindowAction.RegisterReceiver(Nothing, Function(action)
+                                                   received = action
+                                                   Return WindowAction.RESULT_OK
+                                               End Function)
+        _viewer.DrillDownEnabled = True
+        _viewer.DataWindowControl.SetRow(2)
+
+        _viewer.OnDrillDown()
+
+        Assert.Equal("openwindow", received.GetAction())
+        Assert.Equal("contact", received.GetParameterValue("objecttype"))
+        Assert.Equal(_viewer.GetItem(2, "contno"), received.GetParameterValue("objectid"))
+        Assert.Equal("2", received.GetParameterValue("currentrow"))
+        Assert.NotNull(received.FullState)
+    End Sub
+End Class
