@@ -116,7 +116,7 @@ namespace WeldaVan.SqlTranslation
         // the limit closing the select's own level of parentheses.
         private static string RewriteTop(string s)
         {
-            var re = new Regex(@"\bselect(\s+distinct)?\s+top\s+(\(?\s*\d+\s*\)?)(\s+start\s+at\s+(\d+))?", Opt);
+            var re = new Regex(@"\bselect(\s+distinct)?\s+top\s*(\(\s*\d+\s*\)|\d+)(\s+start\s+at\s+(\d+))?", Opt);
             Match m;
             while ((m = re.Match(s)).Success)
             {
@@ -131,7 +131,7 @@ namespace WeldaVan.SqlTranslation
                     else if (s[i] == ';' && depth == 0) { stop = i; break; }
                 }
                 string body = s.Substring(end, stop - end).TrimEnd();
-                s = s.Substring(0, m.Index) + "select" + m.Groups[1].Value + body + limit + s.Substring(stop);
+                s = s.Substring(0, m.Index) + "select" + m.Groups[1].Value + " " + body.TrimStart() + limit + s.Substring(stop);
             }
             return s;
         }

@@ -12,3 +12,4 @@ insert into dba.system_increments values ('contract.contractid', '0') on conflic
 insert into dba.system_increments values ('problem', '0') on conflict do nothing;
 insert into dba.system_increments values ('document', '0') on conflict do nothing;
 insert into dba.system_increments values ('sledger.sledgerid', '0') on conflict do nothing;
+insert into dba.system_increments values ('campaign.campaignid', '0') on conflict do nothing;

@@ -276,3 +276,21 @@ create table if not exists dba.sledger (
   statusflag varchar(1),
   primary key (opco, sledgerid)
 );
+create table if not exists dba.campaign (
+  campaignid integer,
+  description varchar(255),
+  manager varchar(30),
+  totalbudget numeric(18,2),
+  statusflag varchar(1),
+  primary key (campaignid)
+);
+create table if not exists dba.campaign_xtra (
+  campaignid integer,
+  notes varchar(255),
+  primary key (campaignid)
+);
+create table if not exists dba.division_xtra (
+  divno integer,
+  notes varchar(255),
+  primary key (divno)
+);

@@ -1,0 +1,56 @@
+-- The CRM shell's ribbon (028 RibbonHelper: d_admin_menutab / d_admin_menugroup / d_admin_menubutton) and its
+-- reports menu (012 CacheManager.GetReportsMenuReport: d_list_system_reportsmenu_all, the menu and favourites panels).
+-- "user" is '%' for every user or one user id.
+create table if not exists dba.system_menutab (
+  code varchar(60) primary key,
+  text varchar(128),
+  sequence integer,
+  moduledependency varchar(255),
+  context varchar(128),
+  contexttext varchar(128),
+  "user" varchar(30) not null default '%'
+);
+create table if not exists dba.system_menugroup (
+  code varchar(60) primary key,
+  parent varchar(60) not null,
+  text varchar(128),
+  sequence integer,
+  moduledependency varchar(255),
+  dialogaction varchar(255),
+  collapseorder varchar(10),
+  "user" varchar(30) not null default '%'
+);
+create table if not exists dba.system_menubutton (
+  code varchar(60) primary key,
+  parent varchar(60) not null,
+  text varchar(128),
+  sequence integer,
+  buttontype integer not null default 0,
+  action varchar(255),
+  icon varchar(255),
+  pbitemname varchar(128),
+  shortcut varchar(60),
+  moduledependency varchar(255),
+  plugindependency varchar(128),
+  "user" varchar(30) not null default '%'
+);
+create table if not exists dba.system_reportsmenu (
+  menuitemid varchar(60) primary key,
+  parentitem varchar(60),
+  displayname varchar(128),
+  sequence integer,
+  menutype varchar(30),
+  reportid varchar(128),
+  parameters varchar(255),
+  argumentsform varchar(128),
+  querymode varchar(10),
+  systemwindow varchar(128),
+  plugindependency varchar(128),
+  image varchar(255)
+);
+create table if not exists dba.system_reportsmenufavs (
+  menuitemid varchar(60) not null,
+  userid varchar(30) not null,
+  sequence integer,
+  primary key (menuitemid, userid)
+);
