@@ -31,7 +31,9 @@ Public NotInheritable Class PingManager
 
         For Each profile In config.Profiles
             For Each db In profile.Databases
-                ActivePings.GetOrAdd(profile.Id & "_" & db.Publisher, Function() ProfileHelper.Client.PingAsync(profile.Id, db, False))
+                ' The blocking Ping runs on a task: Mono's WCF client sends the task-based PingAsync
+                ' under the operation name "PingAsync", which the service does not have.
+                ActivePings.GetOrAdd(profile.Id & "_" & db.Publisher, Function() Task.Run(Function() ProfileHelper.Client.Ping(profile.Id, db, False)))
                 Exit Sub
             Next
         Next
@@ -46,7 +48,7 @@ Public NotInheritable Class PingManager
     Public Shared Function Ping(profile As Integer, db As Braberex.Database, force As Boolean) As Task(Of Braberex.PingResult)
         ' The force flag is used only when the task for this key is first created. After that, the
         ' cached task is returned as is until Clear empties the cache.
-        Return ActivePings.GetOrAdd(profile & "_" & db.Publisher, Function() ProfileHelper.Client.PingAsync(profile, db, force))
+        Return ActivePings.GetOrAdd(profile & "_" & db.Publisher, Function() Task.Run(Function() ProfileHelper.Client.Ping(profile, db, force)))
     End Function
 
     Public Shared Sub Clear()

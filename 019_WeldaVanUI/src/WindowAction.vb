@@ -6,7 +6,8 @@ Imports Microsoft.Win32
 ''' CRM does not know the action. DoAction waits for the receiver, PostAction does not.
 ''' Within the CRM process the frame's receiver is called directly. From another process the
 ''' request travels through HKCU\Software\WeldaVanCRM\Events, the values PSUIMessageQueue writes:
-''' the request's own key Events\&lt;guid&gt; holds the action, method, handle and parameters,
+''' the request's own key Events\&lt;guid&gt; holds the action, method, handle, parameters and the
+''' process id of the CRM it is for (the running CRM writes its id as ReceiverProcessId),
 ''' Request/Action/Method name the latest request and Update changes with every request; the
 ''' running CRM polls for new request keys and writes a doaction's answer back into its key.
 ''' </summary>
@@ -200,11 +201,13 @@ Public Class WindowAction
         If Not Threading.Monitor.TryEnter(_pollLock) Then Return
         Try
             Dim pending As New List(Of Tuple(Of Long, String))
+            Dim myId = Process.GetCurrentProcess().Id.ToString()
             Using events = Registry.CurrentUser.OpenSubKey(EVENTS_KEY)
                 If events Is Nothing Then Return
                 For Each name In events.GetSubKeyNames()
                     Using request = events.OpenSubKey(name)
-                        If request IsNot Nothing AndAlso request.GetValue("Result") Is Nothing AndAlso request.GetValue("Method") IsNot Nothing Then
+                        If request IsNot Nothing AndAlso request.GetValue("Result") Is Nothing AndAlso request.GetValue("Method") IsNot Nothing AndAlso
+                           CStr(request.GetValue(RECEIVER_VALUE, myId)) = myId Then
                             pending.Add(Tuple.Create(CLng(request.GetValue("Created", "0")), name))
                         End If
                     End Using
@@ -260,7 +263,8 @@ Public Class WindowAction
             Return Receive(Me, method = "doaction")
         End If
 
-        If GetRunningReceiverProcess() Is Nothing Then
+        Dim receiver = GetRunningReceiverProcess()
+        If receiver Is Nothing Then
             SetParameter("error", "WeldaVan CRM is not running.")
             Return RESULT_ERROR
         End If
@@ -271,6 +275,7 @@ Public Class WindowAction
             request.SetValue("Action", _action, RegistryValueKind.String)
             request.SetValue("Handle", CStr(_windowHandle), RegistryValueKind.String)
             request.SetValue("Created", CStr(DateTime.UtcNow.Ticks), RegistryValueKind.String)
+            request.SetValue(RECEIVER_VALUE, receiver.Id.ToString(), RegistryValueKind.String)
             For Each kvp In _parameters
                 request.SetValue(PARAMETER_PREFIX & kvp.Key, If(kvp.Value, ""), RegistryValueKind.String)
             Next

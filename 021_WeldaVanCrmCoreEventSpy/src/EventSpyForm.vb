@@ -90,7 +90,7 @@ Public Class EventSpyForm
 
             tvEvents.Nodes.Add(eventNode)
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -108,7 +108,7 @@ Public Class EventSpyForm
             chkAutoLoad.Location = New Point(chkActive.Location.X, chkAutoLoad.Location.Y)
             chkOnTop.Location = New Point(chkActive.Location.X, chkOnTop.Location.Y)
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -137,7 +137,7 @@ Public Class EventSpyForm
             Process.Start(filename)
 
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -145,7 +145,7 @@ Public Class EventSpyForm
         Try
             ReloadFromFIle()
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -156,7 +156,7 @@ Public Class EventSpyForm
                 tvEvents.Nodes.Clear()
             End SyncLock
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -165,7 +165,7 @@ Public Class EventSpyForm
             EventSpyHandler.SaveSetting("Active", IIf(chkActive.Checked, "1", "0"))
             EventSpyHandler.Active = chkActive.Checked
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -173,7 +173,7 @@ Public Class EventSpyForm
         Try
             EventSpyHandler.SaveSetting("AutoLoad", IIf(chkAutoLoad.Checked, "1", "0"))
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -182,7 +182,7 @@ Public Class EventSpyForm
             EventSpyHandler.SaveSetting("OnTop", IIf(chkOnTop.Checked, "1", "0"))
             Me.TopMost = chkOnTop.Checked
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -191,7 +191,7 @@ Public Class EventSpyForm
             Dim optionsForm As New OptionsForm
             optionsForm.ShowDialog(Me)
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 End Class

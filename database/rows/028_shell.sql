@@ -17,3 +17,5 @@ insert into dba.system_reportsmenu (menuitemid, parentitem, displayname, sequenc
   ('ContactList', 'Lists', 'Contact list', 1, 'report', 'd_list_contact'),
   ('DivisionList', 'Lists', 'Division list', 2, 'report', 'd_list_division') on conflict do nothing;
 insert into dba.system_reportsmenufavs (menuitemid, userid, sequence) values ('ContactList', 'dba', 1) on conflict do nothing;
+insert into dba.country (countrycode, country, obsolete) values ('GB', 'United Kingdom', 0), ('FR', 'France', 0),
+  ('DE', 'Germany', 0), ('IE', 'Ireland', 0), ('YU', 'Yugoslavia', 1) on conflict do nothing;

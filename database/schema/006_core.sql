@@ -64,3 +64,45 @@ create view sys.syscolumn as
                then 'Y' else 'N' end)::char(1) as pkey
     from pg_attribute a left join pg_attrdef d on d.adrelid = a.attrelid and d.adnum = a.attnum
    where a.attnum > 0 and not a.attisdropped;
+-- User and profile settings (006 AppProfile: d_cache_usersetting, system_setusersetting, system_getusersetting).
+-- publisher or usercode '%' means: for all.
+create table dba.system_usersettings (
+  publisher varchar(128) not null,
+  usercode varchar(128) not null,
+  sectionname varchar(128) not null,
+  settingname varchar(128) not null,
+  settingvalue text,
+  primary key (publisher, usercode, sectionname, settingname)
+);
+-- (A CALL of a procedure reaches PostgreSQL as "select * from ...", see database/SqlTranslation, so it is a function.)
+create function dba.system_setusersetting(as_publisher varchar, as_usercode varchar, as_section varchar, as_setting varchar, as_value text)
+  returns void language sql volatile as $$
+  insert into dba.system_usersettings (publisher, usercode, sectionname, settingname, settingvalue) values ($1, $2, $3, $4, $5)
+  on conflict (publisher, usercode, sectionname, settingname) do update set settingvalue = excluded.settingvalue
+$$;
+create function dba.system_getusersetting(as_publisher varchar, as_usercode varchar, as_section varchar, as_setting varchar)
+  returns text language sql stable as $$
+  select settingvalue from dba.system_usersettings
+   where lower(sectionname) = lower($3) and lower(settingname) = lower($4)
+     and (lower(publisher) = lower($1) or publisher = '%') and (lower(usercode) = lower($2) or usercode = '%')
+   order by usercode = '%', publisher = '%' limit 1
+$$;
+-- Custom searches per object type (019's search screens, 006 resource d_cache_customsearch)
+create table dba.system_customsearch (
+  searchid integer primary key,
+  objecttype varchar(30) not null,
+  displayname varchar(128),
+  reportid varchar(128),
+  argumentsform varchar(128),
+  querymode varchar(30),
+  sequence integer default 0,
+  "lock" char(1),
+  dictionary varchar(30) default 'default'
+);
+-- CRM users (019's search screens read their dictionary through 006's d_cache_userlist; 019 NotifyDialog their e-mail)
+create table if not exists dba."user" (
+  usercode varchar(30) primary key,
+  username varchar(128),
+  emailaddr varchar(255),
+  dictionary varchar(30) default 'default'
+);

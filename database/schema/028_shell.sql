@@ -54,3 +54,32 @@ create table if not exists dba.system_reportsmenufavs (
   sequence integer,
   primary key (menuitemid, userid)
 );
+
+-- Addresses (028 AddressUtilities): countries for the address dialogs, the quote header's delivery address
+-- (DeliveryAddressController's SelectDeliveryDetails / UpdateDeliveryDetails), the division's default delivery
+-- location and the operating company's home country.
+create table if not exists dba.country (
+  countrycode varchar(10) primary key,
+  country varchar(60) not null,
+  obsolete smallint not null default 0
+);
+create table if not exists dba.quotehdr (
+  quoteno integer primary key,
+  contno integer,
+  divno integer,
+  opco_code varchar(30),
+  customerorderref varchar(60),
+  deliveryname varchar(128),
+  deliveryaddress1 varchar(60), deliveryaddress2 varchar(60), deliveryaddress3 varchar(60),
+  deliveryaddress4 varchar(60), deliveryaddress5 varchar(60),
+  deliverycountry varchar(60),
+  deliverypostcode varchar(20),
+  deliverynotes1 varchar(255),
+  deliverynotes2 varchar(255)
+);
+alter table dba.division add column if not exists defaultlocationid integer;
+alter table dba.homecurrency add column if not exists country varchar(60);
+
+-- The web UI version the database is at (028 HtmlDetailControl: the web detail pages' asset folder).
+create or replace function dba.db_webui_version() returns varchar language sql stable as
+  $$ select coalesce((select "value" from dba.options where "option" = 'WebUIVersion'), '1.0.0')::varchar $$;

@@ -238,8 +238,9 @@ namespace Sybase.DataWindow
                         object v = Arg(0);
                         if (v == null) return null;
                         string fmt = ToText(Arg(1));
-                        if (!string.IsNullOrEmpty(fmt) && v is DateTime dt) return dt.ToString(fmt.Replace("mm", "MM").Replace("hh", "HH").Replace("nn", "mm"), CultureInfo.InvariantCulture);
-                        return ToText(v);
+                        if (string.IsNullOrEmpty(fmt)) return ToText(v);
+                        var type = v is DateTime ? Shared.MaskDataType.DateTimeMask : IsNumber(v) ? Shared.MaskDataType.NumericMask : Shared.MaskDataType.StringMask;
+                        return Shared.MaskBase.ParseMask(type, fmt, CultureInfo.CurrentCulture, false).Format(v);
                     }
                 case "number": case "real": case "double": case "dec": { object v = Arg(0); return v == null ? (object)null : ToDouble(v); }
                 case "integer": case "long": { object v = Arg(0); return v == null ? (object)null : Math.Truncate(ToDouble(v)); }

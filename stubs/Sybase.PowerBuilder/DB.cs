@@ -120,10 +120,6 @@ namespace Sybase.PowerBuilder
         internal bool Run(string sql, object[] args, bool query, Action<IDataReader> reader)
         {
             if (!IsConnected) { SetResult(-1, -1, "Transaction not connected", 0); return false; }
-            // SQL Anywhere keeps a transaction usable after a failed statement; PostgreSQL aborts it. Each statement
-            // in a transaction therefore runs after a savepoint that a failure rolls back to.
-            bool savepoint = !(bool)AutoCommit;
-            if (savepoint) Plain("SAVEPOINT pbsql_statement");
             try
             {
                 using (var cmd = Command(sql, !query))
@@ -139,7 +135,6 @@ namespace Sybase.PowerBuilder
                         SetResult(n == 0 && Regex.IsMatch(sql, @"^\s*(update|delete)\b", RegexOptions.IgnoreCase) ? 100 : 0, 0, "", Math.Max(n, 0));
                     }
                 }
-                if (savepoint) Plain("RELEASE SAVEPOINT pbsql_statement");
                 return true;
             }
             catch (Exception ex)
@@ -148,14 +143,8 @@ namespace Sybase.PowerBuilder
                 var oe = inner as OdbcException;
                 var te = inner as Sybase.DataWindow.TransactionException;
                 SetResult(-1, oe != null && oe.Errors.Count > 0 ? oe.Errors[0].NativeError : te != null ? te.SqlDbCode : -1, inner.Message, 0);
-                if (savepoint) Plain("ROLLBACK TO SAVEPOINT pbsql_statement");
                 return false;
             }
-        }
-
-        void Plain(string sql)
-        {
-            try { using (var cmd = Command(sql, true)) cmd.ExecuteNonQuery(); } catch (Exception) { }
         }
 
         /// <summary>

@@ -421,11 +421,14 @@ namespace Telerik.WinControls.UI
             }
         }
 
+        /// <summary>A removed item that was selected leaves nothing selected (and nothing in the content area).</summary>
         internal void ClearSelectionIf(RadPageViewItem item)
         {
             if (this.selectedItem == item)
             {
                 this.selectedItem = null;
+                item.IsSelected = false;
+                this.OnItemSelected(item, null);
             }
         }
     }

@@ -607,11 +607,6 @@ namespace Telerik.WinControls
             }
 
             base.OnPaint(e);
-            using (SolidBrush background = new SolidBrush(this.BackColor))
-            {
-                e.Graphics.FillRectangle(background, e.ClipRectangle);
-            }
-
             this.RootElement.Paint(new RadGdiGraphics(e.Graphics), e.ClipRectangle);
         }
 

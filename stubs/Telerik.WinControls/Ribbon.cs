@@ -400,6 +400,15 @@ namespace Telerik.WinControls.UI
             }
         }
 
+        /// <summary>A group whose tabs are all hidden has no header to draw.</summary>
+        public override void Paint(IGraphics graphics, Rectangle clipRectangle, float angle, SizeF scale, bool useRelativeTransformation)
+        {
+            if (this.Size.Width > 0 && this.Size.Height > 0)
+            {
+                base.Paint(graphics, clipRectangle, angle, scale, useRelativeTransformation);
+            }
+        }
+
         private sealed class TabItemsCollection : RadItemCollection
         {
             public ContextualTabGroup Group { get; set; }
@@ -528,6 +537,9 @@ namespace Telerik.WinControls.UI
         {
             base.CreateChildElements();
             this.ItemContainer.ButtonsPanel.Visibility = ElementVisibility.Collapsed;
+
+            // The tab row shows the ribbon control's own background (BackColor / BackgroundImage).
+            this.ItemContainer.BackColor = Color.Empty;
             this.ContentArea.BackColor = SystemColors.Window;
         }
 
@@ -601,6 +613,52 @@ namespace Telerik.WinControls.UI
         public RadButtonElement CloseButton { get { return this.closeButton; } }
 
         public StackLayoutElement SystemButtons { get { return this.systemButtons; } }
+
+        private Point dragStart;
+        private Point formStart;
+
+        /// <summary>The caption moves its form when dragged, and a double click maximises or restores it.</summary>
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            base.OnMouseDown(e);
+            if (e.Button == MouseButtons.Left)
+            {
+                this.WithForm(f =>
+                {
+                    this.dragStart = Control.MousePosition;
+                    this.formStart = f.Location;
+                    this.Capture = true;
+                });
+            }
+        }
+
+        protected override void OnMouseMove(MouseEventArgs e)
+        {
+            base.OnMouseMove(e);
+            if (this.Capture && (Control.MouseButtons & MouseButtons.Left) != 0)
+            {
+                Point now = Control.MousePosition;
+                this.WithForm(f =>
+                {
+                    if (f.WindowState == FormWindowState.Normal)
+                    {
+                        f.Location = new Point(this.formStart.X + now.X - this.dragStart.X, this.formStart.Y + now.Y - this.dragStart.Y);
+                    }
+                });
+            }
+        }
+
+        protected override void OnMouseUp(MouseEventArgs e)
+        {
+            base.OnMouseUp(e);
+            this.Capture = false;
+        }
+
+        protected override void OnDoubleClick(EventArgs e)
+        {
+            base.OnDoubleClick(e);
+            this.WithForm(f => f.WindowState = f.WindowState == FormWindowState.Maximized ? FormWindowState.Normal : FormWindowState.Maximized);
+        }
 
         private void WithForm(Action<Form> action)
         {

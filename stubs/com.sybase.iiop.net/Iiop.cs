@@ -62,7 +62,6 @@ namespace com.sybase.iiop.net
     public class ObjectRef
     {
         internal string ObjectKey;
-        private object _lastGoodEndPoint;
         private static long _nextRequest;
 
         public void _init(ObjectRef other) { ObjectKey = other.ObjectKey; }
@@ -70,13 +69,13 @@ namespace com.sybase.iiop.net
         protected Connection _connect()
         {
             if (ObjectKey == null) throw new InvalidOperationException("Object reference is not initialised");
-            _lastGoodEndPoint = "inprocess";
             return new Connection();
         }
 
         protected object _getRequestKey() => Interlocked.Increment(ref _nextRequest);
 
-        protected void _setLastGoodEndPoint(object endPoint) { _lastGoodEndPoint = endPoint; }
+        /// <summary>The in-process server is the one endpoint, so there is no other one to fall back to.</summary>
+        protected void _setLastGoodEndPoint(object endPoint) { }
     }
 
     /// <summary>Arguments written before invoke; the reply (result or exception) read after it.</summary>

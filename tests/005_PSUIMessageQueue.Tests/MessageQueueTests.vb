@@ -44,11 +44,7 @@ Public Class MessageQueueTests
     Public Sub Program_QueuesForwardedRequests_DequeuesToTheRegistry_AndCloses()
         Try
             Dim first As Process = Nothing
-            Try
-                Assert.Equal("||", AfterUpdate(Sub() first = Launch("-dequeue")))
-            Catch ex As TimeoutException
-                Throw New Exception("DBG exited=" & first.HasExited & " env=" & Environment.GetEnvironmentVariable("DISPLAY") & " " & ReadEvent("Update") & " " & IO.File.ReadAllText("/root/.mono/registry/CurrentUser/software/weldavancrm/events/values.xml"))
-            End Try
+            Assert.Equal("||", AfterUpdate(Sub() first = Launch("-dequeue")))
             Forward("-postaction", "req-1", "openwindow", "0")
             Forward("-postaction", "req-2", "openwindow", "notanumber")
             Thread.Sleep(1000)

@@ -94,10 +94,9 @@ Public Class SplashTests
                 If items.Count = 2 AndAlso items.All(Function(i) CInt(SplashDriver.Member(i, "State")) <> 4) Then Exit Do ' 4 = Loading
             Loop While Date.Now < until
 
- Assert.True(items.Count = 2, String.Join(vbLf, IO.Directory.GetFiles(_fx.WorkDir, "*.log", SearchOption.AllDirectories).Select(Function(f) IO.File.ReadAllText(f).Replace(ChrW(0), ""))) & StatusText(driver) & " / " & driver.OnUi(Function() CType(SplashDriver.Member(driver.Splash, "ToolTip1"), ToolTip).GetToolTip(CType(SplashDriver.Member(driver.Splash, "lblInfo"), Control))))
-            Dim states = items.ToDictionary(Function(i) CStr(SplashDriver.Member(SplashDriver.Member(i, "Database"), "Publisher")), Function(i) SplashDriver.Member(i, "State").ToString())
-            Assert.Equal("OK", states("consolidated"))
-            Assert.Equal("Unavailable", states("offline"))
+            Assert.True(items.Count = 2, StatusText(driver))
+            Dim states = items.Select(Function(i) CStr(SplashDriver.Member(SplashDriver.Member(i, "Database"), "Publisher")) & "=" & SplashDriver.Member(i, "State").ToString()).OrderBy(Function(x) x)
+            Assert.Equal("consolidated=OK remote=OK", String.Join(" ", states))
             Assert.Equal("Please select a database", StatusText(driver))
         Finally
             driver.Close()

@@ -188,5 +188,15 @@ namespace WeldaVan.VersionSpecific.Tests
             }
             Assert.Equal("Acme Holdings Ltd", (string)XmlApiSession.Scalar("select name from dba.sledger where opco = 'UK' and sledgerid = ?", id));
         }
+    
+
+        [Fact]
+        public void Campaign_NewSaveLoad()
+        {
+            var app = XmlApiSession.Get();
+            NewSaveLoad(new Campaign(app), () => new Campaign(app), "campaign", "campaignid");
+            // The session's connection stays usable after the save's follow-up statements.
+            NewSaveLoad(new Job(app), () => new Job(app), "job", "jobid");
+        }
     }
 }

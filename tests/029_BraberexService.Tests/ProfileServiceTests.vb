@@ -25,7 +25,7 @@ Public Class ProfileServiceTests
 
         Dim profile = Assert.Single(config.Profiles)
         Assert.Equal("Test Profile", profile.Name)
-        Assert.Equal({"consolidated", "offline"}, profile.Databases.Select(Function(d) d.Publisher).ToArray())
+        Assert.Equal({"consolidated", "remote"}, profile.Databases.Select(Function(d) d.Publisher).ToArray())
         Assert.Contains("<ContNo>1</ContNo>", File.ReadAllText(_fx.ProfilesXml))
     End Sub
 
@@ -59,7 +59,7 @@ Public Class ProfileServiceTests
             Assert.Contains(section, conf)
         Next
         Assert.Contains("sni = testsvc1.secureproxy." & WeldaVan.App.SharedInstance.GetInstallation.Get365Domain(), conf)
-        Assert.Equal({1}, New LoginHandler().LoadProfiles().Profiles.Select(Function(p) p.Id).ToArray())
+        Assert.Equal({1, 3}, New LoginHandler().LoadProfiles().Profiles.Select(Function(p) p.Id).ToArray())
 
         ' A rewrite keeps the services it finds in the file.
         _fx.Client().UpdateStunnelConfig()
@@ -90,13 +90,12 @@ Public Class ProfileServiceTests
         Dim client = _fx.Client()
         client.ClearPingCache()
         Dim consolidated = client.GetContactProfiles(1, ServiceFixture.CwsKey, Nothing).Profiles(0).Databases.First(Function(d) d.Publisher = "consolidated")
-        Dim offline = client.GetContactProfiles(1, ServiceFixture.CwsKey, Nothing).Profiles(0).Databases.First(Function(d) d.Publisher = "offline")
-
         Dim first = client.Ping(1, consolidated, False)
         Assert.Equal(BraberexClientService.PingStatus.OK, first.Status)
         Assert.Equal(first.RunAt, client.Ping(1, consolidated, False).RunAt)
         Assert.NotEqual(first.RunAt, client.Ping(1, consolidated, True).RunAt)
-        Assert.Equal(BraberexClientService.PingStatus.Unavailable, client.Ping(1, offline, False).Status)
+        ' Profile 3's database cannot be opened.
+        Assert.Equal(BraberexClientService.PingStatus.Unavailable, client.Ping(3, consolidated, False).Status)
         Assert.NotNull(Registry.LocalMachine.OpenSubKey("SOFTWARE\WeldaVan\Database Pings\1_consolidated"))
 
         client.ClearPingCache()

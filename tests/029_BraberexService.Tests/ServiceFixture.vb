@@ -43,6 +43,7 @@ Public Class ServiceFixture
         ' Saved logins: the test profile and one whose token the management service refuses.
         Dim logins As New LoginHandler.ProfilesList
         logins.Profiles.Add(New LoginHandler.Profile With {.Id = 1, .Name = "Test", .Token = Token})
+        logins.Profiles.Add(New LoginHandler.Profile With {.Id = 3, .Name = "Unreachable", .Token = "unreachable-token"})
         logins.Profiles.Add(New LoginHandler.Profile With {.Id = 9, .Name = "Revoked", .Token = "revoked-token"})
         Dim handler As New LoginHandler()
         For Each old In Directory.GetFiles(Path.GetDirectoryName(handler.GetNewFileName()), "*.automationmanager")
@@ -61,12 +62,15 @@ Public Class ServiceFixture
                                                                              {"odbc", "DSN=WeldaVanCRM;{CREDENTIALS}"},
                                                                              {"powerbuilder", "ConnectString='DSN=WeldaVanCRM;{CREDENTIALS}'"},
                                                                              {"stunnel", "DSN=WeldaVanCRM;Servername={stunnelhost};{CREDENTIALS}"}}},
-                                                               New With {.Publisher = "offline", .Type = "R", .Service1 = "testsvc1", .Service2 = "testsvc2",
-                                                                         .Connections = New Dictionary(Of String, String) From {{"odbc", "DSN=NoSuchDataSource;{CREDENTIALS}"}}}}}}},
+                                                               New With {.Publisher = "remote", .Type = "R", .Service1 = "testsvc1", .Service2 = "testsvc2",
+                                                                         .Connections = New Dictionary(Of String, String) From {{"odbc", "DSN=WeldaVanCRM;{CREDENTIALS}"}}}}}}},
                 New With {.ContNo = 2, .CompNo = "2", .Name = "Other Contact", .CwsKey = "other",
                           .Profiles = {New With {.Id = 2, .Name = "Elevated Profile", .Token = "other-token",
                                                  .Databases = {New With {.Publisher = "consolidated", .Type = "C",
-                                                                         .Connections = New Dictionary(Of String, String) From {{"odbc", "DSN=WeldaVanCRM;{CREDENTIALS}"}}}}}}}}}
+                                                                         .Connections = New Dictionary(Of String, String) From {{"odbc", "DSN=WeldaVanCRM;{CREDENTIALS}"}}}}},
+                                       New With {.Id = 3, .Name = "Unreachable Profile", .Token = "unreachable-token",
+                                                 .Databases = {New With {.Publisher = "consolidated", .Type = "C",
+                                                                         .Connections = New Dictionary(Of String, String) From {{"odbc", "DSN=NoSuchDataSource;{CREDENTIALS}"}}}}}}}}}
         Dim settingsFile = Path.Combine(WorkDir, "profiles.json")
         File.WriteAllText(settingsFile, JsonConvert.SerializeObject(settings))
 

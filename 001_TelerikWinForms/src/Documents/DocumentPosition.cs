@@ -1429,6 +1429,11 @@ namespace Telerik.WinForms.Documents
         /// Walks handler parents rather than box parents, so it follows the path the caret actually
         /// took.
         /// </summary>
+        public Section GetCurrentSection()
+        {
+            return this.GetCurrentSectionBox().AssociatedSection;
+        }
+
         public SectionLayoutBox GetCurrentSectionBox()
         {
             SectionLayoutBox section = null;

@@ -134,6 +134,30 @@ namespace Telerik.WinForms.Documents
             return (LayoutBox)layoutBox;
         }
 
+        /// <summary>
+        /// The document element the index leads to, walking the same child path as
+        /// GetBoxByHierarchicalIndex; null when it is not a T.
+        /// </summary>
+        public T GetElement<T>(RadDocument document) where T : DocumentElement
+        {
+            DocumentElement element = document;
+            foreach (int childIndex in this.indexes)
+            {
+                int elementIndex = 0;
+                foreach (var child in element.HierarchicalChildren)
+                {
+                    if (elementIndex == childIndex)
+                    {
+                        element = child;
+                        break;
+                    }
+                    elementIndex++;
+                }
+            }
+
+            return element as T;
+        }
+
         public int[] GetIndexArray()
         {
             return this.indexes;

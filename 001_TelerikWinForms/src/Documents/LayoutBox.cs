@@ -430,6 +430,20 @@ namespace Telerik.WinForms.Documents
                 return root.AssociatedDocument;
             }
 
+            /// <summary>
+            /// The section box this box lies in (itself when it is one); null outside a section.
+            /// </summary>
+            public SectionLayoutBox GetCurrentSectionBox()
+            {
+                LayoutBox box = this;
+                while (box != null && !(box is SectionLayoutBox))
+                {
+                    box = box.Parent;
+                }
+
+                return (SectionLayoutBox)box;
+            }
+
             protected virtual bool? CanGrowVerticallyOverride(float desiredHeight)
             {
                 throw new NotSupportedException();

@@ -630,7 +630,7 @@ Namespace Configuration
         End Function
 
         <ComVisible(False)>
-        Public Function LoadCachedReport(as_reportName As String, as_libraryLocation As String) As PsDataWindow.DataStore
+        Public Function LoadCachedReport(as_reportName As String, Optional as_libraryLocation As String = "") As PsDataWindow.DataStore
             Return LoadCachedReport(as_reportName, as_libraryLocation, LoadCachedMode.WhenUnchanged, "")
         End Function
 

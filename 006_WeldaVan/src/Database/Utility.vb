@@ -37,7 +37,15 @@ Public Class Utility
                     Exit For
                 Catch ex As Exception
                     Dim sc As New System.ServiceProcess.ServiceController("Braberex Client Service")
-                    If sc.Status = ServiceProcess.ServiceControllerStatus.Stopped Then
+                    Dim status As ServiceProcess.ServiceControllerStatus
+                    ' Without a service control manager (Mono) the service cannot be started from here,
+                    ' so the failure to reach it stands.
+                    Try
+                        status = sc.Status
+                    Catch
+                        System.Runtime.ExceptionServices.ExceptionDispatchInfo.Capture(ex).Throw()
+                    End Try
+                    If status = ServiceProcess.ServiceControllerStatus.Stopped Then
                         sc.Start()
                         Try
                             ' A 30 s start timeout is ignored, and the next attempt shows whether

@@ -126,6 +126,13 @@ Namespace DataWindow
             _controlObjects = Nothing
         End Sub
 
+        ''' <summary>True when the DataStore was made from syntax rather than a DataWindow object.</summary>
+        Public ReadOnly Property CreatedFromSyntax As Boolean
+            Get
+                Return GetDataStore().CreatedFromSyntax
+            End Get
+        End Property
+
         Public Function GetDataWindowName() As String
             If _dataStore IsNot Nothing Then Return _dataStore.GetDataWindowName()
             Return DataWindowObject
@@ -190,9 +197,12 @@ Namespace DataWindow
             Return _drillDownService
         End Function
 
-        ''' <summary>Opens the record of the current row (DrillDown event first).</summary>
+        ''' <summary>
+        ''' Opens the record of the current row (the selected rows' records when several are selected).
+        ''' The viewer around the control calls this after raising its own DrillDown, so no event here.
+        ''' </summary>
         Public Function OnDrillDown() As Long Implements ReportViewer.IDataWindow.OnDrillDown
-            Return OnDrillDown(True)
+            Return OnDrillDown(False)
         End Function
 
         Public Function OnDrillDown(ib_raiseDataWindowEvent As Object) As Long Implements ReportViewer.IDataWindow.OnDrillDown

@@ -694,6 +694,11 @@ Namespace DataWindow
             Return io_dataWindowControl.GetDataStore
         End Function
 
+        ''' <summary>Shows the DataStore's own rows (shared data).</summary>
+        Public Sub SetDataStore(ao_report As Global.WeldaVan.DataWindow.DataStore)
+            SetDataStore(ao_report, True)
+        End Sub
+
         ''' <summary>
         ''' The call is marshalled to the UI thread so it can be made from a background thread.
         ''' </summary>

@@ -9,6 +9,7 @@ namespace Telerik.WinForms.Documents.Layout
     using Telerik.WinForms.Documents.Utils;
     using Telerik.WinForms.Documents.DocumentStructure;
     using Telerik.WinForms.Documents.Model;
+    using ContentAlignment = System.Drawing.ContentAlignment;
 
     #region LayoutElement
     /// <summary>

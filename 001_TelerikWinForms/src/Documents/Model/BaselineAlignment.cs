@@ -5,5 +5,6 @@ namespace Telerik.WinForms.Documents.Model
         Baseline,
         Subscript,
         Superscript,
+        Normal = Baseline,
     }
 }

@@ -5,5 +5,6 @@ namespace Telerik.WinForms.Documents.Model
         LineBreak,
         PageBreak,
         ColumnBreak,
+        SectionBreak,
     }
 }

@@ -72,10 +72,10 @@ namespace Telerik.WinForms.Documents.Model
                         this.Document.EndUpdate();
                         // Relayout after each batched chunk so the next chunk caches pagination
                         // against the current layout.
-                        DocumentCommands.UpdateDocumentLayout.Execute((DocumentCommandContext)new UpdateDocumentLayoutCommandContext(this.Document, true, true));
+                        DocumentCommands.UpdateDocumentLayout.Execute((DocumentCommandContextBase)new UpdateDocumentLayoutCommandContext(this.Document, true, true));
                     }
                     this.Document.CaretPosition.MoveToPosition(caretPosition);
-                    DocumentCommands.SavePositionAndSelection.Execute((DocumentCommandContext)new SavePositionAndSelectionCommandContext(this.Document));
+                    DocumentCommands.SavePositionAndSelection.Execute((DocumentCommandContextBase)new SavePositionAndSelectionCommandContext(this.Document));
                 }
             }
         }
@@ -92,7 +92,7 @@ namespace Telerik.WinForms.Documents.Model
                 if (this.FieldsDisplayMode != displayMode)
                 {
                     ChangeDocumentPropertyCommandContext<FieldDisplayMode> propertyCommandContext = new ChangeDocumentPropertyCommandContext<FieldDisplayMode>(this.Document, displayMode);
-                    DocumentCommands.ChangeDocumentFieldsDisplayMode.Execute((DocumentCommandContext)propertyCommandContext);
+                    DocumentCommands.ChangeDocumentFieldsDisplayMode.Execute((DocumentCommandContextBase)propertyCommandContext);
                 }
                 foreach (FieldRangeStart fieldStart in list)
                 {
@@ -121,7 +121,7 @@ namespace Telerik.WinForms.Documents.Model
                 if (flag && this.FieldsDisplayMode != FieldDisplayMode.Result)
                 {
                     ChangeDocumentPropertyCommandContext<FieldDisplayMode> propertyCommandContext = new ChangeDocumentPropertyCommandContext<FieldDisplayMode>(this.Document, FieldDisplayMode.Result);
-                    DocumentCommands.ChangeDocumentFieldsDisplayMode.Execute((DocumentCommandContext)propertyCommandContext);
+                    DocumentCommands.ChangeDocumentFieldsDisplayMode.Execute((DocumentCommandContextBase)propertyCommandContext);
                 }
                 // The style is registered under its key before it is selected; an existing entry
                 // with the same key is kept and not replaced.
@@ -130,7 +130,7 @@ namespace Telerik.WinForms.Documents.Model
                     this.Document.BibliographicStyles.Add(newBibliographicStyle.Key, newBibliographicStyle);
                 }
                 ChangeDocumentPropertyCommandContext<BibliographicReferenceStyleBase> propertyCommandContext1 = new ChangeDocumentPropertyCommandContext<BibliographicReferenceStyleBase>(this.Document, newBibliographicStyle);
-                DocumentCommands.ChangeDocumentBibliographicStyle.Execute((DocumentCommandContext)propertyCommandContext1);
+                DocumentCommands.ChangeDocumentBibliographicStyle.Execute((DocumentCommandContextBase)propertyCommandContext1);
                 foreach (FieldRangeStart fieldRangeStart in list)
                 {
                     this.UpdateFieldInternal(fieldRangeStart, FieldDisplayMode.Result);
@@ -147,7 +147,7 @@ namespace Telerik.WinForms.Documents.Model
                 return false;
             }
             InsertFieldCommandContext fieldCommandContext = new InsertFieldCommandContext(this.Document, field, new Span(currentSpanStyle));
-            if (!DocumentCommands.InsertField.CanExecute((DocumentCommandContext)fieldCommandContext))
+            if (!DocumentCommands.InsertField.CanExecute((DocumentCommandContextBase)fieldCommandContext))
             {
                 return false;
             }
@@ -168,7 +168,7 @@ namespace Telerik.WinForms.Documents.Model
                 // the layout; it marks the start of the inserted range passed to
                 // ExecuteCommandsAfterInsert.
                 documentPosition.AnchorToCurrentBoxIndex();
-                DocumentCommands.InsertField.Execute((DocumentCommandContext)fieldCommandContext);
+                DocumentCommands.InsertField.Execute((DocumentCommandContextBase)fieldCommandContext);
                 documentPosition.RestorePositionFromBoxIndex();
                 DocumentPosition toPosition = new DocumentPosition(this.Document.CaretPosition);
                 if (tocField != null)
@@ -191,14 +191,14 @@ namespace Telerik.WinForms.Documents.Model
                 return false;
             }
             ChangeFieldDisplayModeCommandContext fieldCommandContext = new ChangeFieldDisplayModeCommandContext(this.Document, fieldRangeStart, fieldDisplayMode);
-            if (!DocumentCommands.ChangeFieldDisplayMode.CanExecute((DocumentCommandContext)fieldCommandContext))
+            if (!DocumentCommands.ChangeFieldDisplayMode.CanExecute((DocumentCommandContextBase)fieldCommandContext))
             {
                 return false;
             }
             using (UndoGroupScope unused = new UndoGroupScope(this.Document, this.GetDisplayText("Documents_Commands_ChangeFieldDisplayModeCommand_Name")))
             {
                 this.ExecuteCommandsBeforeChangeFieldDisplayMode(fieldRangeStart);
-                DocumentCommands.ChangeFieldDisplayMode.Execute((DocumentCommandContext)fieldCommandContext);
+                DocumentCommands.ChangeFieldDisplayMode.Execute((DocumentCommandContextBase)fieldCommandContext);
             }
             return true;
         }
@@ -281,7 +281,7 @@ namespace Telerik.WinForms.Documents.Model
             UpdateFieldCommandContext fieldCommandContext = new UpdateFieldCommandContext(this.Document, fieldRangeStart, fieldDisplayMode);
             // Feasibility is checked through the ChangeFieldDisplayMode command, even though the
             // update itself runs UpdateField.
-            if (!DocumentCommands.ChangeFieldDisplayMode.CanExecute((DocumentCommandContext)fieldCommandContext))
+            if (!DocumentCommands.ChangeFieldDisplayMode.CanExecute((DocumentCommandContextBase)fieldCommandContext))
             {
                 return false;
             }
@@ -300,7 +300,7 @@ namespace Telerik.WinForms.Documents.Model
                     tocEditorExecuted = tocEditor.ExecuteCommandsBeforeUpdateTableOfContentsField(fieldRangeStart);
                 }
                 this.ExecuteCommandsBeforeChangeFieldDisplayMode(fieldRangeStart);
-                DocumentCommands.UpdateField.Execute((DocumentCommandContext)fieldCommandContext);
+                DocumentCommands.UpdateField.Execute((DocumentCommandContextBase)fieldCommandContext);
                 if (tocField != null)
                 {
                     this.Document.EndUpdate();
@@ -352,7 +352,7 @@ namespace Telerik.WinForms.Documents.Model
                 bool insertAfter = false;
                 if (!this.Document.Selection.IsEmpty)
                 {
-                    DocumentCommands.SavePositionAndSelection.Execute((DocumentCommandContext)new SavePositionAndSelectionCommandContext(this.Document));
+                    DocumentCommands.SavePositionAndSelection.Execute((DocumentCommandContextBase)new SavePositionAndSelectionCommandContext(this.Document));
                     if (insertBelow)
                     {
                         SelectionRange lastSelectionRange = this.Document.Selection.Ranges.Last;
@@ -582,7 +582,7 @@ namespace Telerik.WinForms.Documents.Model
                         return;
                     }
                     DocumentPosition localCaretPosition = new DocumentPosition(this.CaretPosition);
-                    DocumentCommands.SavePositionAndSelection.Execute((DocumentCommandContext)new SavePositionAndSelectionCommandContext(this.Document));
+                    DocumentCommands.SavePositionAndSelection.Execute((DocumentCommandContextBase)new SavePositionAndSelectionCommandContext(this.Document));
                     bookmarkName = this.Document.GenerateBookmarkName(ReferenceFieldBase.REF_PREFIX);
                     if (!this.InsertBookmarkInternal(bookmarkName, startPosition, endPosition))
                     {
@@ -639,7 +639,7 @@ namespace Telerik.WinForms.Documents.Model
                         return;
                     }
                     DocumentPosition localCaretPosition = new DocumentPosition(this.CaretPosition);
-                    DocumentCommands.SavePositionAndSelection.Execute((DocumentCommandContext)new SavePositionAndSelectionCommandContext(this.Document));
+                    DocumentCommands.SavePositionAndSelection.Execute((DocumentCommandContextBase)new SavePositionAndSelectionCommandContext(this.Document));
                     bookmarkName = this.Document.GenerateBookmarkName(ReferenceFieldBase.REF_PREFIX);
                     if (!this.InsertBookmarkInternal(bookmarkName, startPosition, endPosition))
                     {

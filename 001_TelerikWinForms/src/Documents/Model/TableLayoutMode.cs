@@ -4,7 +4,8 @@ namespace Telerik.WinForms.Documents.Model {
     /// </summary>
     public enum TableLayoutMode {
         AutoFit,
-        Fixed
+        Fixed,
+        FixedWidth = Fixed
     }
 
 }

@@ -1,3 +1,4 @@
+using ImageExportMode = Telerik.WinForms.Documents.FormatProviders.Html.ImageExportMode;
 namespace Telerik.WinForms.Documents.FormatProviders.Xaml
 {
 	using System;

@@ -13,6 +13,7 @@ using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Styles;
 using Telerik.WinForms.Documents.Utils;
 using Telerik.WinControls.RichTextEditor.UI;
+using ImageExportMode = Telerik.WinForms.Documents.FormatProviders.Html.ImageExportMode;
 
 namespace Telerik.WinForms.Documents.FormatProviders.Xaml
 {

@@ -14,5 +14,22 @@ namespace System.Collections.Generic
         {
             return elements.Cast<TTo>();
         }
+
+        /// <summary>
+        /// The top of the stack, or the default value when the stack is empty.
+        /// </summary>
+        public static T ProbePeek<T>(this Stack<T> stack)
+        {
+            return stack.Count > 0 ? stack.Peek() : default(T);
+        }
+
+        /// <summary>
+        /// The value stored under the key, or the default value when there is none.
+        /// </summary>
+        public static TValue GetValueOrNull<TKey, TValue>(this IDictionary<TKey, TValue> dictionary, TKey key)
+        {
+            TValue value;
+            return dictionary.TryGetValue(key, out value) ? value : default(TValue);
+        }
     }
 }

@@ -64,5 +64,95 @@ namespace Telerik.WinForms.Documents.FormatProviders.Rtf
             if (object.ReferenceEquals(decoration, UnderlineTypes.DotDotDashedLine)) return "uldashdd";
             return "ul";
         }
-    }
+
+        /// <summary>
+        /// The layout mode of a \viewkind value: 1 (page layout) is paged, any other view flows.
+        /// </summary>
+        public static DocumentLayoutMode RtfLayoutModeToDocumentLayoutMode(int viewKind)
+        {
+            return viewKind == 1 ? DocumentLayoutMode.Paged : DocumentLayoutMode.Flow;
+        }
+
+        public static TabStopType RtfTagToTabStopType(string tag)
+        {
+            switch (tag)
+            {
+                case "tqc": return TabStopType.Center;
+                case "tqr": return TabStopType.Right;
+                case "tqdec": return TabStopType.Decimal;
+                default: return TabStopType.Left;
+            }
+        }
+
+        /// <summary>
+        /// The decoration of an underline word; the thick, dashed and wave kinds the model lacks fall to the
+        /// nearest it has.
+        /// </summary>
+        public static IUnderlineUIDecorationProvider RtfTagToUndelineDecoration(string tag)
+        {
+            switch (tag)
+            {
+                case "ulnone": return UnderlineTypes.None;
+                case "uldb": return UnderlineTypes.DoubleLine;
+                case "ulth":
+                case "ulthd":
+                case "ulthdash":
+                case "ulthdashd":
+                case "ulthdashdd":
+                case "ulthldash":
+                    return UnderlineTypes.ThickLine;
+                case "ulwave":
+                case "ulhwave":
+                case "ululdbwave":
+                    return UnderlineTypes.Wave;
+                case "uld": return UnderlineTypes.DottedLine;
+                case "uldash":
+                case "ulldash":
+                    return UnderlineTypes.DashedLine;
+                case "uldashd": return UnderlineTypes.DotDashedLine;
+                case "uldashdd": return UnderlineTypes.DotDotDashedLine;
+                default: return UnderlineTypes.Line;
+            }
+        }
+
+        public static RadHorizontalAlignment GetTableHorzontalAlignmentFormRtf(string tag)
+        {
+            switch (tag)
+            {
+                case "trqc": return RadHorizontalAlignment.Center;
+                case "trqr": return RadHorizontalAlignment.Right;
+                default: return RadHorizontalAlignment.Left;
+            }
+        }
+
+        public static void ForEach<T>(System.Collections.Generic.IEnumerable<T> items, System.Action<T> action)
+        {
+            foreach (T item in items)
+            {
+                action(item);
+            }
+        }
+
+        /// <summary>
+        /// The text of a group and of the groups inside it, in order (a field's instruction or result).
+        /// </summary>
+        public static string GetGroupText(Import.RtfGroup group)
+        {
+            System.Text.StringBuilder text = new System.Text.StringBuilder();
+            foreach (Import.RtfElement element in group.Elements)
+            {
+                Import.RtfText rtfText = element as Import.RtfText;
+                if (rtfText != null)
+                {
+                    text.Append(rtfText.Text);
+                }
+                else if (element is Import.RtfGroup)
+                {
+                    text.Append(GetGroupText((Import.RtfGroup)element));
+                }
+            }
+
+            return text.ToString();
+        }
+}
 }

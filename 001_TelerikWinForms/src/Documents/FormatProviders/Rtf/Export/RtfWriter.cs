@@ -45,6 +45,20 @@ namespace Telerik.WinForms.Documents.FormatProviders.Rtf.Export
             this.needsDelimiter = false;
         }
 
+        /// <summary>
+        /// Opens a group starting with the given control word (after "\*" when extended); the caller closes it.
+        /// </summary>
+        public void WriteGroupStart(string tag, bool isExtended)
+        {
+            this.WriteGroupStart();
+            if (isExtended)
+            {
+                this.output.Write("\\*");
+            }
+
+            this.WriteTag(tag);
+        }
+
         public void WriteGroupEnd()
         {
             this.output.Write('}');
@@ -66,13 +80,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.Rtf.Export
         /// </summary>
         public IDisposable WriteGroup(string tag, bool isExtended)
         {
-            this.WriteGroupStart();
-            if (isExtended)
-            {
-                this.output.Write("\\*");
-            }
-
-            this.WriteTag(tag);
+            this.WriteGroupStart(tag, isExtended);
             return new GroupScope(this);
         }
 

@@ -9,24 +9,24 @@ namespace Telerik.WinControls.RichTextEditor.UI
     {
         public static readonly Point Empty = new Point();
 
-        public Point(float x, float y)
+        public Point(double x, double y)
             : this()
         {
             this.X = x;
             this.Y = y;
         }
 
-        public float X { get; set; }
-        public float Y { get; set; }
+        public double X { get; set; }
+        public double Y { get; set; }
 
         public PointF ToPointF()
         {
-            return new PointF(X, Y);
+            return new PointF((float)X, (float)Y);
         }
 
         public static implicit operator System.Drawing.PointF(Point point)
         {
-            return new System.Drawing.PointF(point.X, point.Y);
+            return new System.Drawing.PointF((float)point.X, (float)point.Y);
         }
 
         public static implicit operator Point(System.Drawing.PointF point)
@@ -41,7 +41,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
 
         public static implicit operator PointF(Point point)
         {
-            return new PointF(point.X, point.Y);
+            return new PointF((float)point.X, (float)point.Y);
         }
 
         public static implicit operator Point(PointF point)

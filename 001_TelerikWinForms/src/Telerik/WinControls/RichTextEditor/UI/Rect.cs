@@ -10,7 +10,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
     {
         public static readonly Rect Empty = new Rect();
 
-        public Rect(float x, float y, float width, float height)
+        public Rect(double x, double y, double width, double height)
             : this()
         {
             this.X = x;
@@ -34,17 +34,17 @@ namespace Telerik.WinControls.RichTextEditor.UI
         {
         }
 
-        public float X { get; set; }
-        public float Y { get; set; }
-        public float Width { get; set; }
-        public float Height { get; set; }
+        public double X { get; set; }
+        public double Y { get; set; }
+        public double Width { get; set; }
+        public double Height { get; set; }
 
-        public float Left { get { return X; } }
-        public float Top { get { return Y; } }
-        public float Right { get { return X + Width; } }
-        public float Bottom { get { return Y + Height; } }
+        public double Left { get { return X; } }
+        public double Top { get { return Y; } }
+        public double Right { get { return X + Width; } }
+        public double Bottom { get { return Y + Height; } }
         public Point Location { get { return new Point(X, Y); } set { X = value.X; Y = value.Y; } }
-        public Size Size { get { return new Size(Width, Height); } set { Width = value.Width; Height = value.Height; } }
+        public Size Size { get { return new Size((float)Width, (float)Height); } set { Width = value.Width; Height = value.Height; } }
         public bool IsEmpty { get { return Width <= 0 || Height <= 0; } }
 
         public bool Contains(Point point)
@@ -52,7 +52,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
             return point.X >= X && point.X <= Right && point.Y >= Y && point.Y <= Bottom;
         }
 
-        public bool Contains(float x, float y)
+        public bool Contains(double x, double y)
         {
             return Contains(new Point(x, y));
         }
@@ -64,12 +64,12 @@ namespace Telerik.WinControls.RichTextEditor.UI
 
         public RectangleF ToRectangleF()
         {
-            return new RectangleF(X, Y, Width, Height);
+            return new RectangleF((float)X, (float)Y, (float)Width, (float)Height);
         }
 
         public static implicit operator System.Drawing.RectangleF(Rect rect)
         {
-            return new System.Drawing.RectangleF(rect.X, rect.Y, rect.Width, rect.Height);
+            return new System.Drawing.RectangleF((float)rect.X, (float)rect.Y, (float)rect.Width, (float)rect.Height);
         }
 
         public static implicit operator Rect(System.Drawing.RectangleF rect)

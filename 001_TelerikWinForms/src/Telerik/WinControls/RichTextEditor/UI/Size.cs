@@ -16,6 +16,11 @@ namespace Telerik.WinControls.RichTextEditor.UI
             this.Height = height;
         }
 
+        public Size(double width, double height)
+            : this((float)width, (float)height)
+        {
+        }
+
         public float Width { get; set; }
         public float Height { get; set; }
 

@@ -7,12 +7,12 @@ namespace Telerik.WinControls.RichTextEditor.UI
     /// </summary>
     public struct Thickness : IComparable<Thickness>
     {
-        public Thickness(float uniform)
+        public Thickness(double uniform)
             : this(uniform, uniform, uniform, uniform)
         {
         }
 
-        public Thickness(float left, float top, float right, float bottom)
+        public Thickness(double left, double top, double right, double bottom)
             : this()
         {
             this.Left = left;
@@ -21,10 +21,10 @@ namespace Telerik.WinControls.RichTextEditor.UI
             this.Bottom = bottom;
         }
 
-        public float Left { get; set; }
-        public float Top { get; set; }
-        public float Right { get; set; }
-        public float Bottom { get; set; }
+        public double Left { get; set; }
+        public double Top { get; set; }
+        public double Right { get; set; }
+        public double Bottom { get; set; }
 
         public int CompareTo(Thickness other)
         {

@@ -1,3 +1,6 @@
+using System;
+using System.Windows.Forms;
+
 namespace Telerik.WinControls.RichTextEditor.UI
 {
     /// <summary>
@@ -6,5 +9,99 @@ namespace Telerik.WinControls.RichTextEditor.UI
     /// </summary>
     public class UIElement : RadElement
     {
+        public static readonly RadProperty ClipProperty = RadProperty.Register("Clip", typeof(Geometry), typeof(UIElement), new RadElementPropertyMetadata(null, ElementPropertyOptions.AffectsDisplay));
+
+        public event EventHandler<MouseButtonEventArgs> MouseLeftButtonDown;
+
+        public event EventHandler<MouseButtonEventArgs> MouseLeftButtonUp;
+
+        public event EventHandler<MouseButtonEventArgs> MouseRightButtonUp;
+
+        public event EventHandler<MouseButtonEventArgs> MouseDoubleClick;
+
+        /// <summary>
+        /// The shape outside of which the element is not drawn; null for none.
+        /// </summary>
+        public Geometry Clip
+        {
+            get { return (Geometry)this.GetValue(ClipProperty); }
+            set { this.SetValue(ClipProperty, value); }
+        }
+
+        /// <summary>
+        /// Mouse events keep coming to this element until ReleaseMouseCapture.
+        /// </summary>
+        public void CaptureMouse()
+        {
+            this.Capture = true;
+        }
+
+        public void ReleaseMouseCapture()
+        {
+            this.Capture = false;
+        }
+
+        /// <summary>
+        /// True when this element or one inside it has the keyboard focus.
+        /// </summary>
+        public bool IsKeyboardFocusWithin()
+        {
+            if (this.IsFocused)
+            {
+                return true;
+            }
+
+            foreach (RadElement element in this.GetDescendants(e => e.IsFocused, TreeTraversalMode.BreadthFirst))
+            {
+                return true;
+            }
+
+            return false;
+        }
+
+        protected override void OnMouseDown(MouseEventArgs e)
+        {
+            base.OnMouseDown(e);
+            if (e.Button == MouseButtons.Left)
+            {
+                this.RaiseMouseButtonEvent(this.MouseLeftButtonDown, e);
+            }
+        }
+
+        protected override void OnMouseUp(MouseEventArgs e)
+        {
+            base.OnMouseUp(e);
+            if (e.Button == MouseButtons.Left)
+            {
+                this.RaiseMouseButtonEvent(this.MouseLeftButtonUp, e);
+            }
+            else if (e.Button == MouseButtons.Right)
+            {
+                this.RaiseMouseButtonEvent(this.MouseRightButtonUp, e);
+            }
+        }
+
+        protected override void OnDoubleClick(EventArgs e)
+        {
+            base.OnDoubleClick(e);
+            MouseEventArgs mouseArgs = e as MouseEventArgs;
+            if (mouseArgs == null)
+            {
+                // A plain double click carries no position: take the mouse's, in control coordinates.
+                System.Drawing.Point location = this.ElementTree != null && this.ElementTree.Control != null
+                    ? this.ElementTree.Control.PointToClient(Control.MousePosition) : System.Drawing.Point.Empty;
+                mouseArgs = new MouseEventArgs(MouseButtons.Left, 2, location.X, location.Y, 0);
+            }
+
+            this.RaiseMouseButtonEvent(this.MouseDoubleClick, mouseArgs);
+        }
+
+        private void RaiseMouseButtonEvent(EventHandler<MouseButtonEventArgs> handler, MouseEventArgs e)
+        {
+            if (handler != null)
+            {
+                handler(this, e as MouseButtonEventArgs ?? new MouseButtonEventArgs(e));
+            }
+        }
     }
 }

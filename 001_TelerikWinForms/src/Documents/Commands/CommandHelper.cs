@@ -1,0 +1,99 @@
+using System.Collections.Generic;
+using System.Linq;
+using Telerik.WinForms.Documents.Model;
+using Telerik.WinForms.Documents.Selection;
+
+namespace Telerik.WinForms.Documents.Commands
+{
+	/// <summary>
+	/// What the commands act on: the elements of the selection, or of the caret when nothing is
+	/// selected, and copies of the selection kept for undo.
+	/// </summary>
+	internal static class CommandHelper
+	{
+		public static IEnumerable<Paragraph> GetSelectedParagraphs(RadDocument document)
+		{
+			if (document.Selection.IsEmpty)
+			{
+				return new Paragraph[] { document.CaretPosition.GetCurrentParagraphBox().AssociatedParagraph };
+			}
+
+			return document.Selection.GetSelectedParagraphs();
+		}
+
+		public static IEnumerable<Section> GetSelectedSections(RadDocument document)
+		{
+			if (document.Selection.IsEmpty)
+			{
+				return new Section[] { document.CaretPosition.GetCurrentSectionBox().AssociatedSection };
+			}
+
+			return document.GetSelectedSections();
+		}
+
+		/// <summary>
+		/// The innermost tables that hold a selected paragraph, each once.
+		/// </summary>
+		public static IEnumerable<Table> GetSelectedTables(RadDocument document)
+		{
+			return GetSelectedParagraphs(document).Select(p => FindAncestor<Table>(p)).Where(t => t != null).Distinct();
+		}
+
+		public static IEnumerable<TableCell> GetSelectedTableCells(RadDocument document)
+		{
+			return GetSelectedParagraphs(document).Select(p => FindAncestor<TableCell>(p)).Where(c => c != null).Distinct();
+		}
+
+		/// <summary>
+		/// A copy of the document's selection, or null when nothing is selected.
+		/// </summary>
+		public static DocumentSelection SaveSelection(RadDocument document)
+		{
+			if (document.Selection.IsEmpty)
+			{
+				return null;
+			}
+
+			DocumentSelection copy = new DocumentSelection(document);
+			foreach (SelectionRange range in document.Selection.Ranges)
+			{
+				copy.AddSelectionStart(new DocumentPosition(range.StartPosition));
+				copy.AddSelectionEnd(new DocumentPosition(range.EndPosition));
+			}
+
+			return copy;
+		}
+
+		/// <summary>
+		/// Makes the saved ranges the document's selection again (none when the copy is null).
+		/// </summary>
+		public static void RestoreSelection(RadDocument document, DocumentSelection selection)
+		{
+			document.Selection.Clear();
+			if (selection == null)
+			{
+				return;
+			}
+
+			foreach (SelectionRange range in selection.Ranges)
+			{
+				document.Selection.AddSelectionStart(new DocumentPosition(range.StartPosition));
+				document.Selection.AddSelectionEnd(new DocumentPosition(range.EndPosition));
+			}
+		}
+
+		private static T FindAncestor<T>(DocumentElement element) where T : DocumentElement
+		{
+			for (DocumentElement parent = element.Parent; parent != null; parent = parent.Parent)
+			{
+				T match = parent as T;
+				if (match != null)
+				{
+					return match;
+				}
+			}
+
+			return null;
+		}
+	}
+}

@@ -1,0 +1,8 @@
+namespace Telerik.WinForms.Documents.Lists
+{
+	public enum ListType
+	{
+		Bulleted,
+		Numbered,
+	}
+}

@@ -1,0 +1,160 @@
+using System;
+using System.Collections.Generic;
+
+namespace Telerik.WinForms.Documents.Model.BibliographicReferences
+{
+    /// <summary>
+    /// A bibliographic style: how a source is cited in the text and how its bibliography record reads, per
+    /// source type, and which fields each source type needs.
+    /// </summary>
+    public abstract class BibliographicReferenceStyleBase
+    {
+        private readonly Dictionary<BibliographicSourceType, List<BibliographicReferencePropertyDefinition>> requiredFields;
+
+        protected BibliographicReferenceStyleBase()
+        {
+            // One (empty) list per source type, which the styles' constructors fill.
+            this.requiredFields = new Dictionary<BibliographicSourceType, List<BibliographicReferencePropertyDefinition>>();
+            foreach (BibliographicSourceType sourceType in Enum.GetValues(typeof(BibliographicSourceType)))
+            {
+                this.requiredFields[sourceType] = new List<BibliographicReferencePropertyDefinition>();
+            }
+        }
+
+        /// <summary>
+        /// The style's key, as stored in a document (e.g. \ISO690.XSL).
+        /// </summary>
+        public abstract string Key { get; }
+
+        public abstract string Name { get; }
+
+        public Dictionary<BibliographicSourceType, List<BibliographicReferencePropertyDefinition>> RequiredFields
+        {
+            get { return this.requiredFields; }
+        }
+
+        /// <summary>
+        /// The citation text of the source in this style.
+        /// </summary>
+        public string GetCitation(BibliographicSource source)
+        {
+            switch (source.SourceType)
+            {
+                case BibliographicSourceType.Book: return this.GetBookCitation(source);
+                case BibliographicSourceType.BookSection: return this.GetBookSectionCitation(source);
+                case BibliographicSourceType.JournalArticle: return this.GetJournalArticleCitation(source);
+                case BibliographicSourceType.ArticleInAPeriodical: return this.GetArticleInAPeriodicalCitation(source);
+                case BibliographicSourceType.ConferenceProceedings: return this.GetConferenceProceedingsCitation(source);
+                case BibliographicSourceType.Report: return this.GetReportCitation(source);
+                case BibliographicSourceType.InternetSite: return this.GetWebSiteCitation(source);
+                case BibliographicSourceType.DocumentFromInternetSite: return this.GetDocumentFromWebSiteCitation(source);
+                case BibliographicSourceType.ElectronicSource: return this.GetElectronicSourceCitation(source);
+                case BibliographicSourceType.Art: return this.GetArtCitation(source);
+                case BibliographicSourceType.SoundRecording: return this.GetSoundRecordingCitation(source);
+                case BibliographicSourceType.Performance: return this.GetPerformanceCitation(source);
+                case BibliographicSourceType.Film: return this.GetFilmCitation(source);
+                case BibliographicSourceType.Interview: return this.GetInterviewCitation(source);
+                case BibliographicSourceType.Patent: return this.GetPatentCitation(source);
+                case BibliographicSourceType.Case: return this.GetCaseCitation(source);
+                case BibliographicSourceType.Misc: return this.GetMiscellaneousCitation(source);
+                default: return this.GetMiscellaneousCitation(source);
+            }
+        }
+
+        /// <summary>
+        /// The source's bibliography record in this style.
+        /// </summary>
+        public Paragraph GetBibliographyRecord(BibliographicSource source)
+        {
+            switch (source.SourceType)
+            {
+                case BibliographicSourceType.Book: return this.GetBookBibliographyRecord(source);
+                case BibliographicSourceType.BookSection: return this.GetBookSectionBibliographyRecord(source);
+                case BibliographicSourceType.JournalArticle: return this.GetJournalArticleBibliographyRecord(source);
+                case BibliographicSourceType.ArticleInAPeriodical: return this.GetArticleInAPeriodicalBibliographyRecord(source);
+                case BibliographicSourceType.ConferenceProceedings: return this.GetConferenceProceedingsBibliographyRecord(source);
+                case BibliographicSourceType.Report: return this.GetReportBibliographyRecord(source);
+                case BibliographicSourceType.InternetSite: return this.GetWebSiteBibliographyRecord(source);
+                case BibliographicSourceType.DocumentFromInternetSite: return this.GetDocumentFromWebSiteBibliographyRecord(source);
+                case BibliographicSourceType.ElectronicSource: return this.GetElectronicSourceBibliographyRecord(source);
+                case BibliographicSourceType.Art: return this.GetArtBibliographyRecord(source);
+                case BibliographicSourceType.SoundRecording: return this.GetSoundRecordingBibliographyRecord(source);
+                case BibliographicSourceType.Performance: return this.GetPerformanceBibliographyRecord(source);
+                case BibliographicSourceType.Film: return this.GetFilmBibliographyRecord(source);
+                case BibliographicSourceType.Interview: return this.GetInterviewBibliographyRecord(source);
+                case BibliographicSourceType.Patent: return this.GetPatentBibliographyRecord(source);
+                case BibliographicSourceType.Case: return this.GetCaseBibliographyRecord(source);
+                case BibliographicSourceType.Misc: return this.GetMiscellaneousBibliographyRecord(source);
+                default: return this.GetMiscellaneousBibliographyRecord(source);
+            }
+        }
+
+        protected abstract string GetBookCitation(BibliographicSource source);
+
+        protected abstract string GetBookSectionCitation(BibliographicSource source);
+
+        protected abstract string GetJournalArticleCitation(BibliographicSource source);
+
+        protected abstract string GetArticleInAPeriodicalCitation(BibliographicSource source);
+
+        protected abstract string GetConferenceProceedingsCitation(BibliographicSource source);
+
+        protected abstract string GetReportCitation(BibliographicSource source);
+
+        protected abstract string GetWebSiteCitation(BibliographicSource source);
+
+        protected abstract string GetDocumentFromWebSiteCitation(BibliographicSource source);
+
+        protected abstract string GetElectronicSourceCitation(BibliographicSource source);
+
+        protected abstract string GetArtCitation(BibliographicSource source);
+
+        protected abstract string GetSoundRecordingCitation(BibliographicSource source);
+
+        protected abstract string GetPerformanceCitation(BibliographicSource source);
+
+        protected abstract string GetFilmCitation(BibliographicSource source);
+
+        protected abstract string GetInterviewCitation(BibliographicSource source);
+
+        protected abstract string GetPatentCitation(BibliographicSource source);
+
+        protected abstract string GetCaseCitation(BibliographicSource source);
+
+        protected abstract string GetMiscellaneousCitation(BibliographicSource source);
+
+        protected abstract Paragraph GetBookBibliographyRecord(BibliographicSource source);
+
+        protected abstract Paragraph GetBookSectionBibliographyRecord(BibliographicSource source);
+
+        protected abstract Paragraph GetJournalArticleBibliographyRecord(BibliographicSource source);
+
+        protected abstract Paragraph GetArticleInAPeriodicalBibliographyRecord(BibliographicSource source);
+
+        protected abstract Paragraph GetConferenceProceedingsBibliographyRecord(BibliographicSource source);
+
+        protected abstract Paragraph GetReportBibliographyRecord(BibliographicSource source);
+
+        protected abstract Paragraph GetWebSiteBibliographyRecord(BibliographicSource source);
+
+        protected abstract Paragraph GetDocumentFromWebSiteBibliographyRecord(BibliographicSource source);
+
+        protected abstract Paragraph GetElectronicSourceBibliographyRecord(BibliographicSource source);
+
+        protected abstract Paragraph GetArtBibliographyRecord(BibliographicSource source);
+
+        protected abstract Paragraph GetSoundRecordingBibliographyRecord(BibliographicSource source);
+
+        protected abstract Paragraph GetPerformanceBibliographyRecord(BibliographicSource source);
+
+        protected abstract Paragraph GetFilmBibliographyRecord(BibliographicSource source);
+
+        protected abstract Paragraph GetInterviewBibliographyRecord(BibliographicSource source);
+
+        protected abstract Paragraph GetPatentBibliographyRecord(BibliographicSource source);
+
+        protected abstract Paragraph GetCaseBibliographyRecord(BibliographicSource source);
+
+        protected abstract Paragraph GetMiscellaneousBibliographyRecord(BibliographicSource source);
+    }
+}
