@@ -2,7 +2,7 @@ Imports WeldaVan.Database
 Imports WeldaVan.UI.DataWindow
 
 ''' <summary>
-''' A list of contacts (DataWindow d_list_contact from the CRM database) in a ReportViewer: the
+''' A list of contacts (DataWindow d_list_contacts_bysurname from the CRM database) in a ReportViewer: the
 ''' grid's sort from the context menu, choosing the columns, export to CSV, and drill-down to a
 ''' record, which asks the CRM's frame to open it through WindowAction.
 ''' </summary>
@@ -11,23 +11,25 @@ Public Class ReportViewerTests
     Implements IDisposable
 
     Private ReadOnly _app As App
+    Private ReadOnly _ids As New Random(Guid.NewGuid().GetHashCode())
     Private ReadOnly _prefix As String = "rv" & Guid.NewGuid().ToString("N").Substring(0, 8)
     Private ReadOnly _form As New Form()
     Private ReadOnly _viewer As New ReportViewer()
 
     Public Sub New()
-        _app = TestApp.Create()
+        _app = TestApp.LoggedIn()
         TestApp.WatchDialogs()
         Dim manager = _app.GetConnectionFactory().GetConnectionManager()
+        manager.ExecuteNonQuery("delete from dba.system_dwlayout where dwname = ?", "d_list_contacts_bysurname")
         Dim names = {"Brown", "Adams", "Clark"}
         For i = 0 To 2
             manager.ExecuteNonQuery("insert into dba.contact (contno, forename, surname, email) values (?, ?, ?, ?)",
-                                    900000 + i + CInt(Rnd() * 90000) * 3, "Ann", _prefix & names(i), names(i).ToLower() & "@example.org")
+                                    _ids.Next(100000000, 900000000), "Ann", _prefix & names(i), names(i).ToLower() & "@example.org")
         Next
         _viewer.Dock = DockStyle.Fill
         _form.Controls.Add(_viewer)
         _form.Show()
-        Dim list As New WeldaVan.DataWindow.DataStore("d_list_contact", _app)
+        Dim list As New WeldaVan.DataWindow.DataStore("d_list_contacts_bysurname", _app)
         _viewer.SetDataStore(list, True)
         Assert.Equal(3, _viewer.Retrieve(_prefix & "%"))
         TestApp.Pump()
@@ -37,6 +39,7 @@ Public Class ReportViewerTests
         WindowAction.UnregisterReceiver()
         _form.Dispose()
         _app.GetConnectionFactory().GetConnectionManager().ExecuteNonQuery("delete from dba.contact where surname like ?", _prefix & "%")
+        _app.GetConnectionFactory().GetConnectionManager().ExecuteNonQuery("delete from dba.system_dwlayout where dwname = ?", "d_list_contacts_bysurname")
         TestApp.AssertNoErrorDialogs()
     End Sub
 
@@ -59,13 +62,14 @@ Public Class ReportViewerTests
     <Fact>
     Public Sub ChooseColumns_HidesTheColumnsMovedOut()
         Using dialog As New ChooseMoveColumns()
-            dialog.SetDataWindow(_viewer.DataWindowControl, "d_list_contact", "", "")
+            dialog.SetDataWindow(_viewer.DataWindowControl, "d_list_contacts_bysurname", "", "")
             dialog.Show()
             TestApp.Pump()
             Dim visible = TestApp.Find(Of ListBox)(dialog, "lstVisibleItems")
             Assert.Equal(5, visible.Items.Count)
 
-            visible.SelectedItem = visible.Items.Cast(Of Object).Single(Function(i) i.ColumnName = "email")
+            visible.ClearSelected()
+            visible.SetSelected(visible.Items.Cast(Of Object).ToList().FindIndex(Function(i) i.ColumnName = "email"), True)
             TestApp.Find(Of Button)(dialog, "btnLeft").PerformClick()
             TestApp.Find(Of Button)(dialog, "cbOK").PerformClick()
         End Using
@@ -74,7 +78,7 @@ Public Class ReportViewerTests
         Assert.Equal("1", _viewer.Describe("surname.visible"))
         ' The user's layout is kept in the database for the next time the list opens.
         Assert.True(CInt(_app.GetConnectionFactory().GetConnectionManager().ExecuteScalar(
-            "select count(*) from dba.system_dwlayout where dwname = 'd_list_contact' and objectname = 'surname'")) > 0)
+            "select count(*) from dba.system_dwlayout where dwname = 'd_list_contacts_bysurname' and objectname = 'surname'")) > 0)
     End Sub
 
     <Fact>

@@ -1,6 +1,9 @@
 Imports System.ServiceModel
 Imports WeldaVan.BraberexClientService
 
+' The tests show forms and dialogs: Mono's Windows Forms runs them one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' The shared App logged in to profile 1 as dba against the CRM database (database/setup), with
 ''' the profile service (029) played on 006's address, as the UI finds them in the CRM.
@@ -12,17 +15,15 @@ Public Module TestApp
     Public Function Create() As App
         SyncLock _lock
             If _host Is Nothing Then
-                For attempt As Integer = 1 To 60
-                    _host = New ServiceHost(New ProfileService())
-                    _host.AddServiceEndpoint(GetType(IProfileHandler), WeldaVan.Database.Utility.CreateProfileHandlerBinding(), WeldaVan.Database.Utility.ProfileHandlerAddress)
-                    Try
-                        _host.Open()
-                        Exit For
-                    Catch ex As Exception When attempt < 60
-                        _host.Abort()
-                        Threading.Thread.Sleep(1000)
-                    End Try
-                Next
+                _host = New ServiceHost(New ProfileService())
+                _host.AddServiceEndpoint(GetType(IProfileHandler), WeldaVan.Database.Utility.CreateProfileHandlerBinding(), WeldaVan.Database.Utility.ProfileHandlerAddress)
+                Try
+                    _host.Open()
+                Catch ex As Exception
+                    ' The address is taken: a profile service (029, or another test run's) already
+                    ' answers there, and the tests use it.
+                    _host.Abort()
+                End Try
             End If
         End SyncLock
         Dim app As App = App.SharedInstance
@@ -30,6 +31,41 @@ Public Module TestApp
         app.SetUserID("dba")
         app.SetPassword("sql")
         Return app
+    End Function
+
+    Private _initialised As Boolean
+
+    ''' <summary>
+    ''' The App logged in through the version-specific API (026), as the CRM is when its screens
+    ''' open (caches, user, options). The add-in register check stays in force: the tests register
+    ''' their own add-in (a row of dba.system_comaddinregister) and log in with the ids 026's own
+    ''' register object encrypts for it.
+    ''' </summary>
+    Public Function LoggedIn() As App
+        Dim app As App = Create()
+        SyncLock _lock
+            If Not _initialised Then
+                app.GetConnectionFactory().GetConnectionManager().ExecuteNonQuery("insert into dba.system_comaddinregister (developerid, addinid, description) values ('TESTDEVELOPER019', 'TESTADDIN019', 'tests of 019') on conflict do nothing")
+                app.SetDeveloperID(Encrypted("encryptdeveloperid", "TESTDEVELOPER019"))
+                app.SetApplicationID(Encrypted("encryptaddinid", "TESTADDIN019"))
+                Dim rc As Integer = app.Initialise()
+                If rc <> 1 Then Throw New InvalidOperationException("Initialise returned " & rc & ": " & If(app.GetLastException()?.ToString(), ""))
+                _initialised = True
+            End If
+        End SyncLock
+        Return app
+    End Function
+
+    Private Function Encrypted(method As String, id As String) As String
+        Dim asm = Reflection.Assembly.LoadFrom(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WeldaVan Shared", "XML API", "Version Specific", "Current", "WeldaVan.VersionSpecific.dll"))
+        Dim appType As Type = asm.GetType("c__dotnetxmlapi")
+        appType.GetMethod("InitAssembly").Invoke(Nothing, Nothing)
+        Try
+            Dim register As Object = Sybase.PowerBuilder.PBSessionBase.GetCurrentSession().CreateInstance(asm.GetType("c__n_internal_addinregister"), True)
+            Return CType(register.GetType().GetMethod(method, {GetType(Sybase.PowerBuilder.PBString)}).Invoke(register, {New Sybase.PowerBuilder.PBString(id)}), Sybase.PowerBuilder.PBString)
+        Finally
+            appType.GetMethod("RestoreOldSession").Invoke(Nothing, Nothing)
+        End Try
     End Function
 
     Public Function Find(Of T As Control)(parent As Control, name As String) As T

@@ -28,6 +28,7 @@ Namespace DataWindow
         Private _styleService As Styles.DwStyleService
         Private _contextMenuService As DWContextMenuService
         Private ReadOnly _contextMenu As New DWContextMenu()
+        Private ReadOnly _tooltipTagService As New TooltipTagService()
         Private _drillDownService As DrillDownService
         Private _queryModeService As DWQueryModeService
         Private _insertRowDelegate As InsertRowDelegate
@@ -43,6 +44,7 @@ Namespace DataWindow
         Public Sub New()
             MyBase.New()
             ContextMenuStrip = _contextMenu
+            _tooltipTagService.SetDataWindow(Me)
         End Sub
 
         Public Property StylesEnabled As Boolean = Config.StylesEnabled
@@ -186,6 +188,11 @@ Namespace DataWindow
             Return _contextMenu
         End Function
 
+        ''' <summary>The service that runs the tags of the DataWindow's columns when they are clicked.</summary>
+        Public Function GetTooltipTagService() As TooltipTagService
+            Return _tooltipTagService
+        End Function
+
         Public Sub SetDrillDownService(ao_drillDownService As DrillDownService)
             _drillDownService = ao_drillDownService
             If _drillDownService IsNot Nothing AndAlso IsCreated Then _drillDownService.SetDataWindowControl(Me)
@@ -291,6 +298,11 @@ Namespace DataWindow
         Public Sub SetInsertRowDelegate(ao_delegate As InsertRowDelegate)
             _insertRowDelegate = ao_delegate
         End Sub
+
+        ''' <summary>Appends a row.</summary>
+        Public Shadows Function InsertRow() As Integer
+            Return InsertRow(0)
+        End Function
 
         ''' <summary>Inserts through the viewer's InsertRow when one is set.</summary>
         Public Shadows Function InsertRow(ai_rowNumber As Integer) As Integer Implements ReportViewer.IDataWindow.InsertRow

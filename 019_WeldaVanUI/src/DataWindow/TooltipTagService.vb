@@ -630,6 +630,7 @@ Namespace DataWindow
             Dim urlTag As String = Registry.GetValue(REGISTRYLOCATION, "HTMLEditor", "1")
             If urlTag = "0" Then Return
 
+#If RICHTEXTEDITOR Then
             Dim text As String
             Dim ls_HTMLTargetColumn As String
             Dim t As HtmlEditor
@@ -657,7 +658,20 @@ Namespace DataWindow
             Else
                 Return    'no dataColumn set up
             End If
+#Else
+            Throw New NotSupportedException("Editing an HTML column needs the rich text editor (001), which is not in this build.")
+#End If
         End Sub
+
+        ''' <summary>
+        ''' The ids a lookup returns for records kept per operating company carry the company code in
+        ''' front ("UK" and "1001" give "UK1001"); the column takes the record's own key, so the company
+        ''' is taken off each comma-separated id.
+        ''' </summary>
+        Private Shared Function ExtractFieldsFromSysKey(values As String, objectType As String, opco As String) As String
+            If String.IsNullOrEmpty(opco) Then Return values
+            Return String.Join(",", Split(values, ",").Select(Function(v) If(v.StartsWith(opco, StringComparison.OrdinalIgnoreCase), v.Substring(opco.Length), v)))
+        End Function
 
         Private Sub _dataWindow_Click(sender As Object, e As EventArgs) Handles _dataWindow.Click
             Try

@@ -100,7 +100,26 @@ Namespace Native
 
         Private Shared Function Find(hWnd As IntPtr) As Control
             If hWnd = IntPtr.Zero Then Return Nothing
-            Return Control.FromHandle(hWnd)
+            Try
+                Return Control.FromHandle(hWnd)
+            Catch ex As InvalidCastException
+                ' A window subclassed with a NativeWindow: Mono then finds that NativeWindow for
+                ' the handle, not the control. The control is found among the open forms' controls.
+                For Each form As Form In Application.OpenForms
+                    Dim found = FindIn(form, hWnd)
+                    If found IsNot Nothing Then Return found
+                Next
+                Return Nothing
+            End Try
+        End Function
+
+        Private Shared Function FindIn(parent As Control, hWnd As IntPtr) As Control
+            If parent.IsHandleCreated AndAlso parent.Handle = hWnd Then Return parent
+            For Each child As Control In parent.Controls
+                Dim found = FindIn(child, hWnd)
+                If found IsNot Nothing Then Return found
+            Next
+            Return Nothing
         End Function
 
         ''' <summary>

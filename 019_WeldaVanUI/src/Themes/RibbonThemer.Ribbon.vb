@@ -3,11 +3,11 @@ Imports Telerik.WinControls.UI
 Namespace Themes
     Partial Public Class RibbonThemer
         ''' <summary>
-        ''' The ribbon bar itself: the theme's background, text colour and font; the caption in the
-        ''' title colour.
+        ''' The ribbon bar itself: the tab row in the theme's primary colour (the tab captions are
+        ''' white), its text colour and font; the caption in the title colour.
         ''' </summary>
         Private Sub StyleRibbon(ribbonBar As RadRibbonBar)
-            ribbonBar.BackColor = _currentTheme.BackgroundColour
+            ribbonBar.BackColor = _currentTheme.PrimaryBackgroundColour
             ribbonBar.ForeColor = _currentTheme.ForegroundColour
             ribbonBar.Font = _currentTheme.GetFont(ribbonBar.Font.Size, FontStyle.Regular)
             ribbonBar.RibbonBarElement.RibbonCaption.ForeColor = _currentTheme.TitleForegroundColour

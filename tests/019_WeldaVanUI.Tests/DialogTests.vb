@@ -1,0 +1,127 @@
+Imports WeldaVan.UI.CRM.General
+Imports WeldaVan.UI.Forms
+
+''' <summary>
+''' The general dialogs open and hand back what the user chose: the text editor, the operating
+''' company choice, the progress form and the wizard.
+''' </summary>
+Public Class DialogTests
+    Implements IDisposable
+
+    Public Sub New()
+        TestApp.WatchDialogs()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        TestApp.AssertNoErrorDialogs()
+    End Sub
+
+    <Fact>
+    Public Sub TextEditDialog_ReturnsTheEditedText()
+        Using dialog As New TextEditDialog()
+            dialog.Notepad = "first line"
+            Dim result = TestApp.ShowDialogAndClick(dialog, "btnOK", Sub() TestApp.Find(Of System.Windows.Forms.TextBox)(dialog, "txtNotepad").AppendText(" and more"))
+
+            Assert.Equal(DialogResult.OK, result)
+            Assert.Equal("first line and more", dialog.Notepad)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SelectOperatingCompany_ReturnsTheCompanyThePickedRowHolds()
+        Dim app = TestApp.LoggedIn()
+        Dim manager = app.GetConnectionFactory().GetConnectionManager()
+        manager.ExecuteNonQuery("insert into dba.homecurrency (opco_code, opco_desc) values ('ZZ', 'Test company') on conflict do nothing")
+        Dim picker As New Timer() With {.Interval = 200}
+        AddHandler picker.Tick, Sub()
+                                    Dim form = Application.OpenForms.OfType(Of SelectOperatingCompanyForm).FirstOrDefault()
+                                    If form Is Nothing OrElse Not form.Visible Then Return
+                                    picker.Stop()
+                                    Dim viewer = TestApp.Find(Of WeldaVan.UI.DataWindow.ReportViewer)(form, "rvMain")
+                                    viewer.DataWindowControl.SetRow(Enumerable.Range(1, viewer.RowCount).First(Function(r) viewer.GetItem(r, "opco_code") = "ZZ"))
+                                    TestApp.Find(Of System.Windows.Forms.Button)(form, "cbOK").PerformClick()
+                                End Sub
+        Try
+            picker.Start()
+            Assert.Equal("ZZ", DialogFactory.SelectOperatingCompany())
+        Finally
+            picker.Dispose()
+            manager.ExecuteNonQuery("delete from dba.homecurrency where opco_code = 'ZZ'")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DocumentTypeSelection_OffersTheEmailTypesAndReturnsThePickedOne()
+        Dim app = TestApp.LoggedIn()
+        Dim manager = app.GetConnectionFactory().GetConnectionManager()
+        manager.ExecuteNonQuery("insert into dba.doctype (doctypecd, typedesc, email) values ('UI019MAIL', 'Welcome e-mail', 1), ('UI019FAX', 'Welcome fax', 0) on conflict do nothing")
+        Try
+            Using dialog As New DocumentTypeSelection(app) With {.DocumentType = WeldaVan.Messaging.MessageType.Email}
+                Dim offered As String() = Nothing
+                Dim result = TestApp.ShowDialogAndClick(dialog, "btnOK", Sub()
+                                                                             Dim viewer = TestApp.Find(Of WeldaVan.UI.DataWindow.ReportViewer)(dialog, "rvDocType")
+                                                                             offered = Enumerable.Range(1, viewer.RowCount).Select(Function(r) viewer.GetItem(r, "doctypecd")).ToArray()
+                                                                             viewer.DataWindowControl.SetRow(Array.IndexOf(offered, "UI019MAIL") + 1)
+                                                                         End Sub)
+                Assert.Equal(DialogResult.OK, result)
+                Assert.Contains("UI019MAIL", offered)
+                Assert.DoesNotContain("UI019FAX", offered)
+                Assert.Equal("UI019MAIL", dialog.TypeCode)
+                Assert.Equal("Welcome e-mail", dialog.TypeDesc)
+            End Using
+        Finally
+            manager.ExecuteNonQuery("delete from dba.doctype where doctypecd like 'UI019%'")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ProgressForm_RunsTheActionAndCloses()
+        Dim ranOn As Integer = -1
+        ProgressForm.Run(Sub() ranOn = Threading.Thread.CurrentThread.ManagedThreadId, "Working", CType(Nothing, IWin32Window))
+
+        Assert.NotEqual(-1, ranOn)
+        Assert.Empty(Application.OpenForms.OfType(Of ProgressForm))
+    End Sub
+End Class
+
+''' <summary>The wizard steps from page to page with Next and ends with Finish.</summary>
+Public Class WizardTests
+    Private Class NamePage
+        Inherits InteriorWizardPage
+        Public ReadOnly Box As New System.Windows.Forms.TextBox()
+        Public Sub New()
+            Controls.Add(Box)
+        End Sub
+        Protected Overrides Function OnSetActive() As Boolean
+            WizardForm.SetWizardButtons(WizardButton.BackAndNext)
+            Return MyBase.OnSetActive()
+        End Function
+    End Class
+
+    Private Class DonePage
+        Inherits ExteriorWizardPage
+        Public Shown As Boolean
+        Protected Overrides Function OnSetActive() As Boolean
+            Shown = True
+            WizardForm.SetWizardButtons(WizardButton.Back Or WizardButton.FinishButton)
+            Return MyBase.OnSetActive()
+        End Function
+    End Class
+
+    <Fact>
+    Public Sub Wizard_NextThenFinish_ClosesWithOkAndThePagesValues()
+        Dim first As New NamePage()
+        Dim last As New DonePage()
+        Using wizard As New WizardForm()
+            wizard.Controls.Add(first)
+            wizard.Controls.Add(last)
+            Dim result = TestApp.ShowDialogAndClick(wizard, "m_finishButton", Sub()
+                                                                                   first.Box.Text = "Acme"
+                                                                                   TestApp.Find(Of System.Windows.Forms.Button)(wizard, "m_nextButton").PerformClick()
+                                                                               End Sub)
+            Assert.Equal(DialogResult.OK, result)
+            Assert.True(last.Shown)
+            Assert.Equal("Acme", first.Box.Text)
+        End Using
+    End Sub
+End Class
