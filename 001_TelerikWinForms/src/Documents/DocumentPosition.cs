@@ -120,6 +120,19 @@ namespace Telerik.WinForms.Documents
         }
 
         /// <summary>
+        /// A position in the document's layout (its DocumentLayoutBox).
+        /// </summary>
+        public DocumentPosition(RadDocument document)
+            : this(document.DocumentLayoutBox, false)
+        {
+        }
+
+        public DocumentPosition(RadDocument document, bool trackDocumentChangeEvents)
+            : this(document.DocumentLayoutBox, trackDocumentChangeEvents)
+        {
+        }
+
+        /// <summary>
         /// Clones the handler walker of another position without calling Reset. The copy starts at
         /// exactly the same place, and no position events are raised while it is built.
         /// </summary>

@@ -1,6 +1,6 @@
 using System;
 
-namespace Telerik.WinForms.Documents
+namespace Telerik.WinForms.Documents.Utils
 {
     /// <summary>
     /// Argument checks that throw the usual exceptions.

@@ -101,7 +101,7 @@ namespace Telerik.WinForms.Documents
                 }
 
                 string substring = text.Substring(0, this.index);
-                SizeF stringSize = RadTextMeasurer.Measure(substring, (Span)this.spanBox.AssociatedDocumentElement, TextMeasurer.SubStringPosition.Start).Size;
+                SizeF stringSize = RadTextMeasurer.Measure(substring, (Span)this.spanBox.AssociatedDocumentElement, Core.TextMeasurer.SubStringPosition.Start).Size;
                 // Adds spacing for each character before the caret: with CharacterSpacing 2 and
                 // index 3 that is 6 extra units.
                 stringSize.Width += this.spanBox.CharacterSpacing * this.index;

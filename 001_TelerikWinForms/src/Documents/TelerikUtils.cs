@@ -16,6 +16,11 @@ namespace Telerik.WinForms.Documents
             return Enum.TryParse(value, true, out result) && Enum.IsDefined(typeof(T), result);
         }
 
+        public static bool EnumTryParse<T>(string value, bool ignoreCase, out T result) where T : struct
+        {
+            return Enum.TryParse(value, ignoreCase, out result) && Enum.IsDefined(typeof(T), result);
+        }
+
         public static void Swap<T>(ref T first, ref T second)
         {
             T temp = first;

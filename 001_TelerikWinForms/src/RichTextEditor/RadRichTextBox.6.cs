@@ -19,6 +19,9 @@ using Telerik.WinForms.Documents.Model.Styles;
 using Telerik.WinForms.Documents.RichTextBoxCommands;
 using Telerik.WinControls.Primitives;
 using System.Drawing.Printing;
+using SizeF = System.Drawing.SizeF;
+using RectangleF = System.Drawing.RectangleF;
+using PointF = System.Drawing.PointF;
 
 namespace Telerik.WinForms.RichTextEditor
 {

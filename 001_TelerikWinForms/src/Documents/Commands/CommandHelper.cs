@@ -45,6 +45,40 @@ namespace Telerik.WinForms.Documents.Commands
 		}
 
 		/// <summary>
+		/// A section break can go only into the body of a main document: not into a table, nor into a note's
+		/// or header's own document.
+		/// </summary>
+		public static bool CanExecuteInsertSectionBreak(DocumentPosition position)
+		{
+			if (position.IsPositionInsideTable)
+			{
+				return false;
+			}
+
+			Layout.SectionLayoutBox sectionBox = position.GetCurrentSectionBox();
+			RadDocument document = sectionBox == null ? null : sectionBox.AssociatedSection.GetRootDocument();
+			return document != null && document.MainDocument == null;
+		}
+
+		/// <summary>
+		/// True when a selected cell spans more than one column or row.
+		/// </summary>
+		public static bool CanExecuteUnmergeTableCells(RadDocument document)
+		{
+			return GetSelectedTableCells(document).Any(cell => cell.ColumnSpan > 1 || cell.RowSpan > 1);
+		}
+
+		/// <summary>
+		/// The inline at the caret, or where the selection starts when there is one (the inline a command on
+		/// "the current annotation" looks around).
+		/// </summary>
+		public static Inline GetInlineFromCaretPositionOrSelection(RadDocument document)
+		{
+			DocumentPosition position = document.Selection.IsEmpty ? document.CaretPosition : document.Selection.Ranges.First.StartPosition;
+			return position.GetCurrentInline();
+		}
+
+		/// <summary>
 		/// A copy of the document's selection, or null when nothing is selected.
 		/// </summary>
 		public static DocumentSelection SaveSelection(RadDocument document)

@@ -6,6 +6,7 @@ using System.Windows;
 using Telerik.WinControls;
 using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinForms.Documents.Utils;
+using FontStyle = System.Drawing.FontStyle;
 using FontFamily = Telerik.WinControls.RichTextEditor.UI.FontFamily;
 
 namespace Telerik.WinForms.Documents.Layout

@@ -323,7 +323,7 @@ namespace Telerik.WinForms.Documents.Layout
         private BoxMeasurementInfo GetFormattingSymbolSize(Span span, FormattingSymbols symbol)
         {
             string text = this.GetFormattingSymbolText(symbol);
-            return RadTextMeasurer.Measure(text, span, TextMeasurer.SubStringPosition.None);
+            return RadTextMeasurer.Measure(text, span, Core.TextMeasurer.SubStringPosition.None);
         }
 
         /// <summary>
@@ -359,7 +359,7 @@ namespace Telerik.WinForms.Documents.Layout
             this.Measure(RadDocument.MAX_DOCUMENT_SIZE);
         }
 
-        protected override BoxMeasurementInfo MeasureTextOverride(TextMeasurer.SubStringPosition subStringPosition = TextMeasurer.SubStringPosition.None)
+        protected override BoxMeasurementInfo MeasureTextOverride(Core.TextMeasurer.SubStringPosition subStringPosition = Core.TextMeasurer.SubStringPosition.None)
         {
             Span span = this.AssociatedDocumentElement as Span;
             // The paragraph mark is measured with the paragraph's symbol properties, applied to a

@@ -262,7 +262,7 @@ namespace Telerik.WinForms.Documents.Layout
                                         inlinesWidth +=
                                             RadTextMeasurer.Measure(textBeforeSeparator,
                                                 spanLayoutBox.AssociatedSpan,
-                                                TextMeasurer.SubStringPosition.None).Size.Width;
+                                                Core.TextMeasurer.SubStringPosition.None).Size.Width;
                                     }
 
                                     hasSeparator = true;

@@ -361,7 +361,7 @@ namespace Telerik.WinForms.Documents.Layout
 
         protected override SizeF MeasureOverride(SizeF availableSize)
 		{
-			this.MeasureText(TextMeasurer.SubStringPosition.None);
+			this.MeasureText(Core.TextMeasurer.SubStringPosition.None);
 			return this.DesiredTextSize;
 		}
 
@@ -479,7 +479,7 @@ namespace Telerik.WinForms.Documents.Layout
             {
                 middle = left + ((right - left) >> 1);
                 measurementSpanBox.Text = input.Substring(0, middle + 1);
-                measurementSpanBox.MeasureText(TextMeasurer.SubStringPosition.Start);
+                measurementSpanBox.MeasureText(Core.TextMeasurer.SubStringPosition.Start);
                 // Character spacing is added once per character, on top of the measured text
                 // width.
                 leftWidth = measurementSpanBox.DesiredTextSize.Width + (middle + 1) * spanBox.CharacterSpacing;
@@ -503,7 +503,7 @@ namespace Telerik.WinForms.Documents.Layout
             else
             {
                 measurementSpanBox.Text = input.Substring(0, middle);
-                measurementSpanBox.MeasureText(TextMeasurer.SubStringPosition.Start);
+                measurementSpanBox.MeasureText(Core.TextMeasurer.SubStringPosition.Start);
             }
 
             leftWidth = measurementSpanBox.DesiredTextSize.Width + middle * spanBox.CharacterSpacing;
@@ -540,16 +540,16 @@ namespace Telerik.WinForms.Documents.Layout
             return Math.Max(middle, 0);
 		}
 
-		private static TextMeasurer.SubStringPosition GetSubstringPosition(int middle, SpanLayoutBox measurementSpanBox)
+		private static Core.TextMeasurer.SubStringPosition GetSubstringPosition(int middle, SpanLayoutBox measurementSpanBox)
 		{
-			var subStringPosition = TextMeasurer.SubStringPosition.Middle;
+			var subStringPosition = Core.TextMeasurer.SubStringPosition.Middle;
 			if (middle == 0)
 			{
-				subStringPosition = TextMeasurer.SubStringPosition.Start;
+				subStringPosition = Core.TextMeasurer.SubStringPosition.Start;
 			}
 			else if (middle == measurementSpanBox.Text.Length - 1)
 			{
-				subStringPosition = TextMeasurer.SubStringPosition.End;
+				subStringPosition = Core.TextMeasurer.SubStringPosition.End;
 			}
 
 			return subStringPosition;
@@ -618,7 +618,7 @@ namespace Telerik.WinForms.Documents.Layout
 		/// different subStringPosition returns the earlier result until InvalidateTextMeasure is
 		/// called.
 		/// </summary>
-		internal void MeasureText(TextMeasurer.SubStringPosition subStringPosition = TextMeasurer.SubStringPosition.None)
+		internal void MeasureText(Core.TextMeasurer.SubStringPosition subStringPosition = Core.TextMeasurer.SubStringPosition.None)
 		{
 			if (this.isMeasureTextValid == true)
 			{
@@ -629,7 +629,7 @@ namespace Telerik.WinForms.Documents.Layout
 			this.isMeasureTextValid = true;
 		}
 
-        protected virtual BoxMeasurementInfo MeasureTextOverride(TextMeasurer.SubStringPosition subStringPosition = TextMeasurer.SubStringPosition.None)
+        protected virtual BoxMeasurementInfo MeasureTextOverride(Core.TextMeasurer.SubStringPosition subStringPosition = Core.TextMeasurer.SubStringPosition.None)
         {
             return RadTextMeasurer.Measure(this.text, (Span)this.AssociatedDocumentElement, subStringPosition);
         }

@@ -112,7 +112,7 @@ namespace Telerik.WinForms.Documents.Lists
                 Span bulletSpan = new Span();
                 bulletSpan.SpanProperties.CopyPropertiesFrom(this.GetBulletStyleProperties(paragraph));
 
-                BoxMeasurementInfo bulletMeasurement = RadTextMeasurer.Measure(bulletText, bulletSpan, TextMeasurer.SubStringPosition.None);
+                BoxMeasurementInfo bulletMeasurement = RadTextMeasurer.Measure(bulletText, bulletSpan, Core.TextMeasurer.SubStringPosition.None);
                 return bulletMeasurement;
             }
 

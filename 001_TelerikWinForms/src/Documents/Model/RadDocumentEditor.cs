@@ -181,7 +181,7 @@ namespace Telerik.WinForms.Documents.Model
             this.Document.History.EndUndoGroup(groupDisplayText);
         }
 
-        private static string GetDisplayText(string resourceStringKey)
+        private string GetDisplayText(string resourceStringKey)
         {
             return LocalizationManager.GetString(resourceStringKey);
         }

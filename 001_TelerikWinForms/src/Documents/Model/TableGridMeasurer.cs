@@ -32,7 +32,7 @@ namespace Telerik.WinForms.Documents.Model
 
                 foreach (string word in words)
                 {
-                    BoxMeasurementInfo wordInfo = RadTextMeasurer.Measure(word, span, TextMeasurer.SubStringPosition.None);
+                    BoxMeasurementInfo wordInfo = RadTextMeasurer.Measure(word, span, Core.TextMeasurer.SubStringPosition.None);
                     maxWordWidth = Math.Max(maxWordWidth, wordInfo.Size.Width);
                 }
 

@@ -5,7 +5,8 @@ namespace Telerik.WinForms.Documents.Model {
     public enum TableLayoutMode {
         AutoFit,
         Fixed,
-        FixedWidth = Fixed
+        FixedWidth = Fixed,
+        Autofit = AutoFit
     }
 
 }

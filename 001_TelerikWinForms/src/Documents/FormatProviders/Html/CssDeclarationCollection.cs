@@ -33,6 +33,20 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html
             }
         }
 
+        /// <summary>
+        /// A collection with the same entries, which can then change without touching this one.
+        /// </summary>
+        public CssDeclarationCollection Clone()
+        {
+            CssDeclarationCollection clone = new CssDeclarationCollection();
+            foreach (KeyValuePair<string, StyleClassPropertyDeclarationBase> property in this.properties)
+            {
+                clone.properties[property.Key] = property.Value;
+            }
+
+            return clone;
+        }
+
         public void AddDeclaration(Declaration declaration)
         {
             // Shorthand names are matched without regard to case. Each matched shorthand is stored

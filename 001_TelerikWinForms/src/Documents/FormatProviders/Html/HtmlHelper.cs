@@ -47,6 +47,14 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html
             return includeStyleValues && settings.StylesExportMode == StylesExportMode.Inline && property.ValueSource == RadValueSource.Style;
         }
 
+        /// <summary>
+        /// The same decision for a property whose value the caller then writes.
+        /// </summary>
+        public static bool ShouldExportProperty(HtmlExportSettings settings, DocumentElementPropertiesBase properties, bool includeStyleValues, IStylePropertyDefinition propertyDefinition, string tag, string cssProperty, object value)
+        {
+            return ShouldExportProperty(settings, properties, includeStyleValues, propertyDefinition, tag, cssProperty);
+        }
+
         public static string HtmlEncode(string text)
         {
             if (string.IsNullOrEmpty(text))

@@ -10,6 +10,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.Txt
     /// Plain text: each line is a paragraph. Export writes the text of every paragraph on its own line (table cells
     /// are separated by tabs), leaving out formatting, images and annotations.
     /// </summary>
+    [DefaultDocumentFormatProvider]
     public class TxtFormatProvider : DocumentFormatProviderBase, ITextBasedDocumentFormatProvider
     {
         private static readonly IEnumerable<string> SUPPORTED_EXTENSIONS = new string[] { ".txt" };

@@ -12,6 +12,15 @@ namespace Telerik.WinForms.Documents.FormatProviders
 		/// </summary>
 		public string XamlContent { internal get; set; }
 
+		/// <summary>
+		/// The src, alt and title the HTML exporter writes for the image; a handler may change them.
+		/// </summary>
+		public string Src { get; set; }
+
+		public string Alt { get; set; }
+
+		public string Title { get; set; }
+
 		public ImageExportingEventArgs(ImageInline image)
 		{
 			this.Image = image;

@@ -124,7 +124,7 @@ namespace Telerik.WinForms.Documents.UI.UIProviders
                         this.BorderItemToBorderUIElement[gridItem] = element;
                         element.AssociatedBorderGridItem = gridItem;
                         element.IsValid = true;
-                        ExtensionMethods.SetAssociatedTableBordersUIProvider(element, this);
+                        Model.ExtensionMethods.SetAssociatedTableBordersUIProvider(element, this);
                         result.Add(element);
                     }
                 }
@@ -147,7 +147,7 @@ namespace Telerik.WinForms.Documents.UI.UIProviders
             this.BorderItemToBorderUIElement[SentinelBorderGridItem] = this.SentinelBorderElement;
             this.SentinelBorderElement.AssociatedBorderGridItem = SentinelBorderGridItem;
             this.SentinelBorderElement.IsValid = true;
-            ExtensionMethods.SetAssociatedTableBordersUIProvider(this.SentinelBorderElement, this);
+            Model.ExtensionMethods.SetAssociatedTableBordersUIProvider(this.SentinelBorderElement, this);
         }
 
         public IEnumerable<LayoutBox> GetAssociatedLayoutBoxesForUIElement(TableBorderUIElement element)
@@ -210,7 +210,7 @@ namespace Telerik.WinForms.Documents.UI.UIProviders
             this.BorderItemToBorderUIElement.Remove(element.AssociatedBorderGridItem);
             element.AssociatedBorderGridItem = null;
             element.IsValid = false;
-            ExtensionMethods.SetAssociatedTableBordersUIProvider(element, null);
+            Model.ExtensionMethods.SetAssociatedTableBordersUIProvider(element, null);
 
             this.BorderElementsToLayoutBoxes.Remove(element);
             pool.ReleaseObject(element, ObjectPool.PoolId.GeneralPool);

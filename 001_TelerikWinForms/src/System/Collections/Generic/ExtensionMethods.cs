@@ -24,6 +24,22 @@ namespace System.Collections.Generic
         }
 
         /// <summary>
+        /// Removes and returns the top of the stack, or the default value when the stack is empty.
+        /// </summary>
+        public static T ProbePop<T>(this Stack<T> stack)
+        {
+            return stack.Count > 0 ? stack.Pop() : default(T);
+        }
+
+        /// <summary>
+        /// Removes and returns the first item of the queue, or the default value when the queue is empty.
+        /// </summary>
+        public static T ProbeDequeue<T>(this Queue<T> queue)
+        {
+            return queue.Count > 0 ? queue.Dequeue() : default(T);
+        }
+
+        /// <summary>
         /// The value stored under the key, or the default value when there is none.
         /// </summary>
         public static TValue GetValueOrNull<TKey, TValue>(this IDictionary<TKey, TValue> dictionary, TKey key)

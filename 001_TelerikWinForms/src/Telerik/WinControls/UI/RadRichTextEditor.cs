@@ -29,6 +29,7 @@ namespace Telerik.WinControls.UI
     using Telerik.WinForms.Documents.UI;
     using Telerik.WinForms.Documents.UI.TextDecorations.DecorationProviders;
     using Telerik.WinForms.RichTextEditor;
+    using SizeF = System.Drawing.SizeF;
     using UI = Telerik.WinControls.RichTextEditor.UI;
     using Color = System.Drawing.Color;
     using Size = System.Drawing.Size;

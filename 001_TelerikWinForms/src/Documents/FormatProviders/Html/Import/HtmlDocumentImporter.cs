@@ -912,7 +912,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html.Import
         {
             Guard.ThrowExceptionIfNull(fontFamilyName, "fontFamilyName");
 
-            string[] nameParts = fontFamilyName.Split(FontFamilySeparator);
+            string[] nameParts = fontFamilyName.Split(new[] { FontFamilySeparator }, StringSplitOptions.None);
 
             IEnumerable<string> names = nameParts.Select(s => s.Trim());
 

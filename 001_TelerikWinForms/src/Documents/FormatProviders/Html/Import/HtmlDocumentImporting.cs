@@ -187,7 +187,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html.Import
     /// content needs a new one. IsAfterBlock means the next inline content must start with a line
     /// break.
     /// </summary>
-    public class HtmlDocumentImporterState
+    internal class HtmlDocumentImporterState
     {
         public HtmlDocumentImporterState()
         {
@@ -200,7 +200,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html.Import
             this.Container = parentState.Container;
         }
 
-        public Container Container { get; set; }
+        public IBlockContainer Container { get; set; }
         public CssDeclarationCollection Properties { get; set; }
         public bool IsAfterParagraph { get; set; }
         public bool IsAfterBlock { get; set; }

@@ -49,6 +49,14 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html.Parsing
             "area", "base", "br", "col", "embed", "hr", "img", "input", "link", "meta", "param", "source", "track", "wbr", "basefont", "frame", "isindex"
         };
 
+        /// <summary>
+        /// True for an element that has no content and no end tag (br, img ...).
+        /// </summary>
+        internal static bool IsVoidElement(string name)
+        {
+            return VoidElements.Contains(name);
+        }
+
         private static readonly HashSet<string> RawTextElements = new HashSet<string> { "script", "style", "textarea", "title", "xmp" };
 
         private static readonly HashSet<string> HeadElements = new HashSet<string> { "title", "style", "meta", "link", "base", "script" };

@@ -7,6 +7,9 @@ namespace Telerik.WinControls.RichTextEditor.UI
     {
         public static Color Transparent { get { return Color.FromArgb(0, 255, 255, 255); } }
         public static Color Black { get { return Color.FromArgb(255, 0, 0, 0); } }
+        public static Color DarkBlue { get { return Color.FromArgb(255, 0, 0, 139); } }
+        public static Color Magenta { get { return Color.FromArgb(255, 255, 0, 255); } }
+        public static Color Purple { get { return Color.FromArgb(255, 128, 0, 128); } }
         public static Color White { get { return Color.FromArgb(255, 255, 255, 255); } }
         public static Color Red { get { return Color.FromArgb(255, 255, 0, 0); } }
         public static Color Green { get { return Color.FromArgb(255, 0, 128, 0); } }

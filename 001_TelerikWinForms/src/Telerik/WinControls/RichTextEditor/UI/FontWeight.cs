@@ -46,6 +46,9 @@ namespace Telerik.WinControls.RichTextEditor.UI
     public static class FontWeights
     {
         public static FontWeight Normal { get { return new FontWeight(400); } }
+        public static FontWeight Regular { get { return new FontWeight(400); } }
+        public static FontWeight Medium { get { return new FontWeight(500); } }
+        public static FontWeight SemiBold { get { return new FontWeight(600); } }
         public static FontWeight Bold { get { return new FontWeight(700); } }
     }
 }

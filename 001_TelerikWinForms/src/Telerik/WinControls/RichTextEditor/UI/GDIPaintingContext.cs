@@ -128,7 +128,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
             {
                 // The destination is truncated to integer pixels on this branch only, so a
                 // translucent image may sit up to a pixel off its opaque position.
-                Rectangle rect = new Rectangle((int)rectangle.X, (int)rectangle.Y, (int)rectangle.Width, (int)rectangle.Height);
+                System.Drawing.Rectangle rect = new System.Drawing.Rectangle((int)rectangle.X, (int)rectangle.Y, (int)rectangle.Width, (int)rectangle.Height);
                 ImageAttributes attributes = RadGdiGraphics.GetOpacityAttributes((float)opacity);
                 this.graphics.DrawImage(image, rect, 0, 0, image.Size.Width, image.Size.Height, GraphicsUnit.Pixel, attributes);
             }

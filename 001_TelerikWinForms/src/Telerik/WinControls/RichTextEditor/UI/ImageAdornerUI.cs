@@ -8,6 +8,7 @@ using Telerik.WinForms.Documents.Model;
 using System.Drawing.Drawing2D;
 using Telerik.WinForms.Documents.Selection;
 using Telerik.WinForms.Documents.UI;
+using SizeF = System.Drawing.SizeF;
 
 namespace Telerik.WinControls.RichTextEditor.UI
 {

@@ -7,9 +7,11 @@ namespace Telerik.WinControls.RichTextEditor.UI
     /// The base of the editor's own UI elements (pages, text blocks, adorners, layers): a core element with the
     /// WPF-like members the editor's code uses.
     /// </summary>
-    public class UIElement : RadElement
+    public partial class UIElement : RadElement
     {
         public static readonly RadProperty ClipProperty = RadProperty.Register("Clip", typeof(Geometry), typeof(UIElement), new RadElementPropertyMetadata(null, ElementPropertyOptions.AffectsDisplay));
+
+        private Dispatcher dispatcher;
 
         public event EventHandler<MouseButtonEventArgs> MouseLeftButtonDown;
 
@@ -26,6 +28,22 @@ namespace Telerik.WinControls.RichTextEditor.UI
         {
             get { return (Geometry)this.GetValue(ClipProperty); }
             set { this.SetValue(ClipProperty, value); }
+        }
+
+        /// <summary>
+        /// Runs work on the UI thread of the control hosting this element.
+        /// </summary>
+        public Dispatcher Dispatcher
+        {
+            get
+            {
+                if (this.dispatcher == null)
+                {
+                    this.dispatcher = new Dispatcher(this);
+                }
+
+                return this.dispatcher;
+            }
         }
 
         /// <summary>
@@ -57,6 +75,29 @@ namespace Telerik.WinControls.RichTextEditor.UI
             }
 
             return false;
+        }
+
+        /// <summary>
+        /// Paints the element's own content (shapes, text, images) on the context.
+        /// </summary>
+        public void Paint(IPaintingContext context)
+        {
+            if (this.CanPaint(context))
+            {
+                this.PaintCore(context);
+            }
+        }
+
+        /// <summary>
+        /// False when the element has nothing to paint on the context (e.g. while it is hidden).
+        /// </summary>
+        protected virtual bool CanPaint(IPaintingContext context)
+        {
+            return true;
+        }
+
+        protected virtual void PaintCore(IPaintingContext context)
+        {
         }
 
         protected override void OnMouseDown(MouseEventArgs e)

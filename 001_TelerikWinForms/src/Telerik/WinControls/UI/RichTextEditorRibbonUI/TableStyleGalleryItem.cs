@@ -7,6 +7,8 @@ using Telerik.WinControls.UI;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinForms.Documents.Model.Styles;
+using SizeF = System.Drawing.SizeF;
+using RectangleF = System.Drawing.RectangleF;
 
 namespace Telerik.WinControls.UI.RichTextEditorRibbonUI
 {

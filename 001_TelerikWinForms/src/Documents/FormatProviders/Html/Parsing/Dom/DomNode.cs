@@ -119,6 +119,57 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html.Parsing.Dom
         {
             return this.NodeType == NodeType.ELEMENT_NODE ? "<" + this.NodeName + ">" : this.NodeValue;
         }
+
+        public void ToString(System.Text.StringBuilder output)
+        {
+            switch (this.NodeType)
+            {
+                case NodeType.ELEMENT_NODE:
+                    output.Append('<').Append(this.NodeName);
+                    foreach (DomNode attribute in this.attributes)
+                    {
+                        output.Append(' ').Append(attribute.NodeName).Append("=\"").Append(Escape(attribute.NodeValue, true)).Append('"');
+                    }
+
+                    output.Append('>');
+                    if (HtmlParser.IsVoidElement(this.NodeName))
+                    {
+                        return;
+                    }
+
+                    foreach (DomNode child in this.children)
+                    {
+                        child.ToString(output);
+                    }
+
+                    output.Append("</").Append(this.NodeName).Append('>');
+                    break;
+                case NodeType.TEXT_NODE:
+                    output.Append(Escape(this.NodeValue, false));
+                    break;
+                case NodeType.COMMENT_NODE:
+                    output.Append("<!--").Append(this.NodeValue).Append("-->");
+                    break;
+                default:
+                    foreach (DomNode child in this.children)
+                    {
+                        child.ToString(output);
+                    }
+
+                    break;
+            }
+        }
+
+        private static string Escape(string text, bool isAttribute)
+        {
+            if (string.IsNullOrEmpty(text))
+            {
+                return string.Empty;
+            }
+
+            string escaped = text.Replace("&", "&amp;").Replace("<", "&lt;").Replace(">", "&gt;");
+            return isAttribute ? escaped.Replace("\"", "&quot;") : escaped;
+        }
     }
 
     /// <summary>

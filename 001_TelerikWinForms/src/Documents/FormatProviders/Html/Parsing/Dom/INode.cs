@@ -30,6 +30,11 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html.Parsing.Dom
         string GetAttributeValue(string name);
 
         IEnumerable<INode> Children();
+
+        /// <summary>
+        /// Writes the node as HTML (an element with its attributes and content).
+        /// </summary>
+        void ToString(System.Text.StringBuilder output);
     }
 
     public interface INodeList
