@@ -92,6 +92,8 @@ namespace Telerik.WinControls
         public static readonly RadProperty IsFocusedProperty = RadProperty.Register("IsFocused", typeof(bool), typeof(RadElement), new RadElementPropertyMetadata(false));
         public static readonly RadProperty IsMouseDownProperty = RadProperty.Register("IsMouseDown", typeof(bool), typeof(RadElement), new RadElementPropertyMetadata(false));
         public static readonly RadProperty ShouldHandleMouseInputProperty = RadProperty.Register("ShouldHandleMouseInput", typeof(bool), typeof(RadElement), new RadElementPropertyMetadata(true));
+        /// <summary>The element's style (a binding target; themes apply nothing beyond what the element draws).</summary>
+        public static readonly RadProperty StyleProperty = RadProperty.Register("Style", typeof(object), typeof(RadElement), new RadElementPropertyMetadata(null, ElementPropertyOptions.AffectsDisplay));
         public static readonly RadProperty CanFocusProperty = RadProperty.Register("CanFocus", typeof(bool), typeof(RadElement), new RadElementPropertyMetadata(false));
 
         public static readonly RoutedEvent MouseDownEvent = new RoutedEvent("MouseDown", typeof(RadElement));

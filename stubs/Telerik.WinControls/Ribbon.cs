@@ -493,17 +493,27 @@ namespace Telerik.WinControls.UI
             this.Raise(value, index, ItemsChangeOperation.Removed);
         }
 
+        private List<RibbonTab> clearing;
+
         protected override void OnClear()
         {
+            this.clearing = new List<RibbonTab>();
             foreach (RibbonTab t in this.List)
             {
+                this.clearing.Add(t);
                 this.owner.TabStripElement.RemoveItem(t);
             }
         }
 
+        /// <summary>Clearing reports each removed tab, so every CollectionChanged carries its tab.</summary>
         protected override void OnClearComplete()
         {
-            this.Raise(null, -1, ItemsChangeOperation.Cleared);
+            List<RibbonTab> removed = this.clearing ?? new List<RibbonTab>();
+            this.clearing = null;
+            for (int i = 0; i < removed.Count; i++)
+            {
+                this.Raise(removed[i], i, ItemsChangeOperation.Removed);
+            }
         }
 
         private void Raise(object target, int index, ItemsChangeOperation operation)
