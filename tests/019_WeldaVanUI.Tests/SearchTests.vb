@@ -29,7 +29,7 @@ Public Class SearchTests
         TestApp.AssertNoErrorDialogs()
     End Sub
 
-    <Fact(Skip:="Open: under the test host ReportDialog.SetSearch gets no 16-pixel image for the search (NullReference at ReportDialog.vb:65) although the same call answers outside it; not found yet.")>
+    <Fact>
     Public Sub QuickSearch_FindsContactsBySurnameAndReturnsThePickedOne()
         Dim found As Integer = -1
         Dim picked As String = Nothing
@@ -49,7 +49,8 @@ Public Class SearchTests
                                         stage = 1
                                         search.SetSearchText(_prefix & "b")
                                         search.PerformSearch()
-                                    ElseIf stage = 1 AndAlso search.GetRowCount() = 2 Then
+                                    ' The count shows in the title once the search has finished (and its history is saved).
+                                    ElseIf stage = 1 AndAlso search.Text.EndsWith(" (2)") Then
                                         stage = 2
                                         driver.Stop()
                                         found = search.GetRowCount()
@@ -60,12 +61,6 @@ Public Class SearchTests
                                         TestApp.Find(Of System.Windows.Forms.Button)(form, "btnOK").PerformClick()
                                     End If
                                 End Sub
-        ' The image resource sets are loaded once here, before the screen's threads read them at the
-        ' same time (Mono's resource readers are not safe for that on first load).
-        For Each size In {WeldaVan.UI.Resources.ResourceManager.ImageSize.Size16, WeldaVan.UI.Resources.ResourceManager.ImageSize.Medium, WeldaVan.UI.Resources.ResourceManager.ImageSize.Size48}
-            WeldaVan.UI.Resources.ResourceManager.GetImage("system:Icons\Objects\Contact\Contact.png", size)
-        Next
-        Dim unused = {WeldaVan.UI.Resources.PSCRM28.icons_dialog_search_28_search_padded_png, WeldaVan.UI.Resources.PSCRM10.icons_dialog_close_10_close_png, WeldaVan.UI.Resources.PSCRM11.icons_general_setting_11_cog_png}
         Try
             driver.Start()
             Dim value = SearchFactory.LoadSearchDialog("contact", Nothing)

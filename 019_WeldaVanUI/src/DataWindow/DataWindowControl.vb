@@ -504,7 +504,7 @@ Namespace DataWindow
         End Function
 
         ''' <summary>
-        ''' Retrieves through the DataStore. A failure raises FailedRetrieve and gives -1.
+        ''' Retrieves through the DataStore and raises EndRetrieve. A failure raises FailedRetrieve and gives -1.
         ''' </summary>
         Public Function RetrieveArgsByArray(ao_retArgs() As Object) As Integer Implements ReportViewer.IDataWindow.RetrieveArgsByArray
             Dim store = GetDataStore()
@@ -512,6 +512,7 @@ Namespace DataWindow
             Try
                 Dim rows = store.RetrieveArgsByArray(ao_retArgs)
                 ApplyServices()
+                OnEndRetrieve(New EndRetrieveEventArgs(rows))
                 Return rows
             Catch ex As Exception
                 RaiseEvent FailedRetrieve(Me, New IO.ErrorEventArgs(ex))
