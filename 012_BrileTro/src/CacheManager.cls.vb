@@ -1,3 +1,5 @@
+Imports BrileTro.Setup
+Imports BrileTro.HelperErrorHandler
 ''' <summary>
 '''Cache Manager
 ''' </summary>

@@ -636,12 +636,12 @@ Public Class DataWindowManager
                     Dim ao_fullState As Sybase.DataWindow.DataWindowFullState = Sybase.DataWindow.DataWindowFullState.FromByteArray(Me.FullState)
                     ao_ds.SetFullState(ao_fullState)
                 Case LoadType.Standard
-                    Dim ao_params As New CacheManager.LoadCachedReportParameters With {
+                    Dim ao_params As New WeldaVan.Configuration.CacheManager.LoadCachedReportParameters With {
                      .ConnectionName = Me.ConnectionName,
                      .ReportName = CStr(ReportName),
                      .LibraryList = CStr(LibraryList)
                 }
-                    ao_params.RemoveFlag(CacheManager.LoadCachedReportFlags.SuppressExtendedTransForUser)
+                    ao_params.RemoveFlag(WeldaVan.Configuration.CacheManager.LoadCachedReportFlags.SuppressExtendedTransForUser)
                     ao_params.DependantSections = New String() {"usersettings\" + AppObject.GetUserID()}
                     _appObject.GetLogger.WriteLine("ReportToRetrive: " + ao_params.ToString, LOG_SECTION)
                     ao_ds = Me.GetCacheManager.LoadCachedReport(ao_params)

@@ -97,7 +97,7 @@ Partial Public Class ClearDataDialog
     ''' </summary>
     Private Sub CheckReportDefsOnNewThread()
         Try
-            CacheManager.GetDwManager().CheckReportDefs(Me)
+            CrmCore.Globals.CacheManager.GetDwManager().CheckReportDefs(Me)
         Finally
             Invoke(Sub()
                        cbClose.Enabled = True

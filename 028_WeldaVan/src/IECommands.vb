@@ -11,6 +11,7 @@ Imports mshtml
 '
 ' ExecCommand(IntPtr, string) Executes the string command to the application specified by the IntPtr
 '
+Namespace UI.CRM
 Public Class IECommands
 
     'Signature for API Calls
@@ -87,3 +88,4 @@ Public Class IECommands
     End Sub
 
 End Class
+End Namespace

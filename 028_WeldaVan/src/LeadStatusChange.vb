@@ -116,7 +116,7 @@ Public Class LeadStatusChange
             SetDetailFilter()
 
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -141,7 +141,7 @@ Public Class LeadStatusChange
         Try
             SetDetailFilter()
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -153,7 +153,7 @@ Public Class LeadStatusChange
         Try
             DialogResult = Windows.Forms.DialogResult.Cancel
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -165,7 +165,7 @@ Public Class LeadStatusChange
         Try
             ProcessStatusSelection()
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -236,7 +236,7 @@ Public Class LeadStatusChange
             ' A double-click on either list does the same as OK.
             ProcessStatusSelection()
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -247,7 +247,7 @@ Public Class LeadStatusChange
         Try
             ProcessStatusSelection()
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 

@@ -39,8 +39,8 @@ namespace ExternalOutlookMailSender
 
         public void setEmailConfig(Models.EmailConfig value) { config = value; }
 
-        /// <summary>The sender program (this assembly).</summary>
-        public string getExePath() { return typeof(EmailConfiguration).Assembly.Location; }
+        /// <summary>The sender program (this assembly, where it was installed: not a shadow copy of it).</summary>
+        public string getExePath() { return new Uri(typeof(EmailConfiguration).Assembly.CodeBase).LocalPath; }
 
         /// <summary>Writes the configuration to a new file in the temp folder and returns its path, quoted for a command line.</summary>
         public string saveXMLConfiguration()

@@ -1,4 +1,4 @@
-Namespace CrmCore
+Namespace CrmCore.Helper
 <ComClass(CrmHelper.ClassId, CrmHelper.InterfaceId, CrmHelper.EventsId)> _
 Public Class CrmHelper
 

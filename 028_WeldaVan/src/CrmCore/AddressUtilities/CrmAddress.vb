@@ -5,7 +5,7 @@ Namespace CrmCore.AddressUtilities
 ''' <summary>
 ''' Class that encapulates all the elements that we would expect our address object to have
 ''' </summary>
-<Guid("0177e73a-e596-4c4f-ab5d-bc7a9caaab44"), ComClass("0177e73a-e596-4c4f-ab5d-bc7a9caaab44", "28a6426f-d2ee-4a71-8614-1314621c6399", "35a61618-23e6-492e-8c8d-b119f56e83d9")>
+<ComClass("0177e73a-e596-4c4f-ab5d-bc7a9caaab44", "28a6426f-d2ee-4a71-8614-1314621c6399", "35a61618-23e6-492e-8c8d-b119f56e83d9")>
 Public Class CrmAddress
     ''' <summary>
     ''' These constants must stay equal to the GUIDs in the ComClass attribute; COM callers bind to

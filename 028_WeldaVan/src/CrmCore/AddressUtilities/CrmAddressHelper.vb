@@ -1,3 +1,4 @@
+Imports EvtaRo
 Imports System.Runtime.InteropServices
 Imports WeldaVan.DataWindow
 Imports WeldaVan.UI.ErrorHandler
@@ -6,8 +7,7 @@ Namespace CrmCore.AddressUtilities
 ''' <summary>
 ''' The GUIDs here and in the constants below must match, because COM callers bind to them.
 ''' </summary>
-<Guid("92339d65-954a-4a2c-a1f2-f4c0e60d5613"),
-ComClass("92339d65-954a-4a2c-a1f2-f4c0e60d5613", "698e8fbe-f5ff-4886-b648-b8ec2fb63883", "cf063864-db2b-4fa5-9f4e-bc27ce218e11")>
+<ComClass("92339d65-954a-4a2c-a1f2-f4c0e60d5613", "698e8fbe-f5ff-4886-b648-b8ec2fb63883", "cf063864-db2b-4fa5-9f4e-bc27ce218e11")>
 Public Class CrmAddressHelper
 
     Public Const ClassId As String = "92339d65-954a-4a2c-a1f2-f4c0e60d5613"

@@ -264,7 +264,7 @@ Public NotInheritable Class CRM
                     End If
                 End If
             Catch ex As Exception
-                ErrorHandler.ExceptionManager.HandleError(ex)
+                WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
             End Try
         End Sub
 
@@ -478,7 +478,7 @@ Public NotInheritable Class CRM
                     _detail = detail
                 End If
             Catch ex As Exception
-                ErrorHandler.ExceptionManager.HandleError(ex)
+                WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
             End Try
         End Sub
         Protected Overridable Sub OnTextChanged(e As EventArgs)
@@ -500,7 +500,7 @@ Public NotInheritable Class CRM
                 ' window itself has processed the message.
                 MyBase.WndProc(m)
             Catch aex As AccessViolationException
-                ErrorHandler.ExceptionManager.HandleError(New AccessViolationException("AccessViolationException processing window message: " & m.ToString & Environment.NewLine & "Original message: " & aex.Message, aex))
+                WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(New AccessViolationException("AccessViolationException processing window message: " & m.ToString & Environment.NewLine & "Original message: " & aex.Message, aex))
             End Try
             Select Case m.Msg
                 Case 12
@@ -929,7 +929,7 @@ Public NotInheritable Class CRM
     ''' client reads the fields back through GetLastActionType and GetLastAction before this
     ''' returns, so the values have to be set before the message goes out.
     ''' </summary>
-    Friend Shared Sub DoAction(actionType As String, action As String)
+    Friend Shared Sub DoAction(actionType As String, Optional action As String = "")
         LastActionType = actionType
         LastAction = action
         CRM.DoAction()
@@ -1071,7 +1071,7 @@ Public NotInheritable Class CRM
                 End Select
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
     ''' <summary>
@@ -1104,7 +1104,7 @@ Public NotInheritable Class CRM
                 Next
             Next
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
     Public Sub SetCrmVersion(version As String) Implements _CRM.SetCrmVersion
@@ -1189,7 +1189,7 @@ Public NotInheritable Class CRM
             _selectedWindow = Nothing
             RaiseEvent ApplicationClosing(sender, e)
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -1260,7 +1260,7 @@ Public NotInheritable Class CRM
             RaiseEvent WindowOpened(win)
             Return win
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
             Return Nothing
         End Try
     End Function
@@ -1303,7 +1303,7 @@ Public NotInheritable Class CRM
             RaiseEvent WindowClosed(win)
             win.Dispose()
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -1329,7 +1329,7 @@ Public NotInheritable Class CRM
                 OnWindowSelected(win, False)
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -1379,7 +1379,7 @@ Public NotInheritable Class CRM
 
             OnWindowSelected(_selectedWindow, wasEmpty)
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 

@@ -83,7 +83,7 @@ Public Class DialogFactory
 
         Catch ex As Exception
             ' Errors are reported here, so the COM caller sees the same -1 as a cancel.
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
             Return -1
         End Try
 
@@ -126,7 +126,7 @@ Public Class DialogFactory
 
             If prob.Initialise(probNo, oldStatusCode, owner) Then
 
-                If prob.ShowDialog(UI.Config.ParentForm) = DialogResult.OK Then
+                If prob.ShowDialog(WeldaVan.UI.Config.ParentForm) = DialogResult.OK Then
                     Dim result As New StatusChangeResult
                     result.SetStatusChange(prob.NewStatusCode, prob.NewStatusDetail, prob.HookUsed)
                     Return result
@@ -137,7 +137,7 @@ Public Class DialogFactory
             Return Nothing
 
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
             Return Nothing
         End Try
 
@@ -155,7 +155,7 @@ Public Class DialogFactory
             Dim prob As New LeadStatusChange
             If prob.Initialise(leadNo, oldStatusCode) Then
 
-                If prob.ShowDialog(UI.Config.ParentForm) = DialogResult.OK Then
+                If prob.ShowDialog(WeldaVan.UI.Config.ParentForm) = DialogResult.OK Then
                     Dim result As New StatusChangeResult
                     result.SetStatusChange(prob.NewStatusCode, prob.NewStatusDetail, prob.HookUsed)
                     Return result
@@ -167,7 +167,7 @@ Public Class DialogFactory
 
 
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
             Return Nothing
         End Try
 
@@ -185,7 +185,7 @@ Public Class DialogFactory
             ' dialog even when returning from inside it.
             Using dialog As New SelectVATCOdeOffline(opco, divno)
 
-                If dialog.ShowDialog(UI.Config.ParentForm) = DialogResult.OK Then
+                If dialog.ShowDialog(WeldaVan.UI.Config.ParentForm) = DialogResult.OK Then
 
                     Return dialog.VATCode()
 
@@ -197,7 +197,7 @@ Public Class DialogFactory
             Return ""
 
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
             Return ""
         End Try
 
@@ -214,7 +214,7 @@ Public Class DialogFactory
             Return WeldaVan.UI.CRM.General.DialogFactory.SelectOperatingCompany()
 
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
             Return ""
         End Try
 

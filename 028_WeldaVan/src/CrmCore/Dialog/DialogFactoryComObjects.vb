@@ -28,7 +28,7 @@ Public Class DocTypeSelect
 
         Try
 
-            Dim docTypeDialog As New UI.CRM.General.DocumentTypeSelection
+            Dim docTypeDialog As New WeldaVan.UI.CRM.General.DocumentTypeSelection
 
             If docTypeDialog.ShowDialog() = DialogResult.OK Then
 
@@ -51,7 +51,7 @@ Public Class DocTypeSelect
         Catch ex As Exception
             ' The fields may still hold values from an earlier call, while the return value is
             ' empty.
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
             Return ""
         End Try
 

@@ -65,7 +65,7 @@ Public Class SelectVATCOdeOffline
         Catch ex As Exception
 
             ' Errors are reported and not rethrown, so the dialog still opens.
-            UI.ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
 
         End Try
 
@@ -79,7 +79,7 @@ Public Class SelectVATCOdeOffline
 
         Catch ex As Exception
 
-            UI.ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
 
         End Try
 
@@ -114,7 +114,7 @@ Public Class SelectVATCOdeOffline
 
         Catch ex As Exception
 
-            UI.ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
 
         End Try
 
@@ -131,7 +131,7 @@ Public Class SelectVATCOdeOffline
 
         Catch ex As Exception
 
-            UI.ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
 
         End Try
 

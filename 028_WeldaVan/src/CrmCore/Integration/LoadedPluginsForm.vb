@@ -28,7 +28,7 @@ Public Class LoadedPluginsForm
             rvEbfs.DataWindowControl.Retrieve()
 
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
 
     End Sub
@@ -55,7 +55,7 @@ Public Class LoadedPluginsForm
             loadedEvents.ShowDialog(Me)
 
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 End Class

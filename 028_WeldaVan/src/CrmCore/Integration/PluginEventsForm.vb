@@ -25,7 +25,7 @@ Public Class PluginEventsForm
             End With
 
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
 
     End Sub

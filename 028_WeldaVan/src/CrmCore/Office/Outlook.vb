@@ -28,9 +28,13 @@ Public Class Outlook
     ''' <param name="html">The HTML.</param>
     ''' <returns>The RTF.</returns>
     Private Shared Function HtmlToRtf(html As String) As String
+#If RICHTEXTEDITOR Then
         Dim provider As New RtfFormatProvider()
 
         Return provider.Export(New HtmlFormatProvider().Import(html))
+#Else
+        Throw New NotSupportedException("HTML to RTF needs the rich-text editor's format providers (001), which are not in the build yet.")
+#End If
     End Function
 
     ''' <summary>
@@ -77,7 +81,7 @@ Public Class Outlook
 
             item.Display(False)
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -92,7 +96,7 @@ Public Class Outlook
 
             item.Display(False)
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -104,7 +108,7 @@ Public Class Outlook
             ' CreateEmail.
             CreateEmail("", description & " - Prospect 365 Notification", html)
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -115,7 +119,7 @@ Public Class Outlook
             _SendRecall(email, objectType, objectId, description, memo, contact, division, recallDate)
 
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -182,7 +186,7 @@ Public Class Outlook
 
             CreateEmail("", description & " - Prospect 365", html)
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -229,7 +233,7 @@ Public Class Outlook
 
             System.Diagnostics.Process.Start(processInfo)
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 

@@ -66,7 +66,7 @@ Public Class ComInfobaseSearch
             End If
 
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -77,7 +77,7 @@ Public Class ComInfobaseSearch
         Try
             SearchControl.TriggerShown()
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 #End Region
@@ -90,7 +90,7 @@ Public Class ComInfobaseSearch
         Try
             Return "Infobase Search"
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
             Return "No Title"
         End Try
     End Function
@@ -106,7 +106,7 @@ Public Class ComInfobaseSearch
             Dim control As WeldaVan.UI.CRM.General.InfobaseSearchControl = CType(sender, InfobaseSearchControl)
             control.Close()
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 End Class

@@ -25,7 +25,7 @@ Public Class ComSearchFactory
     ''' </summary>
     Private Sub SetInternalSearch(ByVal search As CrmCore.Search.ComSearchBase, ByVal searchName As String, Optional ByVal reportName As String = Nothing)
         Try
-            search.SetInternalDetail(UI.CRM.Search.SearchFactory.GetSearchConfig(searchName, reportName, Nothing))
+            search.SetInternalDetail(WeldaVan.UI.CRM.Search.SearchFactory.GetSearchConfig(searchName, reportName, Nothing))
         Catch ex As Exception
             ExceptionManager.HandleError(ex)
         End Try

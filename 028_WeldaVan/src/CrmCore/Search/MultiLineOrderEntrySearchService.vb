@@ -12,9 +12,9 @@ Namespace CrmCore.Search
 ''' </summary>
 <Microsoft.VisualBasic.ComClass("9ADB59D6-691E-4BB8-AE2D-B00919B76D85", "9C78E8FE-FBC8-4D8D-BAC4-297F76AF9D0E", "284D48DB-6DCC-44DD-9202-3AEA11FCF6A3")>
 Public Class MultiLineOrderEntrySearchService
-    Inherits UI.CRM.Search.SearchService
+    Inherits WeldaVan.UI.CRM.Search.SearchService
 
-    Private ReadOnly LOG_SECTION As String = FileLogger.GetLogSectionClass()
+    Private ReadOnly LOG_SECTION As String = Configuration.FileLogger.GetLogSectionClass()
 
     Private Const MLOE_QTY_COLNAME As String = "quotelne_qty"
     Private Const MLOE_PRICE_COLNAME As String = "quotelne_price"
@@ -28,12 +28,12 @@ Public Class MultiLineOrderEntrySearchService
     Private Const QOE_COLPOSSETTING As String = "_qoe_colposition"
     Private Const QOE_COLWIDTHSETTING As String = "_qoe_colwidth"
 
-    Private WithEvents btnAddDescriptionOnlyItem As New UI.Forms.Button, _
-        btnAddItems As New UI.Forms.Button, _
-        chkMultiLineEntry As New UI.Forms.CheckBox, _
-        btnCopyQtys As New UI.Forms.Button
+    Private WithEvents btnAddDescriptionOnlyItem As New WeldaVan.UI.Forms.Button, _
+        btnAddItems As New WeldaVan.UI.Forms.Button, _
+        chkMultiLineEntry As New WeldaVan.UI.Forms.CheckBox, _
+        btnCopyQtys As New WeldaVan.UI.Forms.Button
 
-    Private _client As New UI.Notifications.Client
+    Private _client As New WeldaVan.UI.Notifications.Client
 
     ' Multi-line Order Entry fields
     Private _mloeUIConfigured As Boolean
@@ -46,8 +46,8 @@ Public Class MultiLineOrderEntrySearchService
     Private _editableExtDescriptions As Boolean = False
     Private _editablePrices As Boolean = False
     Private _quoteNo As Integer
-    Private _detail As New UI.CRM.Detail.ProditemForSearchDetail
-    Private _mloeTabItem As New UI.CRM.Detail.ProductsSpecialPricingTabItem
+    Private _detail As New WeldaVan.UI.CRM.Detail.ProditemForSearchDetail
+    Private _mloeTabItem As New WeldaVan.UI.CRM.Detail.ProductsSpecialPricingTabItem
     Private _dwCreated As Boolean
     Private _mloeEnabled As Boolean
 
@@ -66,8 +66,8 @@ Public Class MultiLineOrderEntrySearchService
         Return chkMultiLineEntry.Checked
     End Function
 
-    Private Sub InitialiseMLOE(searchDialog As UI.CRM.Search.ReportDialog)
-        Dim searchType As UI.CRM.Search.Controls.SearchType = searchDialog.GetSearchControl.GetSelectedSearchType
+    Private Sub InitialiseMLOE(searchDialog As WeldaVan.UI.CRM.Search.ReportDialog)
+        Dim searchType As WeldaVan.UI.CRM.Search.Controls.SearchType = searchDialog.GetSearchControl.GetSelectedSearchType
         ' Reset so HandleDwCreated applies the multi-line state to the DataWindow created for this
         ' search.
         _dwCreated = False
@@ -79,7 +79,7 @@ Public Class MultiLineOrderEntrySearchService
         If searchType IsNot Nothing Then
             _mloeEnabled = False
 
-            Dim rv As UI.DataWindow.ReportViewer = GetReportViewer()
+            Dim rv As WeldaVan.UI.DataWindow.ReportViewer = GetReportViewer()
 
             If rv IsNot Nothing Then
                 If _mloeUIConfigured Then
@@ -149,7 +149,7 @@ Public Class MultiLineOrderEntrySearchService
     ''' Keeps this override off the COM interface.
     ''' </summary>
     <System.Runtime.InteropServices.ComVisible(False)>
-    Public Overrides Sub Initialise(searchDialog As UI.CRM.Search.ReportDialog)
+    Public Overrides Sub Initialise(searchDialog As WeldaVan.UI.CRM.Search.ReportDialog)
         Try
             searchDialog.CompatibilityName = "w_response_select_proditem_forquote"
 
@@ -173,7 +173,7 @@ Public Class MultiLineOrderEntrySearchService
                 searchDialog.flpSelectButtons.Controls.Add(btnAddDescriptionOnlyItem)
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -190,8 +190,8 @@ Public Class MultiLineOrderEntrySearchService
     ''' DataWindow has been created normally or from syntax.
     ''' </summary>
     Private Function GetCopyColumns() As String()
-        Dim rv As UI.DataWindow.ReportViewer = GetReportViewer()
-        Dim dwControl As UI.DataWindow.DataWindowControl = rv.DataWindowControl
+        Dim rv As WeldaVan.UI.DataWindow.ReportViewer = GetReportViewer()
+        Dim dwControl As WeldaVan.UI.DataWindow.DataWindowControl = rv.DataWindowControl
 
         If dwControl.Created = False And dwControl.CreatedFromSyntax = False Then
             Return New String() {}
@@ -204,7 +204,7 @@ Public Class MultiLineOrderEntrySearchService
 
     Private Function GetCopyColumnObjects() As List(Of WeldaVan.DataWindow.BaseDataWindowChild)
         Dim copyColumnObjects As New List(Of WeldaVan.DataWindow.BaseDataWindowChild)
-        Dim dwControl As UI.DataWindow.DataWindowControl = GetReportViewer().DataWindowControl
+        Dim dwControl As WeldaVan.UI.DataWindow.DataWindowControl = GetReportViewer().DataWindowControl
         Dim columnObjects As Dictionary(Of String, WeldaVan.DataWindow.BaseDataWindowChild) = dwControl.GetControlObjects(WeldaVan.DataWindow.ControlType.Column Or WeldaVan.DataWindow.ControlType.Compute)
 
         For Each columnName As KeyValuePair(Of String, WeldaVan.DataWindow.BaseDataWindowChild) In (From x In columnObjects Where LCase(x.Key).StartsWith("copyqty"))
@@ -221,7 +221,7 @@ Public Class MultiLineOrderEntrySearchService
     ''' </summary>
     Private Sub DwClicked(sender As Object, e As EventArgs)
         Try
-            Dim dwControl As UI.DataWindow.DataWindowControl = GetReportViewer().DataWindowControl
+            Dim dwControl As WeldaVan.UI.DataWindow.DataWindowControl = GetReportViewer().DataWindowControl
             Dim obj As ObjectAtPointer = dwControl.ObjectUnderMouse
             Dim objName As String = obj.Gob.Name
             Dim rowNo As Integer = obj.RowNumber
@@ -243,12 +243,12 @@ Public Class MultiLineOrderEntrySearchService
             ' Only column and compute objects are in this dictionary. Clicking any other named
             ' object throws here and lands in the catch.
             Dim dwObj As WeldaVan.DataWindow.BaseDataWindowChild = dwControlObjects(objName)
-            Dim copyQtyColumnName As String = UI.DataWindow.TooltipTagService.GetTagValue(dwControl.GetTooltipTagService.GetTags(dwObj), "copyqtycolumn")
+            Dim copyQtyColumnName As String = WeldaVan.UI.DataWindow.TooltipTagService.GetTagValue(dwControl.GetTooltipTagService.GetTags(dwObj), "copyqtycolumn")
             If Trim(copyQtyColumnName) <> "" AndAlso dwControl.GetControls().Contains(copyQtyColumnName) Then
                 dwControl.SetItem(rowNo, MLOE_QTY_COLNAME, dwControl.GetItem(rowNo, copyQtyColumnName))
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -258,7 +258,7 @@ Public Class MultiLineOrderEntrySearchService
     End Function
 
     Private Sub DwDrillDown(sender As Object, e As EventArgs)
-        Dim rv As UI.DataWindow.ReportViewer = GetReportViewer()
+        Dim rv As WeldaVan.UI.DataWindow.ReportViewer = GetReportViewer()
         If rv IsNot Nothing Then
             Dim prodRef As String = rv.GetItem(rv.CurrentRow, "proditem_prodref")
             TriggerEventAddItemBefore(prodRef, False)
@@ -275,7 +275,7 @@ Public Class MultiLineOrderEntrySearchService
                 NotifyQtyChanged(CDec(e.Data))
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -290,19 +290,19 @@ Public Class MultiLineOrderEntrySearchService
                 End If
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
     Private Sub NotifyQtyChanged(qty As Decimal)
-        Dim drillDownValue As UI.DataWindow.DrillDownService.DrillDownValue = GetReportViewer.DrillDownService.GetDrillDownValue(GetReportViewer.CurrentRow)
+        Dim drillDownValue As WeldaVan.UI.DataWindow.DrillDownService.DrillDownValue = GetReportViewer.DrillDownService.GetDrillDownValue(GetReportViewer.CurrentRow)
         If drillDownValue IsNot Nothing Then
             ' The first character of ObjectId is the type and the rest the ID, so "P123" gives "P"
             ' and "123". An empty ObjectId makes Substring throw.
             Dim type As String = drillDownValue.ObjectId.Substring(0, 1)
             Dim t1 As String = drillDownValue.ObjectId.Substring(1)
 
-            Dim e As New UI.CRM.Detail.ProductSpecialPricingQuantityChangedEventArgs(_quoteNo, type, t1, qty)
+            Dim e As New WeldaVan.UI.CRM.Detail.ProductSpecialPricingQuantityChangedEventArgs(_quoteNo, type, t1, qty)
             _mloeTabItem.OnMloeQuantityChanged(Me, e)
         End If
     End Sub
@@ -318,7 +318,7 @@ Public Class MultiLineOrderEntrySearchService
                 Exit Sub
             End If
 
-            Dim rv As UI.DataWindow.ReportViewer = GetReportViewer()
+            Dim rv As WeldaVan.UI.DataWindow.ReportViewer = GetReportViewer()
 
             If Not _dwCreated Then
                 _dwCreated = True
@@ -329,7 +329,7 @@ Public Class MultiLineOrderEntrySearchService
 
             RemoveHandler rv.DataWindowControl.DataWindowCreated, AddressOf HandleDwCreated
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -337,15 +337,15 @@ Public Class MultiLineOrderEntrySearchService
     ''' Only basic and with-args report search types carry a results viewer. Any other type gives
     ''' Nothing, which callers must check for.
     ''' </summary>
-    Private Function GetReportViewer() As UI.DataWindow.ReportViewer
+    Private Function GetReportViewer() As WeldaVan.UI.DataWindow.ReportViewer
         ' HACK
-        Dim searchType As UI.CRM.Search.Controls.SearchType = MyBase.Dialog.GetSearchControl.GetSelectedSearchType()
-        Dim searchTypeControl As UI.CRM.Search.Controls.SearchTypeControl = searchType.GetSearchTypeControl(True)
+        Dim searchType As WeldaVan.UI.CRM.Search.Controls.SearchType = MyBase.Dialog.GetSearchControl.GetSelectedSearchType()
+        Dim searchTypeControl As WeldaVan.UI.CRM.Search.Controls.SearchTypeControl = searchType.GetSearchTypeControl(True)
 
-        If TypeOf searchTypeControl Is UI.CRM.Search.Controls.BasicReportSearchTypeControl Then
-            Return DirectCast(searchTypeControl, UI.CRM.Search.Controls.BasicReportSearchTypeControl).GetResultsReportViewer()
-        ElseIf TypeOf searchTypeControl Is UI.CRM.Search.Controls.ReportWithArgsSearchTypeControl Then
-            Return DirectCast(searchTypeControl, UI.CRM.Search.Controls.ReportWithArgsSearchTypeControl).GetResultsReportViewer()
+        If TypeOf searchTypeControl Is WeldaVan.UI.CRM.Search.Controls.BasicReportSearchTypeControl Then
+            Return DirectCast(searchTypeControl, WeldaVan.UI.CRM.Search.Controls.BasicReportSearchTypeControl).GetResultsReportViewer()
+        ElseIf TypeOf searchTypeControl Is WeldaVan.UI.CRM.Search.Controls.ReportWithArgsSearchTypeControl Then
+            Return DirectCast(searchTypeControl, WeldaVan.UI.CRM.Search.Controls.ReportWithArgsSearchTypeControl).GetResultsReportViewer()
         Else
             Return Nothing
         End If
@@ -372,11 +372,11 @@ Public Class MultiLineOrderEntrySearchService
         ' Sends any lines queued by Add Items before the dialog goes, with a progress form shown
         ' until done.
         OnItemAddedToQueue()
-        Dim progressForm As New UI.Forms.ProgressForm
+        Dim progressForm As New WeldaVan.UI.Forms.ProgressForm
         progressForm.SetAction(Sub(obj)
                                    _AddItemsToQuote()
                                End Sub, "Preparing quote", Nothing)
-        progressForm.ShowDialog(UI.Config.ParentForm)
+        progressForm.ShowDialog(WeldaVan.UI.Config.ParentForm)
     End Sub
 
     <System.Runtime.InteropServices.ComVisible(False)>
@@ -391,13 +391,13 @@ Public Class MultiLineOrderEntrySearchService
                 e.Cancel = True
                 Dialog.DialogResult = DialogResult.Cancel
                 AddItems()
-                Dim progressForm As New UI.Forms.ProgressForm
+                Dim progressForm As New WeldaVan.UI.Forms.ProgressForm
                 progressForm.SetAction(Sub(obj)
                                            _AddItemsToQuote()
                                        End Sub, "Adding items to quote", Nothing)
-                progressForm.ShowDialog(UI.Config.ParentForm)
+                progressForm.ShowDialog(WeldaVan.UI.Config.ParentForm)
             Else
-                Dim reportViewer As UI.DataWindow.ReportViewer = GetReportViewer()
+                Dim reportViewer As WeldaVan.UI.DataWindow.ReportViewer = GetReportViewer()
 
                 If reportViewer Is Nothing Then
                     Exit Sub
@@ -412,7 +412,7 @@ Public Class MultiLineOrderEntrySearchService
         Catch ex As Exception
             ' Any failure keeps the dialog open.
             e.Cancel = True
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -446,7 +446,7 @@ Public Class MultiLineOrderEntrySearchService
             ' Before the DataWindow is created, toggles are neither applied nor saved.
             ' HandleDwCreated reads the checkbox state later.
             If _dwCreated Then
-                Dim rv As UI.DataWindow.ReportViewer = GetReportViewer()
+                Dim rv As WeldaVan.UI.DataWindow.ReportViewer = GetReportViewer()
                 If chkMultiLineEntry.Checked Then
                     EnableMLOE(rv)
                 Else
@@ -457,7 +457,7 @@ Public Class MultiLineOrderEntrySearchService
                 End Using
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -505,7 +505,7 @@ Public Class MultiLineOrderEntrySearchService
     End Function
 
     'This is for mapping columns to column names VERY specific to QOE
-    Private Function GetQtyColumnPosition(reportViewer As UI.DataWindow.ReportViewer) As Integer
+    Private Function GetQtyColumnPosition(reportViewer As WeldaVan.UI.DataWindow.ReportViewer) As Integer
         ' Get a default position
         Dim colTag As String = reportViewer.GetControlObject(Of WeldaVan.DataWindow.DWColumn)(MLOE_QTY_COLNAME).Tag
         Dim tags As Dictionary(Of String, String) = GetTags(colTag)
@@ -548,7 +548,7 @@ Public Class MultiLineOrderEntrySearchService
         Return -1
     End Function
 
-    Private Sub ReOrderColumnsWithVisibleFields(reportViewer As UI.DataWindow.ReportViewer)
+    Private Sub ReOrderColumnsWithVisibleFields(reportViewer As WeldaVan.UI.DataWindow.ReportViewer)
         App.SharedInstance.GetLogger.WriteLine("ReOrderColumnsWithVisibleFields", LOG_SECTION)
 
         Dim qtyPosition As Integer = GetQtyColumnPosition(reportViewer)
@@ -609,7 +609,7 @@ Public Class MultiLineOrderEntrySearchService
     End Sub
 
     Private Sub ReportViewerKeyPress(sender As Object, e As KeyPressEventArgs)
-        Dim rv As UI.DataWindow.ReportViewer = CType(sender, UI.DataWindow.ReportViewer)
+        Dim rv As WeldaVan.UI.DataWindow.ReportViewer = CType(sender, WeldaVan.UI.DataWindow.ReportViewer)
 
         ' Marking Enter handled keeps the DataWindow from acting on it.
         If e.KeyChar = Convert.ToChar(Keys.Enter) Then
@@ -619,7 +619,7 @@ Public Class MultiLineOrderEntrySearchService
         End If
     End Sub
 
-    Private Sub EnableMLOE(reportViewer As UI.DataWindow.ReportViewer)
+    Private Sub EnableMLOE(reportViewer As WeldaVan.UI.DataWindow.ReportViewer)
         App.SharedInstance.GetLogger.WriteLine("Enable MLOE", LOG_SECTION)
 
         ' Enter must move to the next row through ReportViewerKeyPress instead of drilling down,
@@ -659,7 +659,7 @@ Public Class MultiLineOrderEntrySearchService
         End If
     End Sub
 
-    Private Sub DisableMLOE(reportViewer As UI.DataWindow.ReportViewer)
+    Private Sub DisableMLOE(reportViewer As WeldaVan.UI.DataWindow.ReportViewer)
         ' Restores Enter drill-down for single selection.
         reportViewer.DataWindowControl.DrillDownOnEnterKeyPress = True
 
@@ -696,7 +696,7 @@ Public Class MultiLineOrderEntrySearchService
         Try
             Task.Run(AddressOf _AddItemsToQuote)
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -754,7 +754,7 @@ Public Class MultiLineOrderEntrySearchService
     End Sub
 
     Private Sub AddItems()
-        Dim reportViewer As UI.DataWindow.ReportViewer = GetReportViewer()
+        Dim reportViewer As WeldaVan.UI.DataWindow.ReportViewer = GetReportViewer()
 
         If reportViewer Is Nothing Then
             Exit Sub
@@ -766,7 +766,7 @@ Public Class MultiLineOrderEntrySearchService
             ' A row without a product reference is reported and skipped; the remaining rows still
             ' go through.
             If String.IsNullOrEmpty(prodRef) Then
-                MessageBox.Show("Invalid or unknown product reference on line " & i.ToString() & ". This entry will be ignored, please check the custom search report.", UI.Config.ApplicationTitle)
+                MessageBox.Show("Invalid or unknown product reference on line " & i.ToString() & ". This entry will be ignored, please check the custom search report.", WeldaVan.UI.Config.ApplicationTitle)
 
                 Continue For
 
@@ -784,7 +784,7 @@ Public Class MultiLineOrderEntrySearchService
                 If Trim(qty) = "" Then
                     Continue For
                 Else
-                    MessageBox.Show("Unable to add the product " & prodRef & " because the quantity '" & qty & "' is not valid.", UI.Config.ApplicationTitle, MessageBoxButtons.OK)
+                    MessageBox.Show("Unable to add the product " & prodRef & " because the quantity '" & qty & "' is not valid.", WeldaVan.UI.Config.ApplicationTitle, MessageBoxButtons.OK)
 
                     Continue For
                 End If
@@ -829,7 +829,7 @@ Public Class MultiLineOrderEntrySearchService
     End Sub
 
     Private Sub AddItems_old()
-        Dim reportViewer As UI.DataWindow.ReportViewer = GetReportViewer()
+        Dim reportViewer As WeldaVan.UI.DataWindow.ReportViewer = GetReportViewer()
 
         If reportViewer Is Nothing Then
             Exit Sub
@@ -844,7 +844,7 @@ Public Class MultiLineOrderEntrySearchService
                 Dim prodRef As String = reportViewer.GetItem(i, "proditem_prodref")
 
                 If String.IsNullOrEmpty(prodRef) Then
-                    MessageBox.Show("Invalid or unknown product reference on line " & i.ToString() & ". This entry will be ignored, please check the custom search report.", UI.Config.ApplicationTitle)
+                    MessageBox.Show("Invalid or unknown product reference on line " & i.ToString() & ". This entry will be ignored, please check the custom search report.", WeldaVan.UI.Config.ApplicationTitle)
                     Continue For
                 End If
 
@@ -858,7 +858,7 @@ Public Class MultiLineOrderEntrySearchService
                     If Trim(qty) = "" Then
                         Continue For
                     Else
-                        MessageBox.Show("Unable to add the product " & prodRef & " because the quantity '" & qty & "' is not valid.", UI.Config.ApplicationTitle, MessageBoxButtons.OK)
+                        MessageBox.Show("Unable to add the product " & prodRef & " because the quantity '" & qty & "' is not valid.", WeldaVan.UI.Config.ApplicationTitle, MessageBoxButtons.OK)
                         Continue For
                     End If
                 End If
@@ -869,7 +869,7 @@ Public Class MultiLineOrderEntrySearchService
                 newQuote.SetItem(1, "quotelne_cn_ref", prodRef)
 
                 If Not (newQuote.CalculateDefaults(1) = 1) Then
-                    MessageBox.Show("Failed to set defaults for product '" & prodRef & "'. This entry will be ignored, please check the product details.", UI.Config.ApplicationTitle)
+                    MessageBox.Show("Failed to set defaults for product '" & prodRef & "'. This entry will be ignored, please check the product details.", WeldaVan.UI.Config.ApplicationTitle)
 
                     Continue For
 
@@ -938,7 +938,7 @@ Public Class MultiLineOrderEntrySearchService
                                 End If
                             End While
 
-                            If MessageBox.Show("Product " & prodRef & " has been superseded by product " & originalProdRef & "." & vbCrLf & vbCrLf & "Do you want to replace it?", UI.Config.ApplicationTitle, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question) = DialogResult.Yes Then
+                            If MessageBox.Show("Product " & prodRef & " has been superseded by product " & originalProdRef & "." & vbCrLf & vbCrLf & "Do you want to replace it?", WeldaVan.UI.Config.ApplicationTitle, MessageBoxButtons.YesNoCancel, MessageBoxIcon.Question) = DialogResult.Yes Then
                                 result = 1
                             End If
                         Else
@@ -954,7 +954,7 @@ Public Class MultiLineOrderEntrySearchService
                     End If
 
                     If result = -2 Then
-                        MessageBox.Show("Unable to automatically validate product " & prodRef & ". This entry will be ignored, please check the superseded product settings." & vbCrLf & String.Join(", ", errmsg), UI.Config.ApplicationTitle)
+                        MessageBox.Show("Unable to automatically validate product " & prodRef & ". This entry will be ignored, please check the superseded product settings." & vbCrLf & String.Join(", ", errmsg), WeldaVan.UI.Config.ApplicationTitle)
                         Continue For
                     End If
 
@@ -979,12 +979,12 @@ Public Class MultiLineOrderEntrySearchService
                 ' With qtyDecimal 2 the cap is 2147483647 / 100 = 21474836.47. Larger quantities
                 ' are reported and not saved.
                 If CDbl(CDec(qty)) > (Integer.MaxValue / (10 ^ qtyDecimal)) Then
-                    MessageBox.Show("Quantity too large for product " & prodRef & ". This entry will be ignored, please choose a smaller quantity Or try using the standard quote line entry window.", UI.Config.ApplicationTitle)
+                    MessageBox.Show("Quantity too large for product " & prodRef & ". This entry will be ignored, please choose a smaller quantity Or try using the standard quote line entry window.", WeldaVan.UI.Config.ApplicationTitle)
                 ElseIf TriggerEvent("createquoteline.before", True,
                             New Dictionary(Of String, String) From {{"quoteno", _quoteNo}, {"quoteline.xml", newQuote.GetXml}}) Then
                     Dim errorCode As Integer = newQuote.Save(True)
                     If errorCode < 1 Then
-                        MessageBox.Show("A problem occurred adding product '" & prodRef & "'. This entry will be ignored, please check the product details.", UI.Config.ApplicationTitle)
+                        MessageBox.Show("A problem occurred adding product '" & prodRef & "'. This entry will be ignored, please check the product details.", WeldaVan.UI.Config.ApplicationTitle)
                     Else
                         TriggerEvent("createquoteline.after", False,
                             New Dictionary(Of String, String) From {{"quoteno", _quoteNo},
@@ -1005,12 +1005,12 @@ Public Class MultiLineOrderEntrySearchService
             Try
                 AddItems()
 
-                Dim reportViewer As UI.DataWindow.ReportViewer = GetReportViewer()
+                Dim reportViewer As WeldaVan.UI.DataWindow.ReportViewer = GetReportViewer()
                 If reportViewer IsNot Nothing Then
                     reportViewer.Retrieve()
                 End If
             Catch ex As Exception
-                ErrorHandler.ExceptionManager.HandleError(ex)
+                WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
             Finally
                 ThreadPool.QueueUserWorkItem(Sub()
                                                  Thread.Sleep(1000)
@@ -1029,8 +1029,8 @@ Public Class MultiLineOrderEntrySearchService
             ' have one. Values are not checked here; AddItems filters them later.
             form.SetColumns(GetReportViewer.DataWindowControl, GetCopyColumnObjects)
 
-            If form.ShowDialog(UI.Config.ParentForm) = DialogResult.OK Then
-                Dim rv As UI.DataWindow.ReportViewer = GetReportViewer()
+            If form.ShowDialog(WeldaVan.UI.Config.ParentForm) = DialogResult.OK Then
+                Dim rv As WeldaVan.UI.DataWindow.ReportViewer = GetReportViewer()
                 Dim copyColName As String = form.SelectedColumnName
 
                 For i As Integer = 1 To rv.RowCount
@@ -1038,7 +1038,7 @@ Public Class MultiLineOrderEntrySearchService
                 Next
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -1046,14 +1046,14 @@ Public Class MultiLineOrderEntrySearchService
         Try
             ' The drill-down service must be a SearchFormDrilldown or CType throws. The
             ' placeholder ID with type proditem is returned in place of a chosen product.
-            Dim df As UI.CRM.Search.SearchFormDrilldown = CType(GetReportViewer.DataWindowControl.DrillDownService, UI.CRM.Search.SearchFormDrilldown)
+            Dim df As WeldaVan.UI.CRM.Search.SearchFormDrilldown = CType(GetReportViewer.DataWindowControl.DrillDownService, WeldaVan.UI.CRM.Search.SearchFormDrilldown)
 
             df.SelectedIDs = New List(Of String) From {"**DESCRIPTION**"}
             df.SelectedType = "proditem"
             Dialog.DialogResult = DialogResult.OK
             Dialog.Close()
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 

@@ -70,7 +70,7 @@ Friend Class BackstageViewMenu
             _loaded = True
 
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 #End Region
@@ -191,7 +191,7 @@ Friend Class BackstageViewMenu
                 Next
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -272,7 +272,7 @@ Friend Class BackstageViewMenu
             dialog.SetEventManager(CrmHostForm.Instance.GetEventManager())
             dialog.ShowDialog(WeldaVan.UI.Config.ParentForm)
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -305,7 +305,7 @@ Friend Class BackstageViewMenu
                 CRM.SelectedWindow.SendTo(sendtoType, Enumerations.SendToApplication.Default)
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -340,7 +340,7 @@ Friend Class BackstageViewMenu
                 CRM.SelectedWindow.PageSetup()
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
 
         ' Clearing the selection lets the same entry be clicked again and fire again.

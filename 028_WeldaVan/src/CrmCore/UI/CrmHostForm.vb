@@ -218,7 +218,7 @@ Partial Public Class CrmHostForm
                 End If
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -703,7 +703,7 @@ Partial Public Class CrmHostForm
                             CrmHostForm.Instance.RibbonHelper.UpdateDropDowns()
                         End Sub)
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -711,7 +711,7 @@ Partial Public Class CrmHostForm
         Try
             Await SetDetailContextButtonStyles()
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -719,7 +719,7 @@ Partial Public Class CrmHostForm
         Try
             Await SetDetailContextButtonStyles()
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -771,7 +771,7 @@ Partial Public Class CrmHostForm
                 End If
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 End Class

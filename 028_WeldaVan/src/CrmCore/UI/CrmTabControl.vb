@@ -11,6 +11,7 @@ Imports Telerik.WinControls.UI
 Imports Telerik.WinControls
 Imports System.Drawing
 Imports System.Windows.Forms
+Imports WeldaVan.CrmCore.Application.CRM
 #End Region
 
 Namespace CrmCore.UI
@@ -61,7 +62,7 @@ Friend Class CrmTabControl
 
             DirectCast(DirectCast(pvMain.GetChildAt(0), RadPageViewStripElement), VisualElement).BackColor = CrmHostForm.Instance.CurrentTheme.BackgroundColour
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -146,7 +147,7 @@ Friend Class CrmTabControl
                 window.TabElement.ButtonsPanel.CloseButton.Visibility = ElementVisibility.Collapsed
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 #End Region
@@ -273,7 +274,7 @@ Friend Class CrmTabControl
                 e.Cancel = True
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -325,7 +326,7 @@ Friend Class CrmTabControl
         Try
             _windowTabLookup.Remove(window.TabElement)
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
 
         Try
@@ -333,7 +334,7 @@ Friend Class CrmTabControl
             ' PageRemoving would cancel the removal and close the window again.
             _windowPageLookup.Remove(window.TabPage)
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
 
         Try

@@ -1125,7 +1125,7 @@ Friend Class RibbonHelper
                 Return Nothing
             End If
 
-            Dim detailAncestor As Ancestor = selDetail.GetAncestor()
+            Dim detailAncestor As XmlApi.Ancestor = selDetail.GetAncestor()
 
             If detailAncestor Is Nothing Then
                 Return Nothing

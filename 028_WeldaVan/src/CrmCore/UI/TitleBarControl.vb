@@ -111,7 +111,7 @@ Partial Public Class TitleBarControl
                 Breadcrumbs.SetData(Ancestor.FromDataTable(dataStore))
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -287,7 +287,7 @@ Partial Public Class TitleBarControl
             ' handler reports it.
             Me.SendMessage(CrmMessage.ButtonClick, CType(CType(sender, Control).Tag, TitleBarButton).Id)
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 End Class

@@ -7,7 +7,6 @@ Imports WeldaVan.CrmCoreHelper
 
 Namespace UI.Detail
 
-    <ClassInterface(ClassInterfaceType.None)>
     <ComVisible(True)>
     <ComClass(ComDetail.ClassId, ComDetail.InterfaceId, ComDetail.EventsId)> _
     Public Class ComDetail

@@ -141,7 +141,7 @@ Namespace CrmCore.AddressUtilities.Controllers
           End If
         End Using
       Catch ex As Exception
-        UI.ErrorHandler.ExceptionManager.HandleError(ex)
+        WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
       End Try
 
       Return lo_deliveryDetail

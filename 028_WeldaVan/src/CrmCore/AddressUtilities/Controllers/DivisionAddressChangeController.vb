@@ -64,7 +64,7 @@ Namespace CrmCore.AddressUtilities.Controllers
           Return "Failed to save details into the sledger table. Returned " & rows
         End If
       Catch ex As Exception
-        UI.ErrorHandler.ExceptionManager.HandleError(ex)
+        WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         Return False
       End Try
       Return ""

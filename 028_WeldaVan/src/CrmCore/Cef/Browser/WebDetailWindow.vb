@@ -88,7 +88,7 @@ Public Class WebDetailWindow
     Friend Sub RequestClose()
         RaiseEvent CloseRequested(Me, EventArgs.Empty)
     End Sub
-    Friend Sub TriggerEvent(ByVal evt As EventSpy.AppHostChannel.ApplicationEvent)
+    Friend Sub TriggerEvent(ByVal evt As AppHostChannel.ApplicationEvent)
         RaiseEvent WindowEvent(Me, New WindowEventArgs(evt.EventId, evt.Properties))
     End Sub
     Public Sub Close()

@@ -23,7 +23,7 @@ Partial Class BreadcrumbItem
     'Do not modify it using the code editor.
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
-        Me.lblText = New WeldaVan.CrmCore.TransparentLabel
+        Me.lblText = New WeldaVan.CrmCore.UI.TransparentLabel
         Me.pbArrow = New System.Windows.Forms.PictureBox
         Me.pbIcon = New WeldaVan.CrmCore.InterpolatedPictureBox
         CType(Me.pbArrow, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -91,7 +91,7 @@ Partial Class BreadcrumbItem
 
     End Sub
     Friend WithEvents pbIcon As WeldaVan.CrmCore.InterpolatedPictureBox
-    Friend WithEvents lblText As WeldaVan.CrmCore.TransparentLabel
+    Friend WithEvents lblText As WeldaVan.CrmCore.UI.TransparentLabel
     Friend WithEvents pbArrow As System.Windows.Forms.PictureBox
 
 End Class

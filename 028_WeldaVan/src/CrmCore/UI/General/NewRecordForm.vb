@@ -138,7 +138,7 @@ Public Class NewRecordForm
             Me.rbCreateQuoteOrder.Enabled = _app.GetPsSystem().IsModuleLicensed(PscrmModules.Quotes)
 
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 #End Region
@@ -185,7 +185,7 @@ Public Class NewRecordForm
                     Save(fsMain, fsAddress)
 
                 Catch ex As Exception
-                    ErrorHandler.ExceptionManager.HandleError(ex)
+                    WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
                     ' Any value other than 1 keeps the dialog open.
                     _lastSaveResult = -1
                 End Try
@@ -204,7 +204,7 @@ Public Class NewRecordForm
             End If
 
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -213,7 +213,7 @@ Public Class NewRecordForm
     ''' </summary>
     Private Sub Save(ByVal fsMain As DataWindowFullState, ByVal fsAddress As DataWindowFullState)
         Try
-            Dim result As Integer = _detail.Save(fsMain, fsAddress)
+            Dim result As Integer = _detail.Save({fsMain, fsAddress})
             _lastSaveResult = result
             If _lastSaveResult = 1 Then
                 DoNextAction()
@@ -221,7 +221,7 @@ Public Class NewRecordForm
                 _saveErrorText = _detail.GetSaveErrorText()
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
             _lastSaveResult = -1
         End Try
     End Sub
@@ -245,7 +245,7 @@ Public Class NewRecordForm
             Me.DialogResult = DialogResult.Cancel
             Me.Close()
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 #End Region
@@ -262,7 +262,7 @@ Public Class NewRecordForm
                 rvMain.Focus()
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -273,7 +273,7 @@ Public Class NewRecordForm
                 rvMain.Focus()
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 #End Region
@@ -298,7 +298,7 @@ Public Class NewRecordForm
                     _mainDw.SetItem(1, "division_divname", e.Data)
             End Select
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 #End Region
@@ -316,7 +316,7 @@ Public Class NewRecordForm
                     FireAddressLookupEvent(LCase(e.ColumnName), e.Data, e)
             End Select
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 

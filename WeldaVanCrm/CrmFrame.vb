@@ -1,0 +1,323 @@
+Imports System.Reflection
+Imports WeldaVan.CrmCore
+Imports WeldaVan.CrmCore.Application
+Imports WeldaVan.CrmCore.UI
+Imports WeldaVan.UI
+Imports WeldaVan.UI.CRM.Controls
+Imports WeldaVan.UI.CRM.Detail
+Imports WeldaVan.UI.DataWindow
+Imports WeldaVan.UI.Detail
+
+''' <summary>
+''' The MDI frame window the shell adopts, playing the CRM frame program's part: it answers the shell's
+''' DoAction message by reading what to open from the CRM object (GetLastActionType, GetLastAction,
+''' GetSelectedReportStructure, GetAdminTableStructure) and its Close message by closing; it opens
+''' a list (a ReportViewer over the named DataWindow) or a record's detail screen (a 019 detail
+''' through ComDetail) in a sheet, tells the CRM which sheet is selected, and receives WindowAction
+''' requests (open a record, dial) from this and other processes.
+''' </summary>
+Public Class CrmFrame
+    Inherits UserControl
+
+    Private Const WM_MDIDESTROY As Integer = &H221
+    ''' <summary>The frame program's messages (PBM_CUSTOM + 3 and + 4).</summary>
+    Public Const WM_DOACTION As Integer = &H402
+    Public Const WM_CLOSEAPP As Integer = &H403
+    Private ReadOnly _crm As New CRM()
+
+    Public Property Host As CrmHostForm
+
+    ''' <summary>The frame's MDI client area, where the sheets are.</summary>
+    Public ReadOnly Property Client As New MDIClient(Me)
+
+    Public Sub New()
+        ' The shell adopts this window into its own (SetParent): a child window keeps its handle when it
+        ' moves, as a Windows frame does (a Windows Forms form would be made anew), so the shell's hold
+        ' on it stays valid.
+        Me.Text = "WeldaVan CRM"
+        Me.Name = "w_tele2_frame"
+        Me.Size = New Size(1000, 600)
+        Me.Controls.Add(Client)
+    End Sub
+
+    ''' <summary>The sheet in front, or Nothing.</summary>
+    Public ReadOnly Property ActiveSheet As Sheet
+        Get
+            Return Client.ActiveSheet
+        End Get
+    End Property
+
+    Public ReadOnly Property Sheets As IEnumerable(Of Sheet)
+        Get
+            Return Client.Controls.OfType(Of Sheet)()
+        End Get
+    End Property
+
+    Protected Overrides Sub OnHandleCreated(e As EventArgs)
+        MyBase.OnHandleCreated(e)
+        WindowAction.RegisterReceiver(Me, AddressOf ReceiveWindowAction)
+    End Sub
+
+    ''' <summary>
+    ''' Closes the frame: its window is destroyed, which the shell takes as the program closing.
+    ''' </summary>
+    Public Sub Close()
+        WindowAction.UnregisterReceiver()
+        Me.Dispose()
+    End Sub
+
+    Protected Overrides Sub WndProc(ByRef m As Message)
+        Select Case m.Msg
+            Case WM_DOACTION
+                DoAction()
+                m.Result = New IntPtr(1)
+                Return
+            Case WM_CLOSEAPP
+                BeginInvoke(New Action(AddressOf Close))
+                Return
+        End Select
+        MyBase.WndProc(m)
+    End Sub
+
+    ''' <summary>
+    ''' Tells the CRM which sheet is selected (the frame program's activate event of a sheet).
+    ''' </summary>
+    Friend Sub SheetActivated(sheet As Sheet)
+        _crm.SelectedWindowChanged(sheet.Handle.ToInt32(), sheet.Name)
+    End Sub
+
+    ''' <summary>
+    ''' What the shell asks for (the frame program's ue_doaction).
+    ''' </summary>
+    Public Sub DoAction()
+        Dim actionType = LCase(_crm.GetLastActionType())
+        Dim action = _crm.GetLastAction()
+        Try
+            Select Case actionType
+                Case "menuitem"
+                    Dim report = _crm.GetSelectedReportStructure()
+                    If report IsNot Nothing AndAlso Not String.IsNullOrEmpty(report.DataWindow) AndAlso LCase(report.MenuType) <> "exe" Then
+                        OpenList(report.DataWindow, If(String.IsNullOrEmpty(report.Title), report.DataWindow, report.Title))
+                    End If
+                Case "admin"
+                    Dim table = _crm.GetAdminTableStructure()
+                    If table IsNot Nothing AndAlso Not String.IsNullOrEmpty(table.DataWindow) Then OpenList(table.DataWindow, table.Title)
+                Case "pfc_saveas"
+                    Dim sheet = Me.ActiveSheet
+                    If sheet IsNot Nothing Then sheet.SaveAs(CType(CInt(action), DwSaveAsType))
+                Case "sendmessage"
+                    Dim sheet = Me.ActiveSheet
+                    If sheet IsNot Nothing AndAlso action = "pfc_print" Then sheet.Print()
+                Case "duplicatetab"
+                    Dim sheet = Me.Sheets.FirstOrDefault(Function(s) s.Handle.ToString() = action)
+                    If sheet IsNot Nothing Then sheet.Duplicate()
+                Case "logout"
+                    Close()
+            End Select
+        Catch ex As Exception
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Requests of WindowAction (a list's drill-down, another program, the dialler).
+    ''' </summary>
+    Private Function ReceiveWindowAction(request As WindowAction) As Integer
+        Select Case LCase(request.GetAction())
+            Case "openwindow"
+                OpenDetail(request.GetParameterValue("objecttype"), request.GetParameterValue("objectid"))
+                Return WindowAction.RESULT_OK
+            Case Else
+                Return WindowAction.RESULT_NOT_SUPPORTED
+        End Select
+    End Function
+
+    Public Function OpenList(dataWindow As String, title As String) As Sheet
+        Dim sheet As New Sheet(Me, "w_sheet_list", title)
+        sheet.ShowList(dataWindow)
+        Return sheet
+    End Function
+
+    ''' <summary>
+    ''' Opens the detail screen of a record: the 019 detail of the object type (contact gives
+    ''' ContactDetail ...) loaded through ComDetail and handed to the shell.
+    ''' </summary>
+    Public Function OpenDetail(objectType As String, objectId As String) As Sheet
+        Dim detailType = GetDetailType(objectType)
+        If detailType Is Nothing Then Throw New NotSupportedException("No detail screen for records of type '" & objectType & "'.")
+        Dim sheet As New Sheet(Me, "w_sheet_detail_" & LCase(objectType), objectType & " " & objectId)
+        sheet.ShowDetail(CType(Activator.CreateInstance(detailType), BaseDetail), objectId)
+        Return sheet
+    End Function
+
+    Private Shared Function GetDetailType(objectType As String) As Type
+        Dim name = "WeldaVan.UI.CRM.Detail." & Char.ToUpperInvariant(objectType(0)) & objectType.Substring(1).ToLowerInvariant() & "Detail"
+        Dim t = GetType(BaseDetail).Assembly.GetType(name, False, True)
+        If t Is Nothing OrElse t.IsAbstract OrElse t.GetConstructor(Type.EmptyTypes) Is Nothing Then Return Nothing
+        Return t
+    End Function
+
+    ''' <summary>
+    ''' A sheet that closes is destroyed as an MDI child: the frame tells the MDI client (and so the
+    ''' shell, which watches it) with WM_MDIDESTROY, as the Windows MDI client does.
+    ''' </summary>
+    Friend Sub SheetClosed(sheet As Sheet)
+        DispatchMessage(Client.Handle, WM_MDIDESTROY, sheet.Handle, IntPtr.Zero)
+        Dim nextSheet = Me.Sheets.LastOrDefault(Function(s) s IsNot sheet AndAlso Not s.IsDisposed)
+        If nextSheet IsNot Nothing Then Client.Activate(nextSheet)
+    End Sub
+
+    ''' <summary>
+    ''' Sends a message through Windows Forms' own message dispatch, so every window procedure of the
+    ''' window (the control's and those that subclass it) receives it.
+    ''' </summary>
+    Friend Shared Sub DispatchMessage(hWnd As IntPtr, msg As Integer, wParam As IntPtr, lParam As IntPtr)
+        Dim xplat = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI")
+        Dim msgType = GetType(Control).Assembly.GetType("System.Windows.Forms.Msg")
+        Dim send = If(xplat Is Nothing OrElse msgType Is Nothing, Nothing, xplat.GetMethod("SendMessage", BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic, Nothing, {GetType(IntPtr), msgType, GetType(IntPtr), GetType(IntPtr)}, Nothing))
+        If send IsNot Nothing Then
+            send.Invoke(Nothing, {hWnd, [Enum].ToObject(msgType, msg), wParam, lParam})
+        Else
+            WeldaVan.UI.Native.NativeMethods.SendMessage(hWnd, CUInt(msg), wParam, lParam)
+        End If
+    End Sub
+End Class
+
+''' <summary>
+''' The frame's MDI client window (the shell finds it by this class name): the sheets are its child
+''' windows, one in front. WM_MDIACTIVATE brings the sheet it names to the front.
+''' </summary>
+Public Class MDIClient
+    Inherits Panel
+
+    Private Const WM_MDIACTIVATE As Integer = &H222
+    Private ReadOnly _frame As CrmFrame
+
+    Public Sub New(frame As CrmFrame)
+        _frame = frame
+        Me.Dock = DockStyle.Fill
+        Me.BackColor = SystemColors.AppWorkspace
+    End Sub
+
+    Public ReadOnly Property ActiveSheet As Sheet
+        Get
+            Return Me.Controls.OfType(Of Sheet)().FirstOrDefault(Function(s) s.Visible AndAlso Not s.IsDisposed)
+        End Get
+    End Property
+
+    Public Sub Add(sheet As Sheet)
+        sheet.TopLevel = False
+        sheet.FormBorderStyle = FormBorderStyle.None
+        sheet.Dock = DockStyle.Fill
+        Me.Controls.Add(sheet)
+    End Sub
+
+    Public Sub Activate(sheet As Sheet)
+        If sheet Is Nothing OrElse sheet.IsDisposed Then Return
+        sheet.Show()
+        sheet.BringToFront()
+        For Each other In Me.Controls.OfType(Of Sheet)().ToList()
+            If other IsNot sheet Then other.Hide()
+        Next
+        _frame.SheetActivated(sheet)
+    End Sub
+
+    Protected Overrides Sub WndProc(ByRef m As Message)
+        If m.Msg = WM_MDIACTIVATE Then
+            Activate(TryCast(Control.FromHandle(m.WParam), Sheet))
+            Return
+        End If
+        MyBase.WndProc(m)
+    End Sub
+End Class
+
+''' <summary>
+''' One window of the CRM (a PowerBuilder sheet): a title bar (the shell's, so the window gets a
+''' tab) over a list or a detail screen.
+''' </summary>
+Public Class Sheet
+    Inherits Form
+
+    Private ReadOnly _frame As CrmFrame
+    Private ReadOnly _titlePlaceholder As New Panel With {.Dock = DockStyle.Top, .Height = 32}
+    Private ReadOnly _body As New Panel With {.Dock = DockStyle.Fill}
+    Private _titleBar As WeldaVan.CrmCore.UI.TitleBarControl
+    Private _viewer As ReportViewer
+    Private _dataWindow As String
+    Private _comDetail As ComDetail
+
+    Public Sub New(frame As CrmFrame, className As String, title As String)
+        _frame = frame
+        Me.Name = className
+        Me.Text = title
+        frame.Client.Add(Me)
+        Me.Controls.Add(_body)
+        Me.Controls.Add(_titlePlaceholder)
+    End Sub
+
+    Public ReadOnly Property Viewer As ReportViewer
+        Get
+            Return _viewer
+        End Get
+    End Property
+
+    Public ReadOnly Property Detail As ComDetail
+        Get
+            Return _comDetail
+        End Get
+    End Property
+
+    Private Sub ShowWithTitleBar()
+        Me.Show()
+        _titleBar = New WeldaVan.CrmCore.UI.TitleBarControl()
+        _titleBar.Text = Me.Text
+        _titleBar.Initialise(_titlePlaceholder.Handle.ToInt32())
+    End Sub
+
+    Public Sub ShowList(dataWindow As String)
+        _dataWindow = dataWindow
+        _viewer = New ReportViewer With {.Dock = DockStyle.Fill}
+        _body.Controls.Add(_viewer)
+        ShowWithTitleBar()
+        Dim report As New WeldaVan.DataWindow.DataStore(dataWindow)
+        report.Retrieve()
+        _viewer.SetDataStore(report, True)
+        _frame.Client.Activate(Me)
+    End Sub
+
+    Public Sub ShowDetail(detail As BaseDetail, objectId As String)
+        _comDetail = New ComDetail()
+        _comDetail.SetInternalDetail(detail)
+        ShowWithTitleBar()
+        _comDetail.SetPbHandle(Me.Handle.ToInt32())
+        _comDetail.LoadObjectId(objectId)
+        _viewer = New ReportViewer With {.Dock = DockStyle.Fill}
+        _body.Controls.Add(_viewer)
+        _viewer.SetDataStore(detail.GetDetailReport(), True)
+        _frame.Host?.SetDetail(Me.Handle.ToInt32(), _comDetail)
+        _frame.Client.Activate(Me)
+    End Sub
+
+    ''' <summary>The frame program's pfc_saveas: asks for the file, then saves the list in the type.</summary>
+    Public Sub SaveAs(type As DwSaveAsType)
+        _viewer?.DataWindowControl.ShowSaveAsDialog(Me.Text, CType(CInt(type), Sybase.DataWindow.FileSaveAsType))
+    End Sub
+
+    Public Function SaveAs(fileName As String, type As DwSaveAsType) As Integer
+        Return _viewer.DataWindowControl.SaveAs(fileName, CType(CInt(type), Sybase.DataWindow.FileSaveAsType))
+    End Function
+
+    Public Sub Print()
+        _viewer?.DataWindowControl.ShowPrintDialog()
+    End Sub
+
+    Public Sub Duplicate()
+        If _dataWindow IsNot Nothing Then _frame.OpenList(_dataWindow, Me.Text)
+    End Sub
+
+    Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
+        _frame.SheetClosed(Me)
+        _comDetail?.Dispose()
+        MyBase.OnFormClosed(e)
+    End Sub
+End Class
