@@ -11,6 +11,9 @@ Public Class SplashDriver
     Public ReadOnly Splash As Form
 
     Public Sub New()
+        ' A host program handles the UI thread's exceptions (InitialiseAppObject hands them to 019's
+        ' ExceptionManager). Mono's WinForms throws from its scroll code while the database list is zero wide.
+        AddHandler Application.ThreadException, Sub(s, e) Debug.WriteLine(e.Exception)
         Dim target = GetType(SplashDriver).Assembly.Location
         Dim t As New Thread(Sub() Provider.ShowSplash(False, target, "Tests")) With {.IsBackground = True}
         t.Start()
@@ -21,15 +24,25 @@ Public Class SplashDriver
             If Date.Now > until Then Throw New TimeoutException("the splash was not shown")
             Thread.Sleep(100)
         Loop
+        ' The title slides in first.
+        Thread.Sleep(1000)
     End Sub
 
     ''' <summary>Runs code on the splash's UI thread.</summary>
     Public Function OnUi(Of T)(f As Func(Of T)) As T
+        ' The splash may recreate its window while it animates; the call waits for the new one.
+        For attempt = 1 To 50
+            Try
+                Return CType(Splash.Invoke(f), T)
+            Catch ex As InvalidOperationException
+                Thread.Sleep(100)
+            End Try
+        Next
         Return CType(Splash.Invoke(f), T)
     End Function
 
     Public Sub Close()
-        Splash.Invoke(Sub() Provider.CloseSplash())
+        If Splash.IsHandleCreated Then Splash.Invoke(Sub() Provider.CloseSplash())
     End Sub
 
     Public Shared Function Member(target As Object, name As String) As Object
