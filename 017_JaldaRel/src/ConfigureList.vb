@@ -86,7 +86,7 @@ err_handling:
         If getNumbersArrayUbound() - 1 = -1 Then
             ' With the last entry gone the array cannot be shrunk to a ubound of -1, so it is
             ' replaced with a copy of an empty local array instead.
-            mo_numbers = VB6.Support.CopyArray(lo_emptyNumbers)
+            mo_numbers = lo_emptyNumbers
         Else
             ReDim Preserve mo_numbers(getNumbersArrayUbound() - 1)
         End If

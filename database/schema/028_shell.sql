@@ -83,3 +83,18 @@ alter table dba.homecurrency add column if not exists country varchar(60);
 -- The web UI version the database is at (028 HtmlDetailControl: the web detail pages' asset folder).
 create or replace function dba.db_webui_version() returns varchar language sql stable as
   $$ select coalesce((select "value" from dba.options where "option" = 'WebUIVersion'), '1.0.0')::varchar $$;
+
+-- Extra columns added to a DataWindow's result (019 DataWindowFactory: d_system_dwcolumn_by_dw); empty unless configured.
+create table if not exists dba.system_dwcolumn (
+  dwname varchar(128) not null,
+  fieldname varchar(128) not null,
+  fieldtype varchar(1),
+  definition varchar(2000),
+  updateable smallint default 0,
+  t_name varchar(128),
+  c_name varchar(128),
+  domain_name varchar(60),
+  width integer,
+  friendlyname varchar(128),
+  primary key (dwname, fieldname)
+);
