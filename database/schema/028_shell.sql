@@ -5,9 +5,9 @@ create table if not exists dba.system_menutab (
   code varchar(60) primary key,
   text varchar(128),
   sequence integer,
-  moduledependency varchar(255),
-  context varchar(128),
-  contexttext varchar(128),
+  moduledependency varchar(255) not null default '',
+  context varchar(128) not null default '',
+  contexttext varchar(128) not null default '',
   "user" varchar(30) not null default '%'
 );
 create table if not exists dba.system_menugroup (
@@ -15,9 +15,9 @@ create table if not exists dba.system_menugroup (
   parent varchar(60) not null,
   text varchar(128),
   sequence integer,
-  moduledependency varchar(255),
-  dialogaction varchar(255),
-  collapseorder varchar(10),
+  moduledependency varchar(255) not null default '',
+  dialogaction varchar(255) not null default '',
+  collapseorder varchar(10) not null default '',
   "user" varchar(30) not null default '%'
 );
 create table if not exists dba.system_menubutton (
@@ -28,10 +28,10 @@ create table if not exists dba.system_menubutton (
   buttontype integer not null default 0,
   action varchar(255),
   icon varchar(255),
-  pbitemname varchar(128),
+  pbitemname varchar(128) not null default '',
   shortcut varchar(60),
-  moduledependency varchar(255),
-  plugindependency varchar(128),
+  moduledependency varchar(255) not null default '',
+  plugindependency varchar(128) not null default '',
   "user" varchar(30) not null default '%'
 );
 create table if not exists dba.system_reportsmenu (
@@ -45,7 +45,7 @@ create table if not exists dba.system_reportsmenu (
   argumentsform varchar(128),
   querymode varchar(10),
   systemwindow varchar(128),
-  plugindependency varchar(128),
+  plugindependency varchar(128) not null default '',
   image varchar(255)
 );
 create table if not exists dba.system_reportsmenufavs (
