@@ -135,7 +135,7 @@ Public Class AutomationMonitorService
                 System.Diagnostics.Debugger.Break()
             End If
 
-            Logger.SetLogFile(System.String.Concat(logDir, "\Service (", _serviceId, ").log"))
+            Logger.SetLogFile(System.String.Concat(logDir, "\Service (", CStr(_serviceId), ").log")) ' four strings: Mono has no vararg Concat(Object x4)
 
             Logger.LogEnabled = True
             Logger.LogOutput("Monitor service running", "automationmonitor")

@@ -1,0 +1,51 @@
+Option Strict On
+Option Explicit On
+
+Namespace My.Resources
+
+    '''<summary>
+    '''  A strongly-typed resource class, for looking up localized strings, etc.
+    '''</summary>
+    <Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute(),
+     Global.Microsoft.VisualBasic.HideModuleNameAttribute()>
+    Friend Module Resources
+
+        Private resourceMan As Global.System.Resources.ResourceManager
+
+        Private resourceCulture As Global.System.Globalization.CultureInfo
+
+        Friend ReadOnly Property ResourceManager() As Global.System.Resources.ResourceManager
+            Get
+                If Object.ReferenceEquals(resourceMan, Nothing) Then
+                    resourceMan = New Global.System.Resources.ResourceManager("AutomationMonitor.Resources", GetType(Resources).Assembly)
+                End If
+                Return resourceMan
+            End Get
+        End Property
+
+        Friend ReadOnly Property GetAuthInfoSQL() As String
+            Get
+                Return ResourceManager.GetString("GetAuthInfoSQL", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property ScheduleRunSQL() As String
+            Get
+                Return ResourceManager.GetString("ScheduleRunSQL", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property RunSummarySQL() As String
+            Get
+                Return ResourceManager.GetString("RunSummarySQL", resourceCulture)
+            End Get
+        End Property
+
+        Friend ReadOnly Property ExtensionsSQL() As String
+            Get
+                Return ResourceManager.GetString("ExtensionsSQL", resourceCulture)
+            End Get
+        End Property
+    End Module
+End Namespace
