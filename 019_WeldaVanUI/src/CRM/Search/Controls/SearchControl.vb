@@ -104,6 +104,11 @@ Public Class SearchControl
         End If
     End Sub
 
+    ''' <summary>
+    ''' Window handle of the CRM window the control is hosted for; 0 for none (023's designer sets it).
+    ''' </summary>
+    Public Property ParentHandle As Integer
+
     Public Property MultiSelect() As Boolean
         Get
             Return _multiSelect
