@@ -1,6 +1,3 @@
-Imports System.ServiceModel
-Imports WeldaVan.BraberexClientService
-
 ' The tests show forms and dialogs: Mono's Windows Forms runs them one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -10,22 +7,9 @@ Imports WeldaVan.BraberexClientService
 ''' </summary>
 Public Module TestApp
     Private ReadOnly _lock As New Object
-    Private _host As ServiceHost
 
     Public Function Create() As App
-        SyncLock _lock
-            If _host Is Nothing Then
-                _host = New ServiceHost(New ProfileService())
-                _host.AddServiceEndpoint(GetType(IProfileHandler), WeldaVan.Database.Utility.CreateProfileHandlerBinding(), WeldaVan.Database.Utility.ProfileHandlerAddress)
-                Try
-                    _host.Open()
-                Catch ex As Exception
-                    ' The address is taken: a profile service (029, or another test run's) already
-                    ' answers there, and the tests use it.
-                    _host.Abort()
-                End Try
-            End If
-        End SyncLock
+        ProfileService.EnsureStarted()
         Dim app As App = App.SharedInstance
         app.SetProfile("1")
         app.SetUserID("dba")
@@ -45,27 +29,14 @@ Public Module TestApp
         Dim app As App = Create()
         SyncLock _lock
             If Not _initialised Then
-                app.GetConnectionFactory().GetConnectionManager().ExecuteNonQuery("insert into dba.system_comaddinregister (developerid, addinid, description) values ('TESTDEVELOPER019', 'TESTADDIN019', 'tests of 019') on conflict do nothing")
-                app.SetDeveloperID(Encrypted("encryptdeveloperid", "TESTDEVELOPER019"))
-                app.SetApplicationID(Encrypted("encryptaddinid", "TESTADDIN019"))
+                app.SetDeveloperID(ApiLogin.DeveloperId())
+                app.SetApplicationID(ApiLogin.AppId())
                 Dim rc As Integer = app.Initialise()
                 If rc <> 1 Then Throw New InvalidOperationException("Initialise returned " & rc & ": " & If(app.GetLastException()?.ToString(), ""))
                 _initialised = True
             End If
         End SyncLock
         Return app
-    End Function
-
-    Private Function Encrypted(method As String, id As String) As String
-        Dim asm = Reflection.Assembly.LoadFrom(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WeldaVan Shared", "XML API", "Version Specific", "Current", "WeldaVan.VersionSpecific.dll"))
-        Dim appType As Type = asm.GetType("c__dotnetxmlapi")
-        appType.GetMethod("InitAssembly").Invoke(Nothing, Nothing)
-        Try
-            Dim register As Object = Sybase.PowerBuilder.PBSessionBase.GetCurrentSession().CreateInstance(asm.GetType("c__n_internal_addinregister"), True)
-            Return CType(register.GetType().GetMethod(method, {GetType(Sybase.PowerBuilder.PBString)}).Invoke(register, {New Sybase.PowerBuilder.PBString(id)}), Sybase.PowerBuilder.PBString)
-        Finally
-            appType.GetMethod("RestoreOldSession").Invoke(Nothing, Nothing)
-        End Try
     End Function
 
     Public Function Find(Of T As Control)(parent As Control, name As String) As T
@@ -130,42 +101,3 @@ Public Module TestApp
         Next
     End Sub
 End Module
-
-''' <summary>The profile service's answer for profile 1: the connection string of DSN WeldaVanCRM.</summary>
-<ServiceBehavior(InstanceContextMode:=InstanceContextMode.Single)>
-Public Class ProfileService
-    Implements IProfileHandler
-
-    Public Function GetConnectionString(profileId As Integer, publisher As String, username As String, password As String, connectionType As String) As String Implements IProfileHandler.GetConnectionString
-        If profileId <> 1 Then Return ""
-        If connectionType = "powerbuilder" Then Return "ConnectString='DSN=WeldaVanCRM;UID=dba;PWD=sql'"
-        Return "DSN=WeldaVanCRM;UID=dba;PWD=sql"
-    End Function
-
-    Public Function GetContactProfiles(contno As Integer, cwskey As String, profileid As Integer?) As ProfileConfiguration Implements IProfileHandler.GetContactProfiles
-        Throw New NotSupportedException()
-    End Function
-
-    Public Sub ReloadProfilesFromWeb() Implements IProfileHandler.ReloadProfilesFromWeb
-    End Sub
-
-    Public Sub InitialiseStunnelConfig() Implements IProfileHandler.InitialiseStunnelConfig
-    End Sub
-
-    Public Sub UpdateStunnelConfig() Implements IProfileHandler.UpdateStunnelConfig
-    End Sub
-
-    Public Function Ping(profile As Integer, database As BraberexClientService.Database, force As Boolean) As PingResult Implements IProfileHandler.Ping
-        Throw New NotSupportedException()
-    End Function
-
-    Public Sub ClearPingCache() Implements IProfileHandler.ClearPingCache
-    End Sub
-
-    Public Sub InstallPlugins() Implements IProfileHandler.InstallPlugins
-    End Sub
-
-    Public Function GetInsiderFeatures() As Dictionary(Of String, String) Implements IProfileHandler.GetInsiderFeatures
-        Return New Dictionary(Of String, String)
-    End Function
-End Class
