@@ -97,8 +97,11 @@ Public Class CrmFrame
                 Case "menuitem"
                     Dim report = _crm.GetSelectedReportStructure()
                     If report IsNot Nothing AndAlso Not String.IsNullOrEmpty(report.DataWindow) AndAlso LCase(report.MenuType) <> "exe" Then
-                        OpenList(report.DataWindow, If(String.IsNullOrEmpty(report.Title), report.DataWindow, report.Title))
+                        OpenList(report.DataWindow, If(String.IsNullOrEmpty(report.Title), report.DataWindow, report.Title), If(report.ArgumentList, {}))
                     End If
+                Case "system"
+                    ' A record type's list: "system:contact" opens d_list_contact.
+                    OpenList("d_list_" & LCase(action), StrConv(action, VbStrConv.ProperCase))
                 Case "admin"
                     Dim table = _crm.GetAdminTableStructure()
                     If table IsNot Nothing AndAlso Not String.IsNullOrEmpty(table.DataWindow) Then OpenList(table.DataWindow, table.Title)
@@ -132,9 +135,9 @@ Public Class CrmFrame
         End Select
     End Function
 
-    Public Function OpenList(dataWindow As String, title As String) As Sheet
+    Public Function OpenList(dataWindow As String, title As String, ParamArray arguments As Object()) As Sheet
         Dim sheet As New Sheet(Me, "w_sheet_list", title)
-        sheet.ShowList(dataWindow)
+        sheet.ShowList(dataWindow, arguments)
         Return sheet
     End Function
 
@@ -185,11 +188,13 @@ End Class
 
 ''' <summary>
 ''' The frame's MDI client window (the shell finds it by this class name): the sheets are its child
-''' windows, one in front. WM_MDIACTIVATE brings the sheet it names to the front.
+''' windows, one in front. WM_MDICREATE answers the new sheet's handle; WM_MDIACTIVATE brings the sheet it names to
+''' the front.
 ''' </summary>
 Public Class MDIClient
     Inherits Panel
 
+    Private Const WM_MDICREATE As Integer = &H220
     Private Const WM_MDIACTIVATE As Integer = &H222
     Private ReadOnly _frame As CrmFrame
 
@@ -210,6 +215,9 @@ Public Class MDIClient
         sheet.FormBorderStyle = FormBorderStyle.None
         sheet.Dock = DockStyle.Fill
         Me.Controls.Add(sheet)
+        ' As the Windows MDI client does for a new child: WM_MDICREATE answers the child's handle, so the
+        ' shell, which watches this window, learns of the sheet (and gives it a tab).
+        CrmFrame.DispatchMessage(Me.Handle, WM_MDICREATE, IntPtr.Zero, sheet.Handle)
     End Sub
 
     Public Sub Activate(sheet As Sheet)
@@ -223,6 +231,10 @@ Public Class MDIClient
     End Sub
 
     Protected Overrides Sub WndProc(ByRef m As Message)
+        If m.Msg = WM_MDICREATE Then
+            m.Result = m.LParam
+            Return
+        End If
         If m.Msg = WM_MDIACTIVATE Then
             Activate(TryCast(Control.FromHandle(m.WParam), Sheet))
             Return
@@ -244,6 +256,7 @@ Public Class Sheet
     Private _titleBar As WeldaVan.CrmCore.UI.TitleBarControl
     Private _viewer As ReportViewer
     Private _dataWindow As String
+    Private _arguments As Object()
     Private _comDetail As ComDetail
 
     Public Sub New(frame As CrmFrame, className As String, title As String)
@@ -274,13 +287,14 @@ Public Class Sheet
         _titleBar.Initialise(_titlePlaceholder.Handle.ToInt32())
     End Sub
 
-    Public Sub ShowList(dataWindow As String)
+    Public Sub ShowList(dataWindow As String, arguments As Object())
         _dataWindow = dataWindow
+        _arguments = arguments
         _viewer = New ReportViewer With {.Dock = DockStyle.Fill}
         _body.Controls.Add(_viewer)
         ShowWithTitleBar()
         Dim report As New WeldaVan.DataWindow.DataStore(dataWindow)
-        report.Retrieve()
+        report.Retrieve(arguments)
         _viewer.SetDataStore(report, True)
         _frame.Client.Activate(Me)
     End Sub
@@ -294,8 +308,9 @@ Public Class Sheet
         _viewer = New ReportViewer With {.Dock = DockStyle.Fill}
         _body.Controls.Add(_viewer)
         _viewer.SetDataStore(detail.GetDetailReport(), True)
-        _frame.Host?.SetDetail(Me.Handle.ToInt32(), _comDetail)
+        ' The sheet is activated first (the CRM learns of the window), then the detail is handed to the shell.
         _frame.Client.Activate(Me)
+        _frame.Host?.SetDetail(Me.Handle.ToInt32(), _comDetail)
     End Sub
 
     ''' <summary>The frame program's pfc_saveas: asks for the file, then saves the list in the type.</summary>
@@ -312,7 +327,7 @@ Public Class Sheet
     End Sub
 
     Public Sub Duplicate()
-        If _dataWindow IsNot Nothing Then _frame.OpenList(_dataWindow, Me.Text)
+        If _dataWindow IsNot Nothing Then _frame.OpenList(_dataWindow, Me.Text, _arguments)
     End Sub
 
     Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)

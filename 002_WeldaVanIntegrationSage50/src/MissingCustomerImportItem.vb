@@ -8,7 +8,7 @@ Imports WeldaVan.Import.ODBC
 ''' Debtor-ledger import. The contacts report and the accounting connection are created on first
 ''' read and released in CleanupIntegrationItem.
 ''' </summary>
-Public Class MissingCustomerImportItem
+Partial Public Class MissingCustomerImportItem
     Inherits DivisionImportItem
 
     Public Const LOG_SECTION As String = "customerimportitem"

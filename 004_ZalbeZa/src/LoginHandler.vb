@@ -104,7 +104,16 @@ Class LoginHandler
         End If
     End Function
 
-    Public Async Function GetWhoAmI() As Task(Of WhoAmI)
+    ''' <summary>
+    ''' Asks the API who the token's user is, up to the given number of attempts (the last failure is thrown).
+    ''' </summary>
+    Public Async Function GetWhoAmI(Optional attempts As Integer = 1) As Task(Of WhoAmI)
+        For attempt As Integer = 1 To attempts - 1
+            Try
+                Return Await _app.ODataHelper.GetWhoAmIAsync()
+            Catch ex As Exception
+            End Try
+        Next
         Return Await _app.ODataHelper.GetWhoAmIAsync()
     End Function
 

@@ -10,7 +10,7 @@ Imports System.Configuration.Install
 
         ' Overrides the designer's service name with the saved setting, falling back to an empty
         ' name when none is saved.
-        as_serviceName = GetSetting("VelbeTor", "Install", "ServiceName", "")
+        as_serviceName = GetSetting("PS Integration", "Install", "ServiceName", "")
 
         ServiceInstaller1.ServiceName = as_serviceName
 

@@ -189,17 +189,25 @@ Public Class ZalbeZa
 
             ' Stops the service through its controller, looked up by schedule id, because this
             ' code runs on the worker thread.
-            Using lo_serviceController As ServiceController = _serviceManager.GetScheduleServiceController(ii_scheduleId)
+            Dim lb_stopItself As Boolean = False
+            Try
+                Using lo_serviceController As ServiceController = _serviceManager.GetScheduleServiceController(ii_scheduleId)
 
-                _appObject.GetLogger.WriteLine("Crashed starting integration service. Database possibly offline. Stopping service.")
+                    _appObject.GetLogger.WriteLine("Crashed starting integration service. Database possibly offline. Stopping service.")
 
-                lo_serviceController.Stop()
-            End Using
+                    lo_serviceController.Stop()
+                End Using
+            Catch exController As NotImplementedException
+                ' No service control manager here (Mono's ServiceController): the service stops itself once the error is logged.
+                lb_stopItself = True
+            End Try
 
             ' Log error details to the Windows Event Log
             EventLog.WriteEntry("Automation Service", "Schedule ID: " & ii_scheduleId & ", Profile Name: " & is_profile & ControlChars.NewLine & ex.Message & ControlChars.NewLine & ControlChars.NewLine & ex.StackTrace, EventLogEntryType.Error, 1)
 
             _appObject.GetLogger.WriteLine((New ErrorObject(ex)).ToString())
+
+            If lb_stopItself Then Me.Stop()
 
         End Try
 
@@ -276,6 +284,9 @@ Public Class ZalbeZa
             Case BraberexDomain.Production
                 profilesClient.Endpoint.Address = New EndpointAddress("https://ws.contoso.example/ManagementService.Controller.svc")
         End Select
+        ' The installation setting ManagementServiceAddress points the client at another host (as 006 and 029 do).
+        Dim configuredAddress As String = CStr(Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan", "ManagementServiceAddress", ""))
+        If Not String.IsNullOrEmpty(configuredAddress) Then profilesClient.Endpoint.Address = New EndpointAddress(configuredAddress)
         Return profilesClient
     End Function
 
@@ -334,12 +345,17 @@ Public Class ZalbeZa
 
     Private Sub UpdateServiceDetails(ByVal ao_scheduleItem As ScheduleItem)
 
-        Using lo_serviceController As ServiceController = _serviceManager.GetScheduleServiceController(ao_scheduleItem.ScheduleItemID)
-            ' Shown in the service list so each schedule's service can be told apart.
-            lo_serviceController.DisplayName = "Contoso Automation (" & ao_scheduleItem.DisplayName & ")"
+        Try
+            Using lo_serviceController As ServiceController = _serviceManager.GetScheduleServiceController(ao_scheduleItem.ScheduleItemID)
+                ' Shown in the service list so each schedule's service can be told apart.
+                lo_serviceController.DisplayName = "Contoso Automation (" & ao_scheduleItem.DisplayName & ")"
 
 
-        End Using
+            End Using
+        Catch ex As NotImplementedException
+            ' No service control manager here (Mono's ServiceController): the service keeps the name it was started with.
+            _appObject.GetLogger.WriteLine("Service details not updated: " & ex.Message, LOG_SECTION)
+        End Try
 
     End Sub
 

@@ -5,6 +5,7 @@ Imports WeldaVan.Extensibility
 Imports WeldaVan.DataWindow
 Imports Newtonsoft.Json.Linq
 Imports Sybase.DataWindow
+Imports DataStore = WeldaVan.DataWindow.DataStore
 Imports Integration.ProfilesSR
 Imports WeldaVan.Configuration
 Imports Newtonsoft.Json
@@ -601,6 +602,9 @@ Public Class MainForm
       Case BraberexDomain.Live
         c.Endpoint.Address = New System.ServiceModel.EndpointAddress("https://ws.services.example/ManagementService.Controller.svc")
     End Select
+    ' The installation setting ManagementServiceAddress points the client at another host (as 006 and 029 do).
+    Dim configuredAddress As String = CStr(Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan", "ManagementServiceAddress", ""))
+    If Not String.IsNullOrEmpty(configuredAddress) Then c.Endpoint.Address = New System.ServiceModel.EndpointAddress(configuredAddress)
 
     Return c
   End Function

@@ -14,20 +14,20 @@ Public Class OptionsForm
     Private Sub loadoptions()
         ' Each read falls back to its default when the current user has nothing stored, so
         ' comparisons must match the text saveoptions writes.
-        Me.chkAutoRemove.Checked = GetSetting("MIBELORSaveToCRM", "Settings", "AutoRemoveAttachments", "True") = "True"
+        Me.chkAutoRemove.Checked = GetSetting("PSCRMSaveToCRM", "Settings", "AutoRemoveAttachments", "True") = "True"
         ' These two keys use "1" and "0" while the others use "True" and "False"; changing either
         ' format makes existing stored values read as unchecked.
-        Me.chkMarkSavedMessages.Checked = GetSetting("MIBELORSaveToCRM", "Settings", "MarkSavedMessages", "1") = "1"
-        Me.chkOverrideMark.Checked = GetSetting("MIBELORSaveToCRM", "Settings", "OverrideCategoryMark", "0") = "1"
-        Me.chkShowSaveConfirm.Checked = GetSetting("MIBELORSaveToCRM", "Settings", "ShowSaveConfirm", "True") = "True"
-        Me.chkTryToSend.Checked = GetSetting("MIBELORSaveToCRM", "Settings", "TryToSend", "True") = "True"
-        Me.chkOpenByDefault.Checked = GetSetting("MIBELORSaveToCRM", "Settings", "OpenInPSDefault", "False") = "True"
-        Me.chkOpenParent.Checked = GetSetting("MIBELORSaveToCRM", "Settings", "OpenParentDefault", "True") = "True"
-        Me.chkShowCRM.Checked = GetSetting("MIBELORSaveToCRM", "Settings", "ShowCRM", "True") = "True"
-        Me.txtAttachSize.Text = GetSetting("MIBELORSaveToCRM", "Settings", "LargeAttachmentSizeKB", "100")
-        Me.txtExcludeDomain.Text = GetSetting("MIBELORSaveToCRM", "Settings", "ExcludedDomain", "")
-        Me.chkDefaultDesc.Checked = GetSetting("MIBELORSaveToCRM", "Settings", "PromptWhenDefaultDescription", "True") = "True"
-        Me.chkBlankAddrPrompt.Checked = GetSetting("MIBELORSaveToCRM", "Settings", "PromptForBlankEmail", "True") = "True"
+        Me.chkMarkSavedMessages.Checked = GetSetting("PSCRMSaveToCRM", "Settings", "MarkSavedMessages", "1") = "1"
+        Me.chkOverrideMark.Checked = GetSetting("PSCRMSaveToCRM", "Settings", "OverrideCategoryMark", "0") = "1"
+        Me.chkShowSaveConfirm.Checked = GetSetting("PSCRMSaveToCRM", "Settings", "ShowSaveConfirm", "True") = "True"
+        Me.chkTryToSend.Checked = GetSetting("PSCRMSaveToCRM", "Settings", "TryToSend", "True") = "True"
+        Me.chkOpenByDefault.Checked = GetSetting("PSCRMSaveToCRM", "Settings", "OpenInPSDefault", "False") = "True"
+        Me.chkOpenParent.Checked = GetSetting("PSCRMSaveToCRM", "Settings", "OpenParentDefault", "True") = "True"
+        Me.chkShowCRM.Checked = GetSetting("PSCRMSaveToCRM", "Settings", "ShowCRM", "True") = "True"
+        Me.txtAttachSize.Text = GetSetting("PSCRMSaveToCRM", "Settings", "LargeAttachmentSizeKB", "100")
+        Me.txtExcludeDomain.Text = GetSetting("PSCRMSaveToCRM", "Settings", "ExcludedDomain", "")
+        Me.chkDefaultDesc.Checked = GetSetting("PSCRMSaveToCRM", "Settings", "PromptWhenDefaultDescription", "True") = "True"
+        Me.chkBlankAddrPrompt.Checked = GetSetting("PSCRMSaveToCRM", "Settings", "PromptForBlankEmail", "True") = "True"
         ' Setting Checked above raises CheckedChanged only when the value changes, so this state
         ' is synced explicitly.
         Me.chkOverrideMark.Enabled = Me.chkMarkSavedMessages.Checked
@@ -50,19 +50,19 @@ Public Class OptionsForm
 
     Private Sub saveoptions()
         ' A Boolean argument is stored as "True" or "False", which loadoptions compares against.
-        SaveSetting("MIBELORSaveToCRM", "Settings", "AutoRemoveAttachments", Me.chkAutoRemove.Checked)
-        SaveSetting("MIBELORSaveToCRM", "Settings", "MarkSavedMessages", If(Me.chkMarkSavedMessages.Checked, "1", "0"))
-        SaveSetting("MIBELORSaveToCRM", "Settings", "OverrideCategoryMark", If(Me.chkOverrideMark.Checked, "1", "0"))
-        SaveSetting("MIBELORSaveToCRM", "Settings", "ShowSaveConfirm", Me.chkShowSaveConfirm.Checked)
-        SaveSetting("MIBELORSaveToCRM", "Settings", "TryToSend", Me.chkTryToSend.Checked)
-        SaveSetting("MIBELORSaveToCRM", "Settings", "OpenInPSDefault", Me.chkOpenByDefault.Checked)
-        SaveSetting("MIBELORSaveToCRM", "Settings", "OpenParentDefault", Me.chkOpenParent.Checked)
-        SaveSetting("MIBELORSaveToCRM", "Settings", "ShowCRM", Me.chkShowCRM.Checked)
-        SaveSetting("MIBELORSaveToCRM", "Settings", "ExcludedDomain", Me.txtExcludeDomain.Text)
+        SaveSetting("PSCRMSaveToCRM", "Settings", "AutoRemoveAttachments", Me.chkAutoRemove.Checked)
+        SaveSetting("PSCRMSaveToCRM", "Settings", "MarkSavedMessages", If(Me.chkMarkSavedMessages.Checked, "1", "0"))
+        SaveSetting("PSCRMSaveToCRM", "Settings", "OverrideCategoryMark", If(Me.chkOverrideMark.Checked, "1", "0"))
+        SaveSetting("PSCRMSaveToCRM", "Settings", "ShowSaveConfirm", Me.chkShowSaveConfirm.Checked)
+        SaveSetting("PSCRMSaveToCRM", "Settings", "TryToSend", Me.chkTryToSend.Checked)
+        SaveSetting("PSCRMSaveToCRM", "Settings", "OpenInPSDefault", Me.chkOpenByDefault.Checked)
+        SaveSetting("PSCRMSaveToCRM", "Settings", "OpenParentDefault", Me.chkOpenParent.Checked)
+        SaveSetting("PSCRMSaveToCRM", "Settings", "ShowCRM", Me.chkShowCRM.Checked)
+        SaveSetting("PSCRMSaveToCRM", "Settings", "ExcludedDomain", Me.txtExcludeDomain.Text)
         ' Non-numeric text, including an empty box, is stored as the default of 100 KB.
-        SaveSetting("MIBELORSaveToCRM", "Settings", "LargeAttachmentSizeKB", If(IsNumeric(Me.txtAttachSize.Text), Me.txtAttachSize.Text, "100"))
-        SaveSetting("MIBELORSaveToCRM", "Settings", "PromptWhenDefaultDescription", Me.chkDefaultDesc.Checked)
-        SaveSetting("MIBELORSaveToCRM", "Settings", "PromptForBlankEmail", Me.chkBlankAddrPrompt.Checked)
+        SaveSetting("PSCRMSaveToCRM", "Settings", "LargeAttachmentSizeKB", If(IsNumeric(Me.txtAttachSize.Text), Me.txtAttachSize.Text, "100"))
+        SaveSetting("PSCRMSaveToCRM", "Settings", "PromptWhenDefaultDescription", Me.chkDefaultDesc.Checked)
+        SaveSetting("PSCRMSaveToCRM", "Settings", "PromptForBlankEmail", Me.chkBlankAddrPrompt.Checked)
 
         Dim v_eNewSetting As GlobalConstants.ATTACH_POP_SETTING = GlobalConstants.ATTACH_POP_SETTING.REMOVED
         If Me.rdoAlwaysPop.Checked Then
@@ -74,7 +74,7 @@ Public Class OptionsForm
         End If
         ' Stored as the enum's integer value, so renumbering the enum changes what existing
         ' settings mean.
-        SaveSetting("MIBELORSaveToCRM", "Settings", "AutoShowAttachmentsWindow", CStr(CInt(v_eNewSetting)))
+        SaveSetting("PSCRMSaveToCRM", "Settings", "AutoShowAttachmentsWindow", CStr(CInt(v_eNewSetting)))
     End Sub
 
   Private Sub chkMarkSavedMessages_CheckedChanged(sender As Object, e As EventArgs) Handles chkMarkSavedMessages.CheckedChanged

@@ -232,7 +232,7 @@ Public Class RecordSelect
     Private Sub newCRMRecord(ByVal sender As Object, ByVal e As System.EventArgs)
         Dim nrptf As New NewRecordPrompt
         ' PB13245
-        nrptf.initialise(getSelectedObject().ObjectType())
+        nrptf.initialise(getSelectedObject().ObjectType)
         nrptf.ShowDialog()
         selectnode("Suggested")
         SuggestedSearchReportControl.PerformSearch()

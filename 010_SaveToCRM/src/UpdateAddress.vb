@@ -4,7 +4,7 @@ Public Class UpdateAddress
 
         ' Stored inverted, so ticking the box saves "False". It is saved on each toggle, before
         ' Yes or No is chosen.
-        SaveSetting("MIBELORSaveToCRM", "Settings", "PromptForBlankEmail", CStr(Not chkPrompt.Checked))
+        SaveSetting("PSCRMSaveToCRM", "Settings", "PromptForBlankEmail", CStr(Not chkPrompt.Checked))
 
     End Sub
     Public Sub setaddress(ByVal address As String, ByVal name As String)

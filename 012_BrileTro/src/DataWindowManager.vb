@@ -36,9 +36,12 @@ Public Class DataWindowManager
     Private _regkey_cacheManagerProfileSpecific As String = ""
 
     ''' <summary>
-    ''' PostMessage queues the message and returns without waiting for the window.
+    ''' PostMessage queues the message and returns without waiting for the window (no user32 here:
+    ''' 019's managed window calls deliver it to this process's window).
     ''' </summary>
-    Private Declare Ansi Function PostMessage Lib "user32.dll" Alias "PostMessageA" (ByVal hwnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As UInt32, ByVal lParam As IntPtr) As IntPtr
+    Private Shared Function PostMessage(ByVal hwnd As IntPtr, ByVal wMsg As Integer, ByVal wParam As UInt32, ByVal lParam As IntPtr) As IntPtr
+        Return New IntPtr(CInt(WeldaVan.UI.Native.NativeMethods.PostMessage(hwnd, CUInt(wMsg), New IntPtr(wParam), lParam)))
+    End Function
 
     ''' <summary>
     ''' COM creation needs this public parameterless constructor.

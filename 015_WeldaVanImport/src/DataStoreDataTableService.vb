@@ -9,7 +9,7 @@ Public Class DataStoreDataTableService
 
     Private _dataStore As DataWindow.DataStore
     Private _dataStoreFactory As DataStoreFactory
-    Private io_compression As Compression
+    Private io_compression As Integration.Compression
 
     Private disposedValue As Boolean
 
@@ -20,10 +20,10 @@ Public Class DataStoreDataTableService
     ''' <summary>
     ''' Created on first use, and the same instance is reused for every block written or read.
     ''' </summary>
-    Protected Function GetCompression() As Compression
+    Protected Function GetCompression() As Integration.Compression
 
         If Me.io_compression Is Nothing Then
-            Me.io_compression = New Compression(Me._dataStore.GetAppObject())
+            Me.io_compression = New Integration.Compression(Me._dataStore.GetAppObject())
         End If
         Return Me.io_compression
 
@@ -88,14 +88,14 @@ Public Class DataStoreDataTableService
 
                 ' A non-default key wraps the column with the key's integer value, for example
                 ' SORTKEY(name, 2).
-                If lo_sortitem.SortKey <> Database.SortKey.DEFAULT Then
+                If lo_sortitem.SortKey <> Database.SortKey.NoSortKey Then
                     ls_sqlSortCommand = "SORTKEY(" + ls_sqlSortCommand + ", " & CInt(lo_sortitem.SortKey) & ")"
                 End If
                 ' Every entry starts with ", " so that the two leading characters can be cut off
                 ' after the loop. For example, ", a ASC, b DESC" becomes "a ASC, b DESC".
                 ls_sort = ls_sort + ", " + ls_sqlSortCommand + " "
 
-                If lo_sortitem.Direction = Database.SortDirection.ASC Then
+                If lo_sortitem.Direction = Database.SortDirection.Ascending Then
                     ls_sort = ls_sort + "ASC"
                 Else
                     ls_sort = ls_sort + "DESC"

@@ -5,6 +5,7 @@ Imports WeldaVan.Database
 Imports WeldaVan.DataWindow
 Imports WeldaVan.Integration
 Imports Sybase.DataWindow
+Imports DataBuffer = Sybase.DataWindow.DataBuffer
 
 ''' <summary>
 ''' Base class for import implementations that handles most of the complex
@@ -50,7 +51,7 @@ Public MustInherit Class ImportItem
 
 #Region "Connection"
 
-    Private io_sourceConnectionModule As Database.ConnectionModule = ConnectionModule.System
+    Private io_sourceConnectionModule As Database.ConnectionModule = ConnectionModule.WeldaVanCrm
     Private io_sourceConnection As ConnectionManager
     Private io_targetConnection As ConnectionManager
 
@@ -553,7 +554,7 @@ Public MustInherit Class ImportItem
         ' connection named SYSTEM; other modules look the name up for OperatingCompany.
         If ab_initialise And io_sourceConnection Is Nothing Then
 
-            If Me.SourceConnectionModule = Database.ConnectionModule.System Then
+            If Me.SourceConnectionModule = Database.ConnectionModule.WeldaVanCrm Then
                 Me.io_sourceConnection = io_sourceApp.GetConnectionFactory.GetNewConnectionManager("SYSTEM")
             Else
                 Using loSystem As New PsSystem
@@ -1966,7 +1967,7 @@ Public MustInherit Class ImportItem
             lo_sortsetting = New Database.SortSetting(ls_pk)
             Select Case loColumn.DataType
                 Case Sybase.DataWindow.DataType.StringTypeCode
-                    lo_sortsetting.SortKey = Database.SortKey.Numeric
+                    lo_sortsetting.SortKey = Database.SortKey.BinarySort
             End Select
             llSortOrder.Add(lo_sortsetting)
         Next
@@ -2204,7 +2205,7 @@ Public MustInherit Class ImportItem
                             ' Rounds to the column's decimal places before comparing. Example for
                             ' decimal(2): "3.14159" compares as "3.14". Long columns have
                             ' precision 0, so "7.6" compares as "8".
-                            ls_fieldValue = Math.Round(ls_fieldValue, loColumnInfo.Precision)
+                            ls_fieldValue = Math.Round(CDec(ls_fieldValue), loColumnInfo.Precision)
                         End If
                 End Select
 

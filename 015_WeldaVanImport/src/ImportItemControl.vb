@@ -47,13 +47,13 @@ Public Class ImportItemControl
 
         ' The viewers are only bound in verbose mode, so only that mode has views to clear. The
         ' data stores are detached before both controls are reset and cleared.
-        If li_verbosity = Integration.OutputVerbosity.Verbose Then
+        If li_verbosity = Integration.OutputVerbosity.Full Then
             rvSource.SetDataStore(Nothing, False)
             rvTarget.SetDataStore(Nothing, False)
             rvSource.DataWindowControl.Reset()
             rvTarget.DataWindowControl.Reset()
-            rvSource.DataWindowControl.Clear()
-            rvTarget.DataWindowControl.Clear()
+            rvSource.DataWindowControl.Reset()
+            rvTarget.DataWindowControl.Reset()
         End If
     End Sub
 
@@ -67,14 +67,14 @@ Public Class ImportItemControl
 
 			Else
 				' In other verbosity modes the viewer stays unbound and only the counters change.
-				If GetOutputVerbosity() = Integration.OutputVerbosity.Verbose Then
+				If GetOutputVerbosity() = Integration.OutputVerbosity.Full Then
 					rvSource.SetDataStore(io_importItem.SourceReport, True)
 				End If
 
 			End If
 
 		Catch ex As Exception
-			ErrorHandler.ExceptionManager.HandleError(ex)
+			UI.ErrorHandler.ExceptionManager.HandleError(ex)
 
 		End Try
 	End Sub
@@ -95,9 +95,9 @@ Public Class ImportItemControl
         Catch ex As Exception
             ' The inner exception is reported on its own first, then the outer one.
             If ex.InnerException IsNot Nothing Then
-                ErrorHandler.ExceptionManager.HandleError(ex.InnerException)
+                UI.ErrorHandler.ExceptionManager.HandleError(ex.InnerException)
             End If
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            UI.ErrorHandler.ExceptionManager.HandleError(ex)
 
         End Try
     End Sub
@@ -111,7 +111,7 @@ Public Class ImportItemControl
                 ' Rows start at 1, so a zero row or an empty report leaves the counter unchanged;
                 ' And evaluates both sides. Row 5 of 120 shows "5/120".
                 If e.RowNumber > 0 And io_importItem.SourceReport.RowCount > 0 Then
-                    If GetOutputVerbosity() = Integration.OutputVerbosity.Verbose Then
+                    If GetOutputVerbosity() = Integration.OutputVerbosity.Full Then
                         ' Scrolling only applies when the viewer is bound, which happens only in
                         ' verbose mode.
                         Me.rvSource.DataWindowControl.ScrollToRow(e.RowNumber)
@@ -121,7 +121,7 @@ Public Class ImportItemControl
 
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -133,13 +133,13 @@ Public Class ImportItemControl
 
             Else
                 ' Same pattern as the source handlers, applied to the target viewer.
-                If GetOutputVerbosity() = Integration.OutputVerbosity.Verbose Then
+                If GetOutputVerbosity() = Integration.OutputVerbosity.Full Then
                     rvTarget.SetDataStore(io_importItem.TargetReport, True)
                 End If
             End If
 
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            UI.ErrorHandler.ExceptionManager.HandleError(ex)
 
         End Try
     End Sub
@@ -156,7 +156,7 @@ Public Class ImportItemControl
             End If
 
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            UI.ErrorHandler.ExceptionManager.HandleError(ex)
 
         End Try
     End Sub
@@ -168,14 +168,14 @@ Public Class ImportItemControl
                 Me.Invoke(d, New Object() {sender, e})
             Else
                 If e.RowNumber > 0 And io_importItem.TargetReport.RowCount > 0 Then
-                    If GetOutputVerbosity() = Integration.OutputVerbosity.Verbose Then
+                    If GetOutputVerbosity() = Integration.OutputVerbosity.Full Then
                         Me.rvTarget.DataWindowControl.ScrollToRow(e.RowNumber)
                     End If
                     Me.lblTargetRows.Text = e.RowNumber & "/" & rvTarget.RowCount
                 End If
             End If
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -185,7 +185,7 @@ Public Class ImportItemControl
             ib_hasLoaded = True
 
         Catch ex As Exception
-            ErrorHandler.ExceptionManager.HandleError(ex)
+            UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 End Class

@@ -6,7 +6,7 @@ Public Class ProductCategoriesImportItem
     Inherits ImportItem
 
     Public Sub New()
-        SourceConnectionModule = ConnectionModule.MainAccountsAbra
+        SourceConnectionModule = ConnectionModule.ProductsAndPricing
     End Sub
 
     Public Overrides Function GetTitle() As String
@@ -23,7 +23,7 @@ Public Class ProductCategoriesImportItem
     End Function
 
     Public Overrides Function GetNewTargetReport() As Report
-        Return New Report("d_prospect_prodcatg", LibraryList.CRM, "Product Categories")
+        Return New Report("d_prospect_prodcatg", LibraryList.CRM)
     End Function
 
 End Class

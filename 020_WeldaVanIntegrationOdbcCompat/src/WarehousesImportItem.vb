@@ -6,7 +6,7 @@ Public Class WarehousesImportItem
     Inherits ImportItem
 
     Public Sub New()
-        SourceConnectionModule = ConnectionModule.MainAccountsAbra
+        SourceConnectionModule = ConnectionModule.ProductsAndPricing
     End Sub
 
     Public Overrides Function GetTitle() As String
@@ -23,7 +23,7 @@ Public Class WarehousesImportItem
     End Function
 
     Public Overrides Function GetNewTargetReport() As Report
-        Return New Report("d_import_warehouse_prospect", LibraryList.CRM, "Warehouses")
+        Return New Report("d_import_warehouse_prospect", LibraryList.CRM)
     End Function
 
 End Class

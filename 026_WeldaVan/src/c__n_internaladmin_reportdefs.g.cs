@@ -394,7 +394,7 @@ public virtual c__n_comadmindata_reportdefs getdetailobj ()
 {
 	if ((bool)(!Sybase.PowerBuilder.PBSystemFunctions.IsValid(io_detail)))
 	{
-		io_detail = (c__n_comadmindata_reportdefs)(((Sybase.PowerBuilder.IPBSession)SessionInstance).CreateInstance( typeof( c__n_comadmindata_reportdefs ) ));
+		io_detail = (c__n_comadmindata_reportdefs)getappobj().getcomobject(new Sybase.PowerBuilder.PBString("reportdefs"), new Sybase.PowerBuilder.PBInt(2));
 	}
 	return io_detail;
 }

@@ -46,7 +46,7 @@ Public Class ScheduleSettingsForm
                 AddHandler io_scheduleSettingsControl.cbCancel.Click, AddressOf CancelClicked
             End If
         Catch loe_error As Exception
-            ErrorHandler.ExceptionManager.HandleError(loe_error)
+            UI.ErrorHandler.ExceptionManager.HandleError(loe_error)
         End Try
     End Sub
 
@@ -59,7 +59,7 @@ Public Class ScheduleSettingsForm
 
             Me.Close()
         Catch loe_error As Exception
-            ErrorHandler.ExceptionManager.HandleError(loe_error)
+            UI.ErrorHandler.ExceptionManager.HandleError(loe_error)
         End Try
     End Sub
 
@@ -67,7 +67,7 @@ Public Class ScheduleSettingsForm
         Try
             Me.Close()
         Catch loe_error As Exception
-            ErrorHandler.ExceptionManager.HandleError(loe_error)
+            UI.ErrorHandler.ExceptionManager.HandleError(loe_error)
         End Try
     End Sub
 End Class

@@ -24,7 +24,7 @@ Public Class MonitorConfig
     ''' Otherwise monitorconfig.ini must exist next to the executable, or FileNotFoundException is
     ''' thrown.
     ''' </summary>
-    Private Function GetConfigPath() As String
+    Public Shared Function GetConfigPath() As String
         Dim configPath As String = CType(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan\Integration", "AutomationMonitorConfigLocation", ""), String)
 
         If String.IsNullOrEmpty(configPath) Then

@@ -80,7 +80,7 @@ namespace ExternalOutlookMailSender
             var mode = args.Length > 1 ? args[1] : "";
             if (mode == "-show") mail.Display(false);
             else if (mode == "-save") mail.Save();
-            else mail.Send();
+            else ((Outlook._MailItem)mail).Send();
             try { File.Delete(args[0]); } catch (IOException) { }
             return 0;
         }

@@ -186,7 +186,69 @@ namespace Sybase.DataWindow
                 if (error != "") return error;
             }
             if (Definition.Columns.Count != columnCount) Data.Clear();
+            if (modifyText.IndexOf("querymode", StringComparison.OrdinalIgnoreCase) >= 0) SyncQueryMode();
             return "";
+        }
+
+        // ---------------------------------------------------------------- query mode
+
+        /// <summary>DataWindow.QueryMode=yes puts one empty criteria row in the primary buffer (the rows are kept
+        /// aside); =no turns the criteria rows into the criteria of the next retrieves and brings the rows back.</summary>
+        private void SyncQueryMode()
+        {
+            bool on = DwColumn.IsYes(Definition.DescribeOne("datawindow.querymode"));
+            if (on && Data.QueryStash == null)
+            {
+                Data.QueryStash = new List<DwRow>(Data.Primary);
+                Data.Primary.Clear();
+                Data.Primary.Add(new DwRow(Definition.Columns.Count));
+                Data.CurrentRow = 1;
+            }
+            else if (!on && Data.QueryStash != null)
+            {
+                var columns = Definition.Columns;
+                Data.Criteria = Data.Primary
+                    .Select(r => columns.Select((c, i) => new KeyValuePair<string, string>(c.Name, Convert.ToString(r.Values[i], CultureInfo.InvariantCulture)))
+                                        .Where(kv => !string.IsNullOrWhiteSpace(kv.Value)).ToList())
+                    .Where(r => r.Count > 0).ToList();
+                Data.Primary.Clear();
+                Data.Primary.AddRange(Data.QueryStash);
+                Data.QueryStash = null;
+                Data.CurrentRow = Data.Primary.Count > 0 ? 1 : 0;
+            }
+            Data.Version++;
+        }
+
+        private static readonly System.Text.RegularExpressions.Regex CriterionPattern = new System.Text.RegularExpressions.Regex(
+            @"^\s*(not\s+like|like|<>|!=|>=|<=|=|>|<)?\s*(.*?)\s*$", System.Text.RegularExpressions.RegexOptions.IgnoreCase | System.Text.RegularExpressions.RegexOptions.Singleline);
+
+        /// <summary>The statement limited to the rows that meet the criteria: the columns of a criteria row must all
+        /// match, one of the rows must. A text may start with an operator (=, &lt;&gt;, &gt;, &lt;, &gt;=, &lt;=, like,
+        /// not like); without one a text holding % or _ is matched with like, any other with =.</summary>
+        private string WithCriteria(string sql, List<object> parameters)
+        {
+            var criteria = Data.Criteria;
+            if (criteria == null || criteria.Count == 0) return sql;
+            var rows = new List<string>();
+            foreach (var row in criteria)
+            {
+                var terms = new List<string>();
+                foreach (var kv in row)
+                {
+                    var m = CriterionPattern.Match(kv.Value);
+                    string op = m.Groups[1].Success ? System.Text.RegularExpressions.Regex.Replace(m.Groups[1].Value.ToLowerInvariant(), @"\s+", " ") : "";
+                    string text = m.Groups[2].Value;
+                    if (text.Length > 1 && text[0] == '\'' && text[text.Length - 1] == '\'') text = text.Substring(1, text.Length - 2).Replace("''", "'");
+                    if (op == "") op = text.IndexOf('%') >= 0 || text.IndexOf('_') >= 0 ? "like" : "=";
+                    if (op == "!=") op = "<>";
+                    var column = Definition.Columns[ColumnIndex(kv.Key)];
+                    bool textMatch = op.EndsWith("like");
+                    terms.Add((textMatch ? "cast(dwq." + kv.Key + " as varchar(32000)) " : "dwq." + kv.Key + " ") + op + " ?");
+                    parameters.Add(textMatch ? text : DwValues.Convert(text, column.ValueType));
+                }
+                rows.Add("(" + string.Join(" AND ", terms) + ")");
+            }
+            return "SELECT * FROM (" + sql + ") dwq WHERE " + string.Join(" OR ", rows);
         }
 
         // ---------------------------------------------------------------- SQL
@@ -229,7 +291,7 @@ namespace Sybase.DataWindow
             if (begin.Action != BeginRetrieveAction.DontResetRows) Data.Clear();
 
             var parameters = new List<object>();
-            string sql = BindArguments(Definition.SqlSelect, arguments ?? new object[0], parameters);
+            string sql = WithCriteria(BindArguments(Definition.SqlSelect, arguments ?? new object[0], parameters), parameters);
             var columns = Definition.Columns;
             _cancelRetrieve = false;
             try
@@ -738,7 +800,9 @@ namespace Sybase.DataWindow
         {
             var r = RowAt(row, DataBuffer.Primary);
             object converted;
-            try { converted = DwValues.Convert(value, Definition.Columns[column].ValueType); }
+            // A criteria row (query mode) keeps the text as typed.
+            if (Data.QueryStash != null) converted = Convert.ToString(value, CultureInfo.InvariantCulture);
+            else try { converted = DwValues.Convert(value, Definition.Columns[column].ValueType); }
             catch (Exception ex) when (ex is FormatException || ex is InvalidCastException || ex is OverflowException)
             {
                 throw new MethodFailureException("SetItem: the value does not match the type of column " + Definition.Columns[column].Name + ".", -1);

@@ -81,6 +81,10 @@ namespace Sybase.DataWindow
         public int CurrentRow;
         /// <summary>Raised by every change of rows or values, so a view knows when to repaint.</summary>
         public int Version;
+        /// <summary>Query mode: the rows kept aside while the primary buffer holds the criteria rows (null: not in query mode).</summary>
+        public List<DwRow> QueryStash;
+        /// <summary>The criteria entered in query mode: per row, the column names and the texts typed; the next retrieves use them.</summary>
+        public List<List<KeyValuePair<string, string>>> Criteria;
 
         public List<DwRow> Buffer(DataBuffer buffer)
         {

@@ -132,7 +132,8 @@ namespace Sybase.PowerBuilder
                     else
                     {
                         int n = cmd.ExecuteNonQuery();
-                        SetResult(n == 0 && Regex.IsMatch(sql, @"^\s*(update|delete)\b", RegexOptions.IgnoreCase) ? 100 : 0, 0, "", Math.Max(n, 0));
+                        // An UPDATE or DELETE that touches no row succeeds (SQLCode 0, SQLNRows 0); 100 is for a row not found.
+                        SetResult(0, 0, "", Math.Max(n, 0));
                     }
                 }
                 return true;

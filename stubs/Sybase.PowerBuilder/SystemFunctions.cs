@@ -91,6 +91,8 @@ namespace Sybase.PowerBuilder
         {
             if (NullArg(o, format)) return new PBString();
             var r = Raw(o); string f = format;
+            // "" and [General] are the general format: the value as String(value) gives it.
+            if (f.Trim().Length == 0 || f.Trim().Equals("[general]", StringComparison.OrdinalIgnoreCase)) return String(o);
             if (r is DateTime) return new PBString(((DateTime)r).ToString(PbDateFormat(f), Inv));
             if (r is TimeSpan) return new PBString(new DateTime(1900, 1, 1).Add((TimeSpan)r).ToString(PbDateFormat(f), Inv));
             decimal d;

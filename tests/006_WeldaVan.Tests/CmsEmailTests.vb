@@ -9,7 +9,7 @@ Imports Xunit
 Public Class CmsEmailTests
 
     ''' <summary>Accepts one SMTP session on port 25 and returns its DATA section.</summary>
-    Private Shared Function ReceiveOneMail(listener As TcpListener) As String
+    Friend Shared Function ReceiveOneMail(listener As TcpListener) As String
         Using client As TcpClient = listener.AcceptTcpClient(), stream As NetworkStream = client.GetStream(),
               reader As New IO.StreamReader(stream), writer As New IO.StreamWriter(stream) With {.AutoFlush = True, .NewLine = vbCrLf}
             Dim data As New Text.StringBuilder()

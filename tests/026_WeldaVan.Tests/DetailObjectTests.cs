@@ -160,14 +160,14 @@ namespace WeldaVan.VersionSpecific.Tests
                 p.SetItem(1, "proditem_opco_code", "UK");
                 p.SetItem(1, "proditem_prodref", prodref);
                 p.SetItem(1, "proditem_proddesc", "Widget");
-                p.SetItemNumber(1, "proditem_prodsell", 12.5);
+                p.SetItemNumber(1, "proditem_prodsell", 1250);
                 Assert.Equal(1, p.Save(true));
             }
             using (var p = new ProductItem(app))
             {
                 Assert.Equal(1, p.Load("UK", prodref));
                 Assert.Equal("Widget", p.GetItem(1, "proditem_proddesc"));
-                Assert.Equal(12.5, p.GetItemNumber(1, "proditem_prodsell"));
+                Assert.Equal(1250, p.GetItemNumber(1, "proditem_prodsell"));
             }
         }
     

@@ -168,9 +168,9 @@ namespace Telerik.WinForms.Documents
         {
             // The weak handlers keep the inline box and the document from holding this position
             // alive through their event subscriptions.
-            this.structureChangingWeakEventHandler = new WeakEventHandler<DocumentPosition, EventArgs>(this, this.CurrentInlineBox_ElementStructureChanging);
-            this.structureChangedWeakEventHandler = new WeakEventHandler<DocumentPosition, EventArgs>(this, this.CurrentInlineBox_ElementStructureChanged);
-            this.presentationChangedWeakEventHandler = new WeakEventHandler<DocumentPosition, EventArgs>(this, this.DocumentStructureChangeCompletedHandler);
+            this.structureChangingWeakEventHandler = new WeakEventHandler<DocumentPosition, EventArgs>(this, DocumentPosition.CurrentInlineBox_ElementStructureChanging);
+            this.structureChangedWeakEventHandler = new WeakEventHandler<DocumentPosition, EventArgs>(this, DocumentPosition.CurrentInlineBox_ElementStructureChanged);
+            this.presentationChangedWeakEventHandler = new WeakEventHandler<DocumentPosition, EventArgs>(this, DocumentPosition.DocumentStructureChangeCompletedHandler);
         }
 
         #endregion

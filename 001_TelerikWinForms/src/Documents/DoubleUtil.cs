@@ -20,6 +20,21 @@ namespace Telerik.WinForms.Documents
             return Math.Abs(a - b) < tolerance;
         }
 
+        public static bool AreClose(Model.PointF a, Model.PointF b)
+        {
+            return AreClose(a.X, b.X) && AreClose(a.Y, b.Y);
+        }
+
+        public static bool AreClose(Model.SizeF a, Model.SizeF b)
+        {
+            return AreClose(a.Width, b.Width) && AreClose(a.Height, b.Height);
+        }
+
+        public static bool AreClose(Model.RectangleF a, Model.RectangleF b)
+        {
+            return AreClose(a.X, b.X) && AreClose(a.Y, b.Y) && AreClose(a.Width, b.Width) && AreClose(a.Height, b.Height);
+        }
+
         public static bool IsZero(double value)
         {
             return Math.Abs(value) < 10.0 * Epsilon;

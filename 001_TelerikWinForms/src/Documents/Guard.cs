@@ -36,6 +36,12 @@ namespace Telerik.WinForms.Documents.Utils
             ThrowExceptionIfFalse(!condition, message);
         }
 
+        /// <summary>Throws when the condition does not have the expected value.</summary>
+        public static void ThrowExceptionIfConditionNotSatisfied(bool condition, bool expected, string message)
+        {
+            ThrowExceptionIfConditionNotSatisfied(condition == expected, message);
+        }
+
         public static void ThrowExceptionIfConditionNotSatisfied(bool condition, string message)
         {
             if (!condition)

@@ -127,7 +127,7 @@ namespace Telerik.WinForms.Documents
                     yield return match;
                 }
 
-                foreach (LayoutBox child in box.ChildLayoutBoxes.Reverse())
+                foreach (LayoutBox child in ((IEnumerable<LayoutBox>)box.ChildLayoutBoxes).Reverse())
                 {
                     stack.Push(child);
                 }

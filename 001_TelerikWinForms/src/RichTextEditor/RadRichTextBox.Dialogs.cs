@@ -303,7 +303,7 @@ namespace Telerik.WinForms.RichTextEditor
                 // If the caret has moved past the next position since the dialog opened and
                 // something is selected, that selection is stale and is cleared. The link then
                 // goes at the caret and does not replace it.
-                if (!Document.CaretPosition.CompareTo(initialCaretPosition).IsSameOrNextPosition && !Document.Selection.IsEmpty)
+                if (!RadRichTextEditorHelper.IsSameOrNextPosition(Document.CaretPosition, initialCaretPosition) && !Document.Selection.IsEmpty)
                 {
                     Document.Selection.Clear();
                 }
@@ -348,7 +348,7 @@ namespace Telerik.WinForms.RichTextEditor
                 return;
             }
 
-            DocumentSelectionRange range = document.Selection.ActiveRange;
+            Telerik.WinForms.Documents.Selection.SelectionRange range = document.Selection.Ranges.Last;
             Action<string> selectBookmarkCallBack =
                 (string bookmarkName) =>
                 {
@@ -386,7 +386,7 @@ namespace Telerik.WinForms.RichTextEditor
                 sortBookmarksCallback,
                 selectBookmarkCallBack,
                 this.DeleteBookmark,
-                RadRichTextEditorHelper.ScrollToBookmark,
+                name => RadRichTextEditorHelper.ScrollToBookmark(this, this.Document.GetBookmarkByName(name)),
                 this);
         }
 

@@ -17,6 +17,7 @@ using Telerik.WinForms.Documents.RichTextBoxCommands;
 using Telerik.WinForms.Documents.TextSearch;
 using Telerik.WinForms.Documents.UI;
 using Telerik.WinForms.Documents.UI.Extensibility;
+using Color = Telerik.WinControls.RichTextEditor.UI.Color;
 using Telerik.WinForms.Documents.UI.Layers;
 using Telerik.WinForms.Documents.Utils;
 using Telerik.WinControls;
@@ -83,9 +84,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// Identifies the <see cref="IsSpellCheckingEnabledProperty" /> dependency property.
         /// </summary>
         /// <returns>The identifier for the <see cref="IsSpellCheckingEnabledProperty" /> dependency property.</returns>
-        public static readonly RadProperty IsSpellCheckingEnabledProperty = RadProperty.Register(
-         nameof(IsSpellCheckingEnabled), typeof(bool), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-         false, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty IsSpellCheckingEnabledProperty;
 
         /// <summary>
         /// Identifies the SelectionFill dependency property.
@@ -93,8 +92,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The SelectionFill dependency property.
         /// </returns>
-        public static readonly RadProperty SelectionFillProperty = RadProperty.Register(
-         "SelectionFill", typeof(Fill), typeof(RadRichTextBox), new RadElementPropertyMetadata(null, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty SelectionFillProperty;
 
         /// <summary>
         /// Identifies the SelectionStroke dependency property.
@@ -102,15 +100,13 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The SelectionStroke dependency property.
         /// </returns>
-        public static readonly RadProperty SelectionStrokeProperty = RadProperty.Register(
-             "SelectionStroke", typeof(Stroke), typeof(RadRichTextBox), new RadElementPropertyMetadata(null, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty SelectionStrokeProperty;
 
         /// <summary>
         /// Identifies the CaretColor dependency property.
         /// </summary>
         /// <returns>The identifier for the CaretColor dependency property.</returns>
-        public static readonly RadProperty CaretColorProperty = RadProperty.Register(
-             "CaretColor", typeof(Color), typeof(RadRichTextBox), new RadElementPropertyMetadata(Color.Black, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty CaretColorProperty;
 
         /// <summary>
         /// Identifies the ShowComments dependency property.
@@ -118,9 +114,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The ShowComments dependency property.
         /// </returns>
-        public static readonly RadProperty ShowCommentsProperty = RadProperty.Register(
-            nameof(ShowComments), typeof(bool), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            true, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty ShowCommentsProperty;
 
         /// <summary>
         /// Identifies the ShowFormattingSymbols dependency property.
@@ -128,17 +122,13 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The ShowFormattingSymbols dependency property.
         /// </returns>
-        public static readonly RadProperty ShowFormattingSymbolsProperty = RadProperty.Register(
-            nameof(ShowFormattingSymbols), typeof(bool), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            false, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty ShowFormattingSymbolsProperty;
 
         /// <summary>
         /// Identifies the ScaleFactor dependency property.
         /// </summary>
         /// <returns>The identifier for the <see cref="ScaleFactorProperty" /> dependency property.</returns>
-        public static readonly RadProperty ScaleFactorProperty = RadProperty.Register(
-            nameof(ScaleFactor), typeof(double), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            1.0, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty ScaleFactorProperty;
 
         /// <summary>
         /// Identifies the IsReadOnly dependency property.
@@ -146,9 +136,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The IsReadOnly dependency property.
         /// </returns>
-        public static readonly RadProperty IsReadOnlyProperty = RadProperty.Register(
-            nameof(IsReadOnly), typeof(bool), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            false, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty IsReadOnlyProperty;
 
         /// <summary>
         /// Identifies the Commands attached dependency property.
@@ -156,9 +144,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The Commands attached dependency property.
         /// </returns>
-        public static readonly RadProperty CommandsProperty = RadProperty.RegisterAttached(
-            "Commands", typeof(CommandCollection), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            null, ElementPropertyOptions.None));
+        public static readonly RadProperty CommandsProperty;
 
         /// <summary>
         /// Identifies the AcceptsReturn dependency property.
@@ -166,9 +152,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The AcceptsReturn dependency property..
         /// </returns>
-        public static readonly RadProperty AcceptsReturnProperty = RadProperty.Register(
-            nameof(AcceptsReturn), typeof(bool), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            true, ElementPropertyOptions.AffectsParentArrange));
+        public static readonly RadProperty AcceptsReturnProperty;
 
         /// <summary>
         /// Identifies the AllowScaling dependency property.
@@ -176,9 +160,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The AllowScaling dependency property..
         /// </returns>
-        public static readonly RadProperty AllowScalingProperty = RadProperty.Register(
-            nameof(AllowScaling), typeof(bool), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            true, ElementPropertyOptions.AffectsParentArrange));
+        public static readonly RadProperty AllowScalingProperty;
 
         /// <summary>
         /// Identifies the AcceptsTab dependency property.
@@ -186,9 +168,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The AcceptsTab dependency property..
         /// </returns>
-        public static readonly RadProperty AcceptsTabProperty = RadProperty.Register(
-            nameof(AcceptsTab), typeof(bool), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            true, ElementPropertyOptions.AffectsParentArrange));
+        public static readonly RadProperty AcceptsTabProperty;
 
         /// <summary>
         /// Identifies the CommentTemplateContentMargin dependency property.
@@ -196,8 +176,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The identifier for the CommentTemplateContentMargin dependency property.
         /// </returns>
-        public static readonly RadProperty CommentTemplateContentMarginProperty = RadProperty.Register(
-             "CommentTemplateContentMargin", typeof(Padding), typeof(RadRichTextBox), new RadElementPropertyMetadata(new Padding(13, 5, 13, 5), ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty CommentTemplateContentMarginProperty;
 
         /// <summary>
         /// Identifies the EnforcedPermissionRangeBrush dependency property.
@@ -205,21 +184,17 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The EnforcedPermissionRangeBrush dependency property.
         /// </returns>
-        public static readonly RadProperty EnforcedPermissionRangeBrushProperty = RadProperty.Register(
-            nameof(EnforcedPermissionRangeBrush), typeof(Brush), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            null, ElementPropertyOptions.None));
+        public static readonly RadProperty EnforcedPermissionRangeBrushProperty;
 
         /// <summary>
         /// Identifies the HorizontalScrollBarVisibility dependency property.
         /// </summary>
-        public static readonly RadProperty HorizontalScrollBarVisibilityProperty = RadProperty.Register(
-            "HorizontalScrollBarVisibility", typeof(ScrollBarVisibility), typeof(RadRichTextBox), new RadElementPropertyMetadata(ScrollBarVisibility.AutoHide));
+        public static readonly RadProperty HorizontalScrollBarVisibilityProperty;
 
         /// <summary>
         /// Identifies the VerticalScrollBarVisibility dependency property.
         /// </summary>
-        public static readonly RadProperty VerticalScrollBarVisibilityProperty = RadProperty.Register(
-            "VerticalScrollBarVisibility", typeof(ScrollBarVisibility), typeof(RadRichTextBox), new RadElementPropertyMetadata(ScrollBarVisibility.AutoHide));
+        public static readonly RadProperty VerticalScrollBarVisibilityProperty;
 
         /// <summary>
         /// Identifies the IsSelectionEnabledProperty backing dependency property.
@@ -227,16 +202,12 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The IsSelectionEnabledProperty backing dependency property.
         /// </returns>
-        public static readonly RadProperty IsSelectionEnabledProperty = RadProperty.Register(
-            "IsSelectionEnabled", typeof(bool), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            true, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty IsSelectionEnabledProperty;
 
         /// <summary>
         /// Identifies <see cref="CurrentUserProperty" /> dependency property.
         /// </summary>
-        public static readonly RadProperty CurrentUserProperty = RadProperty.Register(
-            nameof(CurrentUser), typeof(UserInfo), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            null, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty CurrentUserProperty;
 
         /// <summary>
         /// Identifies the <see cref="DocumentInheritsDefaultStyleSettingsProperty" /> dependency property.
@@ -244,9 +215,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The identifier for the <see cref="DocumentInheritsDefaultStyleSettingsProperty" /> dependency property.
         /// </returns>
-        public static readonly RadProperty DocumentInheritsDefaultStyleSettingsProperty = RadProperty.Register(
-            nameof(DocumentInheritsDefaultStyleSettings), typeof(bool), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            true, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty DocumentInheritsDefaultStyleSettingsProperty;
 
         /// <summary>
         /// Identifies the ShowMergeFieldsHighlight dependency property.
@@ -254,9 +223,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The ShowMergeFieldsHighlight dependency property.
         /// </returns>
-        public static readonly RadProperty ShowMergeFieldsHighlightProperty = RadProperty.Register(
-            nameof(ShowMergeFieldsHighlight), typeof(bool), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            false, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty ShowMergeFieldsHighlightProperty;
 
         /// <summary>
         /// Identifies the IsTrackChangesEnabled dependency property.
@@ -264,9 +231,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The IsTrackChangesEnabled dependency property.
         /// </returns>
-        public static readonly RadProperty IsTrackChangesEnabledProperty = RadProperty.Register(
-            nameof(IsTrackChangesEnabled), typeof(bool), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            false, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty IsTrackChangesEnabledProperty;
 
         /// <summary>
         /// Identifies the HyperlinkNavigationMode dependency property.
@@ -274,9 +239,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The HyperlinkNavigationMode dependency property.
         /// </returns>
-        public static readonly RadProperty HyperlinkNavigationModeProperty = RadProperty.Register(
-            nameof(HyperlinkNavigationMode), typeof(HyperlinkNavigationMode), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            HyperlinkNavigationMode.ClickToOpenControlClickToFollow, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty HyperlinkNavigationModeProperty;
 
         /// <summary>
         /// Identifies the HyperlinkToolTipFormatString dependency property.
@@ -284,16 +247,12 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The HyperlinkToolTipFormatString dependency property.
         /// </returns>
-        public static readonly RadProperty HyperlinkToolTipFormatStringProperty = RadProperty.Register(
-            nameof(HyperlinkToolTipFormatString), typeof(string), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            null, ElementPropertyOptions.None));
+        public static readonly RadProperty HyperlinkToolTipFormatStringProperty;
 
         /// <summary>
         /// Identifies the LineBreakingRuleLanguage dependency property.
         /// </summary>
-        public static readonly RadProperty LineBreakingRuleLanguageProperty = RadProperty.Register(
-            nameof(LineBreakingRuleLanguage), typeof(CultureInfo), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            null, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty LineBreakingRuleLanguageProperty;
 
         /// <summary>
         /// Identifies the IsContextMenuEnabled dependency property.
@@ -301,9 +260,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The IsContextMenuEnabled dependency property.
         /// </returns>
-        public static readonly RadProperty IsContextMenuEnabledProperty = RadProperty.Register(
-            nameof(IsContextMenuEnabled), typeof(bool), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            true, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty IsContextMenuEnabledProperty;
 
         /// <summary>
         /// Identifies the IsSelectionMiniToolBarEnabled dependency property.
@@ -311,9 +268,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The IsSelectionMiniToolBarEnabled dependency property.
         /// </returns>
-        public static readonly RadProperty IsSelectionMiniToolBarEnabledProperty = RadProperty.Register(
-            nameof(IsSelectionMiniToolBarEnabled), typeof(bool), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            true, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty IsSelectionMiniToolBarEnabledProperty;
 
         /// <summary>
         /// Identifies the IsImageMiniToolBarEnabled dependency property.
@@ -321,9 +276,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The IsImageMiniToolBarEnabled dependency property.
         /// </returns>
-        public static readonly RadProperty IsImageMiniToolBarEnabledProperty = RadProperty.Register(
-            nameof(IsImageMiniToolBarEnabled), typeof(bool), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            true, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty IsImageMiniToolBarEnabledProperty;
 
         /// <summary>
         /// Identifies the LayoutMode dependency property.
@@ -331,9 +284,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The LayoutMode dependency property.
         /// </returns>
-        public static readonly RadProperty LayoutModeProperty = RadProperty.Register(
-            nameof(LayoutMode), typeof(DocumentLayoutMode), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            DocumentLayoutMode.Draft, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty LayoutModeProperty;
 
         /// <summary>
         /// Identifies the ProtectionAuthenticationProvider dependency property.
@@ -341,9 +292,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The ProtectionAuthenticationProvider dependency property.
         /// </returns>
-        public static readonly RadProperty ProtectionAuthenticationProviderProperty = RadProperty.Register(
-        nameof(ProtectionAuthenticationProvider), typeof(PasswordAuthenticationProvider), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-            null, ElementPropertyOptions.None));
+        public static readonly RadProperty ProtectionAuthenticationProviderProperty;
 
         /// <summary>
         /// Identifies the BorderColor dependency property.
@@ -351,9 +300,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The BorderColor dependency property.
         /// </returns>
-        public static readonly RadProperty BorderColorProperty = RadProperty.Register(
-             "BorderColor", typeof(Color), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-             Color.Black, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty BorderColorProperty;
 
         /// <summary>
         /// Specifies the border color of the RadRichTextBox control. This value is represented in hexadecimal representation (e.g.: FF000000 where first two zeros stands for a transparency and others for R, G and B value)
@@ -406,9 +353,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The SelectionFillColor dependency property.
         /// </returns>
-        public static readonly RadProperty SelectionFillColorProperty = RadProperty.Register(
-             "SelectionFillColor", typeof(Color), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-             Color.FromArgb(255, 51, 153, 255), ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty SelectionFillColorProperty;
 
         /// <summary>
         /// Specifies the selection stroke color of the RadRichTextBox control. This value is represented in hexadecimal representation (e.g.: FF1AADAD where first two "FF" stand for a transparency and others for R, G and B value)
@@ -439,9 +384,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <returns>
         /// The SelectionStrokeColor dependency property.
         /// </returns>
-        public static readonly RadProperty SelectionStrokeColorProperty = RadProperty.Register(
-             "SelectionStrokeColor", typeof(Color), typeof(RadRichTextBox), new RadElementPropertyMetadata(
-             Color.FromArgb(255, 102, 204, 255), ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty SelectionStrokeColorProperty;
         #endregion
 
         #region Fields

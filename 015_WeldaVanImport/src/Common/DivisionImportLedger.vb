@@ -8,6 +8,11 @@ Public Enum DivisionImportLedger
 	NotSet = 0
 	Sales = 1
 	Purchase = 2
+	' The names the integrations use for the two ledgers.
+	Customer = Sales
+	Debtor = Sales
+	Supplier = Purchase
+	Creditor = Purchase
 End Enum
 
 End Namespace

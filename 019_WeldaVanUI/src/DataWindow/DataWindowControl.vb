@@ -115,7 +115,7 @@ Namespace DataWindow
             _table = Nothing
             _selectedRows.Clear()
             If store.IsCreated Then
-                Create(store.Describe("DataWindow.Syntax"))
+                MyBase.Create(store.Describe("DataWindow.Syntax"))
                 store.ShareData(Me)
             End If
             ApplyServices()
@@ -466,8 +466,11 @@ Namespace DataWindow
             End Get
         End Property
 
+        ''' <summary>The control and its DataStore both take the new definition and share its rows.</summary>
         Public Shadows Function Create(syntax As String) As Integer Implements ReportViewer.IDataWindow.Create
-            MyBase.Create(syntax)
+            Dim store = GetDataStore()
+            store.Create(syntax)
+            AttachDataStore(store)
             Return 1
         End Function
 

@@ -100,6 +100,7 @@ Namespace CrmCore.UI
       Me.Text = If(favouritesOnly, "Favourites", "Menu")
       _tree.Dock = DockStyle.Fill
       _tree.BorderStyle = BorderStyle.None
+      _tree.ImageSize = New Size(16, 16)
       Me.Controls.Add(_tree)
     End Sub
 

@@ -129,5 +129,73 @@ namespace Telerik.WinForms.Documents.Commands
 
 			return null;
 		}
-	}
+	
+		/// <summary>
+		/// Cells can be merged when the selection holds whole cells (two or more) of one table that
+		/// together make a rectangle of the grid.
+		/// </summary>
+		public static bool CanExecuteMergeCells(DocumentSelection selection)
+		{
+			List<TableCell> cells = SelectionRangeCollection.GetTransfromedSelectionElementsFromTableOrTableRowToTableCell(selection.Ranges)
+				.Select(r => r.SelectedElement as TableCell).ToList();
+			if (cells.Count < 2 || cells.Any(c => c == null) || cells.Select(c => c.Row.Table).Distinct().Count() != 1)
+			{
+				return false;
+			}
+
+			cells[0].Row.Table.RecalculateGridIndexes();
+			int top = cells.Min(c => c.GridRowIndex), bottom = cells.Max(c => c.GridRowIndex + c.RowSpan);
+			int left = cells.Min(c => c.GridColumnIndex), right = cells.Max(c => c.GridColumnIndex + c.ColumnSpan);
+			int area = cells.Sum(c => c.RowSpan * c.ColumnSpan);
+			return area == (bottom - top) * (right - left);
+		}
+
+		/// <summary>
+		/// The cell that replaces merged cells: it spans their rows and columns, has the formatting
+		/// of the first and the content of all of them (each non-empty cell's blocks in order).
+		/// </summary>
+		public static TableCell CreateMergedCell(int rowSpan, int columnSpan, List<TableCell> cells)
+		{
+			TableCell merged = (TableCell)cells[0].CreateShallowCopy();
+			merged.RowSpan = rowSpan;
+			merged.ColumnSpan = columnSpan;
+			foreach (TableCell cell in cells)
+			{
+				bool isEmpty = cell.Blocks.Count == 1 && cell.Blocks.First() is Paragraph && ((Paragraph)cell.Blocks.First()).Inlines.Count == 0;
+				if (isEmpty && merged.Blocks.Count > 0)
+				{
+					continue;
+				}
+
+				foreach (Block block in cell.Blocks)
+				{
+					merged.Blocks.Add((Block)block.CreateDeepCopy());
+				}
+			}
+
+			if (merged.Blocks.Count == 0)
+			{
+				merged.Blocks.Add(new Paragraph());
+			}
+
+			return merged;
+		}
+
+		/// <summary>A selection can be moved to a position outside it (into no table cell of the selection itself).</summary>
+		public static bool CanExecuteMoveSelection(RadDocument document, DocumentPosition position)
+		{
+			if (document.Selection.IsEmpty || position == null)
+			{
+				return false;
+			}
+
+			return !document.Selection.Ranges.Any(r => r.StartPosition <= position && position <= r.EndPosition);
+		}
+
+		/// <summary>Span styles can change when the selection or caret is in editable text.</summary>
+		public static bool CanExecuteChangeSpanStyleCommand(RadDocument document)
+		{
+			return document != null && (document.Selection.IsEmpty ? document.CaretPosition.GetCurrentSpanBox() != null : document.Selection.GetSelectedBoxes<Layout.SpanLayoutBox>().Any());
+		}
+}
 }

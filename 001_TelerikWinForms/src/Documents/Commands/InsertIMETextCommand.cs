@@ -123,7 +123,7 @@ namespace Telerik.WinForms.Documents.Commands
 
                             // Merging can remove insertedSpan from the tree; only the anchored
                             // positions are used after this call.
-                            context.Document.MergeSpansWithSameStyle(insertedSpan.FirstLayoutBox, false);
+                            context.Document.MergeSpansWithSameStyle((SpanLayoutBox)insertedSpan.FirstLayoutBox, false);
 
                             context.StartPosition.RemoveAnchorFromNextFormattingSymbol();
                             startPosition.RemoveAnchorFromNextFormattingSymbol();

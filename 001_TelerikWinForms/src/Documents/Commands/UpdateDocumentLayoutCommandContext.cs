@@ -13,6 +13,12 @@ namespace Telerik.WinForms.Documents.Commands
         /// <summary>
         /// Both flags are set here and can change after construction.
         /// </summary>
+        /// <summary>Updates the layout when the command is done and when it is undone.</summary>
+        public UpdateDocumentLayoutCommandContext(RadDocument document, bool updateLayout = true)
+            : this(document, updateLayout, updateLayout)
+        {
+        }
+
         public UpdateDocumentLayoutCommandContext(RadDocument document, bool updateOnDo, bool updateOnUndo)
             : base(document)
         {

@@ -766,7 +766,7 @@ namespace Telerik.WinForms.Documents.DocumentStructure
         /// previous flow box. The result is kept only when owner is null or the node after the one
         /// found belongs to owner.
         /// </summary>
-        public static LayoutBox GetPreviousSiblingForDocumentElementOnSamelevel(LayoutBox box, DocumentElement owner)
+        public static LayoutBox GetPreviousSiblingForDocumentElementOnSamelevel(LayoutBox box, DocumentElement owner = null)
         {
             LayoutBox neighbor = GetPreviousSibling(box);
 
@@ -826,7 +826,7 @@ namespace Telerik.WinForms.Documents.DocumentStructure
         /// number of levels. Table cells follow NextAssociatedBox instead, so the search stays
         /// within the same cell's continuation.
         /// </summary>
-        public static LayoutBox GetNextSiblingForDocumentElementOnSameLevel(LayoutBox box, DocumentElement owner)
+        public static LayoutBox GetNextSiblingForDocumentElementOnSameLevel(LayoutBox box, DocumentElement owner = null)
         {
             LayoutBox neighbor = GetNextSibling(box);
 
@@ -899,7 +899,7 @@ namespace Telerik.WinForms.Documents.DocumentStructure
         /// Inline boxes of any kind count as one type, so the previous span, image or other inline
         /// box is accepted. A result is dropped when neither it nor its parent belongs to owner.
         /// </summary>
-        public static LayoutBox GetPreviousSiblingForDocumentElement(LayoutBox box, DocumentElement owner)
+        public static LayoutBox GetPreviousSiblingForDocumentElement(LayoutBox box, DocumentElement owner = null)
         {
             Type boxType = box.GetType();
 
@@ -921,7 +921,7 @@ namespace Telerik.WinForms.Documents.DocumentStructure
             return previousBox;
         }
 
-        public static LayoutBox GetNextSiblingForDocumentElement(LayoutBox box, DocumentElement owner)
+        public static LayoutBox GetNextSiblingForDocumentElement(LayoutBox box, DocumentElement owner = null)
         {
             Type boxType = box.GetType();
 

@@ -47,4 +47,11 @@ namespace Telerik.WinForms.Documents.FormatProviders
 
         Html.HtmlExportSettings ExportSettings { get; set; }
     }
+
+    public interface IConfigurableRtfFormatProvider : ITextBasedDocumentFormatProvider
+    {
+        Rtf.RtfImportSettings ImportSettings { get; set; }
+
+        Rtf.RtfExportSettings ExportSettings { get; set; }
+    }
 }

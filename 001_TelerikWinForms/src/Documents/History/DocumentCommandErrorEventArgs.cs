@@ -3,21 +3,21 @@ namespace Telerik.WinForms.Documents.History
 	using System;
 	using Commands;
 
-	class DocumentCommandErrorEventArgs : EventArgs
+	public class DocumentCommandErrorEventArgs : EventArgs
 	{
 		public bool IsInUndo { get; private set; }
 
 		/// <summary>
 		/// Settable so handlers can inspect or swap the command.
 		/// </summary>
-		public IDocumentCommand Command { get; set; }
-		public DocumentCommandContextBase CommandContext { get; set; }
+		internal IDocumentCommand Command { get; set; }
+		internal DocumentCommandContextBase CommandContext { get; set; }
 		public Exception Exception { get; private set; }
 
 		/// <summary>
 		/// IsInUndo tells whether the failure happened while undoing.
 		/// </summary>
-		public DocumentCommandErrorEventArgs(IDocumentCommand command, DocumentCommandContextBase context,
+		internal DocumentCommandErrorEventArgs(IDocumentCommand command, DocumentCommandContextBase context,
 			Exception exception, bool isInUndo)
 		{
 			this.Command = command;

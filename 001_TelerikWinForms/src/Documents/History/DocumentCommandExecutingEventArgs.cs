@@ -5,18 +5,18 @@ using Telerik.WinForms.Documents.Utils;
 namespace Telerik.WinForms.Documents.History
 {
 	/// <summary>Arguments for the RadDocumentEditor <see cref="RadDocumentEditor.CommandExecuting"/> event.</summary>
-	class DocumentCommandExecutingEventArgs : CancelEventArgs
+	public class DocumentCommandExecutingEventArgs : CancelEventArgs
 	{
 		/// <summary>
 		/// Setting Cancel in a handler lets the caller skip the command.
 		/// </summary>
-		public IDocumentCommand Command { get; private set; }
+		internal IDocumentCommand Command { get; private set; }
 
-		public DocumentCommandContextBase CommandContext { get; private set;}
+		internal DocumentCommandContextBase CommandContext { get; private set;}
 
 		public bool IsInUndo { get; private set; }
 
-		public DocumentCommandExecutingEventArgs(IDocumentCommand command, DocumentCommandContextBase commandContext, 
+		internal DocumentCommandExecutingEventArgs(IDocumentCommand command, DocumentCommandContextBase commandContext, 
 				bool isInUndo)
 		{
 			// Both arguments are required; null throws.

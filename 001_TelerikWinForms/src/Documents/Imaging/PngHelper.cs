@@ -1,3 +1,4 @@
+using System.Drawing.Imaging;
 using System.IO;
 using Telerik.Windows;
 using Telerik.Windows.Media.Imaging;
@@ -13,9 +14,7 @@ namespace Telerik.WinForms.Documents.Imaging
         /// </summary>
         public static void Encode( WriteableBitmap bitmap, Stream targetStream )
         {
-            var encoder = new PngBitmapEncoder();
-            encoder.Frames.Add( BitmapFrame.Create( bitmap ) );
-            encoder.Save( targetStream );
+            bitmap.Bitmap.Save( targetStream, ImageFormat.Png );
         }
 
         /// <summary>
@@ -23,9 +22,7 @@ namespace Telerik.WinForms.Documents.Imaging
         /// </summary>
         public static void Encode( RadBitmap bitmap, Stream targetStream )
         {
-            var encoder = new PngBitmapEncoder();
-            encoder.Frames.Add( BitmapFrame.Create( bitmap.Bitmap ) );
-            encoder.Save( targetStream );
+            Encode( bitmap.Bitmap, targetStream );
         }
     }
 }

@@ -15,6 +15,12 @@ namespace Telerik.WinForms.Documents.Layout
 	/// </summary>
 	public class DocumentLayoutBox : LayoutBox
 	{
+		/// <summary>True while the document has no laid out content under this box.</summary>
+		internal bool IsEmpty
+		{
+			get { return DocumentStructure.DocumentStructureCollection.GetFirstChild(this) == null; }
+		}
+
 		readonly RadDocument ownerDocument;
 		SizeF previousMeasureSize;
 

@@ -10,6 +10,7 @@ namespace Telerik.WinForms.Documents.Layout
     using Telerik.WinForms.Documents.DocumentStructure;
     using Telerik.WinForms.Documents.Model;
     using ContentAlignment = System.Drawing.ContentAlignment;
+    using MatrixOrder = System.Drawing.Drawing2D.MatrixOrder;
 
     #region LayoutElement
     /// <summary>

@@ -3,6 +3,8 @@ using System.Collections.Generic;
 using System.Linq;
 using Telerik.WinForms.Documents.DocumentStructure;
 using Telerik.WinForms.Documents.Model;
+using ContentAlignment = System.Drawing.ContentAlignment;
+using FlowDirection = Telerik.WinControls.RichTextEditor.UI.FlowDirection;
 using Telerik.WinForms.Documents.Model.Fields;
 using Telerik.WinForms.Documents.Model.Notes;
 

@@ -1,5 +1,6 @@
 using System;
 using Telerik.WinForms.Documents.Model;
+using FlowDirection = Telerik.WinControls.RichTextEditor.UI.FlowDirection;
 
 namespace Telerik.WinForms.Documents.Layout
 {

@@ -265,7 +265,7 @@ namespace Telerik.WinForms.Documents.Layout
       return finalSize;
     }
 
-    public override Telerik.WinForms.Documents.Layout.PositionHandler GetPositionHandler()
+    public override Telerik.WinForms.Documents.PositionHandler GetPositionHandler()
     {
       return new TableRowPositionHandler(this);
     }

@@ -24,6 +24,13 @@ namespace Telerik.WinForms.Documents.Model
         [XamlSerializable]
         public string Initials { get; set; }
 
+        /// <summary>The name the RTF reader gives the comment (its \atnid): the author's initials.</summary>
+        public string Name
+        {
+            get { return this.Initials; }
+            set { this.Initials = value; }
+        }
+
         [XamlSerializable]
         public System.DateTime Date { get; set; }
 

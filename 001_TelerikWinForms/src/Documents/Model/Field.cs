@@ -35,6 +35,31 @@ namespace Telerik.WinForms.Documents.Model
         private List<FieldPropertySetter> fieldPropertySetters;
 
         public abstract string FieldTypeName { get; }
+
+        /// <summary>The kind of field, for the document's merge-field and valid-field checks.</summary>
+        public FieldTypes Type
+        {
+            get { return this is NotSupportedField ? FieldTypes.InvalidField : this is MergeField ? FieldTypes.MergeField : FieldTypes.Other; }
+        }
+
+        /// <summary>The kind of field, for the editor's citation, caption and hyperlink code.</summary>
+        public FieldType FieldType
+        {
+            get
+            {
+                if (this is CitationField || this is BibliographyField)
+                {
+                    return FieldType.BibliographyCitation;
+                }
+
+                if (this is SequentialField)
+                {
+                    return FieldType.Sequential;
+                }
+
+                return this is HyperlinkField ? FieldType.Hyperlink : FieldType.Other;
+            }
+        }
         public abstract Field CreateInstance();
 
         protected abstract DocumentFragment GetCodeFragment();

@@ -5,5 +5,7 @@ namespace Telerik.WinForms.Documents.Model
         Code,
         Result,
         DisplayName,
+        // A field that shows what the document's FieldsDisplayMode says.
+        Default,
     }
 }

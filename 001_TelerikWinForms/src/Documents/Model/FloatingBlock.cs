@@ -13,7 +13,9 @@ namespace Telerik.WinForms.Documents.Model
         InFrontOfText,
         BehindText,
         TopAndBottom,
-        ThroughText
+        ThroughText,
+        // The dialogs and the DOCX format name the text wrap "square".
+        Square = TextWrap
     }
 
     public enum TextWrap

@@ -52,7 +52,7 @@ namespace Telerik.WinForms.Documents.Model
         /// The default is an offset of 0 from the paragraph.
         /// </summary>
         public FloatingBlockHorizontalPosition()
-            : this(HorizontalRelativeFrom.Paragraph, 0)
+            : this(HorizontalRelativeFrom.Paragraph, 0d)
         {
         }
 

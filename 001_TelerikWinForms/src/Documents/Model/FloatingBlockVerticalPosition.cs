@@ -52,7 +52,7 @@ namespace Telerik.WinForms.Documents.Model
         /// The default is an offset of 0 from the paragraph.
         /// </summary>
         public FloatingBlockVerticalPosition()
-            : this(VerticalRelativeFrom.Paragraph, 0)
+            : this(VerticalRelativeFrom.Paragraph, 0d)
         {
         }
 

@@ -42,6 +42,18 @@ namespace Telerik.WinForms.Documents.Model
 
         public abstract HeaderFooterBase CreateInstance();
 
+        /// <summary>
+        /// The header/footer of a merged copy of the document shows the current record: the
+        /// fields of its body are worked out again.
+        /// </summary>
+        internal void ResetFirstHeaderFooterSectionType()
+        {
+            if (this.Body != null)
+            {
+                this.Body.UpdateAllFieldsInternal(null);
+            }
+        }
+
         #region Properties
 
         [XamlCompositePropertySerializable]

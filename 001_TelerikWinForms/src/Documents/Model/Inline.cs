@@ -5,6 +5,24 @@ namespace Telerik.WinForms.Documents.Model
 {
     public abstract class Inline : DocumentElement
     {
+        /// <summary>The paragraph the inline is in, or null.</summary>
+        public Paragraph Paragraph
+        {
+            get { return this.Parent as Paragraph; }
+        }
+
+        /// <summary>Where the inline stands in its document, comparable with other inlines (document order).</summary>
+        internal InlinePosition Position
+        {
+            get { return new InlinePosition(this); }
+        }
+
+        /// <summary>The inline's place in its document as a path of child indexes (document order).</summary>
+        internal HierarchicalIndex Index
+        {
+            get { return InlinePosition.GetPath(this); }
+        }
+
         private HyperlinkTargets? targetInternal;
         private string urlInternal;
 

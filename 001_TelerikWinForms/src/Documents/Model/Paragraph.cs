@@ -24,6 +24,13 @@ namespace Telerik.WinForms.Documents.Model
         private readonly ParagraphProperties properties;
         private DocumentElementRevisionInfo elementRevisionInfo;
 
+        /// <summary>A paragraph with the formatting of another one (no content).</summary>
+        public Paragraph(Paragraph originalParagraph)
+            : this()
+        {
+            this.CopyPropertiesFrom(originalParagraph);
+        }
+
         public Paragraph()
         {
             this.properties = new ParagraphProperties(this);
@@ -48,7 +55,33 @@ namespace Telerik.WinForms.Documents.Model
         /// </summary>
         internal SizeF PreviousMeasureSize { get; set; }
 
-        internal object Cache { get; set; }
+        private Telerik.WinForms.Documents.Cache.ParagraphChildrenCache cache;
+
+        /// <summary>
+        /// The annotation markers among this paragraph's inlines; created on first use and
+        /// cleared whenever the paragraph's measure is invalidated.
+        /// </summary>
+        internal Telerik.WinForms.Documents.Cache.ParagraphChildrenCache Cache
+        {
+            get
+            {
+                if (this.cache == null)
+                {
+                    this.cache = new Telerik.WinForms.Documents.Cache.ParagraphChildrenCache(this);
+                }
+
+                return this.cache;
+            }
+        }
+
+        internal override void OnInvalidateMeasure()
+        {
+            base.OnInvalidateMeasure();
+            if (this.cache != null)
+            {
+                this.cache.Invalidate();
+            }
+        }
 
         #region Revisions
 
@@ -272,7 +305,9 @@ namespace Telerik.WinForms.Documents.Model
         /// <summary>
         /// The paragraph's own tab stops followed by the default ones, every DefaultTabWidth, that lie after them.
         /// </summary>
-        public IEnumerable<TabStop> GetActualTabStops()
+        private int numberSkip;
+
+        public TabStopCollection GetActualTabStops()
         {
             return this.TabStops;
         }
@@ -286,33 +321,66 @@ namespace Telerik.WinForms.Documents.Model
             get { return this.ListId > -1; }
         }
 
-        public bool IsInNumberedList
+        /// <summary>
+        /// Whether the paragraph's list level (in the document's lists; the document is given
+        /// because the editor's current paragraph style is not in a document) is numbered.
+        /// </summary>
+        public bool IsInNumberedList(RadDocument document)
+        {
+            ListLevelStyle level = this.GetListLevelStyle(document);
+            return level != null && level.NumberingFormat != Lists.ListNumberingFormat.Bullet;
+        }
+
+        public bool IsInBulletedList(RadDocument document)
+        {
+            ListLevelStyle level = this.GetListLevelStyle(document);
+            return level != null && level.NumberingFormat == Lists.ListNumberingFormat.Bullet;
+        }
+
+        /// <summary>The style of the paragraph's list, or null when it is in no list.</summary>
+        public ListStyle ListStyle
         {
             get
             {
-                if (!this.IsInList)
-                {
-                    return false;
-                }
-
                 RadDocument document = this.GetRootDocument();
-                if (document == null)
-                {
-                    return false;
-                }
-
-                Lists.DocumentList list = document.ListManager.GetDocumentListById(this.ListId);
-                return list != null && list.Style.Levels[this.ListLevel].NumberingFormat != Lists.ListNumberingFormat.Bullet;
+                Lists.DocumentList list = this.IsInList && document != null ? document.ListManager.GetDocumentListById(this.ListId) : null;
+                return list != null ? list.Style : null;
             }
+        }
+
+        private ListLevelStyle GetListLevelStyle(RadDocument document)
+        {
+            document = document ?? this.GetRootDocument();
+            if (!this.IsInList || document == null)
+            {
+                return null;
+            }
+
+            Lists.DocumentList list = document.ListManager.GetDocumentListById(this.ListId);
+            return list != null && this.ListLevel < list.Style.Levels.Count ? list.Style.Levels[this.ListLevel] : null;
         }
 
         /// <summary>
         /// How many numbers the list skips before this paragraph's number.
         /// </summary>
+        /// <summary>
+        /// How many numbers the paragraph's list skips before it: the value a file gave (until it
+        /// is handed to the list), else the list's.
+        /// </summary>
         public int NumberSkip
         {
+            set
+            {
+                this.numberSkip = value;
+            }
+
             get
             {
+                if (this.numberSkip != 0)
+                {
+                    return this.numberSkip;
+                }
+
                 RadDocument document = this.GetRootDocument();
                 if (!this.IsInList || document == null)
                 {
@@ -364,7 +432,7 @@ namespace Telerik.WinForms.Documents.Model
             get
             {
                 string style = this.StyleName;
-                return style != null && RadDocument.HeadingStyleRegex.IsMatch(style);
+                return style != null && System.Text.RegularExpressions.Regex.IsMatch(style, "Heading[1-9]");
             }
         }
 
@@ -388,6 +456,24 @@ namespace Telerik.WinForms.Documents.Model
         /// <summary>
         /// Makes a new paragraph that is the owner of the given layout box from now on.
         /// </summary>
+        /// <summary>
+        /// The paragraph split off at a paragraph break typed in the original: it has the
+        /// original's formatting, or, when asked, the style the original's style names as next.
+        /// </summary>
+        internal static Paragraph AssociateBoxWithANewParagraph(Paragraph originalParagraph, ParagraphLayoutBox box, bool applyNextParagraphStyle)
+        {
+            Paragraph paragraph = new Paragraph(originalParagraph);
+            StyleDefinition style = originalParagraph.Style;
+            if (applyNextParagraphStyle && style != null && !string.IsNullOrEmpty(style.NextStyleName))
+            {
+                paragraph.StyleName = style.NextStyleName;
+            }
+
+            paragraph.FirstLayoutBox = box;
+            box.AssociatedDocumentElement = paragraph;
+            return paragraph;
+        }
+
         internal static Paragraph AssociateBoxWithANewParagraph(ParagraphLayoutBox box)
         {
             Paragraph paragraph = new Paragraph();

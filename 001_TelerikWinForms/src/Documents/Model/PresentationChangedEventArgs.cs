@@ -7,6 +7,11 @@ namespace Telerik.WinForms.Documents.Model
     /// </summary>
     public class PresentationChangedEventArgs : EventArgs
     {
+        public PresentationChangedEventArgs()
+            : this(false)
+        {
+        }
+
         public PresentationChangedEventArgs(bool isUserInitiated)
         {
             this.IsUserInitiated = isUserInitiated;

@@ -57,7 +57,7 @@ namespace Telerik.WinForms.Documents.Model
             this.EnsureDocumentDefaultValues();
 
             this.history = new DocumentHistory(this);
-            this.FlowModePadding = new Padding(DocumentDefaultSettings.FLOW_MODE_PAGE_MARGIN);
+            this.FlowModePadding = DocumentDefaultSettings.FLOW_MODE_PAGE_MARGIN;
 
             this.HyperlinkNavigationMode = HyperlinkNavigationMode.CtrlClick;
             this.HyperlinkToolTipFormatString = RichTextEditor.LocalizationManager.GetString("Documents_RadRichTextBox_HyperlinkToolTipFormatString");

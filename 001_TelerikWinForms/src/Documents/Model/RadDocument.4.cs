@@ -11,19 +11,12 @@ using Telerik.WinForms.Documents.Model.Styles;
 using System.Windows.Markup;
 using Telerik.WinForms.Documents.Selection;
 using System.Collections;
-using Telerik.WinForms.Documents.Commands.InsertAnnotation;
-using Telerik.WinForms.Documents.Commands.DeleteAnnotation;
-using Telerik.WinForms.Documents.Commands.EditCellsContents;
-using Telerik.WinForms.Documents.Commands.InsertText;
-using Telerik.WinForms.Documents.Commands.Algorithms;
 using Telerik.WinForms.Documents.Utils;
-using Telerik.WinForms.Documents.Commands.ResizeTableCell;
 using Telerik.WinForms.Documents;
 using Telerik.WinForms.Documents.Model.Themes;
 using Telerik.WinForms.Documents.Cache;
 using Telerik.WinForms.Documents.Model.Revisions;
 using Telerik.WinForms.Documents.History;
-using Telerik.WinForms.Documents.Commands.InsertText.InsertLineBreak;
 
 
 namespace Telerik.WinForms.Documents.Model

@@ -14,10 +14,7 @@ using Telerik.WinForms.Documents.Model.Styles;
 using Telerik.WinForms.Documents.Model.Fields;
 using Telerik.WinForms.Documents.Model.Themes;
 using Telerik.WinForms.Documents.Utils;
-using ParagraphAlignment = Telerik.WinForms.Documents.Model.Styles.ParagraphAlignment;
-using Floating = Telerik.WinForms.Documents.Model.FloatingImages;
 using Telerik.WinControls.RichTextEditor.UI;
-using ToolTip = Telerik.WinForms.Documents.Model.ToolTip;
 using FontFamily = Telerik.WinControls.RichTextEditor.UI.FontFamily;
 
 namespace Telerik.WinForms.Documents.Model
@@ -84,7 +81,7 @@ namespace Telerik.WinForms.Documents.Model
                 field.DisplayMode = displayMode;
                 // The display mode is set before insertion, so the field is laid out in that mode
                 // from the start.
-                return this.DocumentLayoutBox.DocumentCollection.InsertField(field);
+                return this.InsertFieldRange(field);
             });
         }
 
@@ -93,28 +90,25 @@ namespace Telerik.WinForms.Documents.Model
             Guard.ThrowExceptionIfNull(fieldStart, "fieldStart");
             ExecuteDirectChange(() =>
             {
-                // After the update, the layout containers of the old range are removed and the
-                // ones for the new result are inserted, so the layout matches the new content.
-                fieldStart.Field.Update();
-                this.DocumentLayoutBox.DocumentCollection.RemoveContainers(fieldStart.Field.RangeContainers);
-                this.DocumentLayoutBox.DocumentCollection.Insert(fieldStart.Field.ResultContainers);
+                // The field is updated and its new content replaces the old one between its markers.
+                this.ReplaceFieldContent(fieldStart, true);
                 return true;
             });
         }
 
         internal void UpdateAllFieldsPublicSubstitute()
         {
-            this.ExecuteDirectChange(() => this.DocumentLayoutBox.DocumentCollection.UpdateAllFields());
+            this.ExecuteDirectChange(() => this.UpdateAllFieldsInternal(null));
         }
         
         internal void UpdateAllFieldsPublicSubstitute(FieldDisplayMode displayMode)
         {
-            this.ExecuteDirectChange(() => this.DocumentLayoutBox.DocumentCollection.UpdateAllFields(displayMode));
+            this.ExecuteDirectChange(() => this.UpdateAllFieldsInternal(displayMode));
         }
 
         internal void UpdateAllFieldsOnHeaderFooterShowing()
         {
-            this.ExecuteDirectChange(() => this.DocumentLayoutBox.DocumentCollection.UpdateAllFieldsOnHeaderFooterShowing());
+            this.ExecuteDirectChange(() => this.UpdateAllFieldsInternal(null));
         }
 
         internal void ChangeFieldDisplayModePublicSubstitute(FieldRangeStart fieldStart, FieldDisplayMode displayMode)
@@ -123,11 +117,9 @@ namespace Telerik.WinForms.Documents.Model
 
             this.ExecuteDirectChange(() =>
             {
-                // The range's containers are removed and inserted again, so the layout shows the
-                // content for the new display mode.
-                fieldStart.Field.ChangeDisplayMode(displayMode);
-                this.DocumentLayoutBox.DocumentCollection.Remove(fieldStart.Field.Range.DocumentElementContainers);
-                this.DocumentLayoutBox.DocumentCollection.Insert(fieldStart.Field.Range.DocumentElementContainers);
+                // The content between the field's markers is replaced by the one of the new mode.
+                fieldStart.Field.DisplayMode = displayMode;
+                this.ReplaceFieldContent(fieldStart, false);
                 return true;
             });
         }
@@ -136,7 +128,7 @@ namespace Telerik.WinForms.Documents.Model
         {
             this.ExecuteDirectChange(() =>
             {
-                this.DocumentLayoutBox.DocumentCollection.UpdateAllFieldsDisplayMode(displayMode);
+                this.ChangeAllFieldsDisplayModeInternal(displayMode);
                 return true;
             });
         }
@@ -1028,7 +1020,7 @@ namespace Telerik.WinForms.Documents.Model
             // A header or footer shared by several section boxes is returned only once.
             return this.documentLayoutBox.EnumerateChildrenOfType<SectionLayoutBox>()
                                     .SelectMany(sb => sb.GetAllHeaderFooters())
-                                    .Select(hf => hf.HeaderFooter.Document)
+                                    .Select(hf => hf.Body)
                                     .Distinct();
         }
 
@@ -1039,12 +1031,11 @@ namespace Telerik.WinForms.Documents.Model
                 return Enumerable.Empty<RadDocument>();
             }
 
-            // Header and footer documents, and the documents of floating text boxes, are returned
-            // without duplicates. Nothing is returned before layout boxes exist.
+            // Header and footer documents are returned without duplicates. Nothing is returned
+            // before layout boxes exist.
             return this.documentLayoutBox.EnumerateChildrenOfType<SectionLayoutBox>()
                                     .SelectMany(sb => sb.GetAllHeaderFooters())
-                                    .Select(hf => hf.HeaderFooter.Document)
-                                    .Concat(this.documentLayoutBox.EnumerateChildrenOfType<FloatingObjectBox>().Select(b => b.TextBoxElement.Document))
+                                    .Select(hf => hf.Body)
                                     .Distinct();
         }
 

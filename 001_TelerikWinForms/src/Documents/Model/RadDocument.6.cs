@@ -209,7 +209,7 @@ namespace Telerik.WinForms.Documents.Model
                 parentParagraph.ParagraphProperties.ParagraphSymbolProperties.CopyPropertiesFrom(selectedSpanStyle.Properties);
                 // IME composition underline is temporary input feedback and is not kept on the
                 // paragraph mark.
-                if (selectedSpanStyle.UnderlineDecoration == DecorationProviders.UnderlineTypes.ImeLine)
+                if (selectedSpanStyle.UnderlineDecoration == Telerik.WinForms.Documents.UI.TextDecorations.DecorationProviders.UnderlineTypes.ImeLine)
                 {
                     parentParagraph.ParagraphProperties.ParagraphSymbolProperties.underlineDecorationProperty.ClearValue();
                     parentParagraph.ParagraphProperties.ParagraphSymbolProperties.underlineColorProperty.ClearValue();

@@ -321,7 +321,7 @@ namespace Telerik.WinForms.Documents.Model
 
         internal void PairAnnotationRanges()
         {
-            this.PairAnnotationRanges(this.cache.GetAnnotationMarkersOfType<AnnotationRangeMarkerBase>());
+            RadDocument.PairAnnotationRanges(this.cache.GetAnnotationMarkersOfType<AnnotationRangeMarkerBase>());
         }
 
         public IEnumerable<TRangeStart> GetContainingAnnotationRanges<TRangeStart>(Inline inline, Predicate<TRangeStart> filter, bool inclusive = false) where TRangeStart : AnnotationRangeStart
@@ -375,7 +375,7 @@ namespace Telerik.WinForms.Documents.Model
             return filteredResult.FirstOrDefault();
         }
 
-        internal T GetCurrentRevisionRangeInBlockContainer<T>(Inline inline, bool inclusive) where T : RevisionRangeStart
+        internal T GetCurrentRevisionRangeInBlockContainer<T>(Inline inline, bool inclusive = false) where T : RevisionRangeStart
         {
             // Only revision ranges that start in the same paragraph as the inline are considered.
             IEnumerable<T> filteredResult = this.GetContainingAnnotationRanges<T>(inline, (r) => r.Paragraph == inline.Paragraph, inclusive);
@@ -504,7 +504,7 @@ namespace Telerik.WinForms.Documents.Model
                 return true;
             }
 
-            return this.IsInAnnotationRange<PermissionRangeStart>(inline, (r) => PermissionInfo.CurrentUserHasAccess(r.Info), true); 
+            return this.IsInAnnotationRange<PermissionRangeStart>(inline, (r) => PermissionInfo.CurrentUserHasAccess(r.Info, this.GetCurrentUser()), true); 
         }
 
         internal FieldRangeStartBase GetFieldStart(Inline inline)

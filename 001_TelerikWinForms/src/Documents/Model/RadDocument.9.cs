@@ -24,19 +24,19 @@ namespace Telerik.WinForms.Documents.Model
         /// </summary>
         private IEnumerable<RadDocument> GetAllDocumentElements(RadDocument document)
         {
-            foreach (CommentRangeEnd item in document.CommentRanges.EnumerateRangeEnds())
+            foreach (CommentRangeEnd item in document.GetAnnotationMarkersOfType<CommentRangeEnd>())
             {
-                yield return item.RelatedComment.Content;
+                yield return item.Comment.Body;
             }
 
-            foreach (NoteRangeEndBase item in document.FootnoteRanges.EnumerateRangeEnds())
+            foreach (NoteRangeEndBase item in document.GetAnnotationMarkersOfType<FootnoteRangeEnd>())
             {
-                yield return item.RelatedNote.Content;
+                yield return item.Note.Body;
             }
 
-            foreach (NoteRangeEndBase item in document.EndnoteRanges.EnumerateRangeEnds())
+            foreach (NoteRangeEndBase item in document.GetAnnotationMarkersOfType<EndnoteRangeEnd>())
             {
-                yield return item.RelatedNote.Content;
+                yield return item.Note.Body;
             }
         }
 

@@ -46,7 +46,7 @@ namespace Telerik.WinForms.Documents.Model
         private bool isUpdatingHeaderFooters;
         private DocumentProtectionSettings protectionSettings;
         private readonly RadDocumentChildrenCache cache;
-        private readonly RevisionCollection revisionsCache = new RevisionCollection();
+        private readonly RevisionCollection revisionsCache;
         private string selectedBibliographicStyleName;
         private BibliographicReferenceStyleBase selectedBibliographicStyle;
         private DocumentVariableCollection documentVariables;
@@ -74,7 +74,7 @@ namespace Telerik.WinForms.Documents.Model
         private HashSet<string> generatedUnusedBookmarkNames = new HashSet<string>();
         private Telerik.WinForms.Documents.Lists.ListManager listManager;
         private bool isInHeaderFooterEditMode;
-        private readonly MailMergeDataSource mailMergeDataSource = new MailMergeDataSource();
+        private readonly MailMergeDataSource mailMergeDataSource;
 
 
 
@@ -666,11 +666,11 @@ namespace Telerik.WinForms.Documents.Model
         [Obsolete("Use RadDocumentEditor.UpdatePermissionRanges method instead.")]
         public void UpdatePermissionRanges(IEnumerable<PermissionRangeInfo> permissionsToAdd, IEnumerable<PermissionRangeInfo> permissionsToRemove)
         {
-            // The permission change runs as a command through ExecuteChange inside
-            // ExecuteDirectChange; the lambda returns true so the change is treated as done.
+            // The permission change runs through the document editor inside ExecuteDirectChange;
+            // the lambda returns true so the change is treated as done.
             this.ExecuteDirectChange(() =>
             {
-                this.ExecuteChange(new PermissionsCommand(this, permissionsToAdd, permissionsToRemove));
+                new RadDocumentEditor(this).UpdatePermissionRanges(permissionsToAdd, permissionsToRemove);
                 return true;
             });
         }

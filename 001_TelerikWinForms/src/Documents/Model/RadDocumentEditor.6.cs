@@ -5,13 +5,7 @@ namespace Telerik.WinForms.Documents.Model
     using System.Linq;
     using Telerik.WinForms.Documents.Commands;
     using Telerik.WinForms.Documents.Commands.Fields;
-    using Telerik.WinForms.Documents.Commands.Generic;
-    using Telerik.WinForms.Documents.Commands.Hyperlinks;
-    using Telerik.WinForms.Documents.Commands.ObjectModel;
-    using Telerik.WinForms.Documents.Commands.Selection;
     using Telerik.WinForms.Documents.Commands.Styles;
-    using Telerik.WinForms.Documents.Commands.Tabs;
-    using Telerik.WinForms.Documents.Commands.Watermarks;
     using Telerik.WinForms.Documents.History;
     using Telerik.WinForms.Documents.Layout;
     using Telerik.WinForms.Documents.Model.BibliographicReferences;
@@ -176,7 +170,7 @@ namespace Telerik.WinForms.Documents.Model
                     // After insertion the caret sits just past the new field, so the inline before
                     // it is the field's end marker; its Start is the new TOC field.
                     FieldRangeEnd annotationMarker = (FieldRangeEnd)this.Document.CaretPosition.GetPreviousInlineBox().AssociatedInline;
-                    TOCEditor.UpdatePageReferenceFieldsInsideTableOfContents(annotationMarker.Start);
+                    TOCEditor.UpdatePageReferenceFieldsInsideTableOfContents(annotationMarker.FieldRangeStart);
                 }
                 this.ExecuteCommandsAfterInsert(documentPosition, toPosition);
                 return true;

@@ -48,10 +48,10 @@ namespace Telerik.WinForms.Documents.Model
                 foreach (var paragraph in paragraphs)
                 {
                     TabStopCollection tabStops = paragraph.GetActualTabStops();
-                    // Positions and dash offsets are doubles, so they are compared through
-                    // HasSameValue rather than ==. Alignment and leader must also match exactly.
-                    if (tabStops.Any(curr => curr.Alignment == oldTabStop.Alignment && OpenXmlNumberHelper.HasSameValue(curr.Position, oldTabStop.Position) &&
-                                        OpenXmlNumberHelper.HasSameValue(curr.DashOffset, oldTabStop.DashOffset) && curr.Leader == oldTabStop.Leader))
+                    // Positions are doubles, so they are compared through HasSameValue rather than
+                    // ==. Type and leader must also match exactly.
+                    if (tabStops.Any(curr => curr.TabStopType == oldTabStop.TabStopType && DoubleUtil.AreClose(curr.Position, oldTabStop.Position) &&
+                                        curr.TabStopLeader == oldTabStop.TabStopLeader))
                     {
                         // If the old stop comes from the paragraph style, removing the explicit
                         // copy is not enough. A matching entry is first added to the paragraph for
@@ -198,16 +198,11 @@ namespace Telerik.WinForms.Documents.Model
             // group.
             if (paragraphStyleTabStopsToBeCleared.Any())
             {
-                // Each new stop is built with Position and DashOffset as point units made from the
-                // original Value. The Select is lazy and runs when the command enumerates it.
+                // Each new stop is a copy of the style's stop. The Select is lazy and runs when the
+                // command enumerates it.
                 var paragraphClearedTabStops = paragraphStyleTabStopsToBeCleared.Select(item =>
                 {
-                    return new TabStop(
-                        item.Alignment,
-                        new Unit(item.Position.Value, UnitType.Point),
-                        new Unit(item.DashOffset.Value, UnitType.Point),
-                        item.Leader
-                        );
+                    return new TabStop(item.TabStopType, item.Position, item.TabStopLeader);
                 });
                 ChangeParagraphTabStopsCommandContext context = new ChangeParagraphTabStopsCommandContext(this.Document, paragraphClearedTabStops, Enumerable.Repeat(paragraph, 1));
                 DocumentCommands.AddParagraphTabStopRange.Execute(context);

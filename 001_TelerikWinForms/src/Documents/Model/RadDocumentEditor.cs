@@ -8,7 +8,6 @@ using Telerik.WinForms.Documents.Commands.Annotations;
 using Telerik.WinForms.Documents.Commands.Annotations.Bookmarks;
 using Telerik.WinForms.Documents.Commands.Annotations.Comments;
 using Telerik.WinForms.Documents.Commands.Lists;
-using Telerik.WinForms.Documents.Commands.Spell;
 using Telerik.WinForms.Documents.History;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Model.Fields;

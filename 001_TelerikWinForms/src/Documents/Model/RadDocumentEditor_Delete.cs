@@ -7,9 +7,7 @@ using Telerik.WinForms.Documents.Commands.Annotations;
 using Telerik.WinForms.Documents.Commands.Annotations.Bookmarks;
 using Telerik.WinForms.Documents.Commands.Annotations.Revisions;
 using Telerik.WinForms.Documents.Commands.Annotations.Comments;
-using Telerik.WinForms.Documents.Commands.Annotations.Hyperlinks;
 using Telerik.WinForms.Documents.Commands.Annotations.PositionMarkers;
-using Telerik.WinForms.Documents.Commands.Headers;
 using Telerik.WinForms.Documents.Commands.Styles.Paragraphs;
 using Telerik.WinForms.Documents.Commands.Tables;
 using Telerik.WinForms.Documents.Commands.HeadersFooters;
@@ -479,7 +477,7 @@ namespace Telerik.WinForms.Documents.Model
 
         private SelectionRangeCollection PreprocessAnnotations(SelectionRangeCollection selectionRanges)
         {
-            HashSet<AnnotationRangeStart> rangesToDeleteAndSplitBy = this.GetAnnotationRangesToDeleteAndSplitBy(selectionRanges);
+            HashSet<AnnotationRangeStart> rangesToDeleteAndSplitBy = GetAnnotationRangesToDeleteAndSplitBy(selectionRanges);
             selectionRanges = this.SplitSelectionRangesDependingOnAnnotationRanges(selectionRanges, rangesToDeleteAndSplitBy);
 
             var annotations = from annotation in rangesToDeleteAndSplitBy

@@ -16,6 +16,20 @@ namespace Telerik.WinForms.Documents.Model
 	[System.Windows.Markup.ContentProperty("Blocks")]
     public class Section : BlockContainerBase, IContainChildDocument
     {
+        /// <summary>The section's headers and footers of every kind (first page, default, even), some may be null.</summary>
+        internal System.Collections.Generic.IEnumerable<HeaderFooterBase> AllHeadersFooters
+        {
+            get
+            {
+                yield return this.Headers.First;
+                yield return this.Headers.Default;
+                yield return this.Headers.Even;
+                yield return this.Footers.First;
+                yield return this.Footers.Default;
+                yield return this.Footers.Even;
+            }
+        }
+
         internal static readonly Type SectionType = typeof(Section);
 		
         private Headers headers;

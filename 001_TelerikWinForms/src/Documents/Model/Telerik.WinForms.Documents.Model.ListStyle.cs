@@ -76,6 +76,11 @@ namespace Telerik.WinForms.Documents.Model
             }
         }
 
+        public ListStyle()
+            : this((int?)null)
+        {
+        }
+
         public ListStyle(int? id)
         {
             // -1 marks an unregistered style; ListManager assigns a real id when it sees -1.

@@ -462,7 +462,7 @@ namespace Telerik.WinForms.Documents.Model
                 // Only the start section's parent is walked. The end section is expected to be one
                 // of the same siblings, and if it is not found, every section from the start
                 // onward is yielded.
-                foreach (RadObject item in (DocumentElement)startSection.Parent)
+                foreach (DocumentElement item in startSection.Parent.Children)
                 {
                     if (!foundStart)
                     {

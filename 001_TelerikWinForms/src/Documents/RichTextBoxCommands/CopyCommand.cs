@@ -22,7 +22,7 @@ namespace Telerik.WinForms.Documents.RichTextBoxCommands
         {
             get
             {
-                return RichTextBoxCommands.CanExecuteBehaviorInProtectedDocument.Always;
+                return CanExecuteBehaviorInProtectedDocument.Always;
             }
         }
 

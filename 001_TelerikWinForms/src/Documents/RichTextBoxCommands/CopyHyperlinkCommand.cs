@@ -24,7 +24,7 @@ namespace Telerik.WinForms.Documents.RichTextBoxCommands
         {
             get
             {
-                return RichTextBoxCommands.CanExecuteBehaviorInProtectedDocument.Always;
+                return CanExecuteBehaviorInProtectedDocument.Always;
             }
         }
 

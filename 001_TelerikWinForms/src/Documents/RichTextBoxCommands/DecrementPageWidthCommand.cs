@@ -19,7 +19,7 @@ namespace Telerik.WinForms.Documents.RichTextBoxCommands
             {
                 // Changing the page width alters layout, so it is never allowed in a protected
                 // document.
-                return RichTextBoxCommands.CanExecuteBehaviorInProtectedDocument.Never;
+                return CanExecuteBehaviorInProtectedDocument.Never;
             }
         }
 

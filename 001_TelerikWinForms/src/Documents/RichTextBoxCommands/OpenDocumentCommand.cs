@@ -26,7 +26,7 @@ namespace Telerik.WinForms.Documents.RichTextBoxCommands
         /// <summary>
         /// For internal purposes.
         /// </summary>
-        protected override CanExecuteBehaviorInProtectedDocument CanExecuteBehaviorInProtectedDocument { get { return RichTextBoxCommands.CanExecuteBehaviorInProtectedDocument.Always; } }
+        protected override CanExecuteBehaviorInProtectedDocument CanExecuteBehaviorInProtectedDocument { get { return CanExecuteBehaviorInProtectedDocument.Always; } }
 
         /// <summary>
         /// Initializes a new instance of the <see cref="OpenDocumentCommand"/> class.

@@ -15,7 +15,7 @@ namespace Telerik.WinForms.Documents.RichTextBoxCommands
         /// </summary>
         protected override bool CanExecuteInReadOnlyRange { get { return true; } }
 
-        protected override CanExecuteBehaviorInProtectedDocument CanExecuteBehaviorInProtectedDocument { get { return RichTextBoxCommands.CanExecuteBehaviorInProtectedDocument.Always; } }
+        protected override CanExecuteBehaviorInProtectedDocument CanExecuteBehaviorInProtectedDocument { get { return CanExecuteBehaviorInProtectedDocument.Always; } }
 
         protected override bool CanExecuteInReadOnlyMode { get { return true; } }
 

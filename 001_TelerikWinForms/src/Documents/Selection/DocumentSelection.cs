@@ -139,7 +139,7 @@ namespace Telerik.WinForms.Documents.Selection
             AddSelectionEndInternal(position, false, false);
         }
 
-        internal DocumentPosition AddSelectionEndInternal(DocumentPosition position, bool shouldExpandRanges, bool isLastParagraphSymbolSelected)
+        internal DocumentPosition AddSelectionEndInternal(DocumentPosition position, bool shouldExpandRanges, bool isLastParagraphSymbolSelected = false)
         {
             bool positionIsValid = position.CurrentPositionHandler is InlineBoxPositionHandler;
             if (!positionIsValid)
@@ -1263,7 +1263,7 @@ namespace Telerik.WinForms.Documents.Selection
                 // non-normal ranges and empty ranges are left as they are.
                 if (DocumentPosition.IsAtParagraphStart(endParagraphPosition) &&
                     startParagraphPosition != endParagraphPosition &&
-                    range.RangeType == SelectionRangeType.Normal &&
+                    range.RangeType == SelectionRangeType.Composite &&
                     range.SelectedElement == null)
                 {
                     endParagraphPosition.MoveToPrevious();

@@ -4,6 +4,7 @@ using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinForms.Documents.Commands;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Model;
+using Telerik.WinForms.Documents.UI;
 using Telerik.WinForms.RichTextEditor;
 using Point = Telerik.WinControls.RichTextEditor.UI.Point;
 

@@ -286,7 +286,7 @@ namespace Telerik.WinForms.Documents.Selection
             var deepNavigationPosition = new DocumentPosition(startPosition);
             while (deepNavigationPosition.GetCurrentInlineBox() != endPosition.GetCurrentInlineBox())
             {
-                var paragraphBox = deepNavigationPosition.GetCurrentParagraphBox();
+                LayoutBox paragraphBox = deepNavigationPosition.GetCurrentParagraphBox();
 
                 // An inline whose paragraph is not a direct child of the common parent lies inside
                 // a nested table. Under RadDocument the direct children are sections, so the test
@@ -677,7 +677,7 @@ namespace Telerik.WinForms.Documents.Selection
             this.SetBlockValid(selectionRange, isValid);
         }
 
-        internal SelectionRange CreateSelectionRangeForDocumentElement(DocumentElement element, SelectionRange parentRange, bool moveEndToNext)
+        internal SelectionRange CreateSelectionRangeForDocumentElement(DocumentElement element, SelectionRange parentRange = null, bool moveEndToNext = false)
         {
             return SelectionRange.CreateSelectionRangeForDocumentElement(element, parentRange, moveEndToNext);
         }
@@ -772,8 +772,8 @@ namespace Telerik.WinForms.Documents.Selection
         /// </summary>
         private DocumentElement ExpandRange(SelectionRange selectionBlock)
         {
-            var startPositionLayoutBox = selectionBlock.StartPosition.GetCurrentParagraphBox();
-            var endPositionLayoutBox = selectionBlock.EndPosition.GetCurrentParagraphBox();
+            LayoutBox startPositionLayoutBox = selectionBlock.StartPosition.GetCurrentParagraphBox();
+            LayoutBox endPositionLayoutBox = selectionBlock.EndPosition.GetCurrentParagraphBox();
             if (startPositionLayoutBox.AssociatedDocumentElement == endPositionLayoutBox.AssociatedDocumentElement)
             {
                 return startPositionLayoutBox.AssociatedDocumentElement;

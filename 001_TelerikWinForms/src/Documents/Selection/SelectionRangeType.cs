@@ -20,6 +20,10 @@ namespace Telerik.WinForms.Documents.Selection
         /// <summary>
         /// The selection range is a range of cells.
         /// </summary>
-        TableCell
+        TableCell,
+        /// <summary>
+        /// No range type: a range that is no selection block (the collection keeps such ranges as they are).
+        /// </summary>
+        None
     }
 }

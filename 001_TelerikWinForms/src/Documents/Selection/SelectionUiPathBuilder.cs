@@ -117,7 +117,7 @@ namespace Telerik.WinForms.Documents.Selection
         /// <param name="position">The position.</param>
         /// <param name="endPosition">The end position.</param>
         /// <param name="isFirstSelectionBlock">if set to <c>true</c> [is first selection block].</param>
-        public void AddPositionParagraphSelection(ParagraphLayoutBox parentBox, DocumentPosition position, DocumentPosition endPosition, bool isFirstSelectionBlock)
+        public void AddPositionParagraphSelection(ParagraphLayoutBox parentBox, DocumentPosition position, DocumentPosition endPosition, bool isFirstSelectionBlock = true)
         {
             InlineLayoutBox startBox;
             // Only the first block begins at the caret box; later blocks begin at the paragraph's

@@ -6,7 +6,7 @@ namespace Telerik.WinForms.Documents.UI
     /// <summary>
     /// Takes the text the user types (plain, composed by an input method, or a hyperlink) into the document.
     /// </summary>
-    public interface ITextInputCommandsHandler
+    internal interface ITextInputCommandsHandler
     {
         bool InsertText(string text);
 

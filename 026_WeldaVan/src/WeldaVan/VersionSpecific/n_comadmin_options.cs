@@ -8,7 +8,7 @@ namespace WeldaVan.VersionSpecific
     /// object for controlling application administration modules
     /// </summary>
     [DebuggerStepThrough()]
-    public class n_comadmin_options : n_comdataobj_admin    
+    public partial class n_comadmin_options : n_comdataobj_admin    
     {        
         /// <summary>
         /// constructor

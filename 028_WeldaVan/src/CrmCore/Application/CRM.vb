@@ -730,7 +730,7 @@ Public NotInheritable Class CRM
             Next
             ShortcutProvider.RegisterShortcut(New RadShortcut(modifier, other.ToArray), action)
         Next
-        Return String.Join(";", crmKeys.Select(Function(k) keysconv.ConvertToInvariantString(k)))
+        Return String.Join(";", crmKeys.Select(Function(k) keysconv.ConvertToInvariantString(k.Aggregate(Function(x, y) x Or y))))
     End Function
     ''' <summary>
     ''' Each lambda reads SelectedWindow when the key is pressed, not when it is registered. Escape

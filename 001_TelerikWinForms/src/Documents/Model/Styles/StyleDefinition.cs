@@ -485,6 +485,18 @@ namespace Telerik.WinForms.Documents.Model.Styles
             internal set;
         }
 
+        /// <summary>The style's identifier in the document's style list (its name).</summary>
+        internal string ID
+        {
+            get { return this.Name; }
+        }
+
+        /// <summary>Whether the style is linked to a style of the type (a character style to its paragraph style ...).</summary>
+        public bool HasLinkedStyleOfType(StyleType styleType)
+        {
+            return this.LinkedStyle != null && this.LinkedStyle.Type == styleType;
+        }
+
         internal StyleDefinition OwnerStyle
         {
             get;

@@ -3,9 +3,11 @@ using System.Collections.Generic;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Proofing;
 using Telerik.WinForms.Documents.UI.Extensibility;
+using Telerik.WinForms.RichTextEditor;
+using Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs;
 using Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs.TableProperties;
 
-namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
+namespace Telerik.WinForms.Documents.UI.Extensibility
 {
     // The dialogs RadRichTextBox shows (RadRichTextBox.Dialogs.cs); each is implemented by the dialog form of the
     // same name and can be replaced through the RadRichTextBox property that holds it.

@@ -16,6 +16,14 @@ namespace System.Collections.Generic
         }
 
         /// <summary>
+        /// Casts a sequence to TTo when only the target type is named at the call.
+        /// </summary>
+        public static IEnumerable<TTo> CastCovariant<TTo>(this IEnumerable elements)
+        {
+            return elements.Cast<TTo>();
+        }
+
+        /// <summary>
         /// The top of the stack, or the default value when the stack is empty.
         /// </summary>
         public static T ProbePeek<T>(this Stack<T> stack)

@@ -6,7 +6,6 @@ using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinControls.Data;
 using System.ComponentModel;
 using System.Drawing.Design;
-using Telerik.WinControls.UI.RichTextBoxRuntime;
 using Telerik.WinControls.UI;
 using Telerik.WinControls;
 using Telerik.WinControls.Primitives;

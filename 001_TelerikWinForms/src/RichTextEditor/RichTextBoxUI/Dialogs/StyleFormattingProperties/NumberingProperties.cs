@@ -8,7 +8,6 @@ using Telerik.WinControls.RichTextEditor;
 using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinControls.UI;
 using Telerik.WinControls.UI.Properties;
-using Telerik.WinControls.UI.RichTextBoxUI;
 using Telerik.WinForms.Documents.Lists;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Styles;

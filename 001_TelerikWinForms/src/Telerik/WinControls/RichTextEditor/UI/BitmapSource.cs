@@ -2,6 +2,7 @@ using System;
 using System.IO;
 using Telerik.WinForms.Documents.Layout;
 using System.Drawing;
+using Telerik.WinForms.Documents.Utils;
 namespace Telerik.WinControls.RichTextEditor.UI
 {
     public abstract class BitmapSource

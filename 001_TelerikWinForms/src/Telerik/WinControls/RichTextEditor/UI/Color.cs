@@ -95,16 +95,22 @@ namespace Telerik.WinControls.RichTextEditor.UI
         /// <summary>
         /// Mixes this color with another; amount 0 keeps this color, 1 gives the other one.
         /// </summary>
-        public Color BlendWith(Color other, float amount)
+        public Color BlendWith(Color other, float amount = 0.5f)
         {
             Func<byte, byte, byte> mix = (x, y) => (byte)Math.Round(x + (y - x) * amount);
             return FromArgb(mix(A, other.A), mix(R, other.R), mix(G, other.G), mix(B, other.B));
         }
 
+        /// <summary>Half way to white in lightness (a pale shade for guides and marks).</summary>
+        public Color Lighter()
+        {
+            return this.LighterUsingHsl(0.5f);
+        }
+
         /// <summary>
         /// Raises the HSL lightness by the given fraction (0..1) of what is left up to white.
         /// </summary>
-        public Color LighterUsingHsl(float amount)
+        public Color LighterUsingHsl(float amount = 0.5f)
         {
             System.Drawing.Color c = this;
             float h = c.GetHue(), s = c.GetSaturation(), l = c.GetBrightness();

@@ -5,6 +5,7 @@ namespace Telerik.Windows.Media.Imaging
     using System.Drawing.Imaging;
     using System.IO;
     using Telerik.WinControls.RichTextEditor.UI;
+    using Rectangle = System.Drawing.Rectangle;
 
     /// <summary>
     /// Writeable bitmap wrapper

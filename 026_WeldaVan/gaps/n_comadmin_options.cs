@@ -1,0 +1,55 @@
+// Gap: 006's SystemOptionsAdmin.SetOpCo(opco) calls setopco on the system options admin object, which 026 does not
+// hold in any form. With an operating company set, the object works on that company's own options
+// (dba.options_homecurrency, d_admin_options_opco); "" goes back to the general ones (d_admin_options).
+using Sybase.PowerBuilder;
+
+namespace WeldaVan.VersionSpecific
+{
+    public partial class n_comadmin_options
+    {
+        public virtual short setopco(string opco)
+        {
+            c__dotnetxmlapi.InitSession(__nvo__.Session);
+            short result = (short)((c__n_comadmin_options)__nvo__).setopco(new PBString(opco));
+            c__dotnetxmlapi.RestoreOldSession();
+            return result;
+        }
+    }
+}
+
+internal partial class c__n_comadmin_options
+{
+    [PBFunction("setopco", new string[] { "string" }, PBModifier.Public, PBFunctionType.Function)]
+    public virtual PBInt setopco(PBString opco) { return getinternalobjdescendent().setopco(opco); }
+}
+
+internal partial class c__n_internaladmin_options
+{
+    protected PBString is_opco = new PBString("");
+
+    [PBFunction("setopco", new string[] { "string" }, PBModifier.Public, PBFunctionType.Function)]
+    public virtual PBInt setopco(PBString opco)
+    {
+        is_opco = PBSystemFunctions.IsNull(opco) ? new PBString("") : PBSystemFunctions.Trim(opco);
+        ids_data.DataObject = is_opco == new PBString("") ? new PBString("d_admin_options") : new PBString("d_admin_options_opco");
+        ids_data.of_settransobject(io_transactionobject);
+        return new PBInt(1);
+    }
+
+    [PBFunction("retrieve", new string[] { }, PBModifier.Public, PBFunctionType.Function)]
+    public override PBLong retrieve()
+    {
+        if (is_opco == new PBString("")) return base.retrieve();
+        PBArray args = new PBUnboundedAnyArray();
+        args.AssignFrom(new PBBoundedStringArray(new PBArray.ArrayBounds(new int[] { 1, 1 }, false), new PBString[] { is_opco }).ToUnbounded(typeof(PBAny)));
+        return (PBLong)ids_data.of_saferetrieve_1_1875022546(args);
+    }
+
+    [PBFunction("new", new string[] { }, PBModifier.Public, PBFunctionType.Function)]
+    public override PBInt @new()
+    {
+        PBInt row = base.@new();
+        if (is_opco != new PBString("") && row > new PBInt(0)) ids_data.SetItem(row, new PBString("options_opco_code"), is_opco);
+        return row;
+    }
+}

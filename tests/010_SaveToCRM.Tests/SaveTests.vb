@@ -1,0 +1,105 @@
+Imports System.IO
+Imports WeldaVan.UI.CRM.General
+Imports WeldaVan.UI.CRM.Search.Controls
+Imports WeldaVan.UI.DataWindow
+Imports Outlook = Microsoft.Office.Interop.Outlook
+
+''' <summary>
+''' Save to CRM: the add-in asks for the document type and the record, saves each mail as a document of that record with
+''' the mail file as its blob, marks the mail, and opens the record in the CRM.
+''' </summary>
+Public Class SaveTests
+    Implements IDisposable
+
+    Private ReadOnly _ids As New Random(Guid.NewGuid().GetHashCode())
+    Private ReadOnly _prefix As String = "stcrm" & Guid.NewGuid().ToString("N").Substring(0, 8)
+    Private ReadOnly _contno As Integer = _ids.Next(100000000, 900000000)
+    Private ReadOnly _divno As Integer = _ids.Next(100000000, 900000000)
+    Private ReadOnly _docType As String = "ST" & _prefix.Substring(5).ToUpper()
+    Private ReadOnly _dialogs As New DialogDriver()
+    Private ReadOnly _crm As New CrmFrame()
+
+    Public Sub New()
+        OutlookHost.App()
+        Crm.LogIn()
+        Crm.ResetSettings()
+        Crm.Execute("insert into dba.doctype (doctypecd, typedesc, email) values (?, 'Saved e-mail', 1)", _docType)
+        Crm.Execute("insert into dba.contact (contno, divno, forename, surname) values (?, ?, 'Ann', ?)", _contno, _divno, _prefix & "Tester")
+        Crm.AddInField("defaultDocType").SetValue(Nothing, "")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _dialogs.Dispose()
+        _crm.Dispose()
+        Crm.Execute("delete from dba.documentblob where documentno in (select documentno from dba.document where contno = ?)", _contno)
+        Crm.Execute("delete from dba.document where contno = ?", _contno)
+        Crm.Execute("delete from dba.contact where contno = ?", _contno)
+        Crm.Execute("delete from dba.doctype where doctypecd = ?", _docType)
+        Crm.ResetSettings()
+    End Sub
+
+    ''' <summary>Picks the document type offered by the type dialog.</summary>
+    Private Sub ChooseDocumentType()
+        _dialogs.On(Of DocumentTypeSelection)(Function(dialog)
+                                                  Dim viewer = Crm.Find(Of ReportViewer)(dialog, "rvDocType")
+                                                  Dim row = Enumerable.Range(1, viewer.RowCount).FirstOrDefault(Function(r) viewer.GetItem(r, "doctypecd") = _docType)
+                                                  If row = 0 Then Return False
+                                                  viewer.DataWindowControl.SetRow(row)
+                                                  Return DialogDriver.Click(dialog, "btnOK")
+                                              End Function)
+    End Sub
+
+    ''' <summary>Picks the contact on the record dialog's tab, searching it first when the tab is not the suggested one.</summary>
+    Private Sub ChooseContact(tab As String, description As String)
+        Dim searched = False
+        _dialogs.On(Of RecordSelect)(Function(dialog)
+                                         Dim tree = Crm.Find(Of TreeView)(dialog, "tvType")
+                                         tree.SelectedNode = tree.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = tab)
+                                         Crm.Find(Of TabControl)(dialog, "TabControl").SelectedTab = Crm.Find(Of TabPage)(dialog, If(tab = "Contact", "tabContact", "tabSuggested"))
+                                         Dim search = Crm.Find(Of SearchControl)(dialog, If(tab = "Contact", "ContactSearchReportControl", "SuggestedSearchReportControl"))
+                                         If tab = "Contact" AndAlso Not searched Then
+                                             searched = True
+                                             search.SetSearchText(_prefix)
+                                             search.PerformSearch()
+                                             Return False
+                                         End If
+                                         If Not Crm.PickRow(search, If(tab = "Contact", "contact_contno", "objectid"), CStr(_contno)) Then Return False
+                                         If description IsNot Nothing Then Crm.Find(Of TextBox)(dialog, "txtDescription").Text = description
+                                         Return DialogDriver.Click(dialog, "btnOK")
+                                     End Function)
+    End Sub
+
+    <Fact>
+    Public Sub SaveToCrm_TwoSelectedMailsBecomeDocumentsOfTheChosenContact()
+        Dim first = OutlookHost.IncomingMail("RE: Order " & _prefix, "ann.tester@" & _prefix & ".example", "Please send the order.")
+        Dim second = OutlookHost.IncomingMail("Delivery " & _prefix, "ann.tester@" & _prefix & ".example", "It arrived.")
+        Dim explorer = OutlookHost.OpenExplorer(first, second)
+        SaveSetting(Crm.SettingsApp, "Settings", "MarkSavedMessages", "1")
+
+        ' First mail: type, then the contact found on the contact tab, keeping the description the subject gives;
+        ' the contact has no e-mail address, so the add-in offers the sender's.
+        ChooseDocumentType()
+        ChooseContact("Contact", Nothing)
+        _dialogs.On(Of SubjectUnchanged)(Function(dialog) DialogDriver.Click(dialog, "OK_Button"))
+        _dialogs.On(Of UpdateAddress)(Function(dialog) DialogDriver.Click(dialog, "Yes_Button"))
+        _dialogs.On(Of SaveConfirm)(Function(dialog) DialogDriver.Click(dialog, "OK_Button"))
+        ' Second mail: the contact is suggested now, found by the address it was given.
+        ChooseContact("Suggested", "Delivery note")
+        _dialogs.On(Of SaveConfirm)(Function(dialog) DialogDriver.Click(dialog, "OK_Button"))
+
+        OutlookHost.Click(explorer, "Save to CRM")
+
+        Assert.Empty(_dialogs.Errors)
+        Assert.Equal(0, _dialogs.PendingSteps)
+        Assert.Equal("ann.tester@" & _prefix & ".example", CStr(Crm.Scalar("select email from dba.contact where contno = ?", _contno)))
+        Dim saved = CInt(Crm.Scalar("select count(*) from dba.document d join dba.documentblob b on b.documentno = d.documentno where d.contno = ? and d.divno = ? and d.doctypecd = ? and d.storagetype = 4 and d.fromaddress = ?", _contno, _divno, _docType, "ann.tester@" & _prefix & ".example"))
+        Assert.Equal(2, saved)
+        Assert.Equal({"Order " & _prefix, "Delivery note"}, {CStr(Crm.Scalar("select description from dba.document where contno = ? and emailsubject = ?", _contno, first.Subject)),
+                                                             CStr(Crm.Scalar("select description from dba.document where contno = ? and emailsubject = ?", _contno, second.Subject))})
+        Dim blob = CType(Crm.Scalar("select b.documentblob from dba.documentblob b join dba.document d on d.documentno = b.documentno where d.emailsubject = ?", second.Subject), Byte())
+        Assert.Contains("It arrived.", Text.Encoding.UTF8.GetString(blob))
+        Dim kept = OutlookHost.App().GetNamespace("MAPI").GetItemFromID(second.EntryID)
+        Assert.Contains("Yellow Category", CType(kept, Outlook.MailItem).Categories)
+        Assert.Equal({"openwindow contact " & _contno, "openwindow contact " & _contno}, _crm.Actions)
+    End Sub
+End Class

@@ -1,0 +1,98 @@
+Imports System.Windows.Forms
+
+''' <summary>
+''' The framework helper as the CRM's frame program starts it: InitialiseFramework with the library
+''' list, a CacheManager made the shared one and initialised (which makes its DataWindowManager).
+''' </summary>
+Public Class FrameworkTests
+
+    Private Shared ReadOnly _cache As BrileTro.CacheManager = StartFramework()
+
+    Private Shared Function StartFramework() As BrileTro.CacheManager
+        Dim app As App = XmlApiSession.Initialised()
+        Assert.Equal(1, New BrileTro.Setup().InitialiseFramework(app.GetInstallation().GetCrmLibraryList()))
+        Dim cache As New BrileTro.CacheManager()
+        cache.MakeShared()
+        Assert.Equal(1, cache.Initialise())
+        Return cache
+    End Function
+
+    ''' <summary>The window a report is loaded for: it records the messages the manager posts back.</summary>
+    Private Class AskingWindow
+        Inherits Form
+        Public ReadOnly Posted As New List(Of Tuple(Of UInteger, Integer))
+        Protected Overrides Sub WndProc(ByRef m As Message)
+            If m.Msg = 1025 Then Posted.Add(Tuple.Create(CUInt(m.WParam.ToInt64()), m.LParam.ToInt32()))
+            MyBase.WndProc(m)
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub CachesAnswerSystemImagesObjectsAndUserRoles()
+        Assert.Same(_cache, BrileTro.Setup.GetSharedCacheManager())
+        Assert.Equal("Contact", _cache.GetSystemObject("friendlyname", "CONTACT"))
+        Assert.Equal("3", _cache.GetSystemObject("explorerpicture", "contact"))
+        Assert.Equal("system:Icons\Objects\Contact\Contact.png", _cache.GetSystemImage("icon1616", 3))
+        Assert.Equal("", _cache.GetSystemImage("icon1616", 999))
+        Assert.Contains("crm_administrator", _cache.GetUserRoles())
+    End Sub
+
+    <Fact>
+    Public Sub ReportLoadsInTheBackgroundAndIsPostedBackToTheAskingWindow()
+        Using window As New AskingWindow()
+            window.CreateControl()
+            Dim manager = _cache.GetDwManager()
+            Dim requestId = manager.LoadReportWithParameters("", "d_cache_systemobject", CUInt(window.Handle.ToInt64()), "", New Object() {}, False, "")
+            Assert.NotEqual(0UI, requestId)
+
+            Dim waited = Stopwatch.StartNew()
+            While window.Posted.Count = 0 AndAlso waited.Elapsed.TotalSeconds < 30
+                System.Windows.Forms.Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            End While
+            Assert.Equal(Tuple.Create(requestId, 1), window.Posted.Single())
+            Assert.Equal("", manager.GetError(requestId))
+
+            Using loaded As New WeldaVan.DataWindow.DataStore("d_cache_systemobject", App.SharedInstance)
+                loaded.SetFullState(Sybase.DataWindow.DataWindowFullState.FromByteArray(manager.GetData(requestId)))
+                Dim expected = App.SharedInstance.GetConnectionFactory().GetConnectionManager().ExecuteScalar("select count(*) from dba.system_object")
+                Assert.Equal(CInt(expected), loaded.RowCount)
+            End Using
+            ' The result is handed out once.
+            Assert.Null(manager.GetData(requestId))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub BlobIsSetAndReadBack()
+        Dim manager = _cache.GetDwManager()
+        Dim documentNo As Integer = 900000 + New Random().Next(99999)
+        manager.ExecuteNonQuery("insert into dba.documentblob (documentno) values (" & documentNo & ")", "")
+        Try
+            Dim data As Byte() = {1, 2, 3, 0, 255}
+            Assert.Equal(1, manager.SetBlobData("update dba.documentblob set documentblob = ? where documentno = " & documentNo, "", "blob", data))
+            Assert.Equal(data, manager.GetBlobData("select documentblob from dba.documentblob where documentno = " & documentNo, ""))
+        Finally
+            manager.ExecuteNonQuery("delete from dba.documentblob where documentno = " & documentNo, "")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub GridColumnWidthsAreKeptForTheUser()
+        Dim dwName = "d_list_contact"
+        Dim context = "test012_" & Guid.NewGuid().ToString("N").Substring(0, 8)
+        Assert.Equal(1, _cache.GetDwManager().SaveGridStylesColumnWidths(dwName, context, "contno=120,,bad,surname=x"))
+
+        Dim connection = App.SharedInstance.GetConnectionFactory().GetConnectionManager()
+        Dim saved As Object = Nothing
+        Dim waited = Stopwatch.StartNew()
+        While waited.Elapsed.TotalSeconds < 30
+            saved = connection.ExecuteScalar("select string_agg(objectname || '=' || propertyvalue, ',') from dba.system_dwlayout where dwname = ? and context = ?", dwName, context)
+            If saved IsNot Nothing AndAlso Not IsDBNull(saved) Then Exit While
+            Threading.Thread.Sleep(100)
+        End While
+        Assert.Equal("contno=120", CStr(saved))
+        connection.ExecuteNonQuery("delete from dba.system_dwlayout where dwname = ? and context = ?", dwName, context)
+    End Sub
+
+End Class

@@ -1,0 +1,122 @@
+Imports WeldaVan.UI.CRM.Detail
+
+''' <summary>
+''' The record detail screens as the CRM's frame drives them (028 ComDetail): open a record by its
+''' id, change the detail report, save the report's state, and the change is in the database.
+''' </summary>
+Public Class DetailTests
+    Implements IDisposable
+
+    Private ReadOnly _app As App
+    Private ReadOnly _manager As WeldaVan.Database.ConnectionManager
+    Private ReadOnly _ids As New Random(Guid.NewGuid().GetHashCode())
+    Private ReadOnly _compno As Integer = _ids.Next(100000000, 900000000)
+    Private ReadOnly _divno As Integer = _ids.Next(100000000, 900000000)
+    Private ReadOnly _contno As Integer = _ids.Next(100000000, 900000000)
+    Private ReadOnly _addrno As Integer = _ids.Next(100000000, 900000000)
+    Private ReadOnly _quoteno As Integer = _ids.Next(100000000, 900000000)
+
+    Public Sub New()
+        _app = TestApp.LoggedIn()
+        TestApp.WatchDialogs()
+        _manager = _app.GetConnectionFactory().GetConnectionManager()
+        _manager.ExecuteNonQuery("insert into dba.""user"" (usercode, username) values ('UI019AM', 'Account manager') on conflict do nothing")
+        _manager.ExecuteNonQuery("insert into dba.address (addrno, address1, postcode) values (?, '1 High Street', 'AB1 2CD')", _addrno)
+        _manager.ExecuteNonQuery("insert into dba.company (compno, name, owner, addrno) values (?, 'Acme Ltd', 'UI019AM', ?)", _compno, _addrno)
+        _manager.ExecuteNonQuery("insert into dba.division (divno, divname, compno, addrno) values (?, 'Acme North', ?, ?)", _divno, _compno, _addrno)
+        _manager.ExecuteNonQuery("insert into dba.contact (contno, divno, addrno, forename, surname) values (?, ?, ?, 'Ann', 'Smith')", _contno, _divno, _addrno)
+        _manager.ExecuteNonQuery("insert into dba.quotehdr (quoteno, contno, divno, opco_code, salesperson) values (?, ?, ?, 'UK', 'UI019AM')", _quoteno, _contno, _divno)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _manager.ExecuteNonQuery("delete from dba.userrestriction where acctmgr = 'UI019AM'")
+        _manager.ExecuteNonQuery("delete from dba.quotehdr where quoteno = ? or contno = ?", _quoteno, _contno)
+        _manager.ExecuteNonQuery("delete from dba.contact where divno = ?", _divno)
+        _manager.ExecuteNonQuery("delete from dba.division where divno = ?", _divno)
+        _manager.ExecuteNonQuery("delete from dba.company where compno = ?", _compno)
+        _manager.ExecuteNonQuery("delete from dba.address where addrno = ? or address1 = 'UI019 new address'", _addrno)
+        TestApp.AssertNoErrorDialogs()
+    End Sub
+
+    <Fact>
+    Public Sub Contact_OpensWithItsAddress_AndSavesAnEditedField()
+        Using detail As New ContactDetail()
+            detail.SetObjectId(CStr(_contno))
+            Dim report = detail.GetDetailReport()
+            Assert.Equal("Smith", report.GetItem(1, "contact_surname"))
+            Assert.Equal("1 High Street", detail.GetDetail2Report().GetItem(1, "address_address1"))
+            Assert.Equal(CStr(_compno), detail.GetAncestor().GetAncestorObjectIdByObjectType("company"))
+
+            report.SetItem(1, "contact_jobtitle", "Buyer")
+            Assert.Equal(1, detail.Save({report.GetFullState(), detail.GetDetail2Report().GetFullState()}))
+        End Using
+        Assert.Equal("Buyer", _manager.ExecuteScalar("select jobtitle from dba.contact where contno = ?", _contno))
+    End Sub
+
+    <Fact>
+    Public Sub Company_OpensAndSavesAnEditedField()
+        Using detail As New CompanyDetail()
+            detail.SetObjectId(CStr(_compno))
+            Dim report = detail.GetDetailReport()
+            Assert.Equal("Acme Ltd", report.GetItem(1, "company_name"))
+
+            report.SetItem(1, "company_name", "Acme Holdings Ltd")
+            Assert.Equal(1, detail.Save({report.GetFullState()}))
+        End Using
+        Assert.Equal("Acme Holdings Ltd", _manager.ExecuteScalar("select name from dba.company where compno = ?", _compno))
+    End Sub
+
+    <Fact>
+    Public Sub Quote_OpensAndSavesAnEditedField_AnEmptySalespersonIsStoredAsNull()
+        Using detail As New QuoteDetail()
+            detail.SetObjectId(CStr(_quoteno))
+            Dim report = detail.GetDetailReport()
+            Assert.Equal(CStr(_contno), report.GetItem(1, "quotehdr_contno"))
+
+            report.SetItem(1, "quotehdr_customerorderref", "PO-4711")
+            report.SetItem(1, "quotehdr_salesperson", "")
+            Assert.Equal(1, detail.Save({report.GetFullState()}))
+        End Using
+        Assert.Equal("PO-4711", _manager.ExecuteScalar("select customerorderref from dba.quotehdr where quoteno = ?", _quoteno))
+        Assert.Equal(DBNull.Value, _manager.ExecuteScalar("select salesperson from dba.quotehdr where quoteno = ?", _quoteno))
+    End Sub
+
+    <Fact>
+    Public Sub Open_ARecordThatIsNotThere_OrThatTheUsersRestrictionsDeny_Fails()
+        Using detail As New CompanyDetail()
+            Assert.Throws(Of KeyNotFoundException)(Sub() detail.SetObjectId(CStr(_ids.Next(100000000, 900000000))))
+        End Using
+
+        _manager.ExecuteNonQuery("insert into dba.userrestriction (usercode, acctmgr, quotestatus) values (current_user, 'UI019AM', 0)")
+        Using detail As New QuoteDetail()
+            Assert.Throws(Of UnauthorizedAccessException)(Sub() detail.SetObjectId(CStr(_quoteno)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewContact_UnderItsDivision_GetsNewNumbersForItselfAndItsAddress()
+        Dim ancestor As New WeldaVan.XmlApi.Ancestor(_app)
+        Dim table As New DataTable("ancestor")
+        table.Columns.Add("objecttype")
+        table.Columns.Add("objectid")
+        table.Columns.Add("desc3")
+        table.Rows.Add("division", CStr(_divno), "")
+        table.Rows.Add("company", CStr(_compno), "UI019AM")
+        ancestor.Load(table)
+        Using detail As New ContactDetail()
+            detail.CreateNew(ancestor)
+            Dim report = detail.GetDetailReport()
+            Dim address = detail.GetDetail2Report()
+            Assert.Equal(CStr(_divno), report.GetItem(1, "contact_divno"))
+            report.SetItem(1, "contact_surname", "Jones")
+            address.InsertRow(0)
+            address.SetItem(1, "address_address1", "UI019 new address")
+
+            Assert.Equal(1, detail.Save({report.GetFullState(), address.GetFullState()}))
+            Dim contno = detail.GetObjectId()
+            Assert.NotEqual("", contno)
+            Assert.Equal("Jones", _manager.ExecuteScalar("select surname from dba.contact where contno = ?", CInt(contno)))
+            Assert.Equal("UI019 new address", _manager.ExecuteScalar("select a.address1 from dba.contact c join dba.address a on a.addrno = c.addrno where c.contno = ?", CInt(contno)))
+        End Using
+    End Sub
+End Class
