@@ -491,6 +491,9 @@ Public Class ODataHelper
     Async Function GetWhoAmIAsync() As Task(Of WhoAmI)
         ' This call uses its own fixed host instead of GetBaseUrl and makes a single attempt.
         Dim baseUrl As String = "https://tenant.example/sites/api-batch-v1"
+        ' The installation setting ODataApiAddress points it at another host, as GetBaseUrl does.
+        Dim address As String = CStr(Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan", "ODataApiAddress", ""))
+        If Not String.IsNullOrEmpty(address) Then baseUrl = address.TrimEnd("/"c)
         Dim httpClient As New HttpClient()
         httpClient.DefaultRequestHeaders.Authorization = New AuthenticationHeaderValue("Bearer", AppObject.ODataToken)
         Dim response As HttpResponseMessage = Await httpClient.GetAsync(baseUrl & "/_odata/gp_SystemService.svc/WhoAmI")

@@ -36,4 +36,7 @@ Public Enum PscrmModules
 	CRM_Lead = SalesLeadTracker
 	CRM_Problem = ProblemTracker
 	Quotes = QuotationEngine
+	Problem = ProblemTracker
+	Lead = SalesLeadTracker
+	Quote = QuotationEngine
 End Enum

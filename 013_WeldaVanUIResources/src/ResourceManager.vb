@@ -128,7 +128,7 @@ Public Class ResourceManager
     Public Shared Function ProcessSystemImagePath(ByVal path As String, ByRef size As String) As String
         Dim dir = IO.Path.GetDirectoryName(path)
         size = IO.Path.GetFileName(dir)
-        If IO.Path.IsPathRooted(dir) Then dir = dir.Substring(dir.IndexOf("Dev Images\", StringComparison.InvariantCultureIgnoreCase) + "Dev Images\".Length)
+        If IO.Path.IsPathRooted(dir) Then dir = dir.Replace("/"c, "\"c) : dir = dir.Substring(dir.IndexOf("Dev Images\", StringComparison.InvariantCultureIgnoreCase) + "Dev Images\".Length)
         Return IO.Path.Combine(IO.Path.GetDirectoryName(dir), IO.Path.GetFileName(path))
     End Function
 

@@ -31,6 +31,9 @@ namespace WeldaVan.SqlTranslation
             s = Regex.Replace(s, @"(?<![\w.])string\s*\(", "concat(", Opt);
             s = Regex.Replace(s, @"(?<![\w.])isnull\s*\(", "coalesce(", Opt);
             s = RewriteIfNull(s);
+            s = RewriteIfExpression(s);
+            s = RewriteAliasReferences(s);
+            s = RewriteUpdate(s, literals);
             s = RewriteTop(s);
             s = RewriteOnExisting(s, literals);
 
@@ -58,7 +61,7 @@ namespace WeldaVan.SqlTranslation
                         j++;
                     }
                     string lit = sql.Substring(i, Math.Min(j + 1, sql.Length) - i);
-                    if (c == '"' && string.Equals(lit, "\"DBA\"", StringComparison.OrdinalIgnoreCase)) lit = "\"dba\"";
+                    if (c == '"') lit = lit.ToLowerInvariant(); // SQL Anywhere names are case-insensitive, quoted or not
                     sb.Append(Mark).Append(literals.Count).Append(Mark);
                     literals.Add(lit);
                     i = j + 1;
@@ -110,6 +113,105 @@ namespace WeldaVan.SqlTranslation
                 s = s.Substring(0, m.Index) + repl + s.Substring(close + 1);
             }
             return s;
+        }
+
+        // The expression if c then a [else b] endif gives case when c then a [else b] end (innermost first).
+        private static string RewriteIfExpression(string s)
+        {
+            var endif = new Regex(@"\bendif\b", Opt);
+            Match e;
+            while ((e = endif.Match(s)).Success)
+            {
+                var ifs = Regex.Matches(s.Substring(0, e.Index), @"\bif\b", Opt);
+                if (ifs.Count == 0) break;
+                var f = ifs[ifs.Count - 1];
+                s = s.Substring(0, f.Index) + "case when" + s.Substring(f.Index + f.Length, e.Index - f.Index - f.Length) + "end" + s.Substring(e.Index + e.Length);
+            }
+            return s;
+        }
+
+        // select e1 as a, f(a) as b from t: SQL Anywhere lets a select item use an earlier item's alias. Gives
+        // select a, b from t, lateral (select e1 as a) x1, lateral (select f(a) as b) x2 (the ? keep their order
+        // as long as the from list has none).
+        private static string RewriteAliasReferences(string s)
+        {
+            var m = Regex.Match(s, @"^\s*select\s+", Opt);
+            if (!m.Success) return s;
+            int depth = 0, from = -1, start = m.Length;
+            var items = new List<string>();
+            for (int i = start; i < s.Length && from < 0; i++)
+            {
+                if (s[i] == '(') depth++;
+                else if (s[i] == ')') depth--;
+                else if (depth == 0 && s[i] == ',') { items.Add(s.Substring(start, i - start)); start = i + 1; }
+                else if (depth == 0 && Regex.IsMatch(s.Substring(i), @"^\bfrom\b", Opt) && (i == 0 || !char.IsLetterOrDigit(s[i - 1]) && s[i - 1] != '_'))
+                { items.Add(s.Substring(start, i - start)); from = i; }
+            }
+            if (from < 0) return s;
+            var aliases = new List<string>();
+            var exprs = new List<string>();
+            bool refers = false;
+            foreach (string item in items)
+            {
+                var a = Regex.Match(item, @"^(.*?)\s*\bas\s+(\w+)\s*$", Opt | RegexOptions.Singleline);
+                if (!a.Success) return s;
+                foreach (string earlier in aliases)
+                    if (Regex.IsMatch(a.Groups[1].Value, @"(?<![\w." + Mark + @"])" + Regex.Escape(earlier) + @"(?![\w(])", Opt)) refers = true;
+                aliases.Add(a.Groups[2].Value);
+                exprs.Add(a.Groups[1].Value.Trim());
+            }
+            if (!refers) return s;
+            var end = Regex.Match(s.Substring(from + 4), @"\b(where|group|order|having|limit|union)\b", Opt);
+            int stop = end.Success ? from + 4 + end.Index : s.Length;
+            string fromList = s.Substring(from + 4, stop - from - 4).TrimEnd();
+            if (fromList.Contains("?")) return s;
+            var laterals = new StringBuilder();
+            for (int i = 0; i < exprs.Count; i++)
+                laterals.Append(", lateral (select ").Append(exprs[i]).Append(" as ").Append(aliases[i]).Append(") x").Append(i + 1);
+            return s.Substring(0, m.Length) + string.Join(", ", aliases) + " from" + fromList + laterals + " " + s.Substring(stop);
+        }
+
+        // update t set t.c = v ... from t, u where ...: PostgreSQL takes no table name before a SET column, and the
+        // updated table is not named again in FROM (update t set c = v from u where ...).
+        private static string RewriteUpdate(string s, List<string> literals)
+        {
+            var m = Regex.Match(s, @"^(\s*update\s+)([\w." + Mark + @"]+)(\s+set\s+)", Opt);
+            if (!m.Success) return s;
+            string table = m.Groups[2].Value, bare = Bare(table, literals);
+            int start = m.Index + m.Length, depth = 0, end = s.Length;
+            var parts = new List<string>();
+            int from = -1, part = start;
+            for (int i = start; i < s.Length; i++)
+            {
+                if (s[i] == '(') depth++;
+                else if (s[i] == ')') depth--;
+                else if (depth == 0 && s[i] == ',') { parts.Add(s.Substring(part, i - part)); part = i + 1; }
+                else if (depth == 0 && (i == 0 || !char.IsLetterOrDigit(s[i - 1]) && s[i - 1] != '_'))
+                {
+                    var k = Regex.Match(s.Substring(i), @"^(from|where)\b", Opt);
+                    if (k.Success) { end = i; if (k.Value.ToLowerInvariant() == "from") from = i; break; }
+                }
+            }
+            parts.Add(s.Substring(part, end - part));
+            for (int p = 0; p < parts.Count; p++)
+                parts[p] = Regex.Replace(parts[p], @"^(\s*)(?:[\w" + Mark + @"]+\.)+([\w" + Mark + @"]+\s*=)", "$1$2", Opt);
+            string rest = s.Substring(end);
+            if (from >= 0)
+            {
+                var f = Regex.Match(rest, @"^from\s+(.*?)(?=\bwhere\b|$)", Opt | RegexOptions.Singleline);
+                var tables = new List<string>();
+                foreach (string t in f.Groups[1].Value.Split(','))
+                    if (Bare(t.Trim(), literals) != bare) tables.Add(t.Trim());
+                rest = (tables.Count > 0 ? "from " + string.Join(", ", tables) + " " : "") + rest.Substring(f.Length);
+            }
+            return s.Substring(0, start) + string.Join(",", parts) + " " + rest;
+        }
+
+        private static string Bare(string name, List<string> literals)
+        {
+            string n = Unmask(name, literals).Trim().Trim('"');
+            n = n.Substring(n.LastIndexOf('.') + 1).Trim('"');
+            return n.ToLowerInvariant();
         }
 
         // select [distinct] top n [start at m] ... gives select [distinct] ... limit n [offset m-1],

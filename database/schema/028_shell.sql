@@ -43,7 +43,7 @@ create table if not exists dba.system_reportsmenu (
   reportid varchar(128),
   parameters varchar(255),
   argumentsform varchar(128),
-  querymode varchar(10),
+  querymode integer not null default 0,
   systemwindow varchar(128),
   plugindependency varchar(128) not null default '',
   image varchar(255)

@@ -29,10 +29,17 @@ namespace WeldaVan.ODataApi
             {
                 { "SystemExtensions", ("dba.system_extensions", new[] { "extensionid" }) },
                 { "SystemOptions", ("dba.options", new[] { "option" }) },
+                { "AutomationSchedules", ("dba.automationschedules", new[] { "scheduleid" }) },
+                { "AutomationScheduleRuns", ("dba.automationscheduleruns", new[] { "schedulerunid" }) },
+                { "AutomationMessages", ("dba.automationmessages", new[] { "messageid" }) },
+                { "AutomationScheduleSettings", ("dba.automationschedulesettings", new[] { "scheduleid", "section", "name" }) },
             };
 
         private readonly HttpListener _listener = new HttpListener();
         private readonly string _connectionString;
+
+        /// <summary>The management service stand-in's settings file (profiles.json): the sign-in's tokens, whom WhoAmI names.</summary>
+        public string ProfilesFile { get; set; }
 
         public ODataApiServer(string prefix, string connectionString)
         {
@@ -55,7 +62,7 @@ namespace WeldaVan.ODataApi
         {
             string prefix = args.Length > 0 ? args[0] : "http://localhost:8735/";
             string cs = args.Length > 1 ? args[1] : "DSN=WeldaVanCRM;UID=dba;PWD=sql";
-            using (var server = new ODataApiServer(prefix, cs))
+            using (var server = new ODataApiServer(prefix, cs) { ProfilesFile = args.Length > 2 ? args[2] : null })
             {
                 server.Start();
                 Console.WriteLine("OData API stand-in listening on " + prefix);
@@ -83,6 +90,7 @@ namespace WeldaVan.ODataApi
                 body = Dispatch(context.Request).ToString(Formatting.None);
             }
             catch (KeyNotFoundException ex) { status = 404; body = Error(ex.Message); }
+            catch (UnauthorizedAccessException ex) { status = 401; body = Error(ex.Message); }
             catch (Exception ex) { status = 400; body = Error(ex.Message); }
             try
             {
@@ -106,6 +114,9 @@ namespace WeldaVan.ODataApi
             int q = raw.IndexOf('?');
             if (q >= 0) { path = raw.Substring(0, q); query = raw.Substring(q + 1); }
             path = Uri.UnescapeDataString(path.TrimStart('/'));
+
+            if (path.Equals("_odata/gp_SystemService.svc/WhoAmI", StringComparison.OrdinalIgnoreCase))
+                return WhoAmI(request.Headers["Authorization"]);
 
             var function = Regex.Match(path, @"^SystemOptions/GetSystemOption\((.*)\)$", RegexOptions.IgnoreCase);
             if (function.Success)
@@ -137,6 +148,19 @@ namespace WeldaVan.ODataApi
                         throw new ArgumentException("Method not supported: " + request.HttpMethod);
                 }
             }
+        }
+
+        /// <summary>The signed-in user and profile of a bearer token (bare or with the clients' "OData:" prefix).</summary>
+        private JObject WhoAmI(string authorization)
+        {
+            string token = (authorization ?? "").StartsWith("Bearer ") ? authorization.Substring(7) : "";
+            if (token.StartsWith("OData:")) token = token.Substring(6);
+            if (token.Length > 0 && ProfilesFile != null)
+                foreach (var contact in JObject.Parse(File.ReadAllText(ProfilesFile))["Contacts"])
+                    foreach (var profile in contact["Profiles"])
+                        if ((string)profile["Token"] == token)
+                            return new JObject { ["Name"] = contact["Name"], ["ProfileName"] = profile["Name"], ["ProfileId"] = profile["Id"], ["ContactId"] = contact["ContNo"] };
+            throw new UnauthorizedAccessException("Unknown token");
         }
 
         private static JObject ReadBody(HttpListenerRequest request)
@@ -250,19 +274,39 @@ namespace WeldaVan.ODataApi
             return rows;
         }
 
+        /// <summary>
+        /// Inserts the entity; a key the body leaves out is the table's to give (its default) and is read back.
+        /// A body whose key already exists updates that entity (the clients post changed entities again).
+        /// </summary>
         private static JObject Insert(OdbcConnection conn, string table, string[] keyColumns, JObject body)
         {
             string[] columns = Columns(conn, table);
             var props = body.Properties().Where(p => !p.Name.StartsWith("@")).ToList();
+            JProperty KeyProp(string k) => props.FirstOrDefault(p => p.Name.Equals(k, StringComparison.OrdinalIgnoreCase) && p.Value.Type != JTokenType.Null);
+            if (keyColumns.All(k => KeyProp(k) != null))
+            {
+                var keys = keyColumns.Select(k => new KeyValuePair<string, object>(k, Value(KeyProp(k).Value))).ToList();
+                if (Select(conn, table, keys, new Dictionary<string, string>()).Count > 0)
+                {
+                    var rest = new JObject(props.Where(p => !keyColumns.Any(k => k.Equals(p.Name, StringComparison.OrdinalIgnoreCase))));
+                    if (rest.Count > 0) Update(conn, table, keys, rest);
+                    return (JObject)Select(conn, table, keys, new Dictionary<string, string>())[0];
+                }
+            }
+            props = props.Where(p => p.Value.Type != JTokenType.Null).ToList();
             string sql = "insert into " + table + " (" + string.Join(", ", props.Select(p => Quote(Column(columns, p.Name)))) +
-                         ") values (" + string.Join(", ", props.Select(_ => "?")) + ")";
+                         ") values (" + string.Join(", ", props.Select(_ => "?")) + ") returning " + string.Join(", ", keyColumns.Select(k => Quote(Column(columns, k))));
+            var inserted = new List<KeyValuePair<string, object>>();
             using (var cmd = new OdbcCommand(sql, conn))
             {
                 foreach (var p in props) cmd.Parameters.AddWithValue("@p", Value(p.Value));
-                cmd.ExecuteNonQuery();
+                using (var reader = cmd.ExecuteReader())
+                {
+                    reader.Read();
+                    for (int i = 0; i < keyColumns.Length; i++) inserted.Add(new KeyValuePair<string, object>(keyColumns[i], reader.GetValue(i)));
+                }
             }
-            var keys = keyColumns.Select(k => new KeyValuePair<string, object>(k, Value(props.First(p => p.Name.Equals(k, StringComparison.OrdinalIgnoreCase)).Value))).ToList();
-            return (JObject)Select(conn, table, keys, new Dictionary<string, string>())[0];
+            return (JObject)Select(conn, table, inserted, new Dictionary<string, string>())[0];
         }
 
         private static void Update(OdbcConnection conn, string table, List<KeyValuePair<string, object>> keys, JObject body)

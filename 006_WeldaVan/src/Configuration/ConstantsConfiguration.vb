@@ -66,5 +66,10 @@ Public Enum BraberexDomain
 	Live = 1
 	QA = 2
 	Development = 3
+	' Names the callers also use.
+	Production = Live
+	QualityAssurance = QA
+	DevelopmentEnvironment = QA
+	LiveStaging = Development
 End Enum
 End Namespace

@@ -154,6 +154,11 @@ Public Class DataStore
         Me.New(dataWindowObject, "", app)
     End Sub
 
+    ''' <summary>The old framework's Report constructor (020); its title is not kept, nothing reads it.</summary>
+    Public Sub New(ByVal dataWindowObject As String, initLibraryList As String, title As String)
+        Me.New(dataWindowObject, initLibraryList)
+    End Sub
+
     Public Sub New(ByVal dataWindowObject As String, initLibraryList As String, app As App)
         Me.New(dataWindowObject, initLibraryList, app, Nothing)
     End Sub

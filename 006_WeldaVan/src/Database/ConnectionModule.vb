@@ -9,6 +9,10 @@ Public Enum ConnectionModule As Short
 	SalesLedger = &H8
 	SalesHistory = &H10
 	SalesOrderProcessing = &H20
+	' The old framework's names.
+	MainAccountsAbra = ProductsAndPricing
+	SalesAccountsAbra = SalesLedger
+	PurchaseAccountsAbra = PurchaseLedger
 	''' <summary>
 	''' WeldaVanCrm is 0 and adds nothing, so All is 1+2+4+8+16+32 = 63 (&amp;H3F).
 	''' </summary>

@@ -1,6 +1,7 @@
 Namespace Database
 Public Enum CriteriaMatchType
 	Exact = 1
+	Equal = Exact
 	Pattern = 2
 	SoundsLike = 3
 	GreaterThan = 4

@@ -185,7 +185,7 @@ Namespace Extensibility
                         fullPath = fullPath & "\"
                     End If
                     fullPath = fullPath & assemblyName & ".DLL"
-                    object_assembly = Assembly.LoadFrom(fullPath)
+                    object_assembly = Assembly.LoadFrom(fullPath.Replace("\"c, IO.Path.DirectorySeparatorChar))
                     ' The class is qualified with the assembly name, e.g. assembly "x.ext" and
                     ' class "loader" give the type "x.ext.loader".
                     className = assemblyName & "." & className

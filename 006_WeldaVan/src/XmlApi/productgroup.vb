@@ -117,7 +117,7 @@ Public Class ProductGroup
 
         ' The internal call is late-bound. A non-numeric result makes CInt throw
         ' InvalidCastException.
-        Return CInt(GetInternalObject().load(opco, GroupCode))
+        Return CInt(GetInternalObject().load(GroupCode, opco))
     End Function
 
     Public Overrides Function Load(arguments() As object) As Integer

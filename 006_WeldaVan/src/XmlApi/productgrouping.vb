@@ -117,7 +117,7 @@ Public Class ProductGrouping
 
         ' The internal call is late-bound. A non-numeric result makes CInt throw
         ' InvalidCastException.
-        Return CInt(GetInternalObject().load(Opco, GroupCode, ProdRef))
+        Return CInt(GetInternalObject().load(GroupCode, Opco, ProdRef))
     End Function
 
     Public Overrides Function Load(arguments() As Object) As Integer

@@ -1,0 +1,93 @@
+-- 015/020 (accounts import): the CRM tables the imports fill, and the catalogues (d_list_prodcatalogue) whose
+-- sequence decides which import may update a product row.
+create table if not exists dba.prodcatalogue (
+  cataloguecode varchar(30) primary key,
+  description varchar(128),
+  sequence integer not null
+);
+alter table dba.proditem add column if not exists cataloguecode varchar(30);
+alter table dba.proditem add column if not exists templateprodref varchar(40);
+alter table dba.proditem add column if not exists memo text;
+alter table dba.proditem add column if not exists altref1 varchar(40);
+create table if not exists dba.prodcatg (
+  opco_code varchar(30) not null,
+  prodcateg varchar(30) not null,
+  categdesc varchar(128),
+  cataloguecode varchar(30),
+  sequence integer,
+  webcatalog integer default 0,
+  obsolete integer default 0,
+  primary key (opco_code, prodcateg)
+);
+create table if not exists dba.warehouse (
+  opco varchar(30) not null,
+  warehousecode varchar(30) not null,
+  warehousename varchar(128),
+  cataloguecode varchar(30),
+  obsolete integer default 0,
+  primary key (opco, warehousecode)
+);
+create table if not exists dba.stockbywarehouse (
+  opco_code varchar(30) not null,
+  prodref varchar(40) not null,
+  warehouse varchar(30) not null,
+  qtyinstock numeric(18,4),
+  qtyallocated numeric(18,4),
+  qtyonorder numeric(18,4),
+  cataloguecode varchar(30),
+  primary key (opco_code, prodref, warehouse)
+);
+create table if not exists dba.vatrate (
+  opco_code varchar(30) not null,
+  taxcode varchar(10) not null,
+  description varchar(60),
+  rate numeric(9,4),
+  primary key (opco_code, taxcode)
+);
+create table if not exists dba.vatcountry (
+  opco_code varchar(30) not null,
+  countrycode varchar(10) not null,
+  country varchar(60),
+  primary key (opco_code, countrycode)
+);
+create table if not exists dba.pledger (
+  opco varchar(30) not null,
+  pledgerid varchar(30) not null,
+  name varchar(128),
+  address1 varchar(128), address2 varchar(128), address3 varchar(128), address4 varchar(128),
+  postcode varchar(20),
+  country varchar(60),
+  telephone varchar(30),
+  fax varchar(30),
+  email varchar(128),
+  currencycode varchar(10),
+  closed integer default 0,
+  primary key (opco, pledgerid)
+);
+
+-- Stand-in for a customer's accounts system reached over ODBC (020's import_odbc_* reports select from it):
+-- schema odbcaccounts, reached through the connection rows in rows/093_accounts_import.sql.
+create schema if not exists odbcaccounts;
+create table if not exists odbcaccounts.productcategory (code varchar(30) primary key, description varchar(128));
+create table if not exists odbcaccounts.product (
+  code varchar(40) primary key, description varchar(255), category varchar(30), sellingprice numeric(18,4),
+  costprice numeric(18,4), taxcode varchar(10), unit varchar(30));
+create table if not exists odbcaccounts.stocklevel (
+  productcode varchar(40) not null, warehouse varchar(30) not null, instock numeric(18,4), allocated numeric(18,4),
+  onorder numeric(18,4), primary key (productcode, warehouse));
+create table if not exists odbcaccounts.taxcountry (code varchar(10) primary key, name varchar(60));
+create table if not exists odbcaccounts.taxrate (code varchar(10) primary key, description varchar(60), rate numeric(9,4));
+create table if not exists odbcaccounts.warehouse (code varchar(30) primary key, name varchar(128));
+create table if not exists odbcaccounts.salesledger (
+  account varchar(30) primary key, name varchar(128), street1 varchar(128), street2 varchar(128), town varchar(128),
+  county varchar(128), postcode varchar(20), country varchar(60), vatnumber varchar(30), taxcode varchar(10));
+create table if not exists odbcaccounts.purchaseledger (
+  account varchar(30) primary key, name varchar(128), street1 varchar(128), street2 varchar(128), town varchar(128),
+  county varchar(128), postcode varchar(20), country varchar(60), telephone varchar(30), email varchar(128),
+  currency varchar(10));
+
+-- A sales ledger's credit standing (027 SalesLedgerFactory.GetCheckCredit; amounts in hundredths).
+alter table dba.sledger add column if not exists closed varchar(1) default '0';
+alter table dba.sledger add column if not exists onstop varchar(1) default '0';
+alter table dba.sledger add column if not exists balance bigint;
+alter table dba.sledger add column if not exists creditlimit bigint;
