@@ -30,6 +30,8 @@ namespace WeldaVan.SqlTranslation
             s = Regex.Replace(s, @"(?<![\w.])count\s*\(\s*\)", "count(*)", Opt);
             s = Regex.Replace(s, @"(?<![\w.])string\s*\(", "concat(", Opt);
             s = Regex.Replace(s, @"(?<![\w.])isnull\s*\(", "coalesce(", Opt);
+            // sortkey(name, collation) orders by the name without case, byte by byte.
+            s = Regex.Replace(s, @"(?<![\w.])sortkey\s*\(([^()]*?),\s*\d+\s*\)", "upper($1) collate \"C\"", Opt);
             s = RewriteIfNull(s);
             s = RewriteIfExpression(s);
             s = RewriteAliasReferences(s);

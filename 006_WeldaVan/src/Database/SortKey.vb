@@ -2,6 +2,8 @@ Namespace Database
 Public Enum SortKey
 	NoSortKey = -1
 	DefaultUnicodeMultilingual = &H0
+	''' <summary>The key the import engine gives string key columns; SORTKEY(name, 2) orders them without case.</summary>
+	Numeric = 2
 	''' <summary>
 	''' Shares &amp;H27 with CP850AlternativeNoAccent, so ToString on 39 may return either name.
 	''' UnicodeUTF8BinarySort (260) is &amp;H104.
