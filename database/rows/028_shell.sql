@@ -22,3 +22,5 @@ insert into dba.system_reportsmenu (menuitemid, parentitem, displayname, sequenc
 insert into dba.system_reportsmenufavs (menuitemid, userid, sequence) values ('ContactList', 'dba', 1) on conflict do nothing;
 insert into dba.country (countrycode, country, obsolete) values ('GB', 'United Kingdom', 0), ('FR', 'France', 0),
   ('DE', 'Germany', 0), ('IE', 'Ireland', 0), ('YU', 'Yugoslavia', 1) on conflict do nothing;
+insert into dba.system_explorer (parenttype, foldername, report, sequence) values
+  ('contact', 'Leads', 'd_list_contact_leads', 1) on conflict do nothing;

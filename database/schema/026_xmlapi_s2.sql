@@ -475,3 +475,8 @@ begin
     end if;
   end loop;
 end $$;
+
+-- Columns 019's lead and division detail screens set on 026's detail DataWindows (ui019's request).
+alter table dba.lead add column if not exists salesperson varchar(30);
+alter table dba.lead add column if not exists createdby varchar(30);
+alter table dba.division add column if not exists account_mgr varchar(30);

@@ -79,6 +79,11 @@ create table if not exists dba.quotehdr (
 );
 alter table dba.division add column if not exists defaultlocationid integer;
 alter table dba.homecurrency add column if not exists country varchar(60);
+-- The home currency the installation's SQL (028 SqlExecutionHandler.CreateHomeCurrency / UpdateHomeCurrency) writes.
+alter table dba.homecurrency add column if not exists currcode varchar(10);
+alter table dba.homecurrency add column if not exists currdesc varchar(60);
+alter table dba.homecurrency add column if not exists consolidationrate numeric(18,6);
+alter table dba.homecurrency add column if not exists consolidationmult numeric(18,6);
 
 -- The web UI version the database is at (028 HtmlDetailControl: the web detail pages' asset folder).
 create or replace function dba.db_webui_version() returns varchar language sql stable as
@@ -97,4 +102,16 @@ create table if not exists dba.system_dwcolumn (
   width integer,
   friendlyname varchar(128),
   primary key (dwname, fieldname)
+);
+
+-- The reports a record offers by type (028 BreadcrumbHost: a breadcrumb's menu lists the reports of its record's type,
+-- d_list_explorer_reports_all; each report takes the record's id). A folder with a child_list is a folder of folders,
+-- not listed there.
+create table if not exists dba.system_explorer (
+  parenttype varchar(30) not null,
+  foldername varchar(128) not null,
+  child_list varchar(255) not null default '',
+  report varchar(128),
+  sequence integer,
+  primary key (parenttype, foldername)
 );

@@ -155,3 +155,21 @@ end $$;
 drop trigger if exists system_customsearch_cache on dba.system_customsearch;
 create trigger system_customsearch_cache after insert or update or delete on dba.system_customsearch
   for each statement execute function dba.system_cache_changed('customsearch');
+
+-- The infobase (019 InfobaseSearchDialog): problems kept as articles (infobase = 1) with their type, symptoms and
+-- solution, and the articles found useful for a problem.
+alter table dba.problem add column if not exists probtypecd varchar(30);
+alter table dba.problem add column if not exists symptoms text;
+alter table dba.problem add column if not exists solution text;
+alter table dba.problem add column if not exists infobase smallint not null default 0;
+create table if not exists dba.probtype (
+  probtypecd varchar(30) primary key,
+  typedesc varchar(128)
+);
+create table if not exists dba.infobase_seealso (
+  probno integer not null,
+  infobaseno integer not null,
+  entrydate date,
+  enteredby varchar(30),
+  primary key (probno, infobaseno)
+);

@@ -1,4 +1,4 @@
--- 015/020 (accounts import): the CRM tables the imports fill, and the catalogues (d_list_prodcatalogue) whose
+-- 015/020 (accounts import): the CRM tables the imports fill (those 026's files do not create), and the catalogues (d_list_prodcatalogue) whose
 -- sequence decides which import may update a product row.
 create table if not exists dba.prodcatalogue (
   cataloguecode varchar(30) primary key,
@@ -9,16 +9,6 @@ alter table dba.proditem add column if not exists cataloguecode varchar(30);
 alter table dba.proditem add column if not exists templateprodref varchar(40);
 alter table dba.proditem add column if not exists memo text;
 alter table dba.proditem add column if not exists altref1 varchar(40);
-create table if not exists dba.prodcatg (
-  opco_code varchar(30) not null,
-  prodcateg varchar(30) not null,
-  categdesc varchar(128),
-  cataloguecode varchar(30),
-  sequence integer,
-  webcatalog integer default 0,
-  obsolete integer default 0,
-  primary key (opco_code, prodcateg)
-);
 create table if not exists dba.warehouse (
   opco varchar(30) not null,
   warehousecode varchar(30) not null,
@@ -27,29 +17,10 @@ create table if not exists dba.warehouse (
   obsolete integer default 0,
   primary key (opco, warehousecode)
 );
-create table if not exists dba.stockbywarehouse (
-  opco_code varchar(30) not null,
-  prodref varchar(40) not null,
-  warehouse varchar(30) not null,
-  qtyinstock numeric(18,4),
-  qtyallocated numeric(18,4),
-  qtyonorder numeric(18,4),
-  cataloguecode varchar(30),
-  primary key (opco_code, prodref, warehouse)
-);
-create table if not exists dba.vatrate (
-  opco_code varchar(30) not null,
-  taxcode varchar(10) not null,
-  description varchar(60),
-  rate numeric(9,4),
-  primary key (opco_code, taxcode)
-);
-create table if not exists dba.vatcountry (
-  opco_code varchar(30) not null,
-  countrycode varchar(10) not null,
-  country varchar(60),
-  primary key (opco_code, countrycode)
-);
+-- prodcatg, stockbywarehouse, vatrate and vatcountry come from 026_xmlapi_s2.sql; the imports add what they stamp or
+-- fill there.
+alter table dba.stockbywarehouse add column if not exists cataloguecode varchar(30);
+alter table dba.vatcountry add column if not exists country varchar(60);
 create table if not exists dba.pledger (
   opco varchar(30) not null,
   pledgerid varchar(30) not null,
@@ -91,3 +62,16 @@ alter table dba.sledger add column if not exists closed varchar(1) default '0';
 alter table dba.sledger add column if not exists onstop varchar(1) default '0';
 alter table dba.sledger add column if not exists balance bigint;
 alter table dba.sledger add column if not exists creditlimit bigint;
+
+-- The named connections and the modules mapped to them are cached by the CRM (006 PsSystem: sections
+-- datavalues\system_moduleconnections, system_dbsystem, system_dbconnections): a change gives the section a new hash
+-- (029_ui.sql's dba.system_cache_changed), so the next import of an operating company finds its connection.
+drop trigger if exists system_moduleconnections_cache on dba.system_moduleconnections;
+create trigger system_moduleconnections_cache after insert or update or delete on dba.system_moduleconnections
+  for each statement execute function dba.system_cache_changed('system_moduleconnections');
+drop trigger if exists system_dbconnections_cache on dba.system_dbconnections;
+create trigger system_dbconnections_cache after insert or update or delete on dba.system_dbconnections
+  for each statement execute function dba.system_cache_changed('system_dbconnections');
+drop trigger if exists system_dbsystem_cache on dba.system_dbsystem;
+create trigger system_dbsystem_cache after insert or update or delete on dba.system_dbsystem
+  for each statement execute function dba.system_cache_changed('system_dbsystem');
