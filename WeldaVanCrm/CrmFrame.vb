@@ -19,11 +19,13 @@ Imports WeldaVan.UI.Detail
 Public Class CrmFrame
     Inherits UserControl
 
+    Private Const WM_DESTROY As Integer = &H2
     Private Const WM_MDIDESTROY As Integer = &H221
     ''' <summary>The frame program's messages (PBM_CUSTOM + 3 and + 4).</summary>
     Public Const WM_DOACTION As Integer = &H402
     Public Const WM_CLOSEAPP As Integer = &H403
     Private ReadOnly _crm As New CRM()
+    Private _destroying As Boolean
 
     Public Property Host As CrmHostForm
 
@@ -63,6 +65,10 @@ Public Class CrmFrame
     ''' </summary>
     Public Sub Close()
         WindowAction.UnregisterReceiver()
+        ' Windows sends WM_DESTROY to every window procedure of a window it destroys, the shell's subclass of
+        ' the frame included; Mono only to the control's own. So the frame hands it to the others first.
+        _destroying = True
+        DispatchMessage(Handle, WM_DESTROY, IntPtr.Zero, IntPtr.Zero)
         Me.Dispose()
     End Sub
 
@@ -75,6 +81,11 @@ Public Class CrmFrame
             Case WM_CLOSEAPP
                 BeginInvoke(New Action(AddressOf Close))
                 Return
+            Case WM_DESTROY
+                If _destroying Then
+                    _destroying = False
+                    Return
+                End If
         End Select
         MyBase.WndProc(m)
     End Sub
@@ -188,13 +199,11 @@ End Class
 
 ''' <summary>
 ''' The frame's MDI client window (the shell finds it by this class name): the sheets are its child
-''' windows, one in front. WM_MDICREATE answers the new sheet's handle; WM_MDIACTIVATE brings the sheet it names to
-''' the front.
+''' windows, one in front. WM_MDIACTIVATE brings the sheet it names to the front.
 ''' </summary>
 Public Class MDIClient
     Inherits Panel
 
-    Private Const WM_MDICREATE As Integer = &H220
     Private Const WM_MDIACTIVATE As Integer = &H222
     Private ReadOnly _frame As CrmFrame
 
@@ -215,9 +224,6 @@ Public Class MDIClient
         sheet.FormBorderStyle = FormBorderStyle.None
         sheet.Dock = DockStyle.Fill
         Me.Controls.Add(sheet)
-        ' As the Windows MDI client does for a new child: WM_MDICREATE answers the child's handle, so the
-        ' shell, which watches this window, learns of the sheet (and gives it a tab).
-        CrmFrame.DispatchMessage(Me.Handle, WM_MDICREATE, IntPtr.Zero, sheet.Handle)
     End Sub
 
     Public Sub Activate(sheet As Sheet)
@@ -231,10 +237,6 @@ Public Class MDIClient
     End Sub
 
     Protected Overrides Sub WndProc(ByRef m As Message)
-        If m.Msg = WM_MDICREATE Then
-            m.Result = m.LParam
-            Return
-        End If
         If m.Msg = WM_MDIACTIVATE Then
             Activate(TryCast(Control.FromHandle(m.WParam), Sheet))
             Return
@@ -297,6 +299,8 @@ Public Class Sheet
         report.Retrieve(arguments)
         _viewer.SetDataStore(report, True)
         _frame.Client.Activate(Me)
+        ' A list can be opened again (the title bar's Duplicate).
+        _frame.Host?.SetAllowDuplicateTab(Me.Handle.ToInt32(), True)
     End Sub
 
     Public Sub ShowDetail(detail As BaseDetail, objectId As String)

@@ -54,8 +54,8 @@ Public Module Program
     ''' <summary>
     ''' What the frame program did once logged in: start the framework helper (its library list and
     ''' the shared cache manager the shell reads its menus through), make its MDI frame, create the
-    ''' shell and have it adopt the frame (Initialise), show it (MakeFormVisible) and build its ribbon
-    ''' (LoadMenu).
+    ''' shell and have it adopt the frame (Initialise), show it (MakeFormVisible), build its ribbon
+    ''' (LoadMenu) and start the plug-ins (PluginManager).
     ''' </summary>
     Public Function StartShell(args As String(), options As StartOptions) As CrmHostForm
         Dim framework As New BrileTro.Setup()
@@ -72,6 +72,9 @@ Public Module Program
         host.Initialise(frame.Handle.ToInt32(), String.Join(" ", args), clientInfo)
         host.MakeFormVisible()
         host.LoadMenu()
+        ' The plug-in host: the plug-ins the database lists, behind the API's "xml_api" module licence; once it has run,
+        ' the shell's event manager serves the UI library's events and the plug-ins get the login's event.
+        If New WeldaVan.CrmCore.Application.PluginManager().Initialise() = DialogResult.OK Then host.GetEventManager().ProcessEvent("application.login.after")
         frame.Host = host
         Return host
     End Function

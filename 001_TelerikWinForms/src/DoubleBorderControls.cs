@@ -1,4 +1,4 @@
-using System; using System.Collections.Generic; using System.Linq; using System.Text; using System.Windows.Forms; using Drawing = System.Drawing; using Telerik.WinForms.Documents.Layout; using Telerik.WinForms.Documents.Model; using Telerik.WinForms.Documents.UI.Layers.TableDecorationLayers.TableBorders.DoubleBorder; using Telerik.WinForms.Documents.UI.Layers.TableDecorationLayers.TableBorders; namespace Telerik.WinControls.RichTextEditor.UI { 
+using System; using System.Collections.Generic; using System.Linq; using System.Text; using System.Windows.Forms; using Drawing = System.Drawing; using Telerik.WinForms.Documents.Layout; using Telerik.WinForms.Documents.Model; using Telerik.WinForms.Documents.UI.Layers.TableDecorationLayers.TableBorders; namespace Telerik.WinControls.RichTextEditor.UI { 
 /// <summary> 
 /// Defines a horizontal double border UIElement. 
 /// </summary> 

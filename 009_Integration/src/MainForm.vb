@@ -330,6 +330,9 @@ Public Class MainForm
       End If
     Catch ex As InvalidOperationException
       _app.GetLogger().WriteLine("Torrara Client Service could not be found")
+    Catch ex As NotImplementedException
+      ' No service control manager here (Mono's ServiceController): the client service is started on its own.
+      _app.GetLogger().WriteLine("Torrara Client Service could not be found")
     End Try
   End Sub
 

@@ -45,10 +45,9 @@ Class ManageProfiles
     End Property
 
     Public Shared Function CreateProfileClient() As IProfileHandler
-        Dim binding As New NetNamedPipeBinding()
-        binding.Security.Mode = NetNamedPipeSecurityMode.None
-        ' Binding and address must match the service's pipe endpoint.
-        Dim factory As New ChannelFactory(Of IProfileHandler)(binding, New EndpointAddress("net.pipe://WeldaVan/ClientProfileHandler"))
+        ' Binding and address must match the service's endpoint: the one transport 006 gives the profile service's
+        ' clients and host (named pipes do not work on Mono).
+        Dim factory As New ChannelFactory(Of IProfileHandler)(WeldaVan.Database.Utility.CreateProfileHandlerBinding(), New EndpointAddress(WeldaVan.Database.Utility.ProfileHandlerAddress))
         Return factory.CreateChannel()
     End Function
 

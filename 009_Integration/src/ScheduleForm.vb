@@ -11,10 +11,6 @@ Public Class ScheduleForm
 
     Public Sub SetScheduleItem(ByVal ao_scheduleItem As ScheduleItem)
         io_scheduleItem = ao_scheduleItem
-    End Sub
-
-    Protected Overrides Sub OnLoad(e As EventArgs)
-        MyBase.OnLoad(e)
 
         Dim lo_control As Control = io_scheduleItem.GetVisualComponent()
 

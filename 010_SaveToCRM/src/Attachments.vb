@@ -7,10 +7,10 @@ Public Class Attachments
     Inherits System.Windows.Forms.Form
 
     Private mo_item As MailItem
-    Friend WithEvents clbAttachments As New CheckedListBox With {.Left = 12, .Top = 32, .Width = 416, .Height = 150, .CheckOnClick = True}
-    Friend WithEvents cboDiscardAction As New ComboBox With {.Left = 180, .Top = 192, .Width = 248, .DropDownStyle = ComboBoxStyle.DropDownList}
-    Friend WithEvents btnOK As New Button With {.Text = "OK", .Left = 272, .Top = 228, .Width = 75, .DialogResult = DialogResult.OK}
-    Friend WithEvents btnCancel As New Button With {.Text = "Cancel", .Left = 353, .Top = 228, .Width = 75, .DialogResult = DialogResult.Cancel}
+    Friend WithEvents clbAttachments As New CheckedListBox With {.Name = "clbAttachments", .Left = 12, .Top = 32, .Width = 416, .Height = 150, .CheckOnClick = True}
+    Friend WithEvents cboDiscardAction As New ComboBox With {.Name = "cboDiscardAction", .Left = 180, .Top = 192, .Width = 248, .DropDownStyle = ComboBoxStyle.DropDownList}
+    Friend WithEvents btnOK As New Button With {.Name = "btnOK", .Text = "OK", .Left = 272, .Top = 228, .Width = 75, .DialogResult = DialogResult.OK}
+    Friend WithEvents btnCancel As New Button With {.Name = "btnCancel", .Text = "Cancel", .Left = 353, .Top = 228, .Width = 75, .DialogResult = DialogResult.Cancel}
 
     Public Sub New()
         Text = "Manage Attachments"

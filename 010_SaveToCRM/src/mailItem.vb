@@ -392,7 +392,8 @@ Public Class MailItem
         End If
 
 
-        'handles counting of addresses of each type
+        'handles counting of addresses of each type (built afresh on each load)
+        toAddress = "" : ccAddress = "" : bccAddress = ""
         For countAddress = 1 To mo_internalItem.Recipients.Count
             Try
                 emailAddresses(countAddress) = mo_internalItem.Recipients(countAddress).PropertyAccessor.GetProperty(PR_SMTP_ADDRESS)

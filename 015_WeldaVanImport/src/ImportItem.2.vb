@@ -28,4 +28,8 @@ Public Enum ImportProperties As Short
     ''' </summary>
     StandardAll = Insert Or Update Or Delete
     RunInBlocks = 8
+    ' The names the integrations (002) use for the three.
+    AllowInsert = Insert
+    AllowUpdate = Update
+    AllowDelete = Delete
 End Enum

@@ -1967,7 +1967,7 @@ Public MustInherit Class ImportItem
             lo_sortsetting = New Database.SortSetting(ls_pk)
             Select Case loColumn.DataType
                 Case Sybase.DataWindow.DataType.StringTypeCode
-                    lo_sortsetting.SortKey = Database.SortKey.BinarySort
+                    lo_sortsetting.SortKey = Database.SortKey.Numeric
             End Select
             llSortOrder.Add(lo_sortsetting)
         Next

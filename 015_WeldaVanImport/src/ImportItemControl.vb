@@ -52,8 +52,8 @@ Public Class ImportItemControl
             rvTarget.SetDataStore(Nothing, False)
             rvSource.DataWindowControl.Reset()
             rvTarget.DataWindowControl.Reset()
-            rvSource.DataWindowControl.Reset()
-            rvTarget.DataWindowControl.Reset()
+            rvSource.DataWindowControl.Clear()
+            rvTarget.DataWindowControl.Clear()
         End If
     End Sub
 

@@ -41,7 +41,7 @@ Public Class ProcessListItemControl : Inherits WeldaVan.Integration.IntegrationI
             If GetOutputVerbosity() = OutputVerbosity.Full Then
                 rvSource.SetDataStore(Nothing, True)
                 rvSource.DataWindowControl.Reset()
-                rvSource.DataWindowControl.Reset()
+                rvSource.DataWindowControl.Clear()
             End If
         Catch ex As Exception
             WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)

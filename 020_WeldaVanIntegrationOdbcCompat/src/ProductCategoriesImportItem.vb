@@ -6,7 +6,7 @@ Public Class ProductCategoriesImportItem
     Inherits ImportItem
 
     Public Sub New()
-        SourceConnectionModule = ConnectionModule.ProductsAndPricing
+        SourceConnectionModule = ConnectionModule.MainAccountsAbra
     End Sub
 
     Public Overrides Function GetTitle() As String
@@ -23,7 +23,7 @@ Public Class ProductCategoriesImportItem
     End Function
 
     Public Overrides Function GetNewTargetReport() As Report
-        Return New Report("d_prospect_prodcatg", LibraryList.CRM)
+        Return New Report("d_prospect_prodcatg", LibraryList.CRM, "Product Categories")
     End Function
 
 End Class

@@ -6,7 +6,7 @@ Public Class ProductItemsImportItem
     Inherits ImportItem
 
     Public Sub New()
-        SourceConnectionModule = ConnectionModule.ProductsAndPricing
+        SourceConnectionModule = ConnectionModule.MainAccountsAbra
     End Sub
 
     Public Overrides Function GetTitle() As String
@@ -23,7 +23,7 @@ Public Class ProductItemsImportItem
     End Function
 
     Public Overrides Function GetNewTargetReport() As Report
-        Return New Report("d_prospect_proditem", LibraryList.CRM)
+        Return New Report("d_prospect_proditem", LibraryList.CRM, "Products")
     End Function
 
     Protected Overrides Function GetNewIntegrationItemSettings() As IntegrationItemSettings

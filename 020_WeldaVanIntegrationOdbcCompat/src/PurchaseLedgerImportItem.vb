@@ -7,7 +7,7 @@ Public Class PurchaseLedgerImportItem
 
     Public Sub New()
         PerformCataloguePriorityChecks = False
-        SourceConnectionModule = ConnectionModule.PurchaseLedger
+        SourceConnectionModule = ConnectionModule.PurchaseAccountsAbra
     End Sub
 
     Public Overrides Function GetTitle() As String
@@ -24,7 +24,7 @@ Public Class PurchaseLedgerImportItem
     End Function
 
     Public Overrides Function GetNewTargetReport() As Report
-        Return New Report("d_import_pledger_prospect", LibraryList.CRM)
+        Return New Report("d_import_pledger_prospect", LibraryList.CRM, "Purchase Ledgers")
     End Function
 
     Protected Overrides Function GetNewIntegrationItemSettings() As IntegrationItemSettings

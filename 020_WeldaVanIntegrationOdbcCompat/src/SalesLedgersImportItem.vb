@@ -7,7 +7,7 @@ Public Class SalesLedgersImportItem
 
     Public Sub New()
         PerformCataloguePriorityChecks = False
-        SourceConnectionModule = ConnectionModule.SalesLedger
+        SourceConnectionModule = ConnectionModule.SalesAccountsAbra
     End Sub
 
     Public Overrides Function GetTitle() As String
@@ -24,7 +24,7 @@ Public Class SalesLedgersImportItem
     End Function
 
     Public Overrides Function GetNewTargetReport() As Report
-        Return New Report("d_import_sledger_prospect", LibraryList.CRM)
+        Return New Report("d_import_sledger_prospect", LibraryList.CRM, "Sales Ledgers")
     End Function
 
     Protected Overrides Function GetNewIntegrationItemSettings() As IntegrationItemSettings

@@ -6,7 +6,7 @@ Public Class StockLevelsImportItem
     Inherits ImportItem
 
     Public Sub New()
-        SourceConnectionModule = ConnectionModule.ProductsAndPricing
+        SourceConnectionModule = ConnectionModule.MainAccountsAbra
     End Sub
 
     Public Overrides Function GetTitle() As String
@@ -23,7 +23,7 @@ Public Class StockLevelsImportItem
     End Function
 
     Public Overrides Function GetNewTargetReport() As Report
-        Return New Report("d_import_stockbywarehouse_prospect", LibraryList.CRM)
+        Return New Report("d_import_stockbywarehouse_prospect", LibraryList.CRM, "Stock Levels")
     End Function
 
 End Class

@@ -7,7 +7,7 @@ Public Class VatCountriesImportItem
 
     Public Sub New()
         PerformCataloguePriorityChecks = False
-        SourceConnectionModule = ConnectionModule.ProductsAndPricing
+        SourceConnectionModule = ConnectionModule.MainAccountsAbra
     End Sub
 
     Public Overrides Function GetTitle() As String
@@ -24,7 +24,7 @@ Public Class VatCountriesImportItem
     End Function
 
     Public Overrides Function GetNewTargetReport() As Report
-        Return New Report("d_import_vatcountry_prospect", LibraryList.CRM)
+        Return New Report("d_import_vatcountry_prospect", LibraryList.CRM, "VAT Countries")
     End Function
 
 End Class

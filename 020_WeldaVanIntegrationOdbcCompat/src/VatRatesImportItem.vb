@@ -7,7 +7,7 @@ Public Class VatRatesImportItem
 
     Public Sub New()
         PerformCataloguePriorityChecks = False
-        SourceConnectionModule = ConnectionModule.ProductsAndPricing
+        SourceConnectionModule = ConnectionModule.MainAccountsAbra
     End Sub
 
     Public Overrides Function GetTitle() As String
@@ -24,7 +24,7 @@ Public Class VatRatesImportItem
     End Function
 
     Public Overrides Function GetNewTargetReport() As Report
-        Return New Report("d_import_vatrate_prospect", LibraryList.CRM)
+        Return New Report("d_import_vatrate_prospect", LibraryList.CRM, "VAT Rates")
     End Function
 
 End Class

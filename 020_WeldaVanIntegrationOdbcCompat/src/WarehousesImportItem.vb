@@ -6,7 +6,7 @@ Public Class WarehousesImportItem
     Inherits ImportItem
 
     Public Sub New()
-        SourceConnectionModule = ConnectionModule.ProductsAndPricing
+        SourceConnectionModule = ConnectionModule.MainAccountsAbra
     End Sub
 
     Public Overrides Function GetTitle() As String
@@ -23,7 +23,7 @@ Public Class WarehousesImportItem
     End Function
 
     Public Overrides Function GetNewTargetReport() As Report
-        Return New Report("d_import_warehouse_prospect", LibraryList.CRM)
+        Return New Report("d_import_warehouse_prospect", LibraryList.CRM, "Warehouses")
     End Function
 
 End Class

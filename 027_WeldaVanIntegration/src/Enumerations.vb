@@ -10,6 +10,14 @@ Public Enum IntegrationFeature As Long
     CreateSalesLedger = 8
     CreatePurchaseLedger = 16
     OpenDocument = 32
+    ' Features the integrations answer for (002, 011, 018, 024).
+    BatchIntegration = 64
+    ImportAnyNewRecords = 128
+    InteractionImport = 256
+    JobImport = 512
+    OfflineOrdersImporter = 1024
+    OrderDelivery = 2048
+    SplitSalesOrder = 4096
 End Enum
 
 Public Enum ScheduleType
@@ -55,4 +63,18 @@ Public Enum BatchSection
     CreateProducts = 3100
     CreateSalesLedgers = 3200
     CreatePurchaseLedgers = 3300
+    ' The names the integrations (002, 011, 018, 024) use for these sections.
+    ProductCategories = ProductCategory
+    ProductItems = ProductItem
+    SalesLedgers = SalesLedger
+    Customer = CustomerRecords
+    PurchaseLedgers = PurchaseLedger
+    Supplier = SupplierRecords
+    Currency = Currencies
+    FCurrency = Currencies
+    SalesHistoryLedger = SalesHistory
+    SalesLedgerHistory = SalesHistory
+    PurchaseHistoryLedger = PurchaseHistory
+    PurchaseLedgerHistory = PurchaseHistory
+    OfflineOrderFeedback = ConfirmOfflineOrder
 End Enum

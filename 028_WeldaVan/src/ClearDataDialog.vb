@@ -43,11 +43,8 @@ Partial Public Class ClearDataDialog
             lblStatus.Visible = True
             lblStatus.Text = "Downloading profile configuration..."
             'Refresh profiles.xml
-            Dim binding As New System.ServiceModel.NetNamedPipeBinding
-            binding.Security.Mode = System.ServiceModel.NetNamedPipeSecurityMode.None
-            Dim pipeFactory As New System.ServiceModel.ChannelFactory(Of WeldaVan.BraberexClientService.IProfileHandler)(binding,
-                                               New System.ServiceModel.EndpointAddress("net.pipe://WeldaVan/ClientProfileHandler"))
-            Dim pipeProxy As WeldaVan.BraberexClientService.IProfileHandler = pipeFactory.CreateChannel()
+            Dim pipeFactory As System.ServiceModel.ChannelFactory(Of WeldaVan.BraberexClientService.IProfileHandler) = Nothing
+            Dim pipeProxy As WeldaVan.BraberexClientService.IProfileHandler = WeldaVan.Database.Utility.CreateProfileClient(pipeFactory)
             ' This call runs synchronously on the UI thread, before the report download is queued.
             pipeProxy.GetContactProfiles(CrmHostForm.Instance.ClientInfo.Contno,
                                          CrmHostForm.Instance.ClientInfo.CWSKey,

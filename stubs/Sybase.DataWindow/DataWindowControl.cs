@@ -534,6 +534,13 @@ namespace Sybase.DataWindow
         public short GetColumnNumber(string column) => Store.GetColumnNumber(column);
         public GraphicObjectColumn GetColumnObjectByNumber(short column) => Store.GetColumnObjectByNumber(column);
         public int InsertRow(int beforeRow) { var result = Store.InsertRow(beforeRow); Changed(); return result; }
+
+        /// <summary>Clears the selected text in the edit control of the current item; 1.</summary>
+        public int Clear()
+        {
+            if (_grid.EditingControl is TextBoxBase edit) edit.SelectedText = "";
+            return 1;
+        }
         public bool DeleteRow(int row) { var result = Store.DeleteRow(row); Changed(); return result; }
         public int RowsCopy(int startRow, int endRow, DataBuffer fromBuffer, IDataWindowBase target, int beforeRow, DataBuffer toBuffer) { var result = Store.RowsCopy(startRow, endRow, fromBuffer, target, beforeRow, toBuffer); Changed(); return result; }
         public int RowsMove(int startRow, int endRow, DataBuffer fromBuffer, IDataWindowBase target, int beforeRow, DataBuffer toBuffer) { var result = Store.RowsMove(startRow, endRow, fromBuffer, target, beforeRow, toBuffer); Changed(); return result; }

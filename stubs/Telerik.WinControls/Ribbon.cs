@@ -232,7 +232,8 @@ namespace Telerik.WinControls.UI
             this.itemsLayout.Orientation = Orientation.Horizontal;
             this.itemsLayout.ElementSpacing = 2;
             this.itemsLayout.StretchHorizontally = false;
-            this.itemsLayout.StretchVertically = false;
+            // The items take the group's height (a large button shows its image above its text).
+            this.itemsLayout.StretchVertically = true;
             this.itemsLayout.Alignment = ContentAlignment.TopCenter;
             this.itemsLayout.Padding = new Padding(3, 2, 3, 0);
             this.items = new RadItemOwnerCollection(this.itemsLayout);

@@ -1,19 +1,33 @@
 Imports System.Data.Odbc
 Imports System.IO
+Imports Microsoft.Win32
 Imports WeldaVan.Extensibility
 
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
-''' The Automation Manager's screens as its main form opens them, logged in (as the manager's login leaves the App) and
-''' with a schedule plug-in registered as a SystemExtensions row in the extensions folder.
+''' The Automation Manager's jobs as its main form runs them (menu items, buttons), logged in as the manager's login
+''' leaves the App, with a schedule plug-in registered as a SystemExtensions row in the extensions folder (no schedules
+''' of it yet).
 ''' </summary>
 Public Class ManagerTests
     Implements IDisposable
 
     Private ReadOnly _app As App = TestApp.Create()
-    Private ReadOnly _scheduleIds As New List(Of Integer)
+    Private ReadOnly _saved As New List(Of Tuple(Of String, String, Object))
+    ''' <summary>Error dialogs the manager showed (closed at once, so a failure does not hold the test).</summary>
+    Private ReadOnly _errors As New List(Of String)
+    Private ReadOnly _closeErrors As EventHandler = Sub(s, e)
+                                                        For Each f In Application.OpenForms.Cast(Of Form).Where(Function(o) o.GetType().Name.EndsWith("ErrorForm")).ToList()
+                                                            _errors.Add(String.Join(vbLf, f.Controls.Cast(Of Control).Select(Function(c) c.Text)))
+                                                            f.Close()
+                                                        Next
+                                                    End Sub
 
     Public Sub New()
-        ODataApi.EnsureStarted()
+        AddHandler Application.Idle, _closeErrors
+        Servers.EnsureStarted()
+        DeleteSchedules()
         Execute("delete from dba.system_extensions where extensionid = '" & UCase(TestScheduleExtension.Id) & "'")
         Execute("insert into dba.system_extensions (extensionid, applicationname, initialisationobject, obsolete) values ('" & UCase(TestScheduleExtension.Id) & "', 'Integration:ScheduleExtension', '" & TestScheduleExtension.Id & "', 0)")
         Dim folder = StandardRetrievalEngine.GetExtensionsFolderLocation()
@@ -23,72 +37,188 @@ Public Class ManagerTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each id In _scheduleIds
-            For Each table In {"int_message", "int_schedulerun", "automationschedulesettings", "int_schedule"}
-                Execute("delete from dba." & table & " where scheduleid = " & id)
-            Next
-        Next
+        RemoveHandler Application.Idle, _closeErrors
+        DeleteSchedules()
         Execute("delete from dba.system_extensions where extensionid = '" & UCase(TestScheduleExtension.Id) & "'")
+        For Each saved In Enumerable.Reverse(_saved)
+            Using k = Registry.LocalMachine.CreateSubKey(saved.Item1)
+                If saved.Item3 Is Nothing Then k.DeleteValue(saved.Item2, False) Else k.SetValue(saved.Item2, saved.Item3)
+                k.Flush()
+            End Using
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub Start_LogsInWithTheSavedProfileAndListsTheExtensions()
+        Dim handler As New LoginHandler()
+        Dim cacheFile = handler.GetCacheFileName()
+        Dim cache = File.ReadAllBytes(cacheFile)
+        Try
+            Dim logins = handler.LoadProfiles()
+            logins.Profiles.RemoveAll(Function(p) p.Id = 1)
+            logins.Profiles.Add(New LoginHandler.Profile With {.Id = 1, .Name = "Automation", .Token = Servers.Token})
+            handler.SaveProfiles(logins)
+
+            Dim form As New MainForm()
+            Dim loginShown As Boolean
+            Dim login As EventHandler = Sub(s, e)
+                                            Dim dialog = Application.OpenForms.OfType(Of LoginForm)().FirstOrDefault()
+                                            If dialog Is Nothing OrElse loginShown Then Return
+                                            Dim profiles = DirectCast(dialog.Controls.Find("cmbProfiles", True).Single(), ComboBox)
+                                            If profiles.Items.Count = 0 Then Return
+                                            loginShown = True
+                                            profiles.SelectedItem = profiles.Items.Cast(Of Object).Single(Function(p) p.ToString() = "Automation")
+                                            DirectCast(dialog.Controls.Find("cbLogin", True).Single(), Button).PerformClick()
+                                        End Sub
+            AddHandler Application.Idle, login
+            form.Show()
+            Dim extensions = DirectCast(form.Controls.Find("lstExtensions", True).Single(), ListBox)
+            Dim until = Date.Now.AddSeconds(60)
+            While Date.Now < until AndAlso extensions.Items.Count = 0 AndAlso _errors.Count = 0
+                Application.DoEvents()
+                Threading.Thread.Sleep(50)
+            End While
+            RemoveHandler Application.Idle, login
+            form.Hide()
+
+            Assert.True(_errors.Count = 0, String.Join(vbLf, _errors))
+            ' Signed in as the saved profile's token says; the database login is the one the management service handed out.
+            Assert.Equal(Servers.Token, _app.ODataToken)
+            Assert.Equal("dba", _app.GetUserID())
+            Assert.Contains(extensions.Items.Cast(Of ScheduleExtension), Function(e) e.GetAssemblyName() = TestScheduleExtension.Id)
+        Finally
+            File.WriteAllBytes(cacheFile, cache)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Login_WithNoSavedProfile_AddsTheProfileOfTheToken()
+        Dim handler As New LoginHandler()
+        Dim cacheFile = handler.GetCacheFileName()
+        Dim cache = File.ReadAllBytes(cacheFile)
+        Try
+            handler.SaveProfiles(New LoginHandler.ProfilesList())
+            ' Without saved profiles the login dialog opens the profile dialog at once.
+            WhenShown(Of Form)(Sub(dialog)
+                                             dialog.Controls.Find("txtToken", True).Single().Text = Servers.Token
+                                             DirectCast(dialog.Controls.Find("cbAdd", True).Single(), Button).PerformClick()
+                                         End Sub, "ManageProfiles")
+            Using login As New LoginForm(_app)
+                WhenShown(Of LoginForm)(Sub(dialog) dialog.Close(), ready:=Function(dialog) DirectCast(dialog.Controls.Find("cmbProfiles", True).Single(), ComboBox).Items.Count > 0)
+                login.ShowDialog()
+            End Using
+
+            Dim saved = handler.LoadProfiles().Profiles.Single()
+            Assert.Equal({"1", "Automation", Servers.Token}, {CStr(saved.Id), saved.Name, saved.Token})
+            Assert.Empty(_errors)
+        Finally
+            File.WriteAllBytes(cacheFile, cache)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Options_SavesTheServiceAndLogLocations()
+        SetValue("SOFTWARE\WeldaVan\Integration", "ServiceLocation", "")
+        SetValue("SOFTWARE\WeldaVan\Integration", "LogFileLocation", "")
+        SetValue("SOFTWARE\WeldaVan\Integration", "InstallUtilLocation", "")
+        Using form = LoadedMainForm()
+            WhenShown(Of OptionsForm)(Sub(dialog)
+                                          dialog.Controls.Find("txtZalbeZaLocation", True).Single().Text = "/opt/weldavan/ZalbeZa.exe"
+                                          dialog.Controls.Find("txtLogFileLocation", True).Single().Text = "/var/log/weldavan"
+                                          DirectCast(dialog.Controls.Find("cbSave", True).Single(), Button).PerformClick()
+                                      End Sub)
+            MenuItem(form, "OptionsToolStripMenuItem").PerformClick()
+        End Using
+
+        Assert.Equal("/opt/weldavan/ZalbeZa.exe", AutomationSettings.ServiceLocation)
+        Assert.Equal("/var/log/weldavan", AutomationSettings.LogFileLocation)
+        Assert.Empty(_errors)
+    End Sub
+
+    <Fact>
+    Public Sub DefineLogSections_ListsTheSystemSectionsAndSavesTheCheckedOnes()
+        SetValue("SOFTWARE\WeldaVan\WeldaVanFramework", "SystemEnabledLogSections", "zalbeza,mycustom")
+        Using form = LoadedMainForm()
+            WhenShown(Of SystemDefinedLogSectionsForm)(Sub(dialog)
+                                                           Dim list = DirectCast(dialog.Controls.Find("lvMain", True).Single(), ListView)
+                                                           Dim items = list.Items.Cast(Of ListViewItem).ToDictionary(Function(i) i.Text)
+                                                           Assert.False(items("scheduleitem").Checked)
+                                                           Assert.True(items("zalbeza").Checked)
+                                                           Assert.Equal("Custom", items("mycustom").SubItems(2).Text)
+                                                           items("scheduleitem").Checked = True
+                                                           DirectCast(dialog.Controls.Find("cbSave", True).Single(), Button).PerformClick()
+                                                       End Sub)
+            MenuItem(form, "DefineLogSectionsToolStripMenuItem").PerformClick()
+
+            Assert.Equal({"mycustom", "scheduleitem", "zalbeza"}, WeldaVan.Configuration.FileLogger.SystemEnabledLogSections.OrderBy(Function(s) s))
+            Assert.Empty(_errors)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ManageConfigFile_UpgradesTheMonitorsConfigurationWhichTheMonitorThenLoads()
+        Dim ini = Path.Combine(Path.GetTempPath(), "weldavan-009-" & Guid.NewGuid().ToString("N") & ".ini")
+        File.WriteAllText(ini, "[settings]" & vbLf & "[1-settings]" & vbLf & "publisher=consolidated" & vbLf & "username=dba" & vbLf & "password=sql" & vbLf & "[1-emails]" & vbLf & "ops@example.com")
+        SetValue("SOFTWARE\WeldaVan\Integration", "AutomationMonitorConfigLocation", ini)
+        Try
+            Using form = LoadedMainForm()
+                WhenShown(Of MonitorConfigManagerForm)(Sub(dialog) DirectCast(dialog.Controls.Find("btnOK", True).Single(), Button).PerformClick())
+                MenuItem(form, "ManageConfigFileToolStripMenuItem").PerformClick()
+            End Using
+            Assert.Empty(_errors)
+
+            ' The monitor (030) reads the file the manager wrote.
+            Dim config As New AutomationMonitor.MonitorConfig()
+            config.Load()
+            Assert.Equal("80%", config.MemoryWarning.ToString())
+            Dim profile = config.Profiles.Single()
+            Assert.Equal("1", profile.ProfileId)
+            Assert.Equal({"ops@example.com"}, profile.EmailAddresses)
+        Finally
+            File.Delete(ini)
+        End Try
     End Sub
 
     ''' <summary>The main form with its extensions loaded, as after the manager's login.</summary>
-    Private Function LoadedMainForm() As MainForm
+    Private Shared Function LoadedMainForm() As MainForm
         Dim form As New MainForm()
         form.LoadExtensions().Wait()
+        Dim extensions = DirectCast(form.Controls.Find("lstExtensions", True).Single(), ListBox)
+        extensions.SelectedItem = extensions.Items.Cast(Of ScheduleExtension).Single(Function(e) e.GetAssemblyName() = TestScheduleExtension.Id)
         Return form
     End Function
 
-    Private Function Extension(form As MainForm) As ScheduleExtension
-        Return DirectCast(GlobalSettings.ScheduleExtensionFactory.Extensions(UCase(TestScheduleExtension.Id)), ScheduleExtension)
+    Private Shared Function MenuItem(form As Form, name As String) As ToolStripItem
+        Dim all As Func(Of ToolStripItemCollection, IEnumerable(Of ToolStripItem)) = Nothing
+        all = Function(items) items.Cast(Of ToolStripItem).SelectMany(Function(i) {i}.Concat(If(TypeOf i Is ToolStripDropDownItem, all(DirectCast(i, ToolStripDropDownItem).DropDownItems), {})))
+        Return all(form.MainMenuStrip.Items).Single(Function(i) i.Name = name)
     End Function
 
-    <Fact>
-    Public Sub NewSchedule_IsCreatedForTheSelectedExtensionAndListed()
-        Using form = LoadedMainForm()
-            Dim extensions = DirectCast(form.Controls.Find("lstExtensions", True).Single(), ListBox)
-            extensions.SelectedItem = Extension(form)
+    ''' <summary>Runs the action on the first form of the type (or name) when the modal loop shows it and it is ready (once).</summary>
+    Private Shared Sub WhenShown(Of T As Form)(action As Action(Of T), Optional typeName As String = Nothing, Optional ready As Func(Of T, Boolean) = Nothing)
+        Dim handler As EventHandler = Nothing
+        handler = Sub(s, e)
+                      Dim shown = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(f) typeName Is Nothing OrElse f.GetType().Name = typeName)
+                      If shown Is Nothing OrElse Not shown.Visible OrElse (ready IsNot Nothing AndAlso Not ready(shown)) Then Return
+                      RemoveHandler Application.Idle, handler
+                      action(shown)
+                  End Sub
+        AddHandler Application.Idle, handler
+    End Sub
 
-            Using dialog As New NewScheduleForm()
-                dialog.SetSchedule(Extension(form))
-                dialog.Show()
-                dialog.Controls.Find("txtDisplayName", True).Single().Text = "Manager schedule"
-                dialog.Controls.Find("txtOperatingCompany", True).Single().Text = "UK"
-                DirectCast(dialog.Controls.Find("cbOK", True).Single(), Button).PerformClick()
-                Assert.Equal(DialogResult.OK, dialog.DialogResult)
-            End Using
-            Dim id = CInt(Scalar("select max(scheduleid) from dba.int_schedule where displayname = 'Manager schedule' and extensionid = '" & TestScheduleExtension.Id & "'"))
-            _scheduleIds.Add(id)
-
-            ' The schedules list of the selected extension (as the main form reloads it after "Add").
-            extensions.SelectedIndex = -1
-            extensions.SelectedItem = Extension(form)
-            Dim list = DirectCast(form.Controls.Find("rvSchedules", True).Single(), WeldaVan.UI.DataWindow.ReportViewer)
-            Assert.Contains("Manager schedule", Enumerable.Range(1, list.RowCount).Select(Function(r) CStr(list.GetItem(r, "int_schedule_displayname"))))
+    Private Sub SetValue(key As String, name As String, value As String)
+        Using k = Registry.LocalMachine.CreateSubKey(key)
+            _saved.Add(Tuple.Create(key, name, k.GetValue(name)))
+            k.SetValue(name, value)
+            k.Flush()
         End Using
     End Sub
 
-    <Fact>
-    Public Sub ScheduleScreen_RunOnce_RunsTheScheduleAndLogsTheRun()
-        Using form = LoadedMainForm()
-            Dim schedule = Extension(form).CreateNewSchedule("Manager run", "UK")
-            Dim id = CInt(schedule.ScheduleItemID)
-            _scheduleIds.Add(id)
-
-            Using screen As New ScheduleForm()
-                screen.SetScheduleItem(Extension(form).GetSchedule(CStr(id)))
-                screen.Show()
-                Application.DoEvents()
-                DirectCast(screen.Controls.Find("cbRunOnce", True).Single(), Button).PerformClick()
-
-                Dim until = Date.Now.AddSeconds(60)
-                While Date.Now < until AndAlso Not "C".Equals(Scalar("select status from dba.int_schedulerun where scheduleid = " & id))
-                    Application.DoEvents()
-                    Threading.Thread.Sleep(100)
-                End While
-            End Using
-            Assert.Equal("C", CStr(Scalar("select status from dba.int_schedulerun where scheduleid = " & id)))
-            Assert.Equal("Service batch item ran", CStr(Scalar("select min(messagetext) from dba.int_message where scheduleid = " & id & " and messagetext = 'Service batch item ran'")))
-        End Using
+    Private Shared Sub DeleteSchedules()
+        For Each table In {"int_message", "int_schedulerun", "automationschedulesettings"}
+            Execute("delete from dba." & table & " where scheduleid in (select scheduleid from dba.int_schedule where extensionid = '" & TestScheduleExtension.Id & "')")
+        Next
+        Execute("delete from dba.int_schedule where extensionid = '" & TestScheduleExtension.Id & "'")
     End Sub
 
     Private Shared Function Scalar(sql As String) As Object

@@ -41,7 +41,6 @@ Public Class DialogDriver
     End Property
 
     Private Sub Tick(sender As Object, e As EventArgs)
-        IO.File.AppendAllText("/tmp/outlook-dialogs.log", Date.Now.ToString("HH:mm:ss.f") & " " & String.Join(", ", Application.OpenForms.Cast(Of Form).Select(Function(f) f.GetType().Name & If(f.Visible, "+", "-"))) & vbLf)
         For Each form In Application.OpenForms.Cast(Of Form).ToList()
             If _done.Contains(form) OrElse Not form.Visible OrElse Not form.IsHandleCreated Then Continue For
             If form.GetType().Name = "MessageBoxForm" Then
@@ -55,7 +54,6 @@ Public Class DialogDriver
             ElseIf TypeOf form Is ErrorHandler.CriticalErrorForm Then
                 _done.Add(form)
                 Errors.Add(String.Join(" | ", Texts(form)))
-                IO.File.AppendAllText("/tmp/outlook-dialogs.log", Errors.Last() & vbLf)
                 form.BeginInvoke(New Action(AddressOf form.Close))
             Else
                 Dim [step] As KeyValuePair(Of Type, Func(Of Form, Boolean)) = Nothing

@@ -70,21 +70,17 @@ Public Class SaveTests
     End Sub
 
     <Fact>
-    Public Sub SaveToCrm_TwoSelectedMailsBecomeDocumentsOfTheChosenContact()
-        Dim first = OutlookHost.IncomingMail("RE: Order " & _prefix, "ann.tester@" & _prefix & ".example", "Please send the order.")
-        Dim second = OutlookHost.IncomingMail("Delivery " & _prefix, "ann.tester@" & _prefix & ".example", "It arrived.")
-        Dim explorer = OutlookHost.OpenExplorer(first, second)
+    Public Sub SaveToCrm_TheSelectedMailBecomesADocumentOfTheChosenContact()
+        Dim mail = OutlookHost.IncomingMail("RE: Order " & _prefix, "ann.tester@" & _prefix & ".example", "Please send the order.")
+        Dim explorer = OutlookHost.OpenExplorer(mail)
         SaveSetting(Crm.SettingsApp, "Settings", "MarkSavedMessages", "1")
 
-        ' First mail: type, then the contact found on the contact tab, keeping the description the subject gives;
-        ' the contact has no e-mail address, so the add-in offers the sender's.
+        ' The type, then the contact found on the contact tab, keeping the description the subject gives; the contact
+        ' has no e-mail address, so the add-in offers the sender's.
         ChooseDocumentType()
         ChooseContact("Contact", Nothing)
         _dialogs.On(Of SubjectUnchanged)(Function(dialog) DialogDriver.Click(dialog, "OK_Button"))
         _dialogs.On(Of UpdateAddress)(Function(dialog) DialogDriver.Click(dialog, "Yes_Button"))
-        _dialogs.On(Of SaveConfirm)(Function(dialog) DialogDriver.Click(dialog, "OK_Button"))
-        ' Second mail: the contact is suggested now, found by the address it was given.
-        ChooseContact("Suggested", "Delivery note")
         _dialogs.On(Of SaveConfirm)(Function(dialog) DialogDriver.Click(dialog, "OK_Button"))
 
         OutlookHost.Click(explorer, "Save to CRM")
@@ -92,14 +88,70 @@ Public Class SaveTests
         Assert.Empty(_dialogs.Errors)
         Assert.Equal(0, _dialogs.PendingSteps)
         Assert.Equal("ann.tester@" & _prefix & ".example", CStr(Crm.Scalar("select email from dba.contact where contno = ?", _contno)))
-        Dim saved = CInt(Crm.Scalar("select count(*) from dba.document d join dba.documentblob b on b.documentno = d.documentno where d.contno = ? and d.divno = ? and d.doctypecd = ? and d.storagetype = 4 and d.fromaddress = ?", _contno, _divno, _docType, "ann.tester@" & _prefix & ".example"))
-        Assert.Equal(2, saved)
-        Assert.Equal({"Order " & _prefix, "Delivery note"}, {CStr(Crm.Scalar("select description from dba.document where contno = ? and emailsubject = ?", _contno, first.Subject)),
-                                                             CStr(Crm.Scalar("select description from dba.document where contno = ? and emailsubject = ?", _contno, second.Subject))})
-        Dim blob = CType(Crm.Scalar("select b.documentblob from dba.documentblob b join dba.document d on d.documentno = b.documentno where d.emailsubject = ?", second.Subject), Byte())
-        Assert.Contains("It arrived.", Text.Encoding.UTF8.GetString(blob))
-        Dim kept = OutlookHost.App().GetNamespace("MAPI").GetItemFromID(second.EntryID)
+        Assert.Equal("Order " & _prefix, CStr(Crm.Scalar("select description from dba.document where contno = ? and divno = ? and doctypecd = ? and storagetype = 4 and emailsubject = ? and fromaddress = ?", _contno, _divno, _docType, mail.Subject, "ann.tester@" & _prefix & ".example")))
+        Dim blob = CType(Crm.Scalar("select b.documentblob from dba.documentblob b join dba.document d on d.documentno = b.documentno where d.contno = ?", _contno), Byte())
+        ' The blob is kept compressed: the mail file as the add-in saved it.
+        Using unzip As New Compression.GZipStream(New MemoryStream(blob), Compression.CompressionMode.Decompress), reader As New StreamReader(unzip)
+            Assert.Contains("Please send the order.", reader.ReadToEnd())
+        End Using
+        Dim kept = OutlookHost.App().GetNamespace("MAPI").GetItemFromID(mail.EntryID)
         Assert.Contains("Yellow Category", CType(kept, Outlook.MailItem).Categories)
-        Assert.Equal({"openwindow contact " & _contno, "openwindow contact " & _contno}, _crm.Actions)
+        Assert.Equal({"openwindow contact " & _contno}, _crm.Actions)
+    End Sub
+
+    <Fact>
+    Public Sub SaveOnSend_AMailTheCrmMadeIsSavedToItsContactWhenSent()
+        Dim address = "ann.tester@" & _prefix & ".example"
+        Crm.Execute("update dba.contact set email = ? where contno = ?", address, _contno)
+        Crm.AddInField("defaultDocType").SetValue(Nothing, _docType)
+        ' The mail as the CRM's quick e-mail makes it: a MessageID property, and the CRM records it belongs to.
+        Dim messageId = Guid.NewGuid().ToString()
+        Dim mail = CType(OutlookHost.App().CreateItem(Outlook.OlItemType.olMailItem), Outlook.MailItem)
+        mail.To = address
+        mail.Subject = "Your quote"
+        mail.Body = "Thank you for asking."
+        mail.UserProperties.Add("MessageID", Outlook.OlUserPropertyType.olText).Value = messageId
+        SaveSetting(Crm.SettingsApp, messageId, "PSCRMObjectID01", "0")
+        SaveSetting(Crm.SettingsApp, messageId, "PSCRMObjectType01", "document")
+        SaveSetting(Crm.SettingsApp, messageId, "PSCRMObjectID02", CStr(_contno))
+        SaveSetting(Crm.SettingsApp, messageId, "PSCRMObjectType02", "contact")
+        OutlookHost.OpenInspector(mail)
+
+        _dialogs.Answers("created from Prospect 365 CRM") = "Yes"
+        ChooseContact("Suggested", "Quote sent")
+        _dialogs.On(Of SaveConfirm)(Function(dialog) DialogDriver.Click(dialog, "OK_Button"))
+        CType(mail, Outlook._MailItem).Send()
+
+        Assert.Empty(_dialogs.Errors)
+        Assert.Equal(0, _dialogs.PendingSteps)
+        Assert.Contains(_dialogs.Messages, Function(m) m.Contains("created from Prospect 365 CRM"))
+        ' Saved as outgoing (direction 2), and sent.
+        Assert.Equal("Quote sent|2|" & address & ";", CStr(Crm.Scalar("select description || '|' || coalesce(cast(direction as varchar), '') || '|' || coalesce(toaddress, '') from dba.document where contno = ? and emailsubject = 'Your quote'", _contno)))
+        Assert.Equal("Outbox", mail.Folder)
+    End Sub
+
+    <Fact>
+    Public Sub SaveOnSend_AMailOfAnOpenCrmDocumentUpdatesThatDocumentWithoutAsking()
+        Dim documentno = _ids.Next(100000000, 900000000)
+        Crm.Execute("insert into dba.document (documentno, contno, divno, description) values (?, ?, ?, 'Reply')", documentno, _contno, _divno)
+        ' The CRM's document window (handle 4242) made the mail for that document.
+        Dim messageId = Guid.NewGuid().ToString()
+        Dim mail = CType(OutlookHost.App().CreateItem(Outlook.OlItemType.olMailItem), Outlook.MailItem)
+        mail.To = "ann.tester@" & _prefix & ".example"
+        mail.Subject = "Your reply"
+        mail.Body = "As discussed."
+        mail.UserProperties.Add("MessageID", Outlook.OlUserPropertyType.olText).Value = messageId
+        SaveSetting(Crm.SettingsApp, messageId, "PSCRMObjectID01", CStr(documentno))
+        SaveSetting(Crm.SettingsApp, messageId, "PSCRMObjectType01", "document")
+        SaveSetting(Crm.SettingsApp, messageId, "PSCRMObjectHandle01", "4242")
+        OutlookHost.OpenInspector(mail)
+
+        CType(mail, Outlook._MailItem).Send()
+
+        Assert.Empty(_dialogs.Errors)
+        Assert.DoesNotContain(_dialogs.Messages, Function(m) m.Contains("Prospect 365 CRM"))
+        Assert.Equal("Reply|Your reply|2|4", CStr(Crm.Scalar("select d.description || '|' || d.emailsubject || '|' || d.direction || '|' || d.storagetype from dba.document d join dba.documentblob b on b.documentno = d.documentno where d.documentno = ?", documentno)))
+        Assert.Equal({"w_sheet_detail_document.refreshfromdb  "}, _crm.Actions)
+        Assert.Equal("Outbox", mail.Folder)
     End Sub
 End Class

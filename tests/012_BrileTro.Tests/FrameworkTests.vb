@@ -10,6 +10,8 @@ Public Class FrameworkTests
 
     Private Shared Function StartFramework() As BrileTro.CacheManager
         Dim app As App = XmlApiSession.Initialised()
+        ' The start hands the login's client information to the API (a saved login: no access token).
+        app.SetLoginData(New WeldaVan.STS.ClientInfo With {.Name = app.GetUserID(), .AccessToken = "", .InsiderRoles = {}})
         Assert.Equal(1, New BrileTro.Setup().InitialiseFramework(app.GetInstallation().GetCrmLibraryList()))
         Dim cache As New BrileTro.CacheManager()
         cache.MakeShared()
@@ -67,13 +69,82 @@ Public Class FrameworkTests
     Public Sub BlobIsSetAndReadBack()
         Dim manager = _cache.GetDwManager()
         Dim documentNo As Integer = 900000 + New Random().Next(99999)
-        manager.ExecuteNonQuery("insert into dba.documentblob (documentno) values (" & documentNo & ")", "")
+        Assert.Equal(1, manager.ExecuteNonQuery("insert into dba.documentblob (documentno) values (" & documentNo & ")", "SYSTEM"))
         Try
             Dim data As Byte() = {1, 2, 3, 0, 255}
-            Assert.Equal(1, manager.SetBlobData("update dba.documentblob set documentblob = ? where documentno = " & documentNo, "", "blob", data))
-            Assert.Equal(data, manager.GetBlobData("select documentblob from dba.documentblob where documentno = " & documentNo, ""))
+            Assert.Equal(1, manager.SetBlobData("update dba.documentblob set documentblob = ? where documentno = " & documentNo, "SYSTEM", "blob", data))
+            Assert.Equal(data, manager.GetBlobData("select documentblob from dba.documentblob where documentno = " & documentNo, "SYSTEM"))
         Finally
-            manager.ExecuteNonQuery("delete from dba.documentblob where documentno = " & documentNo, "")
+            manager.ExecuteNonQuery("delete from dba.documentblob where documentno = " & documentNo, "SYSTEM")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub SaveWritesTheWindowsChangedRowsAndHandsBackTheSavedState()
+        Dim manager = _cache.GetDwManager()
+        Dim connection = App.SharedInstance.GetConnectionFactory().GetConnectionManager()
+        Dim syntax = CStr(connection.ExecuteScalar("select reportdef from dba.system_reportdefs where reportid = 'profiling_update_profile'"))
+        Dim proid As Integer = 960000000 + New Random().Next(99999)
+        ' The asking window's DataWindow: one new row, handed over as its full state.
+        Dim state As Byte()
+        Using window As New WeldaVan.DataWindow.DataStore(App.SharedInstance)
+            window.Create(syntax)
+            window.InsertRow(0)
+            window.SetItem(1, "proid", CStr(proid))
+            window.SetItem(1, "name", "Saved by 012")
+            state = window.GetFullState().ToByteArray()
+        End Using
+        Try
+            Dim requestId = manager.PerformSave("SYSTEM", "profiling_update_profile", syntax, state, True, True)
+            Assert.Equal("", manager.GetError(requestId))
+            Assert.Equal("Saved by 012", CStr(connection.ExecuteScalar("select name from dba.profilingprofile where proid = ?", proid)))
+            Using saved As New WeldaVan.DataWindow.DataStore(App.SharedInstance)
+                saved.Create(syntax)
+                saved.SetFullState(Sybase.DataWindow.DataWindowFullState.FromByteArray(manager.GetData(requestId)))
+                Assert.Equal(Sybase.DataWindow.RowStatus.NotModified, saved.GetItemStatus(1, 0, Sybase.DataWindow.DataBuffer.Primary))
+            End Using
+        Finally
+            connection.ExecuteNonQuery("delete from dba.profilingprofile where proid = ?", proid)
+        End Try
+    End Sub
+
+    ''' <summary>Opens a window the way the CRM asks for it and returns the page its browser shows (then closes it).</summary>
+    Private Shared Function PageShownBy(open As Func(Of Object)) As String
+        Dim shown As String = Nothing
+        Dim user As New Timer() With {.Interval = 100}
+        AddHandler user.Tick, Sub()
+                                  Dim window = System.Windows.Forms.Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Controls.OfType(Of CefSharp.WinForms.ChromiumWebBrowser)().Any())
+                                  If window Is Nothing Then Return
+                                  user.Stop()
+                                  shown = window.Controls.OfType(Of CefSharp.WinForms.ChromiumWebBrowser)().Single().Address
+                                  window.Close()
+                              End Sub
+        user.Start()
+        Assert.Equal(1, CInt(open()))
+        user.Dispose()
+        Return shown
+    End Function
+
+    <Fact>
+    Public Sub RecallAndCampaignActivityFilterWindowsShowTheirPagesForTheDatabasesVersion()
+        Dim version = CStr(App.SharedInstance.GetConnectionFactory().GetConnectionManager().ExecuteScalar("select dba.db_webui_version()"))
+        Assert.EndsWith(".example/crm/" & version & "/recallwindow/index.html", PageShownBy(Function() New BrileTro.HTMLRecallWindow().Open("42", "contactb2c")))
+        Assert.EndsWith(".example/crm/" & version & "/campaignactivityfilter/index.html", PageShownBy(Function() New BrileTro.HTMLCampaignActivityFilterWindow().Open("7")))
+    End Sub
+
+    <Fact>
+    Public Sub ReportDefinitionsAreExportedFromTheDatabaseToTheUsersReportLibrary()
+        Dim manager = _cache.GetDwManager()
+        ' The stand-in keeps a report library as a folder of exported definitions beside its file name.
+        Dim library = IO.Path.ChangeExtension(manager.ExportedReportsFilePath(), Nothing)
+        Dim existed = IO.Directory.Exists(library)
+        Try
+            manager.CheckReportDefsByType(True, True, False, Nothing)
+            Dim syntax = CStr(App.SharedInstance.GetConnectionFactory().GetConnectionManager().ExecuteScalar("select reportdef from dba.system_reportdefs where reportid = 'profiling_update_profile'"))
+            Assert.Equal(syntax, IO.File.ReadAllText(IO.Path.Combine(library, "profiling_update_profile.srd")))
+            Assert.Equal("0", manager.GetRequiresRecentHistory("profiling_update_profile"))
+        Finally
+            If Not existed AndAlso IO.Directory.Exists(library) Then IO.Directory.Delete(library, True)
         End Try
     End Sub
 

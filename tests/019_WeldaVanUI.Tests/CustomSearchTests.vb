@@ -27,6 +27,7 @@ Public Class CustomSearchTests
         For Each name In {_prefix & "Alpha", _prefix & "Beta", "Other " & _prefix}
             _manager.ExecuteNonQuery("insert into dba.company (compno, name) values (?, ?)", _ids.Next(100000000, 900000000), name)
         Next
+        _manager.ExecuteNonQuery("delete from dba.system_customsearch where searchid in (901901, 901902)")
         _manager.ExecuteNonQuery("insert into dba.system_customsearch (searchid, objecttype, displayname, reportid, argumentsform, querymode, sequence, ""lock"") values " &
                                  "(901901, 'contact', 'Contacts by surname', 'd_list_contacts_bysurname', 'd_args_surname', '0', 1, '0'), " &
                                  "(901902, 'company', 'Companies (advanced)', 'd_list_company', '', '1', 1, '0')")
@@ -70,7 +71,8 @@ Public Class CustomSearchTests
                                         form.Close()
                                     ElseIf stage = 0 Then
                                         Dim searches = TestApp.Find(Of System.Windows.Forms.ComboBox)(form, "cmbSearches")
-                                        searches.SelectedItem = searches.Items.Cast(Of SearchItem).Single(Function(i) i.DisplayName = searchName)
+                                        Dim item = searches.Items.Cast(Of SearchItem).Single(Function(i) i.DisplayName = searchName)
+                                        form.BeginInvoke(New Action(Sub() searches.SelectedItem = item))
                                         stage = 1
                                     ElseIf stage = 1 Then
                                         Dim results = search.GetSelectedSearchType().GetSearchTypeControl(False).Controls.Find("rvResults", True).OfType(Of ReportViewer).FirstOrDefault()
@@ -78,8 +80,6 @@ Public Class CustomSearchTests
                                             stage = 2
                                             found = results
                                         End If
-                                    ElseIf stage = 2 AndAlso Not search.Text.EndsWith(")") Then
-                                        Console.WriteLine("waiting: " & search.Text)
                                     ElseIf stage = 2 AndAlso search.Text.EndsWith(")") Then
                                         driver.Stop()
                                         form.Close()
@@ -100,7 +100,6 @@ Public Class CustomSearchTests
         Dim results = RunSearch("contact", "Contacts by surname",
                              Function(search, list)
                                  Dim arguments = search.GetSelectedSearchType().GetSearchTypeControl(False).Controls.Find("rvArguments", True).OfType(Of ReportViewer).Single()
-                                 Console.WriteLine("args rows " & arguments.RowCount & " " & search.GetSelectedSearchType().GetType().Name)
                                  If arguments.RowCount <> 1 Then Return False
                                  arguments.SetItem(1, "as_surname", _prefix & "B%")
                                  search.PerformSearch()
@@ -114,7 +113,6 @@ Public Class CustomSearchTests
     Public Sub AdvancedSearch_RetrievesTheRowsMeetingTheCriteriaTypedIntoTheColumns()
         Dim results = RunSearch("company", "Companies (advanced)",
                              Function(search, list)
-                                 Console.WriteLine("qm " & list.DataWindowControl.QueryMode & " rows " & list.RowCount)
                                  If Not list.DataWindowControl.QueryMode Then Return False
                                  list.SetItem(1, "company_name", _prefix & "%")
                                  search.PerformSearch()

@@ -16,14 +16,39 @@ Public Class DetailTests
     Private ReadOnly _addrno As Integer = _ids.Next(100000000, 900000000)
     Private ReadOnly _quoteno As Integer = _ids.Next(100000000, 900000000)
 
+    ''' <summary>The CRM's event manager as the frame hands it over, here with no plug-in events registered.</summary>
+    Private Class NoPluginEvents
+        Inherits WeldaVan.Extensibility.CrmEventManager
+
+        Public Sub New(app As App)
+            MyBase.New(app)
+        End Sub
+
+        Public Overrides Function IsRegisteredEvent(eventid As String) As Boolean
+            Return False
+        End Function
+
+        Public Overrides Function ProcessEvent(eventid As String) As Integer
+            Return 0
+        End Function
+
+        Public Overrides ReadOnly Property Initialised As Boolean
+            Get
+                Return True
+            End Get
+        End Property
+    End Class
+
     Public Sub New()
         _app = TestApp.LoggedIn()
         TestApp.WatchDialogs()
+        WeldaVan.UI.Config.SetCrmEventManager(New NoPluginEvents(_app))
         _manager = _app.GetConnectionFactory().GetConnectionManager()
         _manager.ExecuteNonQuery("insert into dba.""user"" (usercode, username) values ('UI019AM', 'Account manager') on conflict do nothing")
         _manager.ExecuteNonQuery("insert into dba.address (addrno, address1, postcode) values (?, '1 High Street', 'AB1 2CD')", _addrno)
         _manager.ExecuteNonQuery("insert into dba.company (compno, name, owner, addrno) values (?, 'Acme Ltd', 'UI019AM', ?)", _compno, _addrno)
-        _manager.ExecuteNonQuery("insert into dba.division (divno, divname, compno, addrno) values (?, 'Acme North', ?, ?)", _divno, _compno, _addrno)
+        _manager.ExecuteNonQuery("insert into dba.division (divno, divname, compno, addrno, opcompany, oprano, fcurrcode) values (?, 'Acme North', ?, ?, 'UI', 'UI019L', 'EUR')", _divno, _compno, _addrno)
+        _manager.ExecuteNonQuery("insert into dba.sledger (opco, sledgerid, name, compoundoveralldiscount, overalldiscount, settlementdiscount1, settlementdiscount2, settlementdays1, settlementdays2) values ('UI', 'UI019L', 'Acme North', -1, 5, 2.5, 0, 10, 0)")
         _manager.ExecuteNonQuery("insert into dba.contact (contno, divno, addrno, forename, surname) values (?, ?, ?, 'Ann', 'Smith')", _contno, _divno, _addrno)
         _manager.ExecuteNonQuery("insert into dba.quotehdr (quoteno, contno, divno, opco_code, salesperson) values (?, ?, ?, 'UK', 'UI019AM')", _quoteno, _contno, _divno)
     End Sub
@@ -33,6 +58,7 @@ Public Class DetailTests
         _manager.ExecuteNonQuery("delete from dba.quotehdr where quoteno = ? or contno = ?", _quoteno, _contno)
         _manager.ExecuteNonQuery("delete from dba.contact where divno = ?", _divno)
         _manager.ExecuteNonQuery("delete from dba.division where divno = ?", _divno)
+        _manager.ExecuteNonQuery("delete from dba.sledger where opco = 'UI' and sledgerid = 'UI019L'")
         _manager.ExecuteNonQuery("delete from dba.company where compno = ?", _compno)
         _manager.ExecuteNonQuery("delete from dba.address where addrno = ? or address1 = 'UI019 new address'", _addrno)
         TestApp.AssertNoErrorDialogs()
@@ -46,6 +72,7 @@ Public Class DetailTests
             Assert.Equal("Smith", report.GetItem(1, "contact_surname"))
             Assert.Equal("1 High Street", detail.GetDetail2Report().GetItem(1, "address_address1"))
             Assert.Equal(CStr(_compno), detail.GetAncestor().GetAncestorObjectIdByObjectType("company"))
+            Assert.False(detail.GetLoadFailed())
 
             report.SetItem(1, "contact_jobtitle", "Buyer")
             Assert.Equal(1, detail.Save({report.GetFullState(), detail.GetDetail2Report().GetFullState()}))
@@ -58,9 +85,9 @@ Public Class DetailTests
         Using detail As New CompanyDetail()
             detail.SetObjectId(CStr(_compno))
             Dim report = detail.GetDetailReport()
-            Assert.Equal("Acme Ltd", report.GetItem(1, "company_name"))
+            Assert.Equal("Acme Ltd", report.GetItem(1, "company_compname"))
 
-            report.SetItem(1, "company_name", "Acme Holdings Ltd")
+            report.SetItem(1, "company_compname", "Acme Holdings Ltd")
             Assert.Equal(1, detail.Save({report.GetFullState()}))
         End Using
         Assert.Equal("Acme Holdings Ltd", _manager.ExecuteScalar("select name from dba.company where compno = ?", _compno))
@@ -93,16 +120,23 @@ Public Class DetailTests
         End Using
     End Sub
 
-    <Fact>
-    Public Sub NewContact_UnderItsDivision_GetsNewNumbersForItselfAndItsAddress()
+    ''' <summary>The records above a new record, as the frame hands them to ComDetail.CreateNew.</summary>
+    Private Function Parents(ParamArray rows As String()()) As WeldaVan.XmlApi.Ancestor
         Dim ancestor As New WeldaVan.XmlApi.Ancestor(_app)
         Dim table As New DataTable("ancestor")
         table.Columns.Add("objecttype")
         table.Columns.Add("objectid")
         table.Columns.Add("desc3")
-        table.Rows.Add("division", CStr(_divno), "")
-        table.Rows.Add("company", CStr(_compno), "UI019AM")
+        For Each row In rows
+            table.Rows.Add(row)
+        Next
         ancestor.Load(table)
+        Return ancestor
+    End Function
+
+    <Fact>
+    Public Sub NewContact_UnderItsDivision_GetsNewNumbersForItselfAndItsAddress()
+        Dim ancestor = Parents({"division", CStr(_divno), ""}, {"company", CStr(_compno), "UI019AM"})
         Using detail As New ContactDetail()
             detail.CreateNew(ancestor)
             Dim report = detail.GetDetailReport()
@@ -117,6 +151,25 @@ Public Class DetailTests
             Assert.NotEqual("", contno)
             Assert.Equal("Jones", _manager.ExecuteScalar("select surname from dba.contact where contno = ?", CInt(contno)))
             Assert.Equal("UI019 new address", _manager.ExecuteScalar("select a.address1 from dba.contact c join dba.address a on a.addrno = c.addrno where c.contno = ?", CInt(contno)))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewQuote_ForAContact_TakesItsDivisionsLedger_AndTheAccountManagerAsSalesperson()
+        Dim ancestor = Parents({"contact", CStr(_contno), ""}, {"division", CStr(_divno), ""}, {"company", CStr(_compno), "UI019AM"})
+        Using detail As New QuoteDetail()
+            detail.CreateNew(ancestor)
+            Dim report = detail.GetDetailReport()
+            Assert.Equal(CStr(_divno), report.GetItem(1, "quotehdr_divno"))
+            Assert.Equal("UI019AM", report.GetItem(1, "quotehdr_salesperson"))
+            Assert.Equal("UI", report.GetItem(1, "quotehdr_opco_code"))
+            Assert.Equal("EUR", report.GetItem(1, "quotehdr_fcurr"))
+            ' A ledger that compounds its discount off the invoice totals passes no overall discount on.
+            Assert.Equal(0D, CDec(report.GetItem(1, "quotehdr_overalldiscountpercent")))
+            Assert.Equal(2.5D, CDec(report.GetItem(1, "quotehdr_settlementdiscountpercent1")))
+
+            Assert.Equal(1, detail.Save({report.GetFullState()}))
+            Assert.Equal("UI", _manager.ExecuteScalar("select opco_code from dba.quotehdr where quoteno = ?", CInt(detail.GetObjectId())))
         End Using
     End Sub
 End Class

@@ -48,6 +48,8 @@ Public Module TestApp
     ''' runs: they are closed at once, and their texts are kept for the test to check.
     ''' </summary>
     Public ReadOnly UnexpectedDialogs As New Concurrent.ConcurrentQueue(Of String)
+    ''' <summary>Titles of message boxes a test answers itself: they are left open.</summary>
+    Public ReadOnly ExpectedDialogs As New Concurrent.ConcurrentDictionary(Of String, Boolean)
     Private _watch As Threading.Timer
 
     Public Sub WatchDialogs()
@@ -55,7 +57,7 @@ Public Module TestApp
         _watch = New Threading.Timer(Sub()
                                          Try
                                              For Each form As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                                 If Not form.IsHandleCreated OrElse Not (TypeOf form Is ErrorHandler.CriticalErrorForm OrElse form.GetType().Name.Contains("MessageBox")) Then Continue For
+                                                 If Not form.IsHandleCreated OrElse Not (TypeOf form Is ErrorHandler.CriticalErrorForm OrElse form.GetType().Name.Contains("MessageBox")) OrElse ExpectedDialogs.ContainsKey(form.Text) Then Continue For
                                                  Dim texts = form.Text & ": " & String.Join(" | ", AllTexts(form))
                                                  UnexpectedDialogs.Enqueue(texts)
                                                  form.BeginInvoke(New Action(AddressOf form.Close))

@@ -1,3 +1,6 @@
+' The tests share the registered test plug-in, its schedules and a window: they run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Schedules run in the Automation Manager's or the automation service's process (009, 004), whose
 ''' telemetry names the process's entry assembly. The tests play that process: the test assembly is an

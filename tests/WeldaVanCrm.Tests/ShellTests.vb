@@ -47,6 +47,8 @@ Public Class ShellTests
             Dim login As New WeldaVan.UI.Login.LoginProvider()
             login.StoreLogin(Program.LoginApplicationName, "dba", "sql", 1, "consolidated", "Test Profile", "Consolidated")
             Assert.True(login.TryInitialiseWithSavedInfo(options.AppId, options.DevId, Program.LoginApplicationName, "1", "consolidated"), CStr(App.SharedInstance.GetLastException()?.ToString()))
+            ' Errors go to the log instead of a dialog that would wait for a click.
+            WeldaVan.UI.ErrorHandler.ExceptionManager.ExceptionOutputMode = WeldaVan.UI.ErrorHandler.ExceptionOutputMode.LogFileOnly
             _host = Program.StartShell({}, options)
             _frame = CType(Control.FromHandle(New IntPtr(_host.GetWindowHandle())), Form)?.Controls.OfType(Of CrmFrame)().FirstOrDefault()
             If _frame Is Nothing Then _frame = FindFrame(_host)
@@ -67,6 +69,33 @@ Public Class ShellTests
         Return Nothing
     End Function
 
+    Private Shared Function FindControls(Of T As Control)(root As Control) As IEnumerable(Of T)
+        Dim found As New List(Of T)
+        For Each child As Control In root.Controls
+            If TypeOf child Is T Then found.Add(DirectCast(child, T))
+            found.AddRange(FindControls(Of T)(child))
+        Next
+        Return found
+    End Function
+
+    Private Shared Sub Execute(sql As String, ParamArray values As Object())
+        Using c As New OdbcConnection("DSN=WeldaVanCRM;UID=dba;PWD=sql")
+            c.Open()
+            Using cmd = c.CreateCommand()
+                cmd.CommandText = sql
+                For Each value In values
+                    cmd.Parameters.Add(New OdbcParameter With {.Value = value})
+                Next
+                cmd.ExecuteNonQuery()
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>Sends a window a message as Windows would (a click of the mouse ...).</summary>
+    Private Sub Send(target As Control, msg As UInteger)
+        Ui(Sub() WeldaVan.UI.Native.NativeMethods.SendMessage(target.Handle, msg, IntPtr.Zero, IntPtr.Zero))
+    End Sub
+
     Private Function Ui(Of T)(work As Func(Of T)) As T
         Return CType(_host.Invoke(work), T)
     End Function
@@ -84,7 +113,8 @@ Public Class ShellTests
         Return Ui(Function()
                       For Each tab As RibbonTab In _host.Ribbon.CommandTabs
                           For Each group As RadRibbonBarGroup In tab.Items
-                              For Each button In group.Items.OfType(Of RadButtonElement)()
+                              ' Small buttons sit in a button group of the group.
+                              For Each button In group.Items.OfType(Of RadButtonElement)().Concat(group.Items.OfType(Of RadRibbonBarButtonGroup)().SelectMany(Function(g) g.Items.OfType(Of RadButtonElement)()))
                                   If button.Name = code Then
                                       button.PerformClick()
                                       Return True
@@ -108,6 +138,15 @@ Public Class ShellTests
     End Sub
 
     <Fact>
+    Public Sub PluginHost_RanBehindTheXmlApiLicence_AndLoadedNoPlugin()
+        ' The licence tables ship empty: the module is not licensed, so no plug-in is loaded; the host still ran.
+        Assert.False(App.SharedInstance.GetPsSystem().IsModuleLicensed("xml_api"))
+        Dim events = _host.GetEventManager()
+        Assert.True(events.Initialised)
+        Assert.Equal("", events.GetPluginDetails())
+    End Sub
+
+    <Fact>
     Public Sub RibbonItem_OpensItsList_AndARowOpensTheRecordsDetailInANewTab()
         Assert.True(ClickRibbonButton("CONTACTS"), "no Contacts button on the ribbon")
         Settle()
@@ -122,6 +161,8 @@ Public Class ShellTests
         Assert.Equal("w_sheet_detail_contact", Ui(Function() detail.Name))
         Assert.Equal(CStr(ContactNumber), Ui(Function() detail.Detail.GetObjectId()))
         Assert.Equal(2, Ui(Function() _frame.Sheets.Count(Function(s) Not s.IsDisposed)))
+        ' The shell shows a tab per window.
+        Assert.Equal(2, Ui(Function() FindControls(Of RadPageView)(_host).Single(Function(v) v.Name = "pvMain").Pages.Count))
     End Sub
 
     <Fact>
@@ -135,17 +176,107 @@ Public Class ShellTests
         IO.File.Delete(file)
 
         Dim before = Ui(Function() _frame.Sheets.Count())
+        Dim tabs = Ui(Function() FindControls(Of RadPageView)(_host).Single(Function(v) v.Name = "pvMain"))
+        Dim tabsBefore = Ui(Function() tabs.Pages.Count)
         ' The shell closes a window by sending it WM_CLOSE, as the tab's close button does.
         Ui(Sub() WeldaVan.UI.Native.NativeMethods.SendMessage(list.Handle, 16UI, IntPtr.Zero, IntPtr.Zero))
         Settle()
         Assert.True(Ui(Function() list.IsDisposed))
         Assert.Equal(before - 1, Ui(Function() _frame.Sheets.Count()))
+        Assert.Equal(tabsBefore - 1, Ui(Function() tabs.Pages.Count))
+    End Sub
+
+    <Fact>
+    Public Sub TitleBarDuplicate_OpensTheSameListAgain()
+        Assert.True(ClickRibbonButton("LEADS"))
+        Settle()
+        Dim list = Ui(Function() _frame.ActiveSheet)
+        ' The window's title bar menu: Duplicate.
+        Ui(Sub() FindControls(Of WeldaVan.UI.CRM.Controls.TitleBarControl)(list).Single().ContextMenuStrip.Items.OfType(Of ToolStripMenuItem)().Single(Function(i) i.Name = "DuplicateToolStripMenuItem").PerformClick())
+        Settle()
+        Dim copy = Ui(Function() _frame.ActiveSheet)
+        Assert.NotSame(list, copy)
+        Assert.Equal(Ui(Function() list.Text), Ui(Function() copy.Text))
+        Assert.Equal(Ui(Function() list.Viewer.RowCount), Ui(Function() copy.Viewer.RowCount))
+    End Sub
+
+    <Fact>
+    Public Sub TasksPanel_ListsTheUsersOverdueRecall_AndOpensItsRecord()
+        Execute("insert into dba.contactrecall (contno, recalldate, recalluser, recalltime) values (?, current_date - 1, 'dba', '09:00') on conflict (contno) do update set recalldate = excluded.recalldate, recalluser = excluded.recalluser", ContactNumber)
+        ' The panel shows where it was last left; the ribbon's Tasks button brings it back if it was closed.
+        If Ui(Function() FindControls(Of WeldaVan.CrmCore.UI.TaskList)(_host).Count()) = 0 Then Assert.True(ClickRibbonButton("TASKSPANEL"))
+        Settle()
+        Dim tasks = Ui(Function() FindControls(Of WeldaVan.CrmCore.UI.TaskList)(_host).Single())
+        Ui(Sub() tasks.RefreshList())
+        Dim item = Ui(Function() FindControls(Of WeldaVan.CrmCore.UI.TaskListItem)(tasks).SingleOrDefault(Function(i) i.ObjectType = "contact" AndAlso i.ObjectId = CStr(ContactNumber)))
+        Assert.NotNull(item)
+        Assert.Equal(Today.AddDays(-1), item.DueDate)
+        Assert.Contains("Shelltest", Ui(Function() item.ContactInfo))
+
+        ' A double click on the task opens the record.
+        Send(item, &H201UI) : Send(item, &H202UI) : Send(item, &H203UI) : Send(item, &H202UI)
+        Settle()
+        Assert.Equal("w_sheet_detail_contact", Ui(Function() _frame.ActiveSheet?.Name))
+        Assert.Equal(CStr(ContactNumber), Ui(Function() _frame.ActiveSheet.Detail.GetObjectId()))
+    End Sub
+
+    <Fact>
+    Public Sub BreadcrumbReport_OpensTheRecordsReportWithItsId()
+        Execute("insert into dba.lead (leadno, contno, divno, description) values (?, ?, 0, 'Shell test lead') on conflict do nothing", ContactNumber, ContactNumber)
+        Ui(Sub() _frame.OpenDetail("contact", CStr(ContactNumber)))
+        Settle()
+        ' The record's own breadcrumb: its arrow lists the reports of its type (d_list_explorer_reports_all).
+        Dim arrow = Ui(Function() FindControls(Of Control)(_frame.ActiveSheet).Last(Function(c) c.Name = "pbArrow"))
+        Send(arrow, &H201UI) : Send(arrow, &H202UI)
+        Dim host = Ui(Function() arrow.Parent.Parent)
+        Dim items = CType(host.GetType().GetField("_reportItems", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(host), IDictionary)
+        Dim deadline = Now.AddSeconds(30)
+        While Ui(Function() items.Count) = 0 AndAlso Now < deadline
+            Thread.Sleep(100)
+        End While
+        Dim leads = Ui(Function() items.Keys.Cast(Of ToolStripMenuItem)().Single(Function(i) i.Text = "Leads"))
+        Ui(Sub() leads.PerformClick())
+        Settle()
+        Dim list = Ui(Function() _frame.ActiveSheet)
+        Assert.Equal("Leads", Ui(Function() list.Text))
+        Assert.Equal(CStr(ContactNumber), Ui(Function() CStr(CInt(list.Viewer.DataWindowControl.GetItemDouble(1, "lead_contno")))))
+    End Sub
+
+    <Fact>
+    Public Sub ManageFavourites_AddsAFavourite_ToThePanelAndTheRibbon()
+        Execute("delete from dba.system_reportsmenufavs where menuitemid = 'DivisionList'")
+        ' The ribbon's Manage button opens the favourites manager (a modal dialog on the shell's thread).
+        _host.BeginInvoke(New Action(Sub() ClickRibbonButton("MANAGEFAVOURITES")))
+        Dim dialog As Form = Nothing
+        Dim deadline = Now.AddSeconds(30)
+        While dialog Is Nothing AndAlso Now < deadline
+            Thread.Sleep(100)
+            dialog = Ui(Function() System.Windows.Forms.Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Name = "ManageFavouritesDialog" AndAlso f.Visible))
+        End While
+        Assert.NotNull(dialog)
+        Ui(Sub()
+               Dim menu = DirectCast(dialog.Controls.Find("tvMenu", True).Single(), TreeView)
+               menu.SelectedNode = menu.Nodes.Cast(Of TreeNode)().SelectMany(Function(n) n.Nodes.Cast(Of TreeNode)()).Single(Function(n) n.Text = "Division list")
+               DirectCast(dialog.Controls.Find("btnAdd", True).Single(), Button).PerformClick()
+               DirectCast(dialog.Controls.Find("btnSave", True).Single(), Button).PerformClick()
+           End Sub)
+        deadline = Now.AddSeconds(30)
+        While Ui(Function() Not dialog.IsDisposed AndAlso dialog.Visible) AndAlso Now < deadline
+            Thread.Sleep(100)
+        End While
+        Settle()
+        Try
+            Assert.True(Ui(Function() dialog.IsDisposed OrElse Not dialog.Visible), "the manager stayed open")
+            Assert.True(Ui(Function() FindControls(Of TreeView)(_host).Any(Function(t) t.Nodes.Cast(Of TreeNode)().Any(Function(n) n.Text = "Division list"))), "not in the favourites panel")
+            Assert.True(Ui(Function() _host.Ribbon.CommandTabs.Cast(Of RibbonTab)().SelectMany(Function(t) t.Items.OfType(Of RadRibbonBarGroup)()).SelectMany(Function(g) g.Items.OfType(Of RadButtonElement)()).Any(Function(b) b.Name = "Favourites_DivisionList")), "not on the ribbon")
+        Finally
+            Execute("delete from dba.system_reportsmenufavs where menuitemid = 'DivisionList'")
+        End Try
     End Sub
 
     <Fact>
     Public Sub ClosingTheFrame_ClosesTheShell()
         Ui(Sub() _frame.Close())
-        Settle()
         Assert.True(_ui.Join(TimeSpan.FromSeconds(30)) OrElse _host.IsDisposed, "the shell stayed open")
     End Sub
 

@@ -15,6 +15,11 @@ namespace Telerik.WinForms.Documents.Utils
             }
         }
 
+        public static void ThrowExceptionIfNull<T>(T value, string parameterName) where T : class
+        {
+            ThrowExceptionIfNull((object)value, parameterName);
+        }
+
         public static void ThrowExceptionIfNullOrEmpty(string value, string parameterName)
         {
             if (string.IsNullOrEmpty(value))

@@ -55,6 +55,8 @@ namespace Telerik.WinControls.UI.Properties
 
         internal static Bitmap DeleteTableRow16 { get { return GetImage("DeleteTableRow16", 16); } }
 
+        internal static Bitmap EnableSpellCheck16 { get { return GetImage("EnableSpellCheck16", 16); } }
+
         internal static Bitmap EditFooter16 { get { return GetImage("EditFooter16", 16); } }
 
         internal static Bitmap EditHeader16 { get { return GetImage("EditHeader16", 16); } }

@@ -20,8 +20,6 @@ using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinForms.Documents;
 using System.Windows.Forms.VisualStyles;
 using System.ComponentModel.Composition;
-using ElementFill = Telerik.WinForms.Documents.Model.Fill;
-using DocumentElementTextAlignment = Telerik.WinForms.Documents.Model.TextAlignment;
 
 namespace Telerik.WinForms.RichTextEditor
 {

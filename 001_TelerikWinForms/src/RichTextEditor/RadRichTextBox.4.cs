@@ -356,19 +356,19 @@ namespace Telerik.WinForms.RichTextEditor
                         {
                             if (this.document.CaretPosition.MoveToPreviousWordStart())
                             {
-                                while (this.document.CaretPosition.DocumentPosition.GetCurrentInlineBox() is SpanLayoutBox == false && this.document.CaretPosition.MoveToPreviousWordStart())
+                                while (this.document.CaretPosition.GetCurrentInlineBox() is SpanLayoutBox == false && this.document.CaretPosition.MoveToPreviousWordStart())
                                 {
                                 }
 
                                 // If the extending move fails, for example at a boundary, the
                                 // caret steps back one more word and the selection is tried again.
-                                if (this.document.CaretPosition.MoveToCharacterForwardExtending() == false && Document.CaretPosition.MoveToPreviousWordStart())
+                                if (this.SelectNextCharacter() == false && Document.CaretPosition.MoveToPreviousWordStart())
                                 {
-                                    while (this.document.CaretPosition.DocumentPosition.GetCurrentInlineBox() is SpanLayoutBox == false && this.document.CaretPosition.MoveToPreviousWordStart())
+                                    while (this.document.CaretPosition.GetCurrentInlineBox() is SpanLayoutBox == false && this.document.CaretPosition.MoveToPreviousWordStart())
                                     {
                                     }
 
-                                    this.document.CaretPosition.MoveToCharacterForwardExtending();
+                                    this.SelectNextCharacter();
                                 }
                             }
                         }

@@ -300,9 +300,9 @@ namespace Telerik.WinForms.RichTextEditor
       // are computed.
       if (this.RightToLeft)
       {
-        empty1 = LayoutUtils.RTLTranslateNonRelative(empty1, bounds);
-        empty2 = LayoutUtils.RTLTranslateNonRelative(empty2, bounds);
-        rectangleF = LayoutUtils.RTLTranslateNonRelative(rectangleF, bounds);
+        empty1 = Telerik.WinControls.Layouts.LayoutUtils.RTLTranslateNonRelative(empty1, bounds);
+        empty2 = Telerik.WinControls.Layouts.LayoutUtils.RTLTranslateNonRelative(empty2, bounds);
+        rectangleF = Telerik.WinControls.Layouts.LayoutUtils.RTLTranslateNonRelative(rectangleF, bounds);
       }
       this.verticalScrollBar.Arrange(empty2);
       this.horizontalScrollBar.Arrange(empty1);

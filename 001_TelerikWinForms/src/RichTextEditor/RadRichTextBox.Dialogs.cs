@@ -261,18 +261,8 @@ namespace Telerik.WinForms.RichTextEditor
                 (char symbol, FontFamily fontFamily) =>
                 {
                     // The symbol is inserted in the current span's font family, not the font
-                    // family the window passes back.
-                    DocumentSpan newSpan = DocumentSpan.Create(symbol.ToString(), document, this.CurrentSpanStyle.FontFamily);
-                    // A non-empty selection is replaced by the symbol. Otherwise the symbol is
-                    // inserted at the caret.
-                    if (!this.Document.Selection.IsEmpty)
-                    {
-                        CommandProcessor.ExecuteCommand(new ReplaceSelectionContentCommand(this.Document, newSpan));
-                    }
-                    else
-                    {
-                        CommandProcessor.ExecuteCommand(new InsertInlineCommand(this.Document, newSpan));
-                    }
+                    // family the window passes back; a selection is replaced by it.
+                    this.InsertSymbolWithFont(symbol, this.CurrentSpanStyle.FontFamily);
                 },
                 this.CurrentSpanStyle.FontFamily,
                 this);
@@ -597,7 +587,7 @@ namespace Telerik.WinForms.RichTextEditor
                 if (settings.CreateNew)
                 {
                     // With no style type, the dialog opens without a preset type.
-                    if (settings.StyleType == StyleType.None)
+                    if (settings.StyleType == StyleType.Unknown)
                     {
                         context = new StyleFormattingPropertiesDialogContext(LocalizationManager.GetString("Documents_StyleFormattingPropertiesDialog_CreateStyleHeader"), this);
                     }
@@ -802,7 +792,7 @@ namespace Telerik.WinForms.RichTextEditor
                         // field codes. It is cleared afterwards, so the user's previous selection
                         // is not kept.
                         this.Document.Selection.SetSelection(startPos, endPos);
-                        string code = this.Document.Selection.GetSelectedText(keepFieldCode: false);
+                        string code = this.Document.Selection.GetSelectedText(false);
                         context.Code = code;
                         // An empty annotation language keeps the context's default language.
                         if (!string.IsNullOrEmpty(codeAnnotationRangeStart.Language))

@@ -608,7 +608,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// <summary>
         /// By default, fields start out showing their code rather than their result.
         /// </summary>
-        private FieldDisplayMode fieldsDisplayMode = FieldDisplayMode.ShowCode;
+        private FieldDisplayMode fieldsDisplayMode = FieldDisplayMode.Code;
 
         /// <summary>
         /// By default, field shading is automatic.

@@ -15,6 +15,34 @@ namespace Telerik.WinForms.RichTextEditor
     internal class Uniscribe
     {
         /// <summary>
+        /// Whether the text needs shaping (drawn as a whole instead of letter by letter): right-to-
+        /// left scripts, Indic and South-East Asian scripts, combining marks and surrogate pairs.
+        /// </summary>
+        public static bool ContainsComplexScript(string text)
+        {
+            if (string.IsNullOrEmpty(text))
+            {
+                return false;
+            }
+
+            foreach (char c in text)
+            {
+                if ((c >= '\u0300' && c <= '\u036F')
+                    || (c >= '\u0590' && c <= '\u08FF')
+                    || (c >= '\u0900' && c <= '\u109F')
+                    || (c >= '\u1780' && c <= '\u18AF')
+                    || (c >= '\uFB1D' && c <= '\uFDFF')
+                    || (c >= '\uFE70' && c <= '\uFEFF')
+                    || char.IsSurrogate(c))
+                {
+                    return true;
+                }
+            }
+
+            return false;
+        }
+
+        /// <summary>
         /// Initial capacity of the item buffer; it grows by half on each retry.
         /// </summary>
         private const int MAX_ITEMS = 16;

@@ -55,10 +55,10 @@ Namespace DataWindow
 
         Public Property FullStateDwName As String
             Get
-                Return GetDataStore().FullStateDwName
+                Return EnsureDataStore().FullStateDwName
             End Get
             Set(value As String)
-                GetDataStore().FullStateDwName = value
+                EnsureDataStore().FullStateDwName = value
             End Set
         End Property
 
@@ -67,10 +67,19 @@ Namespace DataWindow
         Public ReadOnly Property DataStoreSet As Boolean
 
         ''' <summary>
-        ''' The DataStore whose rows the control shows. Without one handed in, the control makes
-        ''' one for its DataWindowObject and shares its data.
+        ''' The DataStore whose rows the control shows; Nothing while none was handed in and the
+        ''' control has no DataWindow object or definition of its own.
         ''' </summary>
         Public Function GetDataStore() As WeldaVan.DataWindow.DataStore Implements ReportViewer.IDataWindow.GetDataStore
+            If _dataStore Is Nothing AndAlso Trim(DataWindowObject) = "" AndAlso Not IsCreated Then Return Nothing
+            Return EnsureDataStore()
+        End Function
+
+        ''' <summary>
+        ''' The control's DataStore; without one handed in, the control makes one for its
+        ''' DataWindowObject (or definition) and shares its data.
+        ''' </summary>
+        Private Function EnsureDataStore() As WeldaVan.DataWindow.DataStore
             If _dataStore Is Nothing Then
                 Dim store As New WeldaVan.DataWindow.DataStore(App.SharedInstance)
                 If Trim(DataWindowObject) <> "" Then
@@ -131,7 +140,7 @@ Namespace DataWindow
         ''' <summary>True when the DataStore was made from syntax rather than a DataWindow object.</summary>
         Public ReadOnly Property CreatedFromSyntax As Boolean
             Get
-                Return GetDataStore().CreatedFromSyntax
+                Return EnsureDataStore().CreatedFromSyntax
             End Get
         End Property
 
@@ -141,7 +150,7 @@ Namespace DataWindow
         End Function
 
         Public Function GetConnectionManager() As ConnectionManager
-            Return GetDataStore().GetConnectionManager()
+            Return EnsureDataStore().GetConnectionManager()
         End Function
 
         Public Sub SetContext(context As String)
@@ -312,20 +321,20 @@ Namespace DataWindow
 
         ''' <summary>The insert itself (the DataStore fills its automatic fields).</summary>
         Public Function _InsertRow(ai_rowNumber As Integer) As Integer
-            Return GetDataStore().InsertRow(ai_rowNumber)
+            Return EnsureDataStore().InsertRow(ai_rowNumber)
         End Function
 
         Public Shadows Function DeleteRow(rowNumber As Integer) As Integer Implements ReportViewer.IDataWindow.DeleteRow
-            Return GetDataStore().DeleteRow(rowNumber)
+            Return EnsureDataStore().DeleteRow(rowNumber)
         End Function
 
         Public Shadows Function GetItem(ai_row As Integer, as_columnName As String) As String Implements ReportViewer.IDataWindow.GetItem
-            Return GetDataStore().GetItem(ai_row, as_columnName)
+            Return EnsureDataStore().GetItem(ai_row, as_columnName)
         End Function
 
         Public Shadows Function SetItem(ai_row As Integer, as_columnName As String, as_value As String) As Long Implements ReportViewer.IDataWindow.SetItem
             If _readOnly Then Return -1
-            Return GetDataStore().SetItem(ai_row, as_columnName, as_value)
+            Return EnsureDataStore().SetItem(ai_row, as_columnName, as_value)
         End Function
 
         Public Shadows Sub SetItem(ai_row As Integer, as_columnName As String, ao_value As Object)
@@ -420,26 +429,26 @@ Namespace DataWindow
 
         Public ReadOnly Property HasChanged As Boolean
             Get
-                Return GetDataStore().HasChanged
+                Return EnsureDataStore().HasChanged
             End Get
         End Property
 
         Public Function GetNumOfChanges() As Integer
-            Return GetDataStore().GetNumOfChanges()
+            Return EnsureDataStore().GetNumOfChanges()
         End Function
 
         Public Function Save() As Integer
             AcceptText()
-            Return GetDataStore().Save()
+            Return EnsureDataStore().Save()
         End Function
 
         Public Function Save(autoCommit As Boolean) As Integer
             AcceptText()
-            Return GetDataStore().Save(autoCommit)
+            Return EnsureDataStore().Save(autoCommit)
         End Function
 
         Public Function GetMissingRequiredFields() As List(Of DWColumn)
-            Return GetDataStore().GetMissingRequiredFields()
+            Return EnsureDataStore().GetMissingRequiredFields()
         End Function
 
         ''' <summary>Tells the user which required fields are empty and puts the cursor on the first.</summary>
@@ -456,19 +465,26 @@ Namespace DataWindow
 
         Public ReadOnly Property XML As String
             Get
-                Return GetDataStore().XML
+                Return EnsureDataStore().XML
             End Get
         End Property
 
         Public ReadOnly Property XMLDefinition As String
             Get
-                Return GetDataStore().XMLDefinition
+                Return EnsureDataStore().XMLDefinition
             End Get
         End Property
 
+        ''' <summary>The control's DataStore takes the state (definition and rows) and the control shows its rows.</summary>
+        Public Shadows Sub SetFullState(state As DataWindowFullState)
+            Dim store = EnsureDataStore()
+            store.SetFullState(state)
+            AttachDataStore(store)
+        End Sub
+
         ''' <summary>The control and its DataStore both take the new definition and share its rows.</summary>
         Public Shadows Function Create(syntax As String) As Integer Implements ReportViewer.IDataWindow.Create
-            Dim store = GetDataStore()
+            Dim store = EnsureDataStore()
             store.Create(syntax)
             AttachDataStore(store)
             Return 1
@@ -482,7 +498,7 @@ Namespace DataWindow
 
         ''' <summary>Saves the rows to a file in the given format, with headings.</summary>
         Public Overloads Function SaveAs(fileName As String, fileType As FileSaveAsType) As Integer
-            Return GetDataStore().SaveAs(fileName, fileType, True)
+            Return EnsureDataStore().SaveAs(fileName, fileType, True)
         End Function
 
         ''' <summary>Asks where to save (starting at fileName) and saves there; 1 saved, 0 cancelled.</summary>
@@ -510,7 +526,7 @@ Namespace DataWindow
         ''' Retrieves through the DataStore and raises EndRetrieve. A failure raises FailedRetrieve and gives -1.
         ''' </summary>
         Public Function RetrieveArgsByArray(ao_retArgs() As Object) As Integer Implements ReportViewer.IDataWindow.RetrieveArgsByArray
-            Dim store = GetDataStore()
+            Dim store = EnsureDataStore()
             _selectedRows.Clear()
             Try
                 Dim rows = store.RetrieveArgsByArray(ao_retArgs)
@@ -524,65 +540,65 @@ Namespace DataWindow
         End Function
 
         Public Sub RetrieveDropDown(dddwColumn As String, ParamArray args() As Object)
-            GetDataStore().RetrieveDropDown(dddwColumn, args)
+            EnsureDataStore().RetrieveDropDown(dddwColumn, args)
         End Sub
 
         Public Sub SetRetrievalArgs(ParamArray ao_retArgs() As Object) Implements ReportViewer.IDataWindow.SetRetrievalArgs
-            GetDataStore().SetRetrievalArgsByArray(ao_retArgs)
+            EnsureDataStore().SetRetrievalArgsByArray(ao_retArgs)
         End Sub
 
         Public Sub SetRetrievalArgsByArray(ao_retArgs() As Object) Implements ReportViewer.IDataWindow.SetRetrievalArgsByArray
-            GetDataStore().SetRetrievalArgsByArray(ao_retArgs)
+            EnsureDataStore().SetRetrievalArgsByArray(ao_retArgs)
         End Sub
 
         Public Function GetRetrievalArgs() As Object() Implements ReportViewer.IDataWindow.GetRetrievalArgs
-            Return GetDataStore().GetRetrievalArgs()
+            Return EnsureDataStore().GetRetrievalArgs()
         End Function
 
         Public Function GetRetrievalArguments() As IList(Of Object)
-            Return GetDataStore().GetRetrievalArguments()
+            Return EnsureDataStore().GetRetrievalArguments()
         End Function
 
         Public Function AddSelectCriteria(as_column As String, as_value As String, ao_searchType As CriteriaMatchType) As Long Implements ReportViewer.IDataWindow.AddSelectCriteria
-            Return GetDataStore().AddSelectCriteria(as_column, as_value, ao_searchType)
+            Return EnsureDataStore().AddSelectCriteria(as_column, as_value, ao_searchType)
         End Function
 
         Public Function AddSelectCriteria(as_whereClause As String) As Long Implements ReportViewer.IDataWindow.AddSelectCriteria
-            Return GetDataStore().AddSelectCriteria(as_whereClause)
+            Return EnsureDataStore().AddSelectCriteria(as_whereClause)
         End Function
 
         Public Function AddSelectCriteria(ao_whereClause As WhereClause) As Long Implements ReportViewer.IDataWindow.AddSelectCriteria
-            Return GetDataStore().AddSelectCriteria(ao_whereClause)
+            Return EnsureDataStore().AddSelectCriteria(ao_whereClause)
         End Function
 
         Public Function ResetOriginalSqlSelectCriteria() As Long Implements ReportViewer.IDataWindow.ResetOriginalSqlSelectCriteria
-            Return GetDataStore().ResetOriginalSqlSelectCriteria()
+            Return EnsureDataStore().ResetOriginalSqlSelectCriteria()
         End Function
 #End Region
 
 #Region "Sorting"
         Public Function AddSort(as_column As String, ao_direction As SortDirection) As Integer
-            Return GetDataStore().AddSort(as_column, ao_direction)
+            Return EnsureDataStore().AddSort(as_column, ao_direction)
         End Function
 
         Public Function ClearSort() As Integer
-            Return GetDataStore().ClearSort()
+            Return EnsureDataStore().ClearSort()
         End Function
 
         Public Function ApplySort() As Integer
-            Return GetDataStore().ApplySort()
+            Return EnsureDataStore().ApplySort()
         End Function
 
         Public Function GetSort() As List(Of DWSort)
-            Return GetDataStore().GetSort()
+            Return EnsureDataStore().GetSort()
         End Function
 
         Public Function GetSort(as_sortString As String) As List(Of DWSort)
-            Return GetDataStore().GetSort(as_sortString)
+            Return EnsureDataStore().GetSort(as_sortString)
         End Function
 
         Public Sub SetSortString(sortString As String) Implements ReportViewer.IDataWindow.SetSortString
-            GetDataStore().SetSortString(sortString)
+            EnsureDataStore().SetSortString(sortString)
         End Sub
 #End Region
 

@@ -16,8 +16,8 @@ Partial Friend Class SpellCheckDialog
     Private Const EM_SETEVENTMASK As Integer = WM_USER + 69
     Private Const WM_SETREDRAW As Integer = &HB
 
-    <DllImport("user32.dll", CharSet:=CharSet.Auto)>
     Private Shared Function SendMessage(ByVal hWnd As IntPtr, ByVal msg As Int32, ByVal wParam As IntPtr, ByVal lParam As IntPtr) As IntPtr
+        Return Native.NativeMethods.SendMessage(hWnd, CUInt(msg), wParam, lParam)
     End Function
     Private OldEventMask As IntPtr
     Private _eventMaskSet As Boolean = False

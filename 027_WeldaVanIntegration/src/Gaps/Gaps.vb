@@ -66,19 +66,19 @@ Namespace Models
         <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
         Public Property Interval As Integer?
         <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
-        Public Property RunOnMonday As Byte?
+        Public Property RunOnMonday As Integer?
         <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
-        Public Property RunOnTuesday As Byte?
+        Public Property RunOnTuesday As Integer?
         <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
-        Public Property RunOnWednesday As Byte?
+        Public Property RunOnWednesday As Integer?
         <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
-        Public Property RunOnThursday As Byte?
+        Public Property RunOnThursday As Integer?
         <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
-        Public Property RunOnFriday As Byte?
+        Public Property RunOnFriday As Integer?
         <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
-        Public Property RunOnSaturday As Byte?
+        Public Property RunOnSaturday As Integer?
         <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
-        Public Property RunOnSunday As Byte?
+        Public Property RunOnSunday As Integer?
         <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
         Public Property Obsolete As Integer?
     End Class

@@ -59,10 +59,14 @@ Namespace CrmCore.Search
       End Try
     End Function
 
+    ''' <summary>
+    ''' Starts the search: it runs in the background and its rows appear in the control (1 when
+    ''' started, -1 on an error).
+    ''' </summary>
     Public Function Search() As Integer
       Try
         _control.PerformSearch()
-        Return _control.GetRowCount()
+        Return 1
       Catch ex As Exception
         ExceptionManager.HandleError(ex)
         Return -1

@@ -21,10 +21,10 @@ Namespace CrmCore
   Public Enum NodeMoveMethod
     ''' <summary>The node leaves the source and goes to the destination.</summary>
     Move
-    ''' <summary>A copy goes to the destination; the source keeps the node.</summary>
+    ''' <summary>A copy (a clone, with its children) goes to the destination; the source keeps the node.</summary>
     Copy
-    ''' <summary>A clone (with its children) goes to the destination.</summary>
-    Clone
+    ''' <summary>The same as Copy: the helper copies by cloning the node.</summary>
+    Clone = Copy
     ''' <summary>The node is removed from the source; nothing is added.</summary>
     Remove
   End Enum

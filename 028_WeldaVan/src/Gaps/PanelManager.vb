@@ -16,7 +16,26 @@ Namespace CrmCore.UI
     Private Shared _menu As ReportTreePanel
     Private Shared ReadOnly _dockers As New Dictionary(Of BaseDockingControl, DockingPanel)
 
+    Private Shared _mainDocContainer As DockContainer
+
+    ''' <summary>
+    ''' The host's dock container. A new host (a new container) gets its panels made anew: the old
+    ''' ones went with the old host.
+    ''' </summary>
     Public Shared Property MainDocContainer As DockContainer
+      Get
+        Return _mainDocContainer
+      End Get
+      Set(value As DockContainer)
+        If value IsNot _mainDocContainer Then
+          _dockers.Clear()
+          _tasks = Nothing
+          _favourites = Nothing
+          _menu = Nothing
+        End If
+        _mainDocContainer = value
+      End Set
+    End Property
 
     Public Shared ReadOnly Property Tasks As TasksControl
       Get

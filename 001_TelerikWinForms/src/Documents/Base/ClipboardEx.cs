@@ -374,7 +374,7 @@ namespace Telerik.WinForms.Documents.Base
         /// </summary>
         private static DocumentFragment GetImageFromClipboard()
         {
-            Image image = Clipboard.GetImage();
+            System.Drawing.Image image = Clipboard.GetImage();
 
             if (image == null) { return null; }
 

@@ -1,3 +1,4 @@
+using Telerik.WinForms.Documents.Layout;
 using System.Collections.Generic;
 using System.Linq;
 using Telerik.WinForms.Documents.Model;
@@ -15,7 +16,9 @@ namespace Telerik.WinForms.Documents.Commands
 		{
 			if (document.Selection.IsEmpty)
 			{
-				return new Paragraph[] { document.CaretPosition.GetCurrentParagraphBox().AssociatedParagraph };
+				// A document that is not laid out yet has no box under the caret, so nothing is selected.
+				ParagraphLayoutBox paragraphBox = document.CaretPosition.GetCurrentParagraphBox();
+				return paragraphBox != null ? new Paragraph[] { paragraphBox.AssociatedParagraph } : new Paragraph[0];
 			}
 
 			return document.Selection.GetSelectedParagraphs();
@@ -25,7 +28,8 @@ namespace Telerik.WinForms.Documents.Commands
 		{
 			if (document.Selection.IsEmpty)
 			{
-				return new Section[] { document.CaretPosition.GetCurrentSectionBox().AssociatedSection };
+				SectionLayoutBox sectionBox = document.CaretPosition.GetCurrentSectionBox();
+				return sectionBox != null ? new Section[] { sectionBox.AssociatedSection } : new Section[0];
 			}
 
 			return document.GetSelectedSections();

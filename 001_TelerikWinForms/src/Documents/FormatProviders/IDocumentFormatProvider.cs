@@ -54,4 +54,22 @@ namespace Telerik.WinForms.Documents.FormatProviders
 
         Rtf.RtfExportSettings ExportSettings { get; set; }
     }
+
+    /// <summary>A provider that measures the document's UI elements on the editor's measuring panel.</summary>
+    public interface IUIElementMeasuringFormatProvider : IDocumentFormatProvider
+    {
+        Telerik.WinControls.RichTextEditor.UI.Panel MeasuringPanel { get; set; }
+    }
+
+    public interface IConfigurablePdfFormatProvider : IDocumentFormatProvider
+    {
+        Pdf.PdfExportSettings ExportSettings { get; set; }
+    }
+
+    public interface IConfigurableXamlFormatProvider : ITextBasedDocumentFormatProvider
+    {
+        Xaml.XamlImportSettings ImportSettings { get; set; }
+
+        Xaml.XamlExportSettings ExportSettings { get; set; }
+    }
 }

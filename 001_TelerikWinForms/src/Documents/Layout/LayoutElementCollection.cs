@@ -43,12 +43,23 @@ namespace Telerik.WinForms.Documents.Layout
 
         bool ICollection<LayoutElement>.Contains(LayoutElement item)
         {
-            throw new System.NotImplementedException();
+            foreach (LayoutElement element in (IEnumerable<LayoutElement>)this)
+            {
+                if (element == item)
+                {
+                    return true;
+                }
+            }
+
+            return false;
         }
 
         void ICollection<LayoutElement>.CopyTo(LayoutElement[] array, int arrayIndex)
         {
-            throw new System.NotImplementedException();
+            foreach (LayoutElement element in (IEnumerable<LayoutElement>)this)
+            {
+                array[arrayIndex++] = element;
+            }
         }
 
         int ICollection<LayoutElement>.Count

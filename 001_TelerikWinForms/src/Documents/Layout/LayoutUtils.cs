@@ -51,3 +51,15 @@ namespace Telerik.WinForms.Documents.Layout
         None
     }
 }
+
+namespace Telerik.WinForms.Documents.Layout
+{
+    /// <summary>Conversion of a control padding to the document's padding.</summary>
+    public static class PaddingExtensions
+    {
+        public static Padding ToPadding(this System.Windows.Forms.Padding padding)
+        {
+            return new Padding(padding.Left, padding.Top, padding.Right, padding.Bottom);
+        }
+    }
+}

@@ -1165,7 +1165,7 @@ namespace Telerik.WinForms.Documents.Layout
                 return false;
             }
 
-            SpanLayoutBox spanLayoutBox = currentGroupInlines.FirstOrDefault(box => box is SpanLayoutBox) as SpanLayoutBox;
+            SpanLayoutBox spanLayoutBox = currentGroupInlines.FirstOrDefault(box => box is SpanLayoutBox && ((SpanLayoutBox)box).Text.Length > 0) as SpanLayoutBox;
             if(spanLayoutBox == null)
             {
                 return false;
@@ -1190,7 +1190,7 @@ namespace Telerik.WinForms.Documents.Layout
                 return false;
             }
 
-            SpanLayoutBox spanLayoutBox = currentGroupInlines.LastOrDefault(box => box is SpanLayoutBox) as SpanLayoutBox;
+            SpanLayoutBox spanLayoutBox = currentGroupInlines.LastOrDefault(box => box is SpanLayoutBox && ((SpanLayoutBox)box).Text.Length > 0) as SpanLayoutBox;
             if (spanLayoutBox == null)
             {
                 return false;

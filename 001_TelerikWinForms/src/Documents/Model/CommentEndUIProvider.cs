@@ -6,7 +6,7 @@ using Telerik.WinForms.Documents.DocumentStructure;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.UI.Annotations;
-using Telerik.WinControls.RichTextEditor.UI; using Binding = Telerik.WinControls.RichTextEditor.UI.Binding; using Canvas = Telerik.WinControls.RichTextEditor.UI.Canvas; using Colors = Telerik.WinControls.RichTextEditor.UI.Colors; using HorizontalAlignment = Telerik.WinControls.RichTextEditor.UI.HorizontalAlignment; using PropertyChangedCallback = Telerik.WinControls.PropertyChangedCallback; using RadProperty = Telerik.WinControls.RadProperty; using RadPropertyMetadata = Telerik.WinControls.RadPropertyMetadata; using RoutedPropertyChangedCallback = Telerik.WinControls.RichTextEditor.UI.RoutedPropertyChangedCallback; using RoutedPropertyChangedEventArgs = Telerik.WinControls.RichTextEditor.UI.RoutedPropertyChangedEventArgs;
+using Telerik.WinControls.RichTextEditor.UI; using Binding = Telerik.WinControls.RichTextEditor.UI.Binding; using Canvas = Telerik.WinControls.RichTextEditor.UI.Canvas; using Colors = Telerik.WinControls.RichTextEditor.UI.Colors; using HorizontalAlignment = Telerik.WinControls.RichTextEditor.UI.HorizontalAlignment; using PropertyChangedCallback = Telerik.WinControls.PropertyChangedCallback; using RadProperty = Telerik.WinControls.RadProperty; using RadPropertyMetadata = Telerik.WinControls.RadPropertyMetadata;
 using Point = Telerik.WinControls.RichTextEditor.UI.Point;
 
 namespace Telerik.WinForms.Documents.Model

@@ -165,6 +165,14 @@ namespace Telerik.WinForms.Documents.Model
             }
         }
 
+        /// <summary>
+        /// The result as it stands, without rebuilding it (null before the first update).
+        /// </summary>
+        internal DocumentFragment CurrentResultFragment
+        {
+            get { return this.resultFragment; }
+        }
+
         internal DocumentFragment ResultFragment
         {
             get

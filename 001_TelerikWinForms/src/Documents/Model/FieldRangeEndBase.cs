@@ -3,7 +3,7 @@ namespace Telerik.WinForms.Documents.Model
     /// <summary>
     /// The end of a field-like range.
     /// </summary>
-    public abstract class FieldRangeEndBase : AnnotationRangeEnd
+    public abstract class FieldRangeEndBase : AnnotationRangeEnd, IFieldRangeMarker
     {
         public override bool SkipPositionBefore
         {

@@ -35,10 +35,29 @@ namespace Telerik.WinForms.Documents.Model
             }
         }
 
+        private StyleDefinition defaultSpanStyle;
+
         /// <summary>
-        /// The formatting that new spans of the field's fragments take.
+        /// The formatting that new spans of the field's fragments take; a field whose formatting was never
+        /// recorded (e.g. imported with its style ignored) gives plain spans.
         /// </summary>
-        public StyleDefinition DefaultSpanStyle { get; set; }
+        public StyleDefinition DefaultSpanStyle
+        {
+            get
+            {
+                if (this.defaultSpanStyle == null)
+                {
+                    this.defaultSpanStyle = new Span().ExtractStyleFromLocalProperties();
+                }
+
+                return this.defaultSpanStyle;
+            }
+
+            set
+            {
+                this.defaultSpanStyle = value;
+            }
+        }
 
         internal void UpdateDefaultSpanStyle(Span span)
         {

@@ -4,7 +4,7 @@ namespace Telerik.WinForms.Documents.Model
     /// The start of a field-like range (a field, a hyperlink, a read-only range, a note mark): its content is
     /// handled as a unit and the caret does not stop before the marker.
     /// </summary>
-    public abstract class FieldRangeStartBase : AnnotationRangeStart
+    public abstract class FieldRangeStartBase : AnnotationRangeStart, IFieldRangeMarker
     {
         public override bool SkipPositionBefore
         {

@@ -18,13 +18,6 @@ namespace Telerik.WinForms.Documents.Model
         Square = TextWrap
     }
 
-    public enum TextWrap
-    {
-        BothSides,
-        LeftOnly,
-        RightOnly
-    }
-
     /// <summary>
     /// Anchored block whose content is laid out apart from the text flow. Changing any position or
     /// wrapping property invalidates the layout of its boxes.

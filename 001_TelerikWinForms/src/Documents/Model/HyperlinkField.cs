@@ -139,7 +139,16 @@ namespace Telerik.WinForms.Documents.Model
         protected override DocumentFragment GetResultFragment()
         {
             HyperlinkInfo info = this.GetHyperlinkInfo();
-            DocumentFragment fragment = this.content ?? this.CreateFragmentFromText(info.NavigateUri ?? string.Empty);
+            DocumentFragment fragment = this.content;
+            if (fragment == null)
+            {
+                // An imported or already shown link keeps the text it displays; only a link without any
+                // text shows its address.
+                DocumentFragment current = this.CurrentResultFragment;
+                string text = current != null ? current.GetText().TrimEnd('\r', '\n') : null;
+                fragment = this.CreateFragmentFromText(string.IsNullOrEmpty(text) ? info.NavigateUri ?? string.Empty : text);
+            }
+
             return this.MakeHyperlinkFragment(fragment, info);
         }
 

@@ -125,7 +125,7 @@ namespace Telerik.WinForms.Documents.Model
             }
         }
 
-        public static void SetupImage(Image image, IImageDocumentElement imageElement)
+        public static void SetupImage(this Image image, IImageDocumentElement imageElement)
         {
             image.Stretch = Stretch.Fill;
             image.Source = imageElement.ImageSource;

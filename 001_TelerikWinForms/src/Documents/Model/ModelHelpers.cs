@@ -15,7 +15,7 @@ namespace Telerik.WinForms.Documents.Model
     /// <summary>Page sizes of the paper types, in DIP (1/96 inch), portrait.</summary>
     public static class PaperTypeConverter
     {
-        public static Telerik.WinControls.RichTextEditor.UI.Size ToSize(PaperTypes paperType)
+        public static Telerik.WinControls.RichTextEditor.UI.Size ToSize(this PaperTypes paperType)
         {
             string name = paperType.ToString();
             double widthMm, heightMm;

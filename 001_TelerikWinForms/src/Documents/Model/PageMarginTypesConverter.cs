@@ -19,7 +19,7 @@ namespace Telerik.WinForms.Documents.Model
         private static Padding WidePageMargin = new Padding((int)Unit.InchToDip(2.0), (int)Unit.InchToDip(1.0), (int)Unit.InchToDip(2.0), (int)Unit.InchToDip(1.0));
         private static Padding Office2003PageMargin = new Padding((int)Unit.InchToDip(1.25), (int)Unit.InchToDip(1.0), (int)Unit.InchToDip(1.25), (int)Unit.InchToDip(1.0));
 
-        public static Padding ToPadding(PageMarginTypes type)
+        public static Padding ToPadding(this PageMarginTypes type)
         {
             switch (type)
             {

@@ -442,6 +442,7 @@ namespace Telerik.WinForms.Documents.Model
         public double FontSize
         {
             get { return this.properties.ParagraphSymbolProperties.FontSize; }
+            set { this.properties.ParagraphSymbolProperties.FontSize = value; }
         }
 
         #endregion
@@ -559,7 +560,7 @@ namespace Telerik.WinForms.Documents.Model
             new StylePropertyDefinition<Color?, ParagraphProperties>("Background", StylePropertyOptions.AffectsArrange, p => p.backgroundProperty, Colors.Transparent);
 
         public static readonly StylePropertyDefinition<ThemeColorsEnum?, ParagraphProperties> ThemeBackgroundProperty =
-            new StylePropertyDefinition<ThemeColorsEnum?, ParagraphProperties>("ThemeBackground", StylePropertyOptions.AffectsArrange, p => p.themeBackgroundProperty, null);
+            new StylePropertyDefinition<ThemeColorsEnum?, ParagraphProperties>("ThemeBackground", StylePropertyOptions.AffectsArrange, p => p.themeBackgroundProperty, ThemeColorsEnum.none);
 
         public static readonly StylePropertyDefinition<string, ParagraphProperties> ThemeFillShadeProperty =
             new StylePropertyDefinition<string, ParagraphProperties>("ThemeFillShade", StylePropertyOptions.AffectsArrange, p => p.themeFillShadeProperty, null);

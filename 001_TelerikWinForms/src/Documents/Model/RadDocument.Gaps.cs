@@ -15,6 +15,15 @@ namespace Telerik.WinForms.Documents.Model
     {
         private bool isContentChanged;
 
+        /// <summary>
+        /// Whether a command with the given behaviour in protected documents may run at the
+        /// selection, respecting read-only ranges, protection and permission ranges.
+        /// </summary>
+        internal bool CanExecuteRespectingRanges(Telerik.WinForms.Documents.RichTextBoxCommands.CanExecuteBehaviorInProtectedDocument behavior, bool respectReadOnlyRanges, bool respectProtection, bool isDeleting)
+        {
+            return PermissionChecker.CanExecuteRespectingRanges(this, behavior, respectReadOnlyRanges, respectProtection, isDeleting);
+        }
+
         /// <summary>The plain text of the document, one line per paragraph (as the text format provider writes it).</summary>
         internal string GetText()
         {

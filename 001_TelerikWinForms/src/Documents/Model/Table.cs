@@ -215,7 +215,7 @@ namespace Telerik.WinForms.Documents.Model
             get
             {
                 this.RecalculateGridIndexes();
-                return this.Grid.Columns.Count;
+                return this.gridColumnsCount;
             }
         }
 
@@ -536,7 +536,7 @@ namespace Telerik.WinForms.Documents.Model
             new StylePropertyDefinition<Color?, TableProperties>("Background", StylePropertyOptions.AffectsArrange, p => p.backgroundProperty, Colors.Transparent);
 
         public static readonly StylePropertyDefinition<ThemeColorsEnum?, TableProperties> ThemeBackgroundProperty =
-            new StylePropertyDefinition<ThemeColorsEnum?, TableProperties>("ThemeBackground", StylePropertyOptions.AffectsArrange, p => p.themeBackgroundProperty, null);
+            new StylePropertyDefinition<ThemeColorsEnum?, TableProperties>("ThemeBackground", StylePropertyOptions.AffectsArrange, p => p.themeBackgroundProperty, ThemeColorsEnum.none);
 
         public static readonly StylePropertyDefinition<string, TableProperties> ThemeFillShadeProperty =
             new StylePropertyDefinition<string, TableProperties>("ThemeFillShade", StylePropertyOptions.AffectsArrange, p => p.themeFillShadeProperty, null);

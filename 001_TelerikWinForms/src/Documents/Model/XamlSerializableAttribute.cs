@@ -3,9 +3,9 @@ using System;
 namespace Telerik.WinForms.Documents.Model
 {
     /// <summary>
-    /// Only properties may carry this attribute; it marks them for markup serialization.
+    /// Marks properties (and classes whose instances are written as one composite value) for markup serialization.
     /// </summary>
-    [AttributeUsage(AttributeTargets.Property)]
+    [AttributeUsage(AttributeTargets.Property | AttributeTargets.Class)]
     public class XamlSerializableAttribute : Attribute
     {
         public XamlSerializableAttribute()

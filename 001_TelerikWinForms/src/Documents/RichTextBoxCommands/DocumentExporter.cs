@@ -23,7 +23,7 @@ namespace Telerik.WinForms.Documents.RichTextBoxCommands
         /// </summary>
         internal static bool ShowSaveDialog(string exportFormat, out string extension, out Stream output)
         {
-            SaveFileDialog saveFileDialog = new SaveFileDialog();
+            System.Windows.Forms.SaveFileDialog saveFileDialog = new System.Windows.Forms.SaveFileDialog();
 
             // A value with a vertical bar is taken as a complete dialog filter; otherwise a filter
             // is built from registered providers, narrowed by the given format.
@@ -36,13 +36,13 @@ namespace Telerik.WinForms.Documents.RichTextBoxCommands
                 saveFileDialog.Filter = FormatProviderToFilterConverter.GetFilter(DocumentFormatProvidersManager.FormatProviders, false, false, exportFormat);
             }
 
-            bool? result = saveFileDialog.ShowDialog();
+            bool? result = saveFileDialog.ShowDialog() == System.Windows.Forms.DialogResult.OK;
             // ShowDialog returns a nullable bool, so only an explicit true counts as confirmation.
             if (result == true)
             {
                 // The extension is taken from the chosen file name and later picks the format
                 // provider.
-                extension = Path.GetExtension(saveFileDialog.SafeFileName);
+                extension = System.IO.Path.GetExtension(saveFileDialog.FileName);
                 // The stream is opened here but written and closed only in Save.
                 output = saveFileDialog.OpenFile();
 

@@ -8,6 +8,21 @@ namespace Telerik.WinForms.Documents.RichTextBoxCommands
     /// </summary>
     public class RichTextBoxCommands
     {
+        /// <summary>
+        /// Takes each command from the first set, or from the fallback set where the first has
+        /// none (used by RichTextBoxCommandsTranslator).
+        /// </summary>
+        protected RichTextBoxCommands(RichTextBoxCommands commands, RichTextBoxCommands fallbackCommands)
+        {
+            foreach (System.Reflection.PropertyInfo property in typeof(RichTextBoxCommands).GetProperties())
+            {
+                if (property.GetIndexParameters().Length == 0 && property.CanWrite)
+                {
+                    property.SetValue(this, property.GetValue(commands, null) ?? property.GetValue(fallbackCommands, null), null);
+                }
+            }
+        }
+
         public RichTextBoxCommands(RadRichTextBox editor)
         {
             this.AcceptRevisionCommand = new AcceptRevisionCommand(editor);
@@ -161,5 +176,23 @@ namespace Telerik.WinForms.Documents.RichTextBoxCommands
         {
             this.AssociatedRichTextBox.InsertTableRowBelow();
         }
+    }
+
+    /// <summary>
+    /// The commands of the editor while a header, footer, note or comment editor is active: the
+    /// active editor's commands, falling back to the main editor's.
+    /// </summary>
+    public class RichTextBoxCommandsTranslator : RichTextBoxCommands
+    {
+        public RichTextBoxCommandsTranslator(RichTextBoxCommands activeEditorCommands, RichTextBoxCommands mainEditorCommands)
+            : base(activeEditorCommands, mainEditorCommands)
+        {
+            this.ActiveEditorCommands = activeEditorCommands;
+            this.MainEditorCommands = mainEditorCommands;
+        }
+
+        public RichTextBoxCommands ActiveEditorCommands { get; private set; }
+
+        public RichTextBoxCommands MainEditorCommands { get; private set; }
     }
 }

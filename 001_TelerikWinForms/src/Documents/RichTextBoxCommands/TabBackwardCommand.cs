@@ -65,7 +65,7 @@ namespace Telerik.WinForms.Documents.RichTextBoxCommands
             // level or indent.
             if (tabCommandBehavior.HasFlag(TabCommandBehaviors.NavigateInTable) && AssociatedRichTextBox.Document.CaretPosition.IsPositionInsideTable)
             {
-                return !this.IsPositionInFirstTableCell(AssociatedRichTextBox.Document.CaretPosition);
+                return !IsPositionInFirstTableCell(AssociatedRichTextBox.Document.CaretPosition);
             }
 
             if (tabCommandBehavior.HasFlag(TabCommandBehaviors.ChangeParagraphListLevel) && this.AssociatedRichTextBox.Commands.DecrementParagraphListLevelCommand.CanExecute(null))

@@ -23,6 +23,13 @@ namespace Telerik.WinForms.Documents.TextSearch
         public DocumentPosition StartPosition { get; private set; }
 
         public DocumentPosition EndPosition { get; private set; }
+
+        /// <summary>Selects the range in the document (the caret goes to its end).</summary>
+        public void SetSelection(RadDocument document)
+        {
+            document.Selection.SetSelection(this.StartPosition, this.EndPosition);
+            document.CaretPosition.MoveToPosition(this.EndPosition);
+        }
     }
 
     /// <summary>
@@ -51,6 +58,15 @@ namespace Telerik.WinForms.Documents.TextSearch
             foreach (SpanLayoutBox box in this.boxes)
             {
                 box.SpellCheckResult = false;
+            }
+        }
+
+        /// <summary>Records the boxes of this word as checked and correct (the word is ignored here).</summary>
+        public void MarkAsCorrect()
+        {
+            foreach (SpanLayoutBox box in this.boxes)
+            {
+                box.SpellCheckResult = true;
             }
         }
     }

@@ -118,6 +118,12 @@ namespace Telerik.WinForms.Documents.UI
 			get { return this.Owner; }
 		}
 
+		IDocumentEditorPresenterContainer IDocumentEditorPresenter.Owner
+		{
+			get { return this.Owner; }
+			set { this.Owner = (RichTextEditor.RadRichTextBox)value; }
+		}
+
 		public bool IsPrinting { get; set; }
 		public PrintSettings Settings { get; set; }
 		public UILayerStack UILayers { get; private set; }

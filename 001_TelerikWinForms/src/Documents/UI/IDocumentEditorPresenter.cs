@@ -30,6 +30,14 @@ namespace Telerik.WinForms.Documents.UI
 
         DocumentPosition GetDocumentPositionFromViewPoint(Point viewPoint);
 
+        Point GetDocumentPointFromViewPoint(Point viewPoint);
+
+        void ShowDropMarker(DocumentPosition position);
+
+        void MoveDropMarker(DocumentPosition position);
+
+        void HideDropMarker();
+
         Rect GetCurrentSectionBoundsInView();
 
         void ShowCaret();

@@ -30,6 +30,14 @@ namespace Telerik.WinForms.Documents.UI
 
         bool ShowComments { get; set; }
 
+        bool ShowFormattingSymbols { get; set; }
+
+        bool IsSelectionEnabled { get; set; }
+
+        Thickness CommentTemplateContentMargin { get; set; }
+
+        System.Drawing.Brush EnforcedPermissionRangeBrush { get; set; }
+
         double CommentPaneMinWidth { get; set; }
 
         ISpellChecker SpellChecker { get; set; }
@@ -54,7 +62,7 @@ namespace Telerik.WinForms.Documents.UI
 
         void SetActiveDocumentEditor(IDocumentEditor documentEditor, DocumentEditorType documentEditorType);
 
-        void UpdateEditorLayout(bool async);
+        void UpdateEditorLayout(bool async = false);
 
         void InvalidateEditorArrange();
 

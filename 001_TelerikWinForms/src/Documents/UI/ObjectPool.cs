@@ -15,7 +15,9 @@ namespace Telerik.WinForms.Documents.UI
             GeneralPool = 0,
             TextBlockPool,
             RunPool,
-            SpaceRunPool
+            SpaceRunPool,
+            RunEntriesPool,
+            TranslationRunEntriesPool
         }
 
         /// <summary>
@@ -26,6 +28,8 @@ namespace Telerik.WinForms.Documents.UI
         private readonly PoolItemSingleType textBoxPool = new PoolItemSingleType();
         private readonly PoolItemSingleType runPool = new PoolItemSingleType();
         private readonly PoolItemSingleType spaceRunPool = new PoolItemSingleType();
+        private readonly PoolItemSingleType runEntriesPool = new PoolItemSingleType();
+        private readonly PoolItemSingleType translationRunEntriesPool = new PoolItemSingleType();
 
         class PoolItem : PoolItemBase
         {
@@ -118,13 +122,6 @@ namespace Telerik.WinForms.Documents.UI
                     Type type = typeof(T);
                     T retVal = (T)Activator.CreateInstance(type);
 
-                    TextBlock tb = retVal as TextBlock;
-                    if (tb != null)
-                    {
-                        // Newly created TextBlocks start with no style.
-                        tb.Style = null;
-                    }
-
                     return retVal;
                 }
             }
@@ -144,6 +141,12 @@ namespace Telerik.WinForms.Documents.UI
                     break;
                 case PoolId.RunPool:
                     specific = this.runPool;
+                    break;
+                case PoolId.RunEntriesPool:
+                    specific = this.runEntriesPool;
+                    break;
+                case PoolId.TranslationRunEntriesPool:
+                    specific = this.translationRunEntriesPool;
                     break;
                 case PoolId.SpaceRunPool:
                     specific = this.spaceRunPool;

@@ -45,6 +45,72 @@ namespace Telerik.WinControls
             TextRenderer.DrawText(this.graphics, text, font, point, color, DrawFlags);
         }
 
+        private float scaleX = 1f;
+        private float scaleY = 1f;
+
+        /// <summary>Stretches what is drawn next (1, 1: no stretch); positions are scaled too.</summary>
+        public void SetWorldScale(float scaleX, float scaleY)
+        {
+            this.scaleX = scaleX;
+            this.scaleY = scaleY;
+        }
+
+        public void DrawString(string text, Font font, Color color, PointF point)
+        {
+            if (this.scaleX == 1f && this.scaleY == 1f)
+            {
+                this.DrawString(text, font, color, Point.Round(point));
+                return;
+            }
+
+            this.DrawScaled(text, font, color, point);
+        }
+
+        /// <summary>
+        /// Text with an alpha colour (GDI cannot blend): drawn with GDI+ inside the box of the given
+        /// size at the point.
+        /// </summary>
+        public void DrawTransparentText(string text, Font font, Color color, PointF point, SizeF size)
+        {
+            if (this.graphics == null || string.IsNullOrEmpty(text))
+            {
+                return;
+            }
+
+            if (this.scaleX != 1f || this.scaleY != 1f)
+            {
+                this.DrawScaled(text, font, color, point);
+                return;
+            }
+
+            using (SolidBrush brush = new SolidBrush(color))
+            {
+                this.graphics.DrawString(text, font, brush, new RectangleF(point, new SizeF(Math.Max(size.Width, 1), Math.Max(size.Height, 1))), StringFormat.GenericTypographic);
+            }
+        }
+
+        private void DrawScaled(string text, Font font, Color color, PointF point)
+        {
+            if (this.graphics == null || string.IsNullOrEmpty(text))
+            {
+                return;
+            }
+
+            System.Drawing.Drawing2D.GraphicsState state = this.graphics.Save();
+            try
+            {
+                this.graphics.ScaleTransform(this.scaleX, this.scaleY);
+                using (SolidBrush brush = new SolidBrush(color))
+                {
+                    this.graphics.DrawString(text, font, brush, point, StringFormat.GenericTypographic);
+                }
+            }
+            finally
+            {
+                this.graphics.Restore(state);
+            }
+        }
+
         public void Dispose()
         {
             this.graphics = null;

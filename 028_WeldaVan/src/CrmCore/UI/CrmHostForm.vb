@@ -434,6 +434,7 @@ Partial Public Class CrmHostForm
         Const WM_SYSCOMMAND As Int32 = &H112
         Const SC_KEYMENU As Int32 = &HF100
         Const WM_PARENTNOTIFY As Integer = 528     '0x210
+        Const WM_CRMFRAMENOTIFY As Integer = 48059 '0xBBBB, what 019's CrmDotNetFrame.NotifyCrmHost sends with the frame's handle
 
         Select Case m.Msg
             Case WM_SYSCOMMAND
@@ -452,7 +453,7 @@ Partial Public Class CrmHostForm
                     End Try
                 End If
 
-            Case WM_PARENTNOTIFY
+            Case WM_PARENTNOTIFY, WM_CRMFRAMENOTIFY
                 Try
                     ' If the control found is not a CrmDotNetFrame, the cast throws and the
                     ' notification is ignored.

@@ -35,6 +35,13 @@ namespace Telerik.WinForms.Documents.Commands.Styles
 			this.elements = elements;
 		}
 
+		/// <summary>A context without a value: the command clears the elements' local values.</summary>
+		protected ChangeElementsStylePropertyCommandContext(RadDocument document, IEnumerable<TElement> elements)
+			: base(document, (ValueBox<TProperty>)null)
+		{
+			this.elements = elements;
+		}
+
 		public IEnumerable<TElement> GetElements()
 		{
 			return (this.elements ?? this.GetDefaultElements()).ToList();
@@ -162,6 +169,12 @@ namespace Telerik.WinForms.Documents.Commands.Styles.Sections
 
 		public ChangeSectionStylePropertyCommandContext(RadDocument document, TProperty newValue, IEnumerable<Section> elements)
 			: base(document, newValue, elements)
+		{
+		}
+
+		/// <summary>Clears the sections' own values, so they take the document's.</summary>
+		public ChangeSectionStylePropertyCommandContext(RadDocument document, IEnumerable<Section> elements)
+			: base(document, elements)
 		{
 		}
 

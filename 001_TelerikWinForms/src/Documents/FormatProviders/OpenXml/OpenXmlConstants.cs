@@ -30,7 +30,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml
 		public const string ListLevel = "ilvl";
 		public const string ListProperties = "numPr";
 		public const string Numbering = "numbering";
-		public const string Paragraph = "p";
+		public const string Paragraph = "paragraph";
 		public const string ParagraphProperties = "pPr";
 		public const string ParagraphPropertiesDefaults = "pPrDefault";
 		public const string RightToLeft = "rtl";
@@ -50,7 +50,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml
 		public const string StyleType = "type";
 		public const string StyleUIPriority = "uiPriority";
 		public const string Styles = "styles";
-		public const string Table = "tbl";
+		public const string Table = "table";
 		public const string TableCellProperties = "tcPr";
 		public const string TableProperties = "tblPr";
 		public const string TableRowHeight = "trHeight";

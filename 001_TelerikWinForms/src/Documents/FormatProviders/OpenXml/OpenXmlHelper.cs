@@ -1386,6 +1386,12 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml
         /// </summary>
         public static string  GetTableLookValue(TableLook tableLook)
         {
+            if (tableLook == null)
+            {
+                // A table that never had a look set writes no w:tblLook element.
+                return null;
+            }
+
             int rowValue = 0, columnValue = 0;
             if (tableLook.ApplyLastColumn && !tableLook.ApplyRowBanding && !tableLook.ApplyColumnBanding)
             {

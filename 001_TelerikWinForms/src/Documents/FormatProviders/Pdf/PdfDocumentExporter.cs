@@ -238,16 +238,8 @@ namespace Telerik.WinForms.Documents.FormatProviders.Pdf
                 {
                     continue;
                 }
-                // Formatting symbols get no highlight, except the Flowin symbol.
-                bool processLayoutBox = true;
-                if (spanBox is FormattingSymbolLayoutBox formattingSymbolLayoutBox)
-                {
-                    processLayoutBox = false;
-                    if (formattingSymbolLayoutBox.FormattingSymbol == FormattingSymbolType.Flowin)
-                    {
-                        processLayoutBox = true;
-                    }
-                }
+                // Formatting symbols get no highlight.
+                bool processLayoutBox = !(spanBox is FormattingSymbolLayoutBox);
                 if (!processLayoutBox)
                 {
                     continue;

@@ -184,6 +184,11 @@ namespace Telerik.WinForms.Documents.Model.Code
             start.MoveToInline(startChar.Item1, startChar.Item2);
             DocumentPosition end = new DocumentPosition(this.document);
             end.MoveToInline(lastChar.Item1, lastChar.Item2 + 1);
+
+            // The positions are kept as box indexes: the formatter restores them after earlier
+            // ranges were styled (which rebuilds the boxes).
+            start.AnchorToCurrentBoxIndex();
+            end.AnchorToCurrentBoxIndex();
             return new TaggedTextRange<ClassificationTag>(start, end, new ClassificationTag(type));
         }
     }

@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Text;
-using Telerik.WinForms.Documents.Commands.DocumentCommands;
+using static Telerik.WinForms.Documents.Commands.DocumentCommands;
 using Telerik.WinForms.Documents.Commands.Styles.Documents;
 using Telerik.WinForms.Documents.Commands.Styles.Sections;
 using Telerik.WinForms.Documents.History;

@@ -18,7 +18,7 @@ namespace Telerik.WinForms.Documents.UI.Layers
 
         public virtual string Name
         {
-            get { return Telerik.WinForms.Documents.UI.DefaultUILayers.BordersDecoration; }
+            get { return Telerik.WinForms.Documents.UI.Layers.DefaultUILayers.BordersDecoration; }
         }
 
         public virtual bool ShouldUpdateWhenNotInvalidated

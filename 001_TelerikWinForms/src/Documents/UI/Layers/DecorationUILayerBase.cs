@@ -21,6 +21,13 @@ namespace Telerik.WinForms.Documents.UI.Layers
 
         public abstract string Name { get; }
 
+        /// <summary>Whether the layer's elements take mouse input (decorations usually do not).</summary>
+        public bool IsHitTestVisible
+        {
+            get { return this.container.IsHitTestVisible; }
+            set { this.container.IsHitTestVisible = value; }
+        }
+
         public virtual bool ShouldUpdateWhenNotInvalidated
         {
             get { return false; }

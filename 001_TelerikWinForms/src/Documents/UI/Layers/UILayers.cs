@@ -162,7 +162,7 @@ namespace Telerik.WinForms.Documents.UI.Layers
         protected override void RemoveUIProvider(IUIProvider provider)
         {
             RemoveUIProviderNoRecycle(provider);
-            UIRegistry.ReleaseUIProvider(((EndnoteUIProvider)provider).EndnoteStart);
+            UIRegistry.ReleaseUIProvider<EndnoteUIProvider>(((EndnoteUIProvider)provider).EndnoteStart);
         }
     }
 
@@ -238,11 +238,11 @@ namespace Telerik.WinForms.Documents.UI.Layers
             {
                 // Release uses the same key the provider was registered under, the floating box
                 // for images and the content box for UI containers.
-                UIRegistry.ReleaseUIProvider(((FloatingImageUIProvider)provider).FloatingBox);
+                UIRegistry.ReleaseUIProvider<FloatingImageUIProvider>(((FloatingImageUIProvider)provider).FloatingBox);
             }
             else if (provider is UIContainerUIProvider)
             {
-                UIRegistry.ReleaseUIProvider(((UIContainerUIProvider)provider).UIElementBox);
+                UIRegistry.ReleaseUIProvider<UIContainerUIProvider>(((UIContainerUIProvider)provider).UIElementBox);
             }
             else
             {
@@ -296,7 +296,7 @@ namespace Telerik.WinForms.Documents.UI.Layers
             RemoveUIProviderNoRecycle(provider);
             // Released under the footnote start, the same key used when the provider was
             // registered.
-            UIRegistry.ReleaseUIProvider(((FootnoteUIProvider)provider).FootnoteStart);
+            UIRegistry.ReleaseUIProvider<FootnoteUIProvider>(((FootnoteUIProvider)provider).FootnoteStart);
         }
     }
 
@@ -356,7 +356,7 @@ namespace Telerik.WinForms.Documents.UI.Layers
         {
             RemoveUIProviderNoRecycle(provider);
             // Released under the symbol box the provider was registered with.
-            UIRegistry.ReleaseUIProvider(((FormattingSymbolUIProvider)provider).FormattingSymbolBox);
+            UIRegistry.ReleaseUIProvider<FormattingSymbolUIProvider>(((FormattingSymbolUIProvider)provider).FormattingSymbolBox);
         }
     }
 
@@ -413,7 +413,7 @@ namespace Telerik.WinForms.Documents.UI.Layers
         {
             RemoveUIProviderNoRecycle(provider);
             // Released under the span box the provider was registered with.
-            UIRegistry.ReleaseUIProvider(((HyperlinkUIProvider)provider).SpanBox);
+            UIRegistry.ReleaseUIProvider<HyperlinkUIProvider>(((HyperlinkUIProvider)provider).SpanBox);
         }
     }
 }

@@ -94,7 +94,7 @@ namespace Telerik.WinForms.Documents.UI.UIProviders
 			}
 		}
 
-		void UIElement_MouseEnter(object sender, System.Windows.Forms.MouseEventArgs e)
+		void UIElement_MouseEnter(object sender, EventArgs e)
 		{
 			HyperlinkNavigationMode hyperlinkNavigationMode = this.HyperlinkInline.GetRootDocument().HyperlinkNavigationMode;
 			// The hand cursor appears only when a click would navigate under the current

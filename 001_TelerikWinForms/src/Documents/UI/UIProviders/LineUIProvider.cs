@@ -315,7 +315,7 @@ namespace Telerik.WinForms.Documents.UI.UIProviders
 		private void ParagraphPropertyValueChanged(object sender, StylePropertyChangeEventArgs args)
 		{
 			// Only paragraph properties that declare an effect invalidate the line.
-			if (args.PropertyDefinition != null && args.PropertyDefinition.PropertyOptions != AffectsOptions.None)
+			if (args.PropertyDefinition != null && args.PropertyDefinition.PropertyOptions != StylePropertyOptions.None)
 				this.IsInvalidated = true;
 		}
 

@@ -288,7 +288,7 @@ namespace Telerik.WinForms.Documents.UI.UIProviders
 
             // Changes are summed from the drag start rather than applied to the current position,
             // so clamping in one step does not lose movement in later steps.
-            thumb.AccumulatedDelta += e.HorizontalChange;
+            thumb.AccumulatedDelta += (float)e.HorizontalChange;
 
             double translatedCanvasLeft = thumb.StartDragValue + thumb.AccumulatedDelta;
 

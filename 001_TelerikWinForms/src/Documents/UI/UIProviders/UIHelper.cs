@@ -378,7 +378,7 @@ namespace Telerik.WinForms.Documents.UI.UIProviders
 			// Each source line gets ToolTipLinesSeparator appended, so line breaks in the message
 			// become spaces and rows are formed only by length. The final row therefore always
 			// ends with a trailing space.
-			var messageLines = message.Split(Environment.NewLine);
+			var messageLines = message.Split(new[] { Environment.NewLine }, StringSplitOptions.None);
 			var sb = new StringBuilder();
 			var lineBuilder = new StringBuilder();
 			var rowsCount = 0;

@@ -91,7 +91,7 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
             // Layout and an unbounded measure are done once here, so the editor has a laid-out
             // document before any preview is rendered.
             this.snapshotRichTextBox.UpdateEditorLayout();
-            this.snapshotRichTextBox.RichTextBoxElement.Measure(new SizeF(float.PositiveInfinity, float.PositiveInfinity));
+            this.snapshotRichTextBox.RichTextBoxElement.Measure(new System.Drawing.SizeF(float.PositiveInfinity, float.PositiveInfinity));
 
             this.radListViewStyleDefinitions.VisualItemCreating += this.radListViewStyleDefinitions_VisualItemCreating;
             this.radListViewStyleDefinitions.ModifyClicked += this.radListViewStyleDefinitions_ModifyClicked;

@@ -137,7 +137,7 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
             // The style type can be switched only while creating a style whose type was not fixed
             // by the context. When editing, or when the caller has set the type, the drop-down
             // stays locked.
-            this.radDropDownListStyleType.Enabled = !this.isEdit && this.context.StyleType == StyleType.None;
+            this.radDropDownListStyleType.Enabled = !this.isEdit && this.context.StyleType == StyleType.Unknown;
 
             EditableStyleType styleType;
             if (this.context.RealListStyle != null)
@@ -166,7 +166,7 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
                 }
                 else
                 {
-                    StyleType type = this.context.StyleType == StyleType.None ? StyleType.Paragraph : this.context.StyleType;
+                    StyleType type = this.context.StyleType == StyleType.Unknown ? StyleType.Paragraph : this.context.StyleType;
                     this.styleDefinition = this.context.GetStyle(type);
                 }
                 this.radTextBoxControlStyleName.Text = this.styleDefinition.DisplayName;
@@ -1341,9 +1341,9 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
         RadDropDownList radDropDownListNextStyle;
         RadTextBoxControl radTextBoxControlStyleName;
         RadLabel radLabelFormatting;
-        ParagraphProperties paragraphProperties1;
+        StyleFormattingProperties.ParagraphProperties paragraphProperties1;
         CharacterProperties characterProperties1;
-        TableProperties tableProperties1;
+        StyleFormattingProperties.TableProperties tableProperties1;
         NumberingProperties numberingProperties1;
         RadCheckBox radCheckBoxAddToQuickStyleList;
         RadButton radButtonCancel;

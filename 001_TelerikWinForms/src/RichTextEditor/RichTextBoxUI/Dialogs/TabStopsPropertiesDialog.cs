@@ -54,7 +54,7 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
 			// The unit is picked from the current region, not the UI culture, and every conversion
 			// below checks the same flag, so typed text, list display and spin editor always agree
 			// on centimetres or inches.
-			UnitTypes type = RegionInfo.CurrentRegion.IsMetric ? UnitTypes.Centimeter : UnitTypes.Inch;
+			UnitTypes type = RegionInfo.CurrentRegion.IsMetric ? UnitTypes.Cm : UnitTypes.Inch;
 			// Lower-cased so it can be matched as a suffix in typed input, for example "2.5
 			// centimeter".
 			this.MeasureUnit = type.ToString().ToLowerInvariant();
@@ -306,7 +306,7 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
             
             // A stop close to an existing one replaces it instead of adding a near duplicate; only
             // the first match is removed.
-            var removeCandidate = this.TabStopsList.FirstOrDefault(t => TabStop.AreClose(t, newTabStop));
+            var removeCandidate = this.TabStopsList.FirstOrDefault(t => Telerik.WinForms.Documents.Model.TabStop.AreClose(t, newTabStop));
 
 			if (removeCandidate != null)
 			{

@@ -355,7 +355,7 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
             dialog.Filter = InsertPictureCommand.GetFilter();
             if (dialog.ShowDialog())
             {
-                string extension = Path.GetExtension(dialog.FileName);
+                string extension = System.IO.Path.GetExtension(dialog.FileName);
                 if (InsertPictureCommand.IsSupportedImageFormat(extension))
                 {
                     Stream fileStream = dialog.OpenFile();

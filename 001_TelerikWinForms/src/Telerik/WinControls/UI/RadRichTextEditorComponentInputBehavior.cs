@@ -54,10 +54,10 @@ namespace Telerik.WinControls.UI
             }
 
             // Vertical bar first; the horizontal bar is tested only when the vertical one misses.
-            Rectangle controlBoundingRectangle = ownerRtb.RichTextBoxElement.VerticalScrollBar.ControlBoundingRectangle;
+            System.Drawing.Rectangle controlBoundingRectangle = ownerRtb.RichTextBoxElement.VerticalScrollBar.ControlBoundingRectangle;
             if (!controlBoundingRectangle.Contains(e.Location))
             {
-                Rectangle rectangle2 = ownerRtb.RichTextBoxElement.HorizontalScrollBar.ControlBoundingRectangle;
+                System.Drawing.Rectangle rectangle2 = ownerRtb.RichTextBoxElement.HorizontalScrollBar.ControlBoundingRectangle;
                 return rectangle2.Contains(e.Location);
             }
             return true;

@@ -388,3 +388,9 @@ namespace Telerik.Windows.Base
         internal RadPropertyChangedCallback PropertyChangedCallback { get; private set; }
     }
 }
+
+namespace Telerik.Windows.Base
+{
+    /// <summary>Called when the value of a dependency property of the object changed.</summary>
+    public delegate void RadPropertyChangedCallback(RadDependencyObject sender, RadDependencyPropertyChangedEventArgs e);
+}

@@ -179,7 +179,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.Pdf.RadPdf
             return result;
         }
 
-        public void DrawLines(Color color, double thickness, Point[] points)
+        public void DrawLines(Color color, double thickness, params Point[] points)
         {
             this.DrawLines(color, thickness, null, 0, points);
         }
@@ -187,7 +187,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.Pdf.RadPdf
         /// <summary>
         /// Needs at least one point, because points[0] is read without a check.
         /// </summary>
-        public void DrawLines(Color color, double thickness, double[] dashArray, double dashOffset, Point[] points)
+        public void DrawLines(Color color, double thickness, double[] dashArray, double dashOffset, params Point[] points)
         {
             using(this.PushState())
             {

@@ -21,6 +21,12 @@ namespace Telerik.WinForms.Documents.FormatProviders.Pdf.RadPdf
         /// Builds a key with normal style and weight, so a lookup made with it never matches bold
         /// or italic entries.
         /// </summary>
+        /// <summary>The key of an embedded font family: its name with its bold and italic flags.</summary>
+        public PdfFontKey(PdfFontFamily fontFamily)
+            : this(fontFamily.Name, fontFamily.IsItalic ? FontStyles.Italic : FontStyles.Normal, fontFamily.IsBold ? FontWeights.Bold : FontWeights.Normal)
+        {
+        }
+
         public PdfFontKey(string fontFamily) : this(fontFamily, FontStyles.Normal, FontWeights.Normal)
         {
         }

@@ -73,7 +73,7 @@ namespace Telerik.WinForms.Documents.UI.Layers.Revisions
 
             // The brush is only replaced when the colour changes, so repeated updates share one
             // brush.
-            if (this.currentBrush == null || this.currentBrush.Color != color.Value)
+            if (this.currentBrush == null || (Telerik.WinControls.RichTextEditor.UI.Color)this.currentBrush.Color != color.Value)
             {
                 this.currentBrush = new SolidBrush(color.Value);
             }

@@ -156,7 +156,7 @@ namespace Telerik.WinForms.Documents.UI.Layers.TableDecorationLayers
             ResizeThumb thumb = (ResizeThumb)sender;
             // Deltas accumulate from the drag start rather than from the thumb's current position,
             // so clamping does not make the thumb drift away from the pointer.
-            thumb.AccumulatedDelta += e.HorizontalChange;
+            thumb.AccumulatedDelta += (float)e.HorizontalChange;
             double newCanvasLeft = thumb.StartDragValue + thumb.AccumulatedDelta;
             // The clamp keeps at least the default minimum cell width on both sides of the border.
             // If Min exceeds Max, the second Math.Min call wins.
@@ -170,7 +170,7 @@ namespace Telerik.WinForms.Documents.UI.Layers.TableDecorationLayers
         private void rowResizeThumb_DragDelta(object sender, DragDeltaEventArgs e)
         {
             ResizeThumb thumb = (ResizeThumb)sender;
-            thumb.AccumulatedDelta += e.VerticalChange;
+            thumb.AccumulatedDelta += (float)e.VerticalChange;
 
             double newCanvasTop = thumb.StartDragValue + thumb.AccumulatedDelta;
             // Keeps the row at least ROW_MIN_HEIGHT tall, measured from its top edge.

@@ -298,7 +298,7 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs.Symbols
             this.textSymbolPreview.Text = "S";
             this.textSymbolPreview.TextAlignment = System.Drawing.ContentAlignment.MiddleCenter;
             ((BorderPrimitive)this.textSymbolPreview.GetChildAt(0).GetChildAt(1)).FitToSizeMode = RadFitToSizeMode.FitToParentContent;
-            ((BorderPrimitive)this.textSymbolPreview.GetChildAt(0).GetChildAt(1)).ForeColor = Color.Silver;
+            ((BorderPrimitive)this.textSymbolPreview.GetChildAt(0).GetChildAt(1)).ForeColor = System.Drawing.Color.Silver;
             ((BorderPrimitive)this.textSymbolPreview.GetChildAt(0).GetChildAt(1)).Visibility = ElementVisibility.Visible;
             // textDescription
             this.textDescription.Location = new System.Drawing.Point(238, 272);

@@ -60,7 +60,7 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs.Symbols
             /// </summary>
             private void UpdateFonts()
             {
-                FontStyle fs = FontManager.GetFontSupportedStyle(owner.currentFontFamily);
+                System.Drawing.FontStyle fs = FontManager.GetFontSupportedStyle(owner.currentFontFamily);
                 this.hoveredFont = new Font((System.Drawing.FontFamily)owner.currentFontFamily, CELL_FONT_SIZE_HOVER, fs);
                 this.normalFont = new Font((System.Drawing.FontFamily)owner.currentFontFamily, CELL_FONT_SIZE, fs);
             }
@@ -134,13 +134,13 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs.Symbols
             : base()
         {
             this.ViewType = ListViewType.IconsView;
-            this.ItemSize = new Size(CELL_SIZE, CELL_SIZE);
+            this.ItemSize = new System.Drawing.Size(CELL_SIZE, CELL_SIZE);
             this.AllowEdit = false;
             this.AllowRemove= false;
             // Width is 16 cells plus the vertical scrollbar and 3 pixels of slack. With 30-pixel
             // cells and a 17-pixel scrollbar that is 480+17+3=500 by 210. Equal min, max and size
             // fix the grid at 16x7.
-            this.Size= this.MaximumSize = this.MinimumSize = new Size(CELL_SIZE * TABLE_WIDTH + SystemInformation.VerticalScrollBarWidth + 3, CELL_SIZE * TABLE_HEIGHT);
+            this.Size= this.MaximumSize = this.MinimumSize = new System.Drawing.Size(CELL_SIZE * TABLE_WIDTH + SystemInformation.VerticalScrollBarWidth + 3, CELL_SIZE * TABLE_HEIGHT);
             this.ItemMouseEnter += this.cell_MouseEnter;
             this.ItemMouseLeave += this.cell_MouseLeave;
             this.ItemMouseUp += this.cell_MouseLeftButtonUp;

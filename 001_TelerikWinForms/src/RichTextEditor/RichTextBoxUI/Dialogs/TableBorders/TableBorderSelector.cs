@@ -282,7 +282,7 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs.TableBorders
             // The colour is replaced only when the user has kept the previous style's suggested
             // colour; a colour picked by hand survives a style change. Example: Black on Single
             // becomes Gray on switching to ThreeDEmboss, while Red stays Red.
-            if (this.colorSelector.Value == defaultColor)
+            if (this.colorSelector.Value == (System.Drawing.Color)defaultColor)
             {
                 this.colorSelector.Value = settings.Color;
             }

@@ -70,8 +70,9 @@ namespace Telerik.WinControls.RichTextEditor.UI
             }
             // The Uri's OriginalString is used as a manifest resource name in this assembly, not
             // as a file path. The resource is copied into a memory stream.
+            // A resource that is not embedded leaves the image empty rather than failing the caller.
             Stream resourceStream = typeof(BitmapSource).Assembly.GetManifestResourceStream(this.uri.OriginalString);
-            this.StreamSource = resourceStream.ToMemoryStream();
+            this.StreamSource = resourceStream != null ? resourceStream.ToMemoryStream() : null;
         }
         internal void BeginInit()
         {

@@ -242,7 +242,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
         /// <summary>
         /// Reports itself inside every clip rectangle, so clipping never skips its painting.
         /// </summary>
-        protected override bool IsInVisibleClipBounds(Rectangle clipRectangle)
+        protected override bool IsInVisibleClipBounds(System.Drawing.Rectangle clipRectangle)
         {
             return true;
         }
@@ -255,7 +255,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
         /// <summary>
         /// While visible, any point counts as a hit. The point itself is not checked.
         /// </summary>
-        public override bool HitTest(Point point)
+        public override bool HitTest(System.Drawing.Point point)
         {
             return this.Visibility == ElementVisibility.Visible;
         }

@@ -270,7 +270,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
                 // Invalidates the caret rectangle padded by one width and one height on every
                 // side, using the scale from the last paint, so both the old and new phases get
                 // redrawn. For a 2x18 caret at scale 1, the region is 6x54.
-                this.ElementTree.Control.Invalidate(new Region(new Rectangle(this.ControlBoundingRectangle.X + (int)this.rectangle.X - (int)this.rectangle.Width,
+                this.ElementTree.Control.Invalidate(new Region(new System.Drawing.Rectangle(this.ControlBoundingRectangle.X + (int)this.rectangle.X - (int)this.rectangle.Width,
                     this.ControlBoundingRectangle.Y + (int)this.rectangle.Y - (int)this.rectangle.Height, (int)(this.rectangle.Width * this.scale.Width + 2 * this.rectangle.Width), (int)(this.rectangle.Height * this.scale.Height + 2 * this.rectangle.Height))),
                      false);
             }

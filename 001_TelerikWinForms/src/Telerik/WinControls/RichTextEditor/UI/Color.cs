@@ -101,6 +101,21 @@ namespace Telerik.WinControls.RichTextEditor.UI
             return FromArgb(mix(A, other.A), mix(R, other.R), mix(G, other.G), mix(B, other.B));
         }
 
+        /// <summary>The other colour drawn over this one with its own alpha (opaque result when this one is opaque).</summary>
+        public Color Blend(Color overlay)
+        {
+            float a = overlay.A / 255f;
+            Func<byte, byte, byte> mix = (under, over) => (byte)Math.Round(under + (over - under) * a);
+            return FromArgb(Math.Max(A, overlay.A), mix(R, overlay.R), mix(G, overlay.G), mix(B, overlay.B));
+        }
+
+        /// <summary>Each channel scaled by the factor (0..1): 0.8 gives a colour 20% darker; alpha is kept.</summary>
+        public Color Darker(double factor)
+        {
+            Func<byte, byte> scale = x => (byte)Math.Round(Math.Max(0, Math.Min(255, x * factor)));
+            return FromArgb(A, scale(R), scale(G), scale(B));
+        }
+
         /// <summary>Half way to white in lightness (a pale shade for guides and marks).</summary>
         public Color Lighter()
         {

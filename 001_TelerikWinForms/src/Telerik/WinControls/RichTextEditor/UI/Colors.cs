@@ -14,6 +14,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
         public static Color Red { get { return Color.FromArgb(255, 255, 0, 0); } }
         public static Color Green { get { return Color.FromArgb(255, 0, 128, 0); } }
         public static Color Blue { get { return Color.FromArgb(255, 0, 0, 255); } }
+        public static Color Cyan { get { return Color.FromArgb(255, 0, 255, 255); } }
         public static Color Yellow { get { return Color.FromArgb(255, 255, 255, 0); } }
         public static Color Gray { get { return Color.FromArgb(255, 128, 128, 128); } }
         public static Color LightGray { get { return Color.FromArgb(255, 211, 211, 211); } }

@@ -26,7 +26,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
         public ContextMenu()
         {
             this.radDropDownMenu = new RadDropDownMenu();
-            this.radDropDownMenu.DropDownClosed += new RadPopupClosedEventHandler(radDropDownMenu_DropDownClosed);
+            this.radDropDownMenu.DropDownClosed += new EventHandler(radDropDownMenu_DropDownClosed);
             this.radDropDownMenu.DropDownOpened += new EventHandler(radDropDownMenu_DropDownOpened);
             this.radDropDownMenu.PopupClosing += new RadPopupClosingEventHandler(radDropDownMenu_PopupClosing);
         }

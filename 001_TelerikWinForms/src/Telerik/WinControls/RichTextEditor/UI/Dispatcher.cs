@@ -10,15 +10,51 @@ namespace Telerik.WinControls.RichTextEditor.UI
     public class Dispatcher
     {
         private readonly RadElement element;
+        private readonly Control control;
 
         public Dispatcher(RadElement element)
         {
             this.element = element;
         }
 
+        /// <summary>A dispatcher for a control (the control itself hosts the message loop).</summary>
+        public Dispatcher(Control control)
+        {
+            this.control = control;
+        }
+
+        private Control HostControl
+        {
+            get
+            {
+                if (this.control != null)
+                {
+                    return this.control;
+                }
+
+                return this.element.ElementTree == null ? null : this.element.ElementTree.Control;
+            }
+        }
+
+        /// <summary>
+        /// Queues the work like BeginInvoke; Send (the most urgent priority) runs it at once when
+        /// already on the UI thread.
+        /// </summary>
+        public void BeginInvoke(Delegate method, DispatcherPriority priority)
+        {
+            Control control = this.HostControl;
+            if (priority == DispatcherPriority.Send && (control == null || !control.InvokeRequired))
+            {
+                method.DynamicInvoke();
+                return;
+            }
+
+            this.BeginInvoke(method);
+        }
+
         public void BeginInvoke(Delegate method, params object[] args)
         {
-            Control control = this.element.ElementTree == null ? null : this.element.ElementTree.Control;
+            Control control = this.HostControl;
             if (control != null && control.IsHandleCreated && !control.IsDisposed)
             {
                 control.BeginInvoke(method, args);
@@ -28,6 +64,18 @@ namespace Telerik.WinControls.RichTextEditor.UI
                 method.DynamicInvoke(args);
             }
         }
+    }
+
+    /// <summary>How urgently queued work runs (the WinForms message loop has one queue; only Send differs).</summary>
+    public enum DispatcherPriority
+    {
+        Background,
+        Input,
+        Loaded,
+        Render,
+        DataBind,
+        Normal,
+        Send,
     }
 
     /// <summary>

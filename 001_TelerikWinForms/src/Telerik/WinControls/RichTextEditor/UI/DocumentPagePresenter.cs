@@ -479,7 +479,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
         private void InitImageAdorner()
         {
             this.ClearImageAdorner();
-            this.imageAdornerUI = this.GetUIProviderRegistry().ObjectPool.CreateObject<ImageAdornerUI>(ObjectPool.PoolId.GeneralPool);
+            this.imageAdornerUI = this.Owner.GetUIProviderRegistry().ObjectPool.CreateObject<ImageAdornerUI>(ObjectPool.PoolId.GeneralPool);
             this.imageAdornerUI.ImageSelectionAdornerSettings = this.owner.ImageSelectionAdornerSettings;
             this.imageAdornerUI.ImageResized += this.adornerUI_ImageResized;
             this.imageAdornerUI.ImageRotated += this.adornerUI_ImageRotated;
@@ -495,7 +495,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
                 this.imageAdornerUI.ImageResized -= this.adornerUI_ImageResized;
                 this.imageAdornerUI.ImageRotated -= this.adornerUI_ImageRotated;
                 this.imageAdornerUI.BlockMoved -= this.adornerUI_BlockMoved;
-                this.GetUIProviderRegistry().ObjectPool.ReleaseObject(this.imageAdornerUI, ObjectPool.PoolId.GeneralPool);
+                this.Owner.GetUIProviderRegistry().ObjectPool.ReleaseObject(this.imageAdornerUI, ObjectPool.PoolId.GeneralPool);
                 this.imageAdornerUI = null;
             }
         }

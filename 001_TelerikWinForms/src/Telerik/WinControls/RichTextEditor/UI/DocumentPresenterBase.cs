@@ -282,6 +282,12 @@ namespace Telerik.WinControls.RichTextEditor.UI
             }
         }
 
+        IDocumentEditorPresenterContainer IDocumentEditorPresenter.Owner
+        {
+            get { return this.Owner; }
+            set { this.Owner = (RadRichTextBox)value; }
+        }
+
         #endregion
 
         #region Methods
@@ -446,11 +452,6 @@ namespace Telerik.WinControls.RichTextEditor.UI
 
         #region Helpers/Internal methods/Properties
 
-        public static void UpdateViewBoxValue(Telerik.WinForms.Documents.UI.IDocumentEditorPresenterContainer container)
-        {
-            container.ViewBox = container.Document.ViewBox;
-        }
-
         public static bool IsCtrlOrMacPressed
         {
             get
@@ -479,7 +480,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
                 if (hyperlinkElement != null)
                 {
                     hyperlinkElement.UIElement.Cursor = HyperlinkNavigationModeHelper.ShouldFireHyperlinkClick(this.Owner.HyperlinkNavigationMode) ? System.Windows.Forms.Cursors.Hand : System.Windows.Forms.Cursors.IBeam;
-                    this.UpdateCursor(this.lastMousePositionInView);
+                    this.UpdateCursor(System.Drawing.Point.Round(this.lastMousePositionInView));
                 }
             }
         }
@@ -925,7 +926,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
 
             FrameworkElement pointerCursorOwner = null;
 
-            IList<RadElement> children = this.GetDescendants(x => x is FrameworkElement, TreeTraversalMode.BreadthFirst);
+            IList<RadElement> children = System.Linq.Enumerable.ToList(this.GetDescendants(x => x is FrameworkElement, TreeTraversalMode.BreadthFirst));
             foreach (FrameworkElement current in children)
             {
                 if (current.Visibility != ElementVisibility.Visible)

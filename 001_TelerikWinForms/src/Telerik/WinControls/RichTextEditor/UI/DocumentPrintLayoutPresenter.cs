@@ -237,7 +237,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
             // break. Moving past that break symbol lets the caret advance instead of sticking.
             if (this.Owner.Document.CaretPosition == caretPosition)
             {
-                ILinkedListCollection<LayoutElement> children = caretPosition.GetCurrentParagraphBox().Children;
+                var children = caretPosition.GetCurrentParagraphBox().Children;
                 // Takes the last child of the paragraph box, which is its closing formatting
                 // symbol when there is one. This assumes the paragraph box has at least one child.
                 FormattingSymbolLayoutBox symbol = children.ElementAt(children.Count - 1) as FormattingSymbolLayoutBox;

@@ -871,7 +871,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
                     }
                 }
 
-                scaledDocumentDesiredSize.Width += this.Owner.CommentPaneMinWidth;
+                scaledDocumentDesiredSize.Width += (float)this.Owner.CommentPaneMinWidth;
             }
 
             // The height is multiplied by the width factor, not the height factor, to match the
@@ -973,7 +973,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
 
             if (this.Owner.ShowComments)
             {
-                scaledDocumentDesiredSize.Width += this.Owner.CommentPaneMinWidth;
+                scaledDocumentDesiredSize.Width += (float)this.Owner.CommentPaneMinWidth;
             }
 
             this.presenterDesiredSize = new Size(

@@ -12,6 +12,18 @@ namespace Telerik.WinControls.RichTextEditor.UI
             this.italic = italic;
         }
 
+        /// <summary>The face of a GDI font style: italic when the flags hold Italic (the other flags are weight and decorations).</summary>
+        public static explicit operator FontStyle(System.Drawing.FontStyle style)
+        {
+            return new FontStyle((style & System.Drawing.FontStyle.Italic) != 0);
+        }
+
+        /// <summary>Italic or Regular as GDI font style flags.</summary>
+        public static explicit operator System.Drawing.FontStyle(FontStyle style)
+        {
+            return style.italic ? System.Drawing.FontStyle.Italic : System.Drawing.FontStyle.Regular;
+        }
+
         public static bool operator ==(FontStyle a, FontStyle b)
         {
             return a.italic == b.italic;

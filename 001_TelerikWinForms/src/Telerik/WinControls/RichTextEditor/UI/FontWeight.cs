@@ -27,6 +27,26 @@ namespace Telerik.WinControls.RichTextEditor.UI
             return !(a == b);
         }
 
+        public static bool operator <(FontWeight a, FontWeight b)
+        {
+            return a.ToOpenTypeWeight() < b.ToOpenTypeWeight();
+        }
+
+        public static bool operator >(FontWeight a, FontWeight b)
+        {
+            return a.ToOpenTypeWeight() > b.ToOpenTypeWeight();
+        }
+
+        public static bool operator <=(FontWeight a, FontWeight b)
+        {
+            return a.ToOpenTypeWeight() <= b.ToOpenTypeWeight();
+        }
+
+        public static bool operator >=(FontWeight a, FontWeight b)
+        {
+            return a.ToOpenTypeWeight() >= b.ToOpenTypeWeight();
+        }
+
         public override bool Equals(object obj)
         {
             return obj is FontWeight && this == (FontWeight)obj;

@@ -318,7 +318,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
             {
                 // The fill origin is the element's own top-left corner, since the underlay
                 // graphics are already in local coordinates.
-                underlayGraphics.FillRectangle(this.Background, new Rectangle(System.Drawing.Point.Empty, this.Bounds.Size));
+                underlayGraphics.FillRectangle(this.Background, new System.Drawing.Rectangle(System.Drawing.Point.Empty, this.Bounds.Size));
             }
 
             // This assumes the graphics is a RadGdiGraphics; any other IGraphics throws an
@@ -329,7 +329,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
         /// <summary>
         /// The border is painted after the children so that child content cannot cover it.
         /// </summary>
-        protected override void PostPaintChildren(IGraphics graphics, Rectangle clipRectange, float angle, SizeF scale)
+        protected override void PostPaintChildren(IGraphics graphics, System.Drawing.Rectangle clipRectange, float angle, SizeF scale)
         {
             base.PostPaintChildren(graphics, clipRectange, angle, scale);
 

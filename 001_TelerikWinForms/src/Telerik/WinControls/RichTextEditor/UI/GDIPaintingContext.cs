@@ -120,7 +120,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
             this.graphics.ResetTransform();
         }
 
-        public override void DrawImage(Image image, RectangleF rectangle, double opacity)
+        public override void DrawImage(System.Drawing.Image image, RectangleF rectangle, double opacity)
         {
             // Only partial opacity needs image attributes; at 1.0 or above the faster direct
             // overload is used.

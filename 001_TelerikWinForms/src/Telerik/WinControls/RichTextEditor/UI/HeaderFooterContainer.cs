@@ -129,11 +129,15 @@ namespace Telerik.WinControls.RichTextEditor.UI
             this.OverlayBrush = new System.Drawing.SolidBrush(this.OverlayColor);
         }
 
+        /// <summary>The theme version last applied to this container (-1: none yet).</summary>
+        private int styleVersion = -1;
+
         protected override void OnLoaded()
         {
             if (this.ShouldApplyTheme && this.ElementTree != null && this.styleVersion != this.ElementTree.StyleVersion)
             {
                 this.ElementTree.ApplyThemeToElement(this);
+                this.styleVersion = this.ElementTree.StyleVersion;
             }
         }
 

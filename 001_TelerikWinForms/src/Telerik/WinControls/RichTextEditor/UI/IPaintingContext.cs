@@ -31,7 +31,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
 
         void FillPolygon(PointF[] pointF, Brush brush);
 
-        void DrawImage(Image image, RectangleF rectangle, double opacity);
+        void DrawImage(System.Drawing.Image image, RectangleF rectangle, double opacity);
 
         void ScaleTransformation(float x, float y);
 

@@ -183,7 +183,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
             outline.GradientStyle = GradientStyles.Solid;
             outline.ForeColor = Colors.DarkBlue;
             outline.BoxStyle = BorderBoxStyle.SingleBorder;
-            outline.BorderThickness = new Padding(1);
+            outline.BorderThickness = new System.Windows.Forms.Padding(1);
             container.Children.Add(outline);
 
             LinePrimitive rotateLine = new LinePrimitive();

@@ -24,7 +24,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
         public abstract void DrawPolygon(PointF[] pointF, Pen pen);
         public abstract void DrawPath(PointF[] pointF, Pen pen);
         public abstract void FillPolygon(PointF[] pointF, Brush brush);
-        public abstract void DrawImage(Image image, RectangleF rectangle, double opacity);
+        public abstract void DrawImage(System.Drawing.Image image, RectangleF rectangle, double opacity);
 
         public SizeF ScaleFactor
         {

@@ -24,6 +24,12 @@ namespace Telerik.WinControls.RichTextEditor.UI
             return new PointF((float)X, (float)Y);
         }
 
+        /// <summary>The point rounded to whole pixels.</summary>
+        public static explicit operator System.Drawing.Point(Point point)
+        {
+            return new System.Drawing.Point((int)System.Math.Round(point.X), (int)System.Math.Round(point.Y));
+        }
+
         public static implicit operator System.Drawing.PointF(Point point)
         {
             return new System.Drawing.PointF((float)point.X, (float)point.Y);

@@ -84,8 +84,8 @@ namespace Telerik.WinControls.RichTextEditor.UI
             {
                 // Centers the child in the final slot. A 100x40 slot holding an 80x20 container
                 // gives an offset of (10, 10).
-                PointF childOffsetToCenter = new PointF((finalSize.Width - inlineUIContainer.Width) / 2, (finalSize.Height - inlineUIContainer.Height) / 2);
-                SizeF childSize = new SizeF(inlineUIContainer.Width, inlineUIContainer.Height);
+                PointF childOffsetToCenter = new PointF((float)((finalSize.Width - inlineUIContainer.Width) / 2), (float)((finalSize.Height - inlineUIContainer.Height) / 2));
+                SizeF childSize = new SizeF((float)inlineUIContainer.Width, (float)inlineUIContainer.Height);
                 RectangleF elementSize = new RectangleF(childOffsetToCenter, childSize);
 
                 foreach (RadElement child in this.Children)

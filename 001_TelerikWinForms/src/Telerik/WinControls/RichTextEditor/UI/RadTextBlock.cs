@@ -302,9 +302,9 @@ namespace Telerik.WinControls.RichTextEditor.UI
         protected override void OnPropertyChanged(RadPropertyChangedEventArgs e)
         {
             base.OnPropertyChanged(e);
-            if (e.Property == FlowDirectionProperty)
+            if (e.Property == RightToLeftProperty)
             {
-                this.flowDirection = (FlowDirection)e.NewValue;
+                this.flowDirection = (bool)e.NewValue ? FlowDirection.RightToLeft : FlowDirection.LeftToRight;
                 return;
             }
             if (e.Property == WidthProperty)
@@ -419,7 +419,10 @@ namespace Telerik.WinControls.RichTextEditor.UI
         public void SetInlines(IEnumerable<IRadRun> runs)
         {
             // Every run must be a RunProperties; any other IRadRun makes the cast throw.
-            this.textBlock.Inlines.AddRange(Enumerable.Select<IRadRun, Run>(runs, (Func<IRadRun, Run>)(r => ((RunProperties)r).GetRun())));
+            foreach (Run run in Enumerable.Select<IRadRun, Run>(runs, (Func<IRadRun, Run>)(r => ((RunProperties)r).GetRun())))
+            {
+                this.textBlock.Inlines.Add(run);
+            }
         }
 
         public bool HasInlines()

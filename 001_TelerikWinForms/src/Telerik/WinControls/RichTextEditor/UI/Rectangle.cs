@@ -49,8 +49,8 @@ namespace Telerik.WinControls.RichTextEditor.UI
 			// With AutoSize, one pixel is taken off each side so the stroke on the right and
 			// bottom edges stays inside the element. For example, 20x10 paints a 19x9 rectangle.
 			// Math.Max keeps a zero size from going negative.
-			Size size = this.AutoSize ? new Size(Math.Max(0, this.Size.Width - 1), Math.Max(0, this.Size.Height - 1)) : this.Size;
-            System.Drawing.Rectangle rectangle = new System.Drawing.Rectangle(Point.Empty, size);
+			System.Drawing.Size size = this.AutoSize ? new System.Drawing.Size(Math.Max(0, this.Size.Width - 1), Math.Max(0, this.Size.Height - 1)) : this.Size;
+            System.Drawing.Rectangle rectangle = new System.Drawing.Rectangle(System.Drawing.Point.Empty, size);
             
             if (this.Fill != null)
             {

@@ -29,7 +29,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
             {
                 if (this.Stroke != null && !float.IsNaN(this.strokeThickness))
                 {
-                    return !DoubleUtil.IsZero(this.strokeThickness);
+                    return !Telerik.WinForms.Documents.DoubleUtil.IsZero(this.strokeThickness);
                 }
                 return false;
             }

@@ -41,11 +41,11 @@ namespace Telerik.WinControls.RichTextEditor.UI
                 // A new brush is created on every update, so a change of border color takes effect
                 // on the next refresh.
                 this.BorderRectangle.Fill = new SolidBrush(this.AssociatedBorderGridItem.Border.Color);
-                this.Visibility = Telerik.WinControls.RichTextEditor.UI.ElementVisibility.Visible;
+                this.Visibility = Telerik.WinControls.ElementVisibility.Visible;
             } 
             else 
             {
-                this.Visibility = Telerik.WinControls.RichTextEditor.UI.ElementVisibility.Collapsed;
+                this.Visibility = Telerik.WinControls.ElementVisibility.Collapsed;
             }
         }
 

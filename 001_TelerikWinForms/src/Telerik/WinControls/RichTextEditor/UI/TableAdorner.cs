@@ -13,7 +13,6 @@ using Telerik.WinForms.RichTextEditor;
 using Size = System.Drawing.Size;
 using SizeF = Telerik.WinForms.Documents.Model.SizeF;
 using RectangleF = Telerik.WinForms.Documents.Model.RectangleF;
-using FontStyle = Telerik.WinForms.Documents.Model.FontStyle;
 using Line = Telerik.WinControls.RichTextEditor.UI.Line;
 
 namespace Telerik.WinControls.RichTextEditor.UI

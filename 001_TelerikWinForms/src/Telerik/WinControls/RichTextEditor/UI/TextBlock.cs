@@ -15,6 +15,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
 {
     public class TextBlock : FrameworkElement
     {
+        public static readonly RadProperty TextProperty = RadProperty.Register("Text", typeof(string), typeof(TextBlock), new RadPropertyMetadata(string.Empty));
         public static readonly RadProperty FontSizeProperty = RadProperty.Register("FontSize", typeof(float), typeof(TextBlock), new RadPropertyMetadata((object)9));
         public static readonly RadProperty FontFamilyProperty = RadProperty.Register("FontFamily", typeof(FontFamily), typeof(TextBlock), new RadPropertyMetadata(null));
         public static readonly RadProperty FontWeightProperty = RadProperty.Register("FontWeight", typeof(float), typeof(TextBlock), new RadPropertyMetadata((object)0));
@@ -75,18 +76,18 @@ namespace Telerik.WinControls.RichTextEditor.UI
             }
         }
 
-        public override string Text
+        public string Text
         {
             get
             {
-                return base.Text;
+                return (string)this.GetValue(TextProperty);
             }
             set
             {
                 if (this.Text != value)
                 {
                     cachedPropertiesChanged = true;
-                    base.Text = value;
+                    this.SetValue(TextProperty, value);
                 }
             }
         }
@@ -304,7 +305,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
         /// For complex scripts the letter widths are not summed; the whole run is measured once
         /// instead, because shaped text is wider or narrower than its separate letters.
         /// </summary>
-        private RunLayoutInfo MeasureRun(Run run, RadTextMeasurer measurer, float fontSizeScale)
+        private RunLayoutInfo MeasureRun(Run run, Telerik.WinForms.Documents.Core.TextMeasurer.RadTextMeasurer measurer, float fontSizeScale)
         {
             RunLayoutInfo runLayoutInfo = new RunLayoutInfo();
             // Kerning errors are reported in layout units at this dpi, so they are rescaled by
@@ -321,7 +322,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
                 // The last letter has no following letter, so its kerning error stays 0.
                 if (i + 1 < run.Text.Length)
                 {
-                    widthKerningError = RadTextMeasurer.GetPairWidthKerningError(string.Format("{0}{1}", currentChar, run.Text[i + 1]), new FontProperties(run.FontFamily, run.FontStyle, run.FontWeight));
+                    widthKerningError = Telerik.WinForms.Documents.Core.TextMeasurer.RadTextMeasurer.GetPairWidthKerningError(string.Format("{0}{1}", currentChar, run.Text[i + 1]), new FontProperties(run.FontFamily, run.FontStyle, run.FontWeight));
                     widthKerningError *= ((double)run.FontSize / layoutDpi);
                 }
 

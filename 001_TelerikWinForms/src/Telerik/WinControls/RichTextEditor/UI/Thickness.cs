@@ -31,6 +31,12 @@ namespace Telerik.WinControls.RichTextEditor.UI
             return (Left + Top + Right + Bottom).CompareTo(other.Left + other.Top + other.Right + other.Bottom);
         }
 
+        /// <summary>A control padding as a thickness (the same four sides).</summary>
+        public static implicit operator Thickness(System.Windows.Forms.Padding p)
+        {
+            return new Thickness(p.Left, p.Top, p.Right, p.Bottom);
+        }
+
         public static implicit operator System.Windows.Forms.Padding(Thickness t)
         {
             return new System.Windows.Forms.Padding((int)t.Left, (int)t.Top, (int)t.Right, (int)t.Bottom);

@@ -135,8 +135,8 @@ namespace Telerik.WinControls.RichTextEditor.UI
         protected override void PaintCore(IPaintingContext context)
         {
             base.PaintCore(context);
-            Color thumbColor = this.IsRotateThumb ? Color.GreenYellow : Color.AliceBlue;
-            Color thumbBorderColor = Color.DarkBlue;
+            Color thumbColor = this.IsRotateThumb ? System.Drawing.Color.GreenYellow : System.Drawing.Color.AliceBlue;
+            Color thumbBorderColor = System.Drawing.Color.DarkBlue;
             
             // Opacity from 0 to 1 becomes alpha from 0 to 255; an opacity of 0.5 gives alpha 127.
             Brush b = new SolidBrush(Color.FromArgb((byte)(this.Opacity * 255), thumbColor));

@@ -7,7 +7,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
     /// The base of the editor's own UI elements (pages, text blocks, adorners, layers): a core element with the
     /// WPF-like members the editor's code uses.
     /// </summary>
-    public partial class UIElement : RadElement
+    public partial class UIElement : VisualElement
     {
         public static readonly RadProperty ClipProperty = RadProperty.Register("Clip", typeof(Geometry), typeof(UIElement), new RadElementPropertyMetadata(null, ElementPropertyOptions.AffectsDisplay));
 
@@ -56,7 +56,12 @@ namespace Telerik.WinControls.RichTextEditor.UI
 
         public void ReleaseMouseCapture()
         {
+            bool hadCapture = this.Capture;
             this.Capture = false;
+            if (hadCapture)
+            {
+                this.OnLostMouseCapture(new MouseEventArgs(MouseButtons.None, 0, 0, 0, 0));
+            }
         }
 
         /// <summary>
@@ -105,7 +110,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
             base.OnMouseDown(e);
             if (e.Button == MouseButtons.Left)
             {
-                this.RaiseMouseButtonEvent(this.MouseLeftButtonDown, e);
+                this.OnMouseLeftButtonDown(this.RaiseMouseButtonEvent(this.MouseLeftButtonDown, e));
             }
         }
 
@@ -114,7 +119,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
             base.OnMouseUp(e);
             if (e.Button == MouseButtons.Left)
             {
-                this.RaiseMouseButtonEvent(this.MouseLeftButtonUp, e);
+                this.OnMouseLeftButtonUp(this.RaiseMouseButtonEvent(this.MouseLeftButtonUp, e));
             }
             else if (e.Button == MouseButtons.Right)
             {
@@ -137,12 +142,31 @@ namespace Telerik.WinControls.RichTextEditor.UI
             this.RaiseMouseButtonEvent(this.MouseDoubleClick, mouseArgs);
         }
 
-        private void RaiseMouseButtonEvent(EventHandler<MouseButtonEventArgs> handler, MouseEventArgs e)
+        /// <summary>Raises the event; returns the arguments (handlers may mark them handled).</summary>
+        private MouseButtonEventArgs RaiseMouseButtonEvent(EventHandler<MouseButtonEventArgs> handler, MouseEventArgs e)
         {
+            MouseButtonEventArgs args = e as MouseButtonEventArgs ?? new MouseButtonEventArgs(e);
             if (handler != null)
             {
-                handler(this, e as MouseButtonEventArgs ?? new MouseButtonEventArgs(e));
+                handler(this, args);
             }
+
+            return args;
+        }
+
+        /// <summary>The primary button went down on the element (after MouseLeftButtonDown was raised).</summary>
+        protected virtual void OnMouseLeftButtonDown(MouseButtonEventArgs e)
+        {
+        }
+
+        /// <summary>The primary button was released over the element (after MouseLeftButtonUp was raised).</summary>
+        protected virtual void OnMouseLeftButtonUp(MouseButtonEventArgs e)
+        {
+        }
+
+        /// <summary>The element lost the mouse capture it had taken with CaptureMouse.</summary>
+        protected virtual void OnLostMouseCapture(MouseEventArgs e)
+        {
         }
     }
 }

@@ -6,6 +6,7 @@ namespace Telerik.Windows.Media.Imaging
     using System.IO;
     using Telerik.WinControls.RichTextEditor.UI;
     using Rectangle = System.Drawing.Rectangle;
+    using Image = System.Drawing.Image;
 
     /// <summary>
     /// Writeable bitmap wrapper

@@ -44,8 +44,8 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
                 // Automatic hyphenation is always written as off.
                 Writer.WriteWmlValue("autoHyphenation", false);
                 this.ExportLineBreakingRules();
-                this.ExportFootnotesProperties(this.document.Properties);
-                this.ExportEndnotesProperties(this.document.Properties);
+                this.ExportFootnotesProperties((DocumentProperties)this.document.Properties);
+                this.ExportEndnotesProperties((DocumentProperties)this.document.Properties);
                 this.ExportCompatibilitySettings();
                 this.ExportThemeColorMapping();
             }

@@ -160,9 +160,11 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
             // archive.
             using (ZipArchiveEntry entry = this.archive.CreateEntry(partPath))
             {
+                // The time is set before the entry is opened: a zip entry being created cannot be
+                // changed once its data stream is open.
+                entry.LastWriteTime = this.zipPackageCreationDateTime;
                 using (Stream zipEntryStream = entry.Open())
                 {
-                    entry.LastWriteTime = this.zipPackageCreationDateTime;
                     partStream.CopyTo(zipEntryStream);
                 }
             }

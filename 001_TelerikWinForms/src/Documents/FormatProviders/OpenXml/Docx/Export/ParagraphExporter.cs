@@ -1,6 +1,7 @@
 using System;
 using System.Globalization;
 using System.IO;
+using System.Collections.Generic;
 using Telerik.WinControls.RichTextEditor.UI;
 using Telerik.WinForms.Documents.FormatProviders.Utils;
 using Telerik.WinForms.Documents.Layout;
@@ -529,7 +530,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
                 Writer.WriteWmlAttribute("val", "clear");
                 Writer.WriteWmlAttribute("color", "auto");
                 Writer.WriteWmlAttribute("fill", OpenXmlHelper.ConvertColorToString(paragraphProperties.Background));
-                if (paragraphProperties.ThemeBackground != ThemeColorType.None)
+                if (paragraphProperties.ThemeBackground != Telerik.WinForms.Documents.Model.Themes.ThemeColorsEnum.none)
                 {
                     Writer.WriteWmlAttribute("themeFill", paragraphProperties.ThemeBackground.ToString());
                     // Shade and tint are alternatives, so when both are set only the shade is
@@ -1091,7 +1092,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
             // in mind.
             if (string.IsNullOrEmpty(ext) && imageInline.UriSource != null)
             {
-                ext = Path.GetExtension(imageInline.UriSource.ToString());
+                ext = System.IO.Path.GetExtension(imageInline.UriSource.ToString());
             }
 
             if (string.IsNullOrEmpty(ext))

@@ -68,7 +68,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
                     {
                         switch (styleDefinition.Type)
                         {
-                            case StyleType.Span:
+                            case StyleType.Character:
                                 this.ExportSpanStyle(styleDefinition);
                                 break;
                             case StyleType.Paragraph:
@@ -77,7 +77,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
                             case StyleType.Table:
                                 this.ExportTableStyle(styleDefinition);
                                 break;
-                            case StyleType.List:
+                            case StyleType.Numbering:
                                 this.ExportNumberingStyle(styleDefinition);
                                 break;
                         }
@@ -133,7 +133,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
             var type = string.Empty;
             switch (styleDefinition.Type)
             {
-                case StyleType.Span:
+                case StyleType.Character:
                     type = OpenXmlConstants.Character;
                     break;
                 case StyleType.Paragraph:
@@ -142,7 +142,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
                 case StyleType.Table:
                     type = OpenXmlConstants.Table;
                     break;
-                case StyleType.List:
+                case StyleType.Numbering:
                     type = OpenXmlConstants.Numbering;
                     break;
             }

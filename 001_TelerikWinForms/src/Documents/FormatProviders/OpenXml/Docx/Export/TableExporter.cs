@@ -22,6 +22,11 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
 
         public void Export(MainDocumentExporter exporter, Table table)
         {
+            // A table that was never measured has no grid columns yet; the cell widths and tblGrid
+            // are read from them.
+            table.RecalculateGridIndexes();
+            table.EnsureProperTableGridColumnsCount();
+
             // The grid flattens merged cells into a rectangle of TableCellData, so each grid row
             // can be walked cell by cell independently of how cells span.
             TableCellDataGrid grid = new TableCellDataGrid(table);
@@ -295,7 +300,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
                 this.writer.WriteWmlAttribute("val", "clear");
                 this.writer.WriteWmlAttribute("color", "auto");
                 this.writer.WriteWmlAttribute("fill", OpenXmlHelper.ConvertColorToString(tableProperties.Background));
-                if (tableProperties.ThemeBackground != ThemeColorType.None)
+                if (tableProperties.ThemeBackground != ThemeColorsEnum.none)
                 {
                     this.writer.WriteWmlAttribute("themeFill", tableProperties.ThemeBackground.ToString());
 
@@ -450,7 +455,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
             this.writer.WriteWmlAttribute("sz", (int)(Unit.DipToPoint(border.Thickness) * 8));
             this.writer.WriteWmlAttribute("space", "0");
             this.writer.WriteWmlAttribute("color", color);
-            if (border.ThemeColor != ThemeColorType.None)
+            if (border.ThemeColor != ThemeColorsEnum.none)
             {
                 // The theme colour name is lower-cased here. Shade wins over tint when both are
                 // set.
@@ -894,7 +899,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
                 this.writer.WriteWmlAttribute("val", "clear");
                 this.writer.WriteWmlAttribute("color", "auto");
                 this.writer.WriteWmlAttribute("fill", OpenXmlHelper.ConvertColorToString(tableCellProperties.Background));
-                if (tableCellProperties.ThemeBackground != ThemeColorType.None)
+                if (tableCellProperties.ThemeBackground != ThemeColorsEnum.none)
                 {
                     this.writer.WriteWmlAttribute("themeFill", tableCellProperties.ThemeBackground.ToString());
                     if (!string.IsNullOrEmpty(tableCellProperties.ThemeFillShade))

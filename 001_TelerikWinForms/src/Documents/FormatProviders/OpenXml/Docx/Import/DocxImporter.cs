@@ -765,7 +765,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Import
             return OpenXmlHelper.ConvertStringToBool(attributeValue);
         }
 
-        public double GetDoubleAttribute(string attribute, double defaultValue)
+        public double GetDoubleAttribute(string attribute, double defaultValue = 0)
         {
             string attributeValue = this.GetStringAttribute(attribute);
             if (string.IsNullOrEmpty(attributeValue))

@@ -192,7 +192,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Import
                 table.FlowDirection = flowDirection;
             });
 
-            style.ApplyTableProperties(table.Properties);
+            style.ApplyTableProperties((TableProperties)table.Properties);
 
             if (style.RevisionInfo != null)
             {
@@ -309,7 +309,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Import
 
         private void ApplyRowStyle(TableRow row, Style style)
         {
-            style.ApplyTableRowProperties(row.Properties);
+            style.ApplyTableRowProperties((TableRowProperties)row.Properties);
             if (style.ElementRevisionInfo != null)
             {
                 row.ElementRevisionInfo = style.ElementRevisionInfo;
@@ -318,7 +318,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Import
             {
                 row.RevisionInfo = style.RevisionInfo;
                 row.OriginalProperties = new TableRowProperties();
-                style.OriginalStyle.ApplyTableRowProperties(row.OriginalProperties);
+                style.OriginalStyle.ApplyTableRowProperties((TableRowProperties)row.OriginalProperties);
                 if (row.Properties.HasSameLocalValues(row.OriginalProperties))
                 {
                     row.ClearRevisionInfo();
@@ -384,13 +384,13 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Import
         private void ApplyCellStyle(TableCell tableCell, Style style, Style parentStyle, out bool skipCell)
         {
             tableCell.StyleName = style.StyleID;
-            style.ApplyTableCellProperties(tableCell.Properties);
+            style.ApplyTableCellProperties((TableCellProperties)tableCell.Properties);
 
             if (style.RevisionInfo != null)
             {
                 tableCell.RevisionInfo = style.RevisionInfo;
                 tableCell.OriginalProperties = new TableCellProperties();
-                style.OriginalStyle.ApplyTableCellProperties(tableCell.OriginalProperties);
+                style.OriginalStyle.ApplyTableCellProperties((TableCellProperties)tableCell.OriginalProperties);
                 if (tableCell.Properties.HasSameLocalValues(tableCell.OriginalProperties))
                 {
                     tableCell.ClearRevisionInfo();

@@ -20,11 +20,3 @@ namespace Telerik.WinForms.Documents.UI.Layers.TableDecorationLayers.TableBorder
         }
     }
 }
-
-namespace Telerik.WinForms.Documents.UI.Layers.TableDecorationLayers.TableBorders.ThreeDBorder
-{
-    /// <summary>Marks the namespace of the 3-D border elements.</summary>
-    internal static class ThreeDBorderNamespace
-    {
-    }
-}

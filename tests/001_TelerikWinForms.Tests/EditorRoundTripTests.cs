@@ -1,0 +1,123 @@
+using System.IO;
+using System.Linq;
+using Telerik.WinForms.Documents.FormatProviders.Html;
+using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx;
+using Telerik.WinForms.Documents.FormatProviders.Rtf;
+using Telerik.WinForms.Documents.FormatProviders.Txt;
+using Telerik.WinForms.Documents.Lists;
+using Telerik.WinForms.Documents.Model;
+using Xunit;
+
+namespace Telerik.WinControls.RichTextEditor.Tests
+{
+    /// <summary>
+    /// Edits made through the document editor (undo, tables, links, bullets, bookmarks) and how
+    /// they come back through the format providers.
+    /// </summary>
+    public class EditorRoundTripTests
+    {
+        private static RadDocumentEditor CreateEditor(string text, out RadDocument document)
+        {
+            document = new TxtFormatProvider().Import(text);
+            document.MeasureAndArrangeInDefaultSize();
+            return new RadDocumentEditor(document);
+        }
+
+        private static string Text(RadDocument document)
+        {
+            return new TxtFormatProvider().Export(document);
+        }
+
+        [Fact]
+        public void InsertAndDeleteUndoAndRedo()
+        {
+            RadDocument document;
+            RadDocumentEditor editor = CreateEditor("abc", out document);
+            document.CaretPosition.MoveToLastPositionInDocument();
+            editor.Insert("def");
+            Assert.Equal("abcdef", Text(document));
+
+            editor.Undo();
+            Assert.Equal("abc", Text(document));
+            editor.Redo();
+            Assert.Equal("abcdef", Text(document));
+
+            document.CaretPosition.MoveToLastPositionInDocument();
+            editor.Delete(true);
+            Assert.Equal("abcde", Text(document));
+        }
+
+        [Fact]
+        public void InsertedTableGoesThroughHtmlAndIsUndone()
+        {
+            RadDocument document;
+            RadDocumentEditor editor = CreateEditor("abc", out document);
+            document.CaretPosition.MoveToLastPositionInDocument();
+            editor.InsertTable(2, 2);
+            Assert.Single(document.EnumerateChildrenOfType<Table>());
+
+            string html = new HtmlFormatProvider().Export(document);
+            Assert.Contains("<table", html);
+            Assert.Single(new HtmlFormatProvider().Import(html).EnumerateChildrenOfType<Table>());
+
+            editor.Undo();
+            Assert.Empty(document.EnumerateChildrenOfType<Table>());
+        }
+
+        [Fact]
+        public void HyperlinkKeepsTextAndAddressInRtfAndDocx()
+        {
+            RadDocument document;
+            RadDocumentEditor editor = CreateEditor("abc", out document);
+            document.CaretPosition.MoveToLastPositionInDocument();
+            editor.InsertHyperlink(new HyperlinkInfo { NavigateUri = "http://example.com" }, "link");
+            Assert.Contains("http://example.com", new HtmlFormatProvider().Export(document));
+
+            string rtf = new RtfFormatProvider().Export(document);
+            Assert.Contains("HYPERLINK", rtf);
+            Assert.Equal("abclink", Text(new RtfFormatProvider().Import(rtf)));
+
+            using (MemoryStream output = new MemoryStream())
+            {
+                new DocxFormatProvider().Export(document, output);
+                RadDocument imported = new DocxFormatProvider().Import(output.ToArray());
+                Assert.Equal("abclink", Text(imported));
+                Assert.Contains("http://example.com", new HtmlFormatProvider().Export(imported));
+            }
+        }
+
+        [Fact]
+        public void BulletedParagraphsStayListsInHtmlRtfAndDocx()
+        {
+            RadDocument document;
+            RadDocumentEditor editor = CreateEditor("one\r\ntwo", out document);
+            document.Selection.SelectAll();
+            editor.ChangeParagraphListStyle(DefaultListStyles.Bulleted);
+            Assert.All(document.EnumerateChildrenOfType<Paragraph>(), p => Assert.True(p.IsInList));
+
+            string html = new HtmlFormatProvider().Export(document);
+            Assert.Contains("<li", html);
+            Assert.Equal(2, new HtmlFormatProvider().Import(html).EnumerateChildrenOfType<Paragraph>().Count(p => p.IsInList));
+
+            string rtf = new RtfFormatProvider().Export(document);
+            Assert.Equal(2, new RtfFormatProvider().Import(rtf).EnumerateChildrenOfType<Paragraph>().Count(p => p.IsInList));
+
+            using (MemoryStream output = new MemoryStream())
+            {
+                new DocxFormatProvider().Export(document, output);
+                Assert.Equal(2, new DocxFormatProvider().Import(output.ToArray()).EnumerateChildrenOfType<Paragraph>().Count(p => p.IsInList));
+            }
+        }
+
+        [Fact]
+        public void BookmarkIsAddedAroundTheSelection()
+        {
+            RadDocument document;
+            RadDocumentEditor editor = CreateEditor("abc def", out document);
+            document.Selection.SelectAll();
+            editor.InsertBookmark("bm1");
+
+            Assert.Equal("bm1", document.GetAllBookmarks().Single().Name);
+        }
+    }
+}

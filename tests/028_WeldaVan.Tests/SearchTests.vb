@@ -1,0 +1,44 @@
+Imports WeldaVan.CrmCore.Search
+
+''' <summary>
+''' The searches the shell offers the frame program (ComSearchFactory): a record type's search finds what the user types.
+''' </summary>
+Public Class SearchTests
+    Implements IDisposable
+
+    Private ReadOnly _app As App = TestApp.LoggedIn()
+    Private ReadOnly _manager As WeldaVan.Database.ConnectionManager = _app.GetConnectionFactory().GetConnectionManager()
+    Private ReadOnly _surname As String = "Srch" & Guid.NewGuid().ToString("N").Substring(0, 10)
+
+    Public Sub New()
+        TestApp.WatchDialogs()
+    End Sub
+
+    <Fact>
+    Public Sub ContactSearch_FindsTheContactByTheTypedSurname()
+        Dim contno = New Random(Guid.NewGuid().GetHashCode()).Next(100000000, 900000000)
+        _manager.ExecuteNonQuery("insert into dba.contact (contno, divno, forename, surname) values (?, 0, 'Sam', ?)", contno, _surname)
+
+        Dim search = New ComSearchFactory().GetSearch("contact")
+        ' The frame program places the search in one of its windows (not a Windows Forms form).
+        Using window As New Panel() With {.Size = New Size(600, 400)}
+            window.CreateControl()
+            Assert.Equal(1, search.Initialise(window.Handle.ToInt32()))
+            search.SearchControl.SetSearchText(_surname)
+
+            Assert.Equal(1, search.Search())
+            ' The search runs in the background; its rows come into the list.
+            Dim deadline = Now.AddSeconds(30)
+            While search.SearchControl.GetRowCount() = 0 AndAlso Now < deadline
+                TestApp.Pump()
+            End While
+            Assert.Equal(1, search.SearchControl.GetRowCount())
+            Assert.Equal(CStr(contno), search.SearchControl.GetSelectedValue().ObjectId)
+        End Using
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _manager.ExecuteNonQuery("delete from dba.contact where surname = ?", _surname)
+        TestApp.AssertNoErrorDialogs()
+    End Sub
+End Class
