@@ -84,6 +84,12 @@ Public Class Utility
     Public Const ProfileHandlerAddress As String = "net.tcp://localhost:8733/WeldaVan/ClientProfileHandler"
 
     ''' <summary>
+    ''' The notification service's address (019's Notifications.Client), on the same footing: TCP on loopback with
+    ''' the binding of CreateProfileHandlerBinding, instead of the named pipe net.pipe://WeldaVan/Notification.
+    ''' </summary>
+    Public Const NotificationAddress As String = "net.tcp://localhost:8737/WeldaVan/Notification"
+
+    ''' <summary>
     ''' The binding that goes with ProfileHandlerAddress, unsecured like the named pipe it replaces.
     ''' </summary>
     Public Shared Function CreateProfileHandlerBinding() As Channels.Binding

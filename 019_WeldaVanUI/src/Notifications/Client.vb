@@ -15,9 +15,7 @@ Namespace Notifications
             Dim channelCreated As Boolean
 
             Try
-                Dim binding As New NetNamedPipeBinding()
-                binding.Security.Mode = NetNamedPipeSecurityMode.None
-                proxy = New ChannelFactory(Of INotificationService)(binding, New EndpointAddress("net.pipe://WeldaVan/Notification"))
+                proxy = New ChannelFactory(Of INotificationService)(WeldaVan.Database.Utility.CreateProfileHandlerBinding(), New EndpointAddress(WeldaVan.Database.Utility.NotificationAddress))
 
                 Try
 

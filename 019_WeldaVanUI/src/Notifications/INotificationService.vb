@@ -2,7 +2,7 @@ Imports System.ServiceModel
 
 Namespace Notifications
     ''' <summary>
-    ''' The contract of the notification service (net.pipe://WeldaVan/Notification): toasts and
+    ''' The contract of the notification service (006's Database.Utility.NotificationAddress): toasts and
     ''' the system tray menu shared by the CRM's programs.
     ''' </summary>
     <ServiceContract>
