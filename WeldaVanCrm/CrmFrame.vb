@@ -13,7 +13,7 @@ Imports WeldaVan.UI.Detail
 ''' DoAction message by reading what to open from the CRM object (GetLastActionType, GetLastAction,
 ''' GetSelectedReportStructure, GetAdminTableStructure) and its Close message by closing; it opens
 ''' a list (a ReportViewer over the named DataWindow) or a record's detail screen (a 019 detail
-''' through ComDetail) in a sheet, tells the CRM which sheet is selected, and receives WindowAction
+''' through ComDetail) in a sheet or the shell's new record form, tells the CRM which sheet is selected, and receives WindowAction
 ''' requests (open a record, dial) from this and other processes.
 ''' </summary>
 Public Class CrmFrame
@@ -110,6 +110,9 @@ Public Class CrmFrame
                     If report IsNot Nothing AndAlso Not String.IsNullOrEmpty(report.DataWindow) AndAlso LCase(report.MenuType) <> "exe" Then
                         OpenList(report.DataWindow, If(String.IsNullOrEmpty(report.Title), report.DataWindow, report.Title), If(report.ArgumentList, {}))
                     End If
+                Case "newrecord"
+                    ' The shell's new record form (Ctrl+N, the ribbon's New).
+                    _crm.CreateNewRecord()
                 Case "system"
                     ' A record type's list: "system:contact" opens d_list_contact.
                     OpenList("d_list_" & LCase(action), StrConv(action, VbStrConv.ProperCase))

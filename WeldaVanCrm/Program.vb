@@ -115,7 +115,7 @@ Public Class StartOptions
     ''' <summary>
     ''' The login's client information for the shell and the API (user name, profile and database):
     ''' a saved login has no sign-in page answer, so it is made from the logged-in API; it carries no
-    ''' access token for the hosted web services and no licensed products of the sign-in service.
+    ''' access token for the hosted web services, no licensed products and no roles of the sign-in service.
     ''' </summary>
     Public Function GetClientInfo() As ClientInfo
         Dim app = WeldaVan.App.SharedInstance
@@ -124,6 +124,7 @@ Public Class StartOptions
             .Email = "",
             .AccessToken = "",
             .Licences = New ClientLicenceInfo(),
+            .InsiderRoles = New ClientInsiderRole() {},
             .Database = New ClientDatabaseInfo With {.UserId = app.GetUserID(), .DataProfile = CInt(Profile), .DataProfileDesc = "Profile " & Profile, .Publisher = Publisher}
         }
     End Function

@@ -7,6 +7,7 @@ insert into dba.system_menugroup (code, parent, text, sequence) values
   ('FAVOURITES', 'HOME', 'Favourites', 2),
   ('PANELS', 'VIEW', 'Panels', 1) on conflict do nothing;
 insert into dba.system_menubutton (code, parent, text, sequence, buttontype, action, icon, shortcut) values
+  ('NEWRECORD', 'RECORDS', 'New', 0, 0, 'newrecord:record', 'system:Icons\General\New\New.png', ''),
   ('CONTACTS', 'RECORDS', 'Contacts', 1, 0, 'system:contact', 'system:Icons\Objects\Contact\Contact.png', 'ctrl+shift+c'),
   ('DIVISIONS', 'RECORDS', 'Divisions', 2, 0, 'system:division', 'system:Icons\Objects\Division\Division.png', ''),
   ('LEADS', 'RECORDS', 'Leads', 3, 0, 'system:lead', 'system:Icons\Objects\Lead\Lead.png', ''),

@@ -3,12 +3,29 @@
 create table if not exists dba.prodcatalogue (
   cataloguecode varchar(30) primary key,
   description varchar(128),
-  sequence integer not null
+  sequence integer not null,
+  prefix varchar(10),
+  postfix varchar(10)
 );
+alter table dba.prodcatalogue add column if not exists prefix varchar(10);
+alter table dba.prodcatalogue add column if not exists postfix varchar(10);
 alter table dba.proditem add column if not exists cataloguecode varchar(30);
 alter table dba.proditem add column if not exists templateprodref varchar(40);
 alter table dba.proditem add column if not exists memo text;
 alter table dba.proditem add column if not exists altref1 varchar(40);
+alter table dba.proditem add column if not exists manufacturer varchar(60);
+alter table dba.proditem add column if not exists manufacturerref varchar(60);
+alter table dba.proditem add column if not exists barcode varchar(60);
+-- A catalogue's (supplier's) record of a product (015 ProditemImportItem): its supplier references.
+create table if not exists dba.proditemsupplier (
+  opco varchar(30) not null,
+  prodref varchar(40) not null,
+  supaccount varchar(30) not null,
+  supref varchar(60),
+  supplierref varchar(60),
+  cataloguecode varchar(30),
+  primary key (opco, prodref, supaccount)
+);
 create table if not exists dba.warehouse (
   opco varchar(30) not null,
   warehousecode varchar(30) not null,
@@ -75,3 +92,11 @@ create trigger system_dbconnections_cache after insert or update or delete on db
 drop trigger if exists system_dbsystem_cache on dba.system_dbsystem;
 create trigger system_dbsystem_cache after insert or update or delete on dba.system_dbsystem
   for each statement execute function dba.system_cache_changed('system_dbsystem');
+
+-- Contact roles (015's division import: the role its new contacts get, d_ddl_role).
+create table if not exists dba.role (
+  rolecd varchar(30) primary key,
+  roledesc varchar(128)
+);
+-- The purchase ledger account a division is linked to (015 DivisionImportItem, supplier side).
+alter table dba.division add column if not exists pledgerno varchar(30);

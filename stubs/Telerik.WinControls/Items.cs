@@ -499,6 +499,7 @@ namespace Telerik.WinControls.UI
             // Values set in InitializeFields, before the primitives existed.
             this.textElement.Text = this.Text;
             this.textElement.TextAlignment = this.TextAlignment;
+            this.textElement.Alignment = this.TextAlignment;
             this.imagePrimitive.Image = this.Image;
         }
 
@@ -534,7 +535,9 @@ namespace Telerik.WinControls.UI
             }
             else if (e.Property == TextAlignmentProperty)
             {
+                // The text block (it may be smaller than the button) goes where the text is aligned.
                 this.textElement.TextAlignment = this.TextAlignment;
+                this.textElement.Alignment = this.TextAlignment;
             }
             else if (e.Property == DisplayStyleProperty)
             {

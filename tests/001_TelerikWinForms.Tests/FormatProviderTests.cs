@@ -163,5 +163,48 @@ namespace Telerik.WinControls.RichTextEditor.Tests
                 AssertTableKept(provider.Import(output.ToArray()));
             }
         }
+
+        private const string RichRtf = @"{\rtf1\ansi\ansicpg1252\deff0{\fonttbl{\f0\fnil\fcharset0 Calibri;}{\f1\fswiss\fcharset0 Arial;}}
+{\colortbl ;\red255\green0\blue0;\red0\green0\blue255;}
+{\stylesheet{\s0 Normal;}{\s1\b\fs32 heading 1;}}
+\pard\s1\sa200\b\f0\fs32 Heading\b0\fs22\par
+\pard\sa200\cf1 Red \cf2\i blue\i0\cf0  caf\'e9 \u8364?\par
+\pard{\pntext\f1\'B7\tab}{\*\pn\pnlvlblt\pnf1\pnindent0{\pntxtb\'B7}}\fi-360\li720 bullet\par
+\trowd\trgaph108\cellx2000\cellx4000 \pard\intbl c1\cell c2\cell\row
+\pard {\field{\*\fldinst{HYPERLINK ""http://x.org""}}{\fldrslt{\ul xlink}}} end\par
+}";
+
+        private const string RichHtml = @"<html><head><style>p.x{color:red;font-size:14pt} .y{font-weight:bold}</style></head><body>
+<p class='x'>Styled <span class='y'>bold</span> <i>ital</i> <sup>2</sup></p><ol><li>first<ol><li>nested</li></ol></li></ol>
+<table style='border:1px solid black;width:100%'><tr><th>h1</th><th colspan=2>h2</th></tr><tr><td rowspan=2>r</td><td>x</td><td>y</td></tr><tr><td>z</td><td>w</td></tr></table>
+<p>line<br/>break <a href='mailto:a@b.c'>mail</a></p><img src='data:image/png;base64,iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAYAAAAfFcSJAAAADUlEQVR42mP8z8BQDwAEhQGAhKmMIQAAAABJRU5ErkJggg==' width=10 height=10/></body></html>";
+
+        [Fact]
+        public void RichRtfAndHtmlGoThroughEveryFormat()
+        {
+            RadDocument fromRtf = new RtfFormatProvider().Import(RichRtf);
+            Assert.Equal(
+                "Heading\r\nRed blue caf\u00e9 \u20ac\r\nbullet\r\nc1\tc2\r\nxlink end",
+                new TxtFormatProvider().Export(fromRtf).Trim());
+
+            RadDocument fromHtml = new HtmlFormatProvider().Import(RichHtml);
+            Assert.Contains("line\r\nbreak mail", new TxtFormatProvider().Export(fromHtml));
+            Assert.Equal(3, fromHtml.EnumerateChildrenOfType<TableRow>().Count());
+
+            foreach (RadDocument document in new[] { fromRtf, fromHtml })
+            {
+                string text = new TxtFormatProvider().Export(document);
+                Assert.Equal(text, new TxtFormatProvider().Export(new XamlFormatProvider().Import(new XamlFormatProvider().Export(document))));
+                Assert.Equal(text.Replace("\r\n", ""), new TxtFormatProvider().Export(new RtfFormatProvider().Import(new RtfFormatProvider().Export(document))).Replace("\r\n", ""));
+                using (MemoryStream docx = new MemoryStream())
+                using (MemoryStream pdf = new MemoryStream())
+                {
+                    new DocxFormatProvider().Export(document, docx);
+                    Assert.Equal(text.Replace("\r\n", ""), new TxtFormatProvider().Export(new DocxFormatProvider().Import(docx.ToArray())).Replace("\r\n", ""));
+                    new PdfFormatProvider().Export(document, pdf);
+                    Assert.True(pdf.Length > 100);
+                }
+            }
+        }
     }
 }

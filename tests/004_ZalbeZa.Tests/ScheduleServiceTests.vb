@@ -110,9 +110,13 @@ Public Class ScheduleServiceTests
 
     ''' <summary>Starts a program in the test output folder, where the API's version-specific part and the extensions folder are.</summary>
     Private Shared Function Start(exe As String, args As String) As Process
-        Dim info As New ProcessStartInfo("mono", """" & exe & """ " & args) With {.UseShellExecute = False, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory}
+        Dim info As New ProcessStartInfo("mono", """" & exe & """ " & args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .WorkingDirectory = AppDomain.CurrentDomain.BaseDirectory}
         info.EnvironmentVariables("MONO_IOMAP") = "all"
-        Return Process.Start(info)
+        Dim p = Process.Start(info)
+        ' Its output is read off (a full pipe would stop it).
+        p.BeginOutputReadLine()
+        p.BeginErrorReadLine()
+        Return p
     End Function
 
     Private Shared Sub WaitForPort(port As Integer)

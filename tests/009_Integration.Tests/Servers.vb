@@ -22,8 +22,11 @@ Public Module Servers
             While Not Directory.Exists(Path.Combine(dir.FullName, "stubs"))
                 dir = dir.Parent
             End While
-            Dim info As New ProcessStartInfo("mono", """" & Path.Combine(dir.FullName, "stubs", "BraberexManagementService", "bin", "Debug", "BraberexManagementService.exe") & """ """ & ProfilesFile & """") With {.UseShellExecute = False}
+            Dim info As New ProcessStartInfo("mono", """" & Path.Combine(dir.FullName, "stubs", "BraberexManagementService", "bin", "Debug", "BraberexManagementService.exe") & """ """ & ProfilesFile & """") With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True}
             _management = Process.Start(info)
+            ' Its output is read off (a full pipe would stop it answering).
+            _management.BeginOutputReadLine()
+            _management.BeginErrorReadLine()
             AddHandler AppDomain.CurrentDomain.DomainUnload, Sub()
                                                                  _odata.Dispose()
                                                                  If Not _management.HasExited Then _management.Kill()

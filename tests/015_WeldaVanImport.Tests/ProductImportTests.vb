@@ -35,10 +35,10 @@ Public Class ProductImportTests
     Public Sub New()
         _manager = _app.GetConnectionFactory().GetConnectionManager()
         Dispose()
-        _manager.ExecuteNonQuery("create table if not exists odbcaccounts.supplierproduct (supref varchar(60) primary key, code varchar(40), description varchar(255), category varchar(30), barcode varchar(60))")
+        _manager.ExecuteNonQuery("create table if not exists odbcaccounts.supplierproduct (id serial primary key, supref varchar(60), code varchar(40), description varchar(255), category varchar(30), barcode varchar(60))")
         _manager.ExecuteNonQuery("insert into dba.prodcatalogue (cataloguecode, description, sequence, prefix, postfix) values ('T15CAT', 'Test supplier', 2, 'T15-', '')")
         _manager.ExecuteNonQuery("insert into dba.proditem (opco_code, prodref, proddesc, barcode, cataloguecode) values ('UK', 'T15WIDGET', 'Widget', '5000000000015', 'SYSTEM')")
-        _manager.ExecuteNonQuery("insert into odbcaccounts.supplierproduct values ('S1', '', 'Widget (supplier text)', 'C1', '5000000000015'), ('S2', '', 'Gadget', 'C1', '5000000000022')")
+        _manager.ExecuteNonQuery("insert into odbcaccounts.supplierproduct (supref, code, description, category, barcode) values ('S1', '', 'Widget (supplier text)', 'C1', '5000000000015'), ('S2', '', 'Gadget', 'C1', '5000000000022')")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

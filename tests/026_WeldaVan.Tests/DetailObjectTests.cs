@@ -16,14 +16,14 @@ namespace WeldaVan.VersionSpecific.Tests
             using (var c = new Company(app))
             {
                 Assert.Equal(1, c.NewRecord());
-                c.SetItem(1, "company_name", name);
+                c.SetItem(1, "company_compname", name);
                 Assert.Equal(1, c.Save(true));
                 compno = int.Parse(c.GetItem(1, "company_compno"));
             }
             using (var c = new Company(app))
             {
                 Assert.Equal(1, c.Load(compno));
-                Assert.Equal(name, c.GetItem(1, "company_name"));
+                Assert.Equal(name, c.GetItem(1, "company_compname"));
             }
             // The extra row is written on the same connection after the save (committed with the next commit).
             using (var x = new CompanyXtra(app))

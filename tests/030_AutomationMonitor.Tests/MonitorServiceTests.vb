@@ -135,9 +135,13 @@ Public Class MonitorServiceTests
         End Sub
 
         Private Function Start(exe As String, args As String) As Process
-            Dim info As New ProcessStartInfo("mono", """" & exe & """ " & args) With {.UseShellExecute = False, .WorkingDirectory = WorkDir}
+            Dim info As New ProcessStartInfo("mono", """" & exe & """ " & args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True, .WorkingDirectory = WorkDir}
             info.EnvironmentVariables("MONO_IOMAP") = "all"
-            Return Process.Start(info)
+            Dim p = Process.Start(info)
+            ' Its output is read off (a full pipe would stop it).
+            p.BeginOutputReadLine()
+            p.BeginErrorReadLine()
+            Return p
         End Function
 
         Private Shared Sub WaitForPort(port As Integer)

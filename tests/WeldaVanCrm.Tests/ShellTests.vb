@@ -187,6 +187,20 @@ Public Class ShellTests
     End Sub
 
     <Fact>
+    Public Sub NewRecord_OpensTheForm_WithTheUnlicensedRecordKindsClosed()
+        Assert.True(ClickRibbonButton("NEWRECORD"))
+        Settle()
+        Dim form = Ui(Function() System.Windows.Forms.Application.OpenForms.OfType(Of WeldaVan.CrmCore.UI.General.NewRecordForm)().Single())
+        Try
+            ' The licence tables ship empty: businesses and individuals (modules crm_account, crm_contact) stay closed.
+            Assert.False(Ui(Function() form.Controls.Find("rbBusiness", True).Single().Enabled))
+            Assert.False(Ui(Function() form.Controls.Find("rbIndividual", True).Single().Enabled))
+        Finally
+            Ui(Sub() form.Close())
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TitleBarDuplicate_OpensTheSameListAgain()
         Assert.True(ClickRibbonButton("LEADS"))
         Settle()

@@ -113,24 +113,50 @@ namespace Telerik.WinForms.RichTextEditor
         [DllImport("user32.dll")]
         private static extern IntPtr GetFocus();
 
+        /// <summary>
+        /// IMM32 exists only on Windows; elsewhere (Mono on Linux) there is no input method context and every
+        /// call below does nothing.
+        /// </summary>
+        private static readonly bool IsAvailable = Environment.OSVersion.Platform == PlatformID.Win32NT;
+
         public static IntPtr GetDefaultIMEWnd()
         {
+            if (!IsAvailable)
+            {
+                return IntPtr.Zero;
+            }
+
             return ImmGetDefaultIMEWnd(GetFocus());
         }
 
         public static IntPtr GetContext(IntPtr hWnd)
         {
+            if (!IsAvailable)
+            {
+                return IntPtr.Zero;
+            }
+
             return ImmGetContext(hWnd);
         }
 
         public static void ReleaseContext(IntPtr hWnd, IntPtr hIMC)
         {
+            if (!IsAvailable)
+            {
+                return;
+            }
+
             ImmReleaseContext(hWnd, hIMC);
         }
 
         /// <summary>Associates the input context with the window; returns the context it had before.</summary>
         public static IntPtr AssociateContext(NativeWindowAdapter window, IntPtr hIMC)
         {
+            if (!IsAvailable)
+            {
+                return IntPtr.Zero;
+            }
+
             return ImmAssociateContext(window.Handle, hIMC);
         }
 
@@ -144,12 +170,22 @@ namespace Telerik.WinForms.RichTextEditor
 
         public static void NotifyCompositionStringCancel(IntPtr hIMC)
         {
+            if (!IsAvailable)
+            {
+                return;
+            }
+
             ImmNotifyIME(hIMC, NI_COMPOSITIONSTR, CPS_CANCEL, 0);
         }
 
         /// <summary>The composition string of the given kind (GCS_COMPSTR 0x8, GCS_RESULTSTR 0x800).</summary>
         public static string GetImmCompositionString(IntPtr hIMC, int dwIndex)
         {
+            if (!IsAvailable)
+            {
+                return string.Empty;
+            }
+
             int length = ImmGetCompositionStringW(hIMC, dwIndex, null, 0);
             if (length <= 0)
             {
@@ -164,6 +200,11 @@ namespace Telerik.WinForms.RichTextEditor
         /// <summary>Places the composition window at the point (editor coordinates) of the editor's host control.</summary>
         public static void SetCompositionWindow(IntPtr hIMC, RadRichTextBox editor, System.Drawing.Point point)
         {
+            if (!IsAvailable)
+            {
+                return;
+            }
+
             System.Drawing.Rectangle bounds = editor.ControlBoundingRectangle;
             COMPOSITIONFORM form = new COMPOSITIONFORM();
             form.dwStyle = CFS_POINT;

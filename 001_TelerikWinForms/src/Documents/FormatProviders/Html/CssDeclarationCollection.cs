@@ -49,6 +49,12 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html
 
         public void AddDeclaration(Declaration declaration)
         {
+            // Blank or malformed pieces of a style attribute parse to no declaration.
+            if (declaration == null)
+            {
+                return;
+            }
+
             // Shorthand names are matched without regard to case. Each matched shorthand is stored
             // only as longhands, never under its own name.
             if (string.Compare(declaration.Name, "font", StringComparison.CurrentCultureIgnoreCase) == 0)

@@ -113,14 +113,15 @@ namespace Telerik.WinForms.Documents.FormatProviders.Txt
             StringBuilder text = new StringBuilder();
             foreach (Inline inline in paragraph.Inlines)
             {
+                // Break derives from Span (its text is the break's symbol), so it is tested first.
                 Span span = inline as Span;
-                if (span != null)
-                {
-                    text.Append(span.Text);
-                }
-                else if (inline is Break)
+                if (inline is Break)
                 {
                     text.Append("\r\n");
+                }
+                else if (span != null)
+                {
+                    text.Append(span.Text);
                 }
             }
 

@@ -856,7 +856,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.Xaml
             attr = reader.GetAttribute("Background");
             if (!string.IsNullOrEmpty(attr))
             {
-                cell.Background = (Color)colorConverter.ConvertFromInvariantString(attr);
+                cell.Background = (Color)(System.Drawing.Color)colorConverter.ConvertFromInvariantString(attr);
             }
 
             attr = reader.GetAttribute("Borders");
@@ -894,8 +894,44 @@ namespace Telerik.WinForms.Documents.FormatProviders.Xaml
             parents[reader.Depth + 1] = cell;
         }
 
+        /// <summary>
+        /// Paddings are written in the markup-extension form "{}{Left=1,Top=2,Right=3,Bottom=4}"; the plain
+        /// "1, 2, 3, 4" form is read as well.
+        /// </summary>
+        private static Padding ParsePadding(string value, System.Windows.Forms.PaddingConverter converter)
+        {
+            Match match = Regex.Match(value, @"Left=(?<l>-?[\d.]+),\s*Top=(?<t>-?[\d.]+),\s*Right=(?<r>-?[\d.]+),\s*Bottom=(?<b>-?[\d.]+)");
+            if (match.Success)
+            {
+                Func<string, int> read = name => (int)Math.Round(double.Parse(match.Groups[name].Value, CultureInfo.InvariantCulture));
+                return new Padding(read("l"), read("t"), read("r"), read("b"));
+            }
+
+            return (Padding)converter.ConvertFromInvariantString(value);
+        }
+
         private void ReadTableRow(XmlReader reader, Dictionary<int, object> parents)
         {
+            // Composite table properties are written as property elements before the rows: the
+            // borders as text content, the others (such as the table look) are not read back.
+            if (reader.Name == "t:Table.Borders")
+            {
+                Table owner = (Table)parents[reader.Depth];
+                string text = reader.ReadString();
+                if (!string.IsNullOrWhiteSpace(text))
+                {
+                    owner.Borders = (TableBorders)this.tableBorderConverter.ConvertFromInvariantString(text.Trim());
+                }
+
+                return;
+            }
+
+            if (reader.Name.StartsWith("t:Table.", StringComparison.Ordinal))
+            {
+                reader.Skip();
+                return;
+            }
+
             if (reader.Name != "t:TableRow")
             {
                 throw new InvalidOperationException("invalid file format");
@@ -937,7 +973,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.Xaml
             attr = reader.GetAttribute("Background");
             if (!string.IsNullOrEmpty(attr))
             {
-                table.Background = (Color)colorConverter.ConvertFromInvariantString(attr);
+                table.Background = (Color)(System.Drawing.Color)colorConverter.ConvertFromInvariantString(attr);
             }
 
             attr = reader.GetAttribute("Borders");
@@ -949,7 +985,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.Xaml
             attr = reader.GetAttribute("CellPadding");
             if (!string.IsNullOrEmpty(attr))
             {
-                table.CellPadding = (Padding)this.paddingConverter.ConvertFromInvariantString(attr);
+                table.CellPadding = ParsePadding(attr, this.paddingConverter);
             }
 
             attr = reader.GetAttribute("CellSpacing");
@@ -1114,10 +1150,17 @@ namespace Telerik.WinForms.Documents.FormatProviders.Xaml
                     span.FontFamily = new FontFamily(attr);
                 }
 
+                // The exporter writes FontWeight as Bold/Normal and FontStyle as Italic/Normal.
                 attr = reader.GetAttribute("FontWeight");
                 if (attr != null)
                 {
-                    span.FontStyle = (FontStyle)Enum.Parse(typeof(FontStyle), attr);
+                    span.FontWeight = string.Equals(attr, "Bold", StringComparison.OrdinalIgnoreCase) ? FontWeights.Bold : FontWeights.Normal;
+                }
+
+                attr = reader.GetAttribute("FontStyle");
+                if (attr != null)
+                {
+                    span.FontStyle = string.Equals(attr, "Italic", StringComparison.OrdinalIgnoreCase) ? FontStyles.Italic : FontStyles.Normal;
                 }
 
                 attr = reader.GetAttribute("FontSize");
@@ -1129,13 +1172,13 @@ namespace Telerik.WinForms.Documents.FormatProviders.Xaml
                 attr = reader.GetAttribute("ForeColor");
                 if (attr != null)
                 {
-                    span.ForeColor = (Color)this.colorConverter.ConvertFromInvariantString(attr);
+                    span.ForeColor = (Color)(System.Drawing.Color)this.colorConverter.ConvertFromInvariantString(attr);
                 }
 
                 attr = reader.GetAttribute("UnderlineColor");
                 if (attr != null)
                 {
-                    span.UnderlineColor = (Color)this.colorConverter.ConvertFromInvariantString(attr);
+                    span.UnderlineColor = (Color)(System.Drawing.Color)this.colorConverter.ConvertFromInvariantString(attr);
                 }
 
                 //this is kept for backwards compatibility.
@@ -1204,7 +1247,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.Xaml
             attr = reader.GetAttribute("Background");
             if (attr != null)
             {
-                paragraph.Background = (Color)this.colorConverter.ConvertFromInvariantString(attr);
+                paragraph.Background = (Color)(System.Drawing.Color)this.colorConverter.ConvertFromInvariantString(attr);
             }
 
             attr = reader.GetAttribute("LeftIndent");

@@ -275,6 +275,9 @@ namespace Telerik.WinControls.RichTextEditor.UI
             {
                 if (document != null)
                 {
+                    // A header or footer body is laid out as flow inside the page; in paged mode its
+                    // editor would show pages with headers of their own, without end.
+                    document.LayoutMode = DocumentLayoutMode.Flow;
                     this.BodyRichTextBox.Document = document;
                     document.MeasureAndArrangeInDefaultSize();
                     if (Parent != null)
@@ -284,7 +287,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
                 }
                 else if (this.BodyRichTextBox.Document != null)
                 {
-                    this.BodyRichTextBox.Document = new RadDocument();
+                    this.BodyRichTextBox.Document = new RadDocument() { LayoutMode = DocumentLayoutMode.Flow };
                     var richTextBox = this.OwnerDocumentEditor as RadRichTextBox;
                     if (richTextBox != null && richTextBox.RightToLeft)
                     {

@@ -436,7 +436,8 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
         /// </summary>
         void ExportBorder(string borderName, Border border)
         {
-            if (border == null || border.Style == BorderStyle.None)
+            // An inherited border takes the table's, so the cell writes none of its own.
+            if (border == null || border.Style == BorderStyle.None || border.Style == BorderStyle.Inherit)
                 return;
 
             string borderStyle = OpenXmlHelper.ConvertBorderStyleToString(border.Style);

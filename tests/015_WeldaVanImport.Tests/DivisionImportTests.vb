@@ -1,0 +1,72 @@
+Imports WeldaVan.Database
+
+''' <summary>
+''' A missing-customer import as the integrations write one on 015's DivisionImportItem (cf. 002's and 024's): each
+''' CRM sales ledger account without a division gets a company, an address and a division linked to the ledger.
+''' The test's item reads only its own operating company's ledgers.
+''' </summary>
+Public Class TestCustomerImportItem
+    Inherits Common.DivisionImportItem
+
+    Public Sub New(app As App)
+        MyBase.New(app)
+    End Sub
+
+    Public Overrides Function GetLedgerType() As Common.DivisionImportLedger
+        Return Common.DivisionImportLedger.Customer
+    End Function
+
+    Public Overrides Function ImportContacts(ai_row As Integer) As Long
+        Return 1
+    End Function
+
+    Public Overrides Function GetNewSourceReport() As DataWindow.DataStore
+        Dim report As DataWindow.DataStore = MyBase.GetNewSourceReport()
+        report.AddSelectCriteria("sledger.opco = 'T15'")
+        Return report
+    End Function
+End Class
+
+Public Class DivisionImportTests
+    Implements IDisposable
+
+    Private ReadOnly _app As App = TestApp.Create()
+    Private ReadOnly _manager As ConnectionManager
+
+    Public Sub New()
+        _manager = _app.GetConnectionFactory().GetConnectionManager()
+        Dispose()
+        _manager.ExecuteNonQuery("insert into dba.comptype (comptypecd, description) values ('T15C', 'Customer (test)')")
+        _manager.ExecuteNonQuery("insert into dba.role (rolecd, roledesc) values ('T15R', 'Buyer (test)')")
+        _manager.ExecuteNonQuery("insert into dba.sledger (opco, sledgerid, name, address1, address3, postcode, country) values ('T15', 'T15NEW', 'Newco Ltd', '1 High St', 'York', 'YO1 1AA', 'United Kingdom')")
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _manager.ExecuteNonQuery("delete from dba.company where compno in (select compno from dba.division where opcompany = 'T15')")
+        _manager.ExecuteNonQuery("delete from dba.address where addrno in (select addrno from dba.division where opcompany = 'T15')")
+        _manager.ExecuteNonQuery("delete from dba.division where opcompany = 'T15'")
+        _manager.ExecuteNonQuery("delete from dba.sledger where opco = 'T15'")
+        _manager.ExecuteNonQuery("delete from dba.comptype where comptypecd = 'T15C'")
+        _manager.ExecuteNonQuery("delete from dba.role where rolecd = 'T15R'")
+    End Sub
+
+    <Fact>
+    Public Sub MissingCustomer_GetsACompanyAddressAndDivisionForItsLedger()
+        Dim errors As New List(Of String)
+        Using item As New TestCustomerImportItem(_app)
+            item.Initialise()
+            Dim settings = item.GetIntegrationItemSettings()
+            settings.CompanyType = settings.CompanyTypeList.Single(Function(k) k.Key = "T15C")
+            settings.RoleCode = settings.RoleCodeList.Single(Function(k) k.Key = "T15R")
+            settings.AccountManager = settings.AccountMgrList.Single(Function(k) k.Key = "dba")
+            AddHandler item.IntegrationError, Sub(s, e) errors.Add(e.ErrorObject.ToString())
+            item.Start()
+        End Using
+        Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+
+        Using reader = _manager.ExecuteReader("select c.name, c.comptypecd, a.address1, a.postcode, d.divname, d.account_mgr from dba.division d join dba.company c on c.compno = d.compno join dba.address a on a.addrno = d.addrno where d.opcompany = 'T15' and d.oprano = 'T15NEW'")
+            Assert.True(reader.Read(), "No division was made for the ledger")
+            Assert.Equal({"Newco Ltd", "T15C", "1 High St", "YO1 1AA", "Newco Ltd", "dba"}, Enumerable.Range(0, 6).Select(Function(i) reader.GetValue(i).ToString()).ToArray())
+        End Using
+    End Sub
+End Class
