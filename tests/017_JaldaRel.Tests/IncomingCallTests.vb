@@ -98,17 +98,21 @@ Public Class IncomingCallTests
     <Fact>
     Public Sub ConfigurationDialogSavesTheDeviceAndDiallingSettings()
         Dim ls_app = "JaldaRel_" & LCase(App.SharedInstance.GetProfile())
-        Dim ls_savedPrefix = GetSetting(ls_app, "Dialling", "ExternalPrefix", "")
+        ' The dialog saves these sections; they are put back afterwards for the other tests.
+        Dim lo_sections = {"DeviceConfig", "AppSettings", "Logging", "Advanced", "Dialling", "AppConfigured", "CallHistory", "RecentlyDialled"}
+        Dim lo_saved = lo_sections.ToDictionary(Function(s) s, Function(s) GetAllSettings(ls_app, s))
+        Dim lb_saving As Boolean
         Dim lo_user As New System.Windows.Forms.Timer With {.Interval = 100}
         AddHandler lo_user.Tick, Sub()
                                      For Each lo_form In System.Windows.Forms.Application.OpenForms.Cast(Of System.Windows.Forms.Form)().Where(Function(f) f.Visible).ToList()
-                                         If lo_form.Name = "frmConfig" Then
+                                         If lo_form.Name = "frmConfig" AndAlso Not lb_saving Then
+                                             lb_saving = True
                                              CType(lo_form.Controls.Find("lstDevices", True).Single(), System.Windows.Forms.ComboBox).Text = etLine.Devices(0).Name
                                              CType(lo_form.Controls.Find("chkEnabled", True).Single(), System.Windows.Forms.CheckBox).Checked = True
                                              lo_form.Controls.Find("txtDialingPrefix", True).Single().Text = "8"
-                                             CType(lo_form.Controls.Find("cmdSave", True).Single(), System.Windows.Forms.Button).PerformClick()
+                                             lo_form.BeginInvoke(New Action(AddressOf CType(lo_form.Controls.Find("cmdSave", True).Single(), System.Windows.Forms.Button).PerformClick))
                                          ElseIf lo_form.Text = "Settings Saved" Then
-                                             lo_form.Close()
+                                             lo_form.BeginInvoke(New Action(AddressOf lo_form.Close))
                                          End If
                                      Next
                                  End Sub
@@ -121,7 +125,14 @@ Public Class IncomingCallTests
             Assert.Equal("1", GetSetting(ls_app, "AppSettings", "Enabled", ""))
         Finally
             lo_user.Dispose()
-            SaveSetting(ls_app, "Dialling", "ExternalPrefix", ls_savedPrefix)
+            For Each lo_section In lo_saved
+                If GetAllSettings(ls_app, lo_section.Key) IsNot Nothing Then DeleteSetting(ls_app, lo_section.Key)
+                If lo_section.Value IsNot Nothing Then
+                    For li_row As Integer = 0 To lo_section.Value.GetUpperBound(0)
+                        SaveSetting(ls_app, lo_section.Key, lo_section.Value(li_row, 0), lo_section.Value(li_row, 1))
+                    Next
+                End If
+            Next
         End Try
     End Sub
 

@@ -1052,6 +1052,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.Xaml
         private void ReadInline(XmlReader reader, Dictionary<int, object> parents)
         {
             if (reader.Name != "t:Span" &&
+                reader.Name != "t:Break" &&
                 reader.Name != "t:ImageInline" &&
                 reader.Name != "t:HyperlinkRangeStart" &&
                 reader.Name != "t:HyperlinkRangeEnd" &&
@@ -1060,6 +1061,14 @@ namespace Telerik.WinForms.Documents.FormatProviders.Xaml
                 reader.Name != "t:BookmarkRangeEnd")
             {
                 reader.Skip();
+                return;
+            }
+
+            if (reader.Name == "t:Break")
+            {
+                string breakType = reader.GetAttribute("BreakType");
+                Break lineBreak = new Break(string.IsNullOrEmpty(breakType) ? BreakType.LineBreak : (BreakType)Enum.Parse(typeof(BreakType), breakType));
+                ((Paragraph)parents[reader.Depth]).Inlines.Add(lineBreak);
                 return;
             }
 
