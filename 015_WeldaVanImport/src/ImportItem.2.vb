@@ -5,21 +5,32 @@ Public Enum RangeType
     AllData = 0
     UseRange = 1
     AutoRange = 2
+    ' The names 024's range settings use: a From/To range of the sorted key.
+    Alphanumeric = UseRange
+    SortWise = UseRange
+    AutoIncrement = AutoRange
 End Enum
 Public Enum RetrievalMethod
     RetrieveAll = 1
     DataWindowBlocks = 2
     DataTableBlocks = 3
+    ' The names 018's items use: their report is retrieved whole (DynamicReport built by the item itself).
+    Manually = RetrieveAll
+    DynamicReport = RetrieveAll
 End Enum
 Public Enum ImportType
     Standard = 1
     OneToMany = 2
+    ' The older engine's names (024): a standard import that only inserts, or never deletes.
+    INSERT_ONLY = 3
+    InsertUpdateOnly = 4
+    Incremental = Standard
 End Enum
 ''' <summary>
 ''' Flags values are powers of two, so Or combines them without overlap.
 ''' </summary>
 <System.Flags()>
-Public Enum ImportProperties As Short
+Public Enum ImportProperties As Integer ' Integer: the plug-ins' option names need more bits than a Short holds.
     Insert = 1
     Update = 2
     Delete = 4
@@ -32,4 +43,30 @@ Public Enum ImportProperties As Short
     AllowInsert = Insert
     AllowUpdate = Update
     AllowDelete = Delete
+    ' The older engine's names (024). Add and Undelete put rows in; the rest are options of an import that
+    ' inserts, updates and deletes unless INSERT_DISABLED / DELETE_DISABLED say otherwise (ImportItem.ImportProperties).
+    Add = Insert
+    Undelete = Insert
+    DELETE_DISABLED = 16
+    INSERT_DISABLED = 32
+    WhereClauses = 64
+    UseNotes = 128
+    UseDateCreated = 256
+    UseDateModified = 512
+    ShowCreate = 1024
+    ShowUpdate = 2048
+    ShowSkip = 4096
+    ShowSummary = 8192
+    UseMigrationPhases = 16384
+    ' 018's names: CreateNewRecords / UpdateExistingRecords are Insert / Update; the others are options as above.
+    CreateNewRecords = Insert
+    UpdateExistingRecords = Update
+    PreventDeletions = DELETE_DISABLED
+    LinkToExisting = 32768
+    UseRollback = 65536
+    PrintReportsRecon = 131072
+    PrintReport = 262144
+    AllowRenumber = 524288
+    UseTransactionRange = 1048576
+    Tables = 2097152
 End Enum

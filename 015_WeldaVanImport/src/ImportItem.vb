@@ -518,7 +518,16 @@ Public MustInherit Class ImportItem
 
     Public Property ImportProperties() As ImportProperties
         Get
-            Return io_importFlags
+            Dim lo_flags As ImportProperties = io_importFlags
+            ' Flags of the older engine only (no Insert/Update/Delete): all three unless disabled.
+            If lo_flags <> 0 AndAlso (lo_flags And ImportProperties.StandardAll) = 0 Then
+                lo_flags = lo_flags Or ImportProperties.StandardAll
+                If (lo_flags And ImportProperties.INSERT_DISABLED) <> 0 Then lo_flags = lo_flags And Not ImportProperties.Insert
+                If (lo_flags And ImportProperties.DELETE_DISABLED) <> 0 Then lo_flags = lo_flags And Not ImportProperties.Delete
+            End If
+            If io_importType = ImportType.INSERT_ONLY Then lo_flags = lo_flags And Not (ImportProperties.Update Or ImportProperties.Delete)
+            If io_importType = ImportType.InsertUpdateOnly Then lo_flags = lo_flags And Not ImportProperties.Delete
+            Return lo_flags
         End Get
         Set(ByVal Value As ImportProperties)
             io_importFlags = Value

@@ -153,7 +153,7 @@ Public Class OperaIntegrationExtension
 		Return _errorSolutionManager.GetErrorSolutionDetails(as_solutionId)
 	End Function
 
-	Public Overrides Function GetLogSections() As System.Collections.Generic.IEnumerable(Of WeldaVan.LogSection)
+	Public Overrides Function GetLogSections() As System.Collections.Generic.IEnumerable(Of LogSection)
 		Dim logSections As New List(Of LogSection)
            logSections.Add(New LogSection("operadbconnection", "Opera Database Connection"))
 		logSections.Add(New LogSection(OperaIntegrationExtension.LOG_SECTION, "Opera Integration Extension"))

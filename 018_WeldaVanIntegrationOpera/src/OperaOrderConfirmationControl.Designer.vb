@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class OperaOrderConfirmationControl
-    Inherits WeldaVan.CoreUI.IntegrationItemControl
+    Inherits WeldaVan.Integration.IntegrationItemControl
 
     'UserControl overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> _

@@ -1,9 +1,9 @@
 Public Class OperaOrderConfirmationControl
-    Inherits WeldaVan.CoreUI.IntegrationItemControl
+    Inherits WeldaVan.Integration.IntegrationItemControl
 
     Private WithEvents io_orderConfirmationImportItem As OperaOrderConfirmationItem
 
-    Public Overrides Sub SetIntegrationItem(ao_integrationItem As CoreUI.BatchIntegrationItem)
+    Public Overrides Sub SetIntegrationItem(ao_integrationItem As Integration.BatchIntegrationItem)
         MyBase.SetIntegrationItem(ao_integrationItem)
         ' DirectCast throws if the item is not an OperaOrderConfirmationItem.
         Me.io_orderConfirmationImportItem = DirectCast(ao_integrationItem, OperaOrderConfirmationItem)

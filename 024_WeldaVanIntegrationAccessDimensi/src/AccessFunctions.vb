@@ -36,6 +36,15 @@ Public Class AccessFunctions
         End If
     End Function
 
+    ' The Pscrm names the import items and the order confirmation use for the two conversions above.
+    Public Shared Function ConvertAccessQtyToPscrm(al_access_qty As Double, al_access_unit As Double, al_decimals As Integer) As Long
+        Return ConvertAccessQtyToMibelor(al_access_qty, al_access_unit, al_decimals)
+    End Function
+
+    Public Shared Function ConvertPscrmQtyToAccess(appObject As App, ByVal quantity As Double, ByVal unit As Double, ByVal decimals As Integer) As Decimal
+        Return ConvertMibelorQtyToAccess(appObject, quantity, unit, decimals)
+    End Function
+
     Public Shared Function CheckDecimals(al_qtyordered As Double, al_qtydelivered As Double, al_qtyinvoiced As Double, al_qtyunit As Double, al_qtydecimals As Integer)
         ' 99 is returned if the decimals can be reduced no further without overflowing
         If al_qtyunit <= 1 Then

@@ -1,6 +1,7 @@
 Imports WeldaVan.Database
 Imports WeldaVan.Integration.Models
 
+Namespace Common.Helper
 Public Class ProductItemAnalysisHelper
     Inherits AbstractHelper(Of ProductItem)
     Private _ProcedureName As String = "AA_STK_PRICES_EDIT_S"
@@ -44,3 +45,4 @@ Public Class ProductItemAnalysisHelper
         ' no-op
     End Sub
 End Class
+End Namespace

@@ -1,6 +1,7 @@
 Imports WeldaVan.Integration.Models
 Imports WeldaVan.Database
 
+Namespace Common.Helper
 ''' <summary>
 ''' Fills the parameters of the AA_STK_RECORD_INSERT_EDIT_S stock-record procedure from a
 ''' ProductItem, for creating or editing stock items.
@@ -1274,3 +1275,4 @@ Public Class ProductItemHelper
         End Set
     End Property
 End Class
+End Namespace

@@ -17,7 +17,7 @@ Public Class TransactionsFromToImportItemSettings
 
         ' The alphanumeric check applies only to sort-wise ranges, and only when the constructor
         ' disallowed other ranges. The default allows them.
-        If Not Me._allowNonAlphanumericRanges And Me.RangeType = Import.RangeType.SortWise Then ErrorIfRangeNonAlphaNumeric(Me)
+        If Not Me._allowNonAlphanumericRanges And Me.RangeType = Import.RangeType.SortWise Then StringExtensions.ErrorIfRangeNonAlphaNumeric(Me)
         Return MyBase.ValidateSettings()
     End Function
 

@@ -119,5 +119,50 @@ namespace Telerik.WinControls.RichTextEditor.Tests
 
             Assert.Equal("bm1", document.GetAllBookmarks().Single().Name);
         }
+
+        public class Customer
+        {
+            public string Name { get; set; }
+
+            public string City { get; set; }
+        }
+
+        [Fact]
+        public void MergeFieldsAreFilledPerRecordAndKeptInRtfAndDocx()
+        {
+            RadDocument document;
+            RadDocumentEditor editor = CreateEditor("Dear ", out document);
+            document.CaretPosition.MoveToLastPositionInDocument();
+            editor.InsertField(new MergeField { PropertyPath = "Name" }, FieldDisplayMode.Code);
+            editor.Insert(" from ");
+            editor.InsertField(new MergeField { PropertyPath = "City" }, FieldDisplayMode.Code);
+            editor.Insert("!");
+            Assert.Equal(2, document.EnumerateChildrenOfType<FieldRangeStart>().Count());
+
+            document.MailMergeDataSource.ItemsSource = new[] { new Customer { Name = "Ann", City = "Oslo" }, new Customer { Name = "Bo", City = "Rome" } };
+            Assert.Equal("Dear Ann from Oslo!\r\nDear Bo from Rome!", Text(editor.MailMerge(false)).Trim());
+
+            Assert.Contains("MERGEFIELD", new RtfFormatProvider().Export(document));
+            using (MemoryStream output = new MemoryStream())
+            {
+                new DocxFormatProvider().Export(document, output);
+                Assert.Equal(2, new DocxFormatProvider().Import(output.ToArray()).EnumerateChildrenOfType<FieldRangeStart>().Count());
+            }
+        }
+
+        [Fact]
+        public void SelectionWithAHyperlinkCanBeDeleted()
+        {
+            RadDocument document;
+            RadDocumentEditor editor = CreateEditor("abc ", out document);
+            document.CaretPosition.MoveToLastPositionInDocument();
+            editor.InsertHyperlink(new HyperlinkInfo { NavigateUri = "http://example.com" }, "link");
+            editor.Insert(" end");
+
+            document.Selection.SelectAll();
+            Assert.True(editor.Delete(false));
+            Assert.Equal(string.Empty, Text(document));
+            Assert.Empty(document.EnumerateChildrenOfType<HyperlinkRangeStart>());
+        }
     }
 }

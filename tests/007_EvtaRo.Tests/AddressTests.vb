@@ -6,7 +6,7 @@ Public Class AddressTests
 
     <Fact>
     Public Sub ContactAndDeliveryLocationAddressesComeWithTheirNames()
-        TestApp.Create()
+        XmlApiSession.Initialised()
         Dim li_id As Integer = 870000000 + New Random().Next(99999)
         Dim lo_db = App.SharedInstance.GetConnectionFactory().GetConnectionManager()
         lo_db.ExecuteNonQuery("insert into dba.address (addrno, address1, address2, postcode, country) values (?, '1 High Street', 'Leeds', 'LS1 1AA', 'United Kingdom')", li_id)
@@ -32,6 +32,44 @@ Public Class AddressTests
             lo_db.ExecuteNonQuery("delete from dba.contact where contno = ?", li_id)
             lo_db.ExecuteNonQuery("delete from dba.division where divno = ?", li_id)
             lo_db.ExecuteNonQuery("delete from dba.address where addrno = ?", li_id)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DeliveryAddressDialogFillsABlankQuoteAddressFromTheDivisionAndSavesIt()
+        XmlApiSession.Initialised()
+        Dim li_id As Integer = 860000000 + New Random().Next(99999)
+        Dim lo_db = App.SharedInstance.GetConnectionFactory().GetConnectionManager()
+        lo_db.ExecuteNonQuery("insert into dba.address (addrno, address1, address2, postcode, country) values (?, '1 High Street', 'Leeds', 'LS1 1AA', 'United Kingdom')", li_id)
+        ' An operating company of the test's own, whose "Deliver to" template lays out the lines.
+        Dim ls_opco As String = "T" & CStr(li_id).Substring(4)
+        lo_db.ExecuteNonQuery("insert into dba.options_homecurrency (""option"", opco_code, ""value"") values ('Deliver to', ?, '[DN][#NL][A1][#NL][A2]')", ls_opco)
+        lo_db.ExecuteNonQuery("insert into dba.division (divno, divname, opcompany, addrno) values (?, 'Northern Works', ?, ?)", li_id, ls_opco, li_id)
+        lo_db.ExecuteNonQuery("insert into dba.contact (contno, divno, addrno, forename, surname) values (?, ?, ?, 'Ann', 'Page')", li_id, li_id, li_id)
+        lo_db.ExecuteNonQuery("insert into dba.quotehdr (quoteno, contno, opco_code) values (?, ?, ?)", li_id, li_id, ls_opco)
+        Dim lo_user As New System.Windows.Forms.Timer With {.Interval = 100}
+        AddHandler lo_user.Tick, Sub()
+                                     Dim lo_dialog = System.Windows.Forms.Application.OpenForms.OfType(Of EvtaRo.DeliveryAddressForm)().FirstOrDefault(Function(f) f.Visible)
+                                     If lo_dialog Is Nothing Then Return
+                                     lo_user.Stop()
+                                     lo_dialog.BeginInvoke(New Action(AddressOf CType(lo_dialog.Controls.Find("cbOK", True).Single(), System.Windows.Forms.Button).PerformClick))
+                                 End Sub
+        lo_user.Start()
+        Try
+            Using lo_owner As New System.Windows.Forms.Form()
+                lo_owner.CreateControl()
+                ' No "auto populate delivery details" option: a blank address is taken from the contact's division.
+                Assert.Equal(System.Windows.Forms.DialogResult.OK, New EvtaRo.CrmAddressHelper().ShowAddressDialog(li_id, lo_owner.Handle.ToInt64()))
+            End Using
+            Assert.Equal("LS1 1AA", CStr(lo_db.ExecuteScalar("select deliverypostcode from dba.quotehdr where quoteno = ?", li_id)))
+            Assert.Equal("Northern Works|1 High Street|Leeds|", CStr(lo_db.ExecuteScalar("select concat_ws('|', deliveryaddress1, deliveryaddress2, deliveryaddress3, deliveryaddress4) from dba.quotehdr where quoteno = ?", li_id)))
+        Finally
+            lo_user.Dispose()
+            lo_db.ExecuteNonQuery("delete from dba.quotehdr where quoteno = ?", li_id)
+            lo_db.ExecuteNonQuery("delete from dba.contact where contno = ?", li_id)
+            lo_db.ExecuteNonQuery("delete from dba.division where divno = ?", li_id)
+            lo_db.ExecuteNonQuery("delete from dba.address where addrno = ?", li_id)
+            lo_db.ExecuteNonQuery("delete from dba.options_homecurrency where opco_code = ?", ls_opco)
         End Try
     End Sub
 

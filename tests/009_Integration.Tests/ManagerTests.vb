@@ -134,6 +134,40 @@ Public Class ManagerTests
     End Sub
 
     <Fact>
+    Public Sub AddSchedule_CreatesTheScheduleForTheSelectedExtensionAndListsIt()
+        Using form = LoadedMainForm()
+            WhenShown(Of NewScheduleForm)(Sub(dialog)
+                                              dialog.Controls.Find("txtDisplayName", True).Single().Text = "Manager schedule"
+                                              dialog.Controls.Find("txtOperatingCompany", True).Single().Text = "UK"
+                                              DirectCast(dialog.Controls.Find("cbOK", True).Single(), Button).PerformClick()
+                                          End Sub)
+            Click(form, "cbAddSchedule")
+
+            Assert.Equal("UK", CStr(Scalar("select opco_code from dba.int_schedule where displayname = 'Manager schedule' and extensionid = '" & TestScheduleExtension.Id & "'")))
+            Dim list = DirectCast(form.Controls.Find("rvSchedules", True).Single(), WeldaVan.UI.DataWindow.ReportViewer)
+            Assert.Equal({"Manager schedule"}, Enumerable.Range(1, list.RowCount).Select(Function(r) CStr(list.GetItem(r, "int_schedule_displayname"))))
+            Assert.True(_errors.Count = 0, String.Join(vbLf, _errors))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpenSchedule_RunOnce_RunsTheScheduleAndLogsTheRun()
+        Dim id = CInt(Extension().CreateNewSchedule("Manager run", "UK").ScheduleItemID)
+        Using form = LoadedMainForm()
+            ' The schedule's screen (modal): run it once, wait for the run to be logged, close it.
+            WhenShown(Of ScheduleForm)(Sub(screen) DirectCast(screen.Controls.Find("cbRunOnce", True).Single(), Button).PerformClick())
+            WhenShown(Of ScheduleForm)(Sub(screen) screen.Close(), ready:=Function(screen) "C".Equals(Scalar("select status from dba.int_schedulerun where scheduleid = " & id)) OrElse _errors.Count > 0)
+            Click(form, "cbOpen")
+            ' Shown again once the screen closes; hidden before it goes (closing it ends the process).
+            form.Hide()
+        End Using
+
+        Assert.True(_errors.Count = 0, String.Join(vbLf, _errors))
+        Assert.Equal("C", CStr(Scalar("select status from dba.int_schedulerun where scheduleid = " & id)))
+        Assert.Equal(1, CInt(Scalar("select count(*) from dba.int_message where scheduleid = " & id & " and messagetext = 'Service batch item ran'")))
+    End Sub
+
+    <Fact>
     Public Sub DefineLogSections_ListsTheSystemSectionsAndSavesTheCheckedOnes()
         SetValue("SOFTWARE\WeldaVan\WeldaVanFramework", "SystemEnabledLogSections", "zalbeza,mycustom")
         Using form = LoadedMainForm()
@@ -185,6 +219,19 @@ Public Class ManagerTests
         extensions.SelectedItem = extensions.Items.Cast(Of ScheduleExtension).Single(Function(e) e.GetAssemblyName() = TestScheduleExtension.Id)
         Return form
     End Function
+
+    ''' <summary>The test plug-in's schedule extension as the extension loader loads it.</summary>
+    Private Function Extension() As ScheduleExtension
+        Using factory As New ScheduleExtensionFactory(_app)
+            factory.Initialise()
+            Return DirectCast(factory.GetExtension(UCase(TestScheduleExtension.Id)), ScheduleExtension)
+        End Using
+    End Function
+
+    ''' <summary>Clicks a button of the main form, which is not on screen (PerformClick needs a visible button).</summary>
+    Private Shared Sub Click(form As Form, name As String)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(form.Controls.Find(name, True).Single(), {EventArgs.Empty})
+    End Sub
 
     Private Shared Function MenuItem(form As Form, name As String) As ToolStripItem
         Dim all As Func(Of ToolStripItemCollection, IEnumerable(Of ToolStripItem)) = Nothing

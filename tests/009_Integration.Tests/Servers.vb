@@ -41,6 +41,17 @@ Public Module Servers
                     Threading.Thread.Sleep(200)
                 End Try
             Loop
+            ' Listening is not yet answering: wait for its first answer.
+            Do
+                Dim client As New Global.Integration.ProfilesSR.ProfilesClient("BasicHttpBinding_IProfiles")
+                client.InnerChannel.OperationTimeout = TimeSpan.FromSeconds(5)
+                Try
+                    client.GetInsiderFeatures()
+                    Exit Do
+                Catch ex As Exception When Date.Now < until.AddSeconds(30)
+                    client.Abort()
+                End Try
+            Loop
         End SyncLock
     End Sub
 End Module

@@ -12,7 +12,7 @@ Public Class DialogDriver
     Private ReadOnly _timer As New Timer With {.Interval = 150}
     Private ReadOnly _steps As New List(Of KeyValuePair(Of Type, Func(Of Form, Boolean)))
     Private ReadOnly _busy As New Dictionary(Of Form, KeyValuePair(Of Type, Func(Of Form, Boolean)))
-    Private ReadOnly _done As New HashSet(Of Form)
+    Private ReadOnly _done As New Dictionary(Of Form, Date)
     Public ReadOnly Messages As New List(Of String)
     Public ReadOnly Answers As New Dictionary(Of String, String)
     Public ReadOnly Errors As New List(Of String)
@@ -42,9 +42,18 @@ Public Class DialogDriver
 
     Private Sub Tick(sender As Object, e As EventArgs)
         For Each form In Application.OpenForms.Cast(Of Form).ToList()
-            If _done.Contains(form) OrElse Not form.Visible OrElse Not form.IsHandleCreated Then Continue For
+            If Not form.Visible OrElse Not form.IsHandleCreated Then Continue For
+            If _done.ContainsKey(form) Then
+                ' A form its step has finished with that is still open after 30 s waits for nothing: the job failed.
+                If form.Modal AndAlso Date.Now - _done(form) > TimeSpan.FromSeconds(30) Then
+                    _done(form) = Date.MaxValue
+                    Errors.Add(form.GetType().Name & " stayed open: " & String.Join(" | ", Texts(form)))
+                    form.BeginInvoke(New Action(AddressOf form.Close))
+                End If
+                Continue For
+            End If
             If form.GetType().Name = "MessageBoxForm" Then
-                _done.Add(form)
+                _done(form) = Date.Now
                 Dim text = CStr(form.GetType().GetField("msgbox_text", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(form))
                 Messages.Add(text)
                 Dim answer = Answers.FirstOrDefault(Function(a) text.Contains(a.Key)).Value
@@ -52,7 +61,7 @@ Public Class DialogDriver
                 Dim button = If(answer Is Nothing, buttons.First(), buttons.First(Function(b) b.Text.Replace("&", "") = answer))
                 form.BeginInvoke(New Action(AddressOf button.PerformClick))
             ElseIf TypeOf form Is ErrorHandler.CriticalErrorForm Then
-                _done.Add(form)
+                _done(form) = Date.Now
                 Errors.Add(String.Join(" | ", Texts(form)))
                 form.BeginInvoke(New Action(AddressOf form.Close))
             Else
@@ -67,12 +76,12 @@ Public Class DialogDriver
                 Try
                     If [step].Value(form) Then
                         _busy.Remove(form)
-                        _done.Add(form)
+                        _done(form) = Date.Now
                     End If
                 Catch ex As Exception
                     Errors.Add(form.Name & ": " & ex.ToString())
                     _busy.Remove(form)
-                    _done.Add(form)
+                    _done(form) = Date.Now
                     form.BeginInvoke(New Action(AddressOf form.Close))
                 End Try
             End If

@@ -30,13 +30,31 @@ Public Class FrameworkTests
     End Class
 
     <Fact>
-    Public Sub CachesAnswerSystemImagesObjectsAndUserRoles()
+    Public Sub CachesAnswerSystemImagesObjectsUserRolesReportsMenuAndNotepad()
         Assert.Same(_cache, BrileTro.Setup.GetSharedCacheManager())
         Assert.Equal("Contact", _cache.GetSystemObject("friendlyname", "CONTACT"))
         Assert.Equal("3", _cache.GetSystemObject("explorerpicture", "contact"))
         Assert.Equal("system:Icons\Objects\Contact\Contact.png", _cache.GetSystemImage("icon1616", 3))
         Assert.Equal("", _cache.GetSystemImage("icon1616", 999))
         Assert.Contains("crm_administrator", _cache.GetUserRoles())
+
+        Dim connection = App.SharedInstance.GetConnectionFactory().GetConnectionManager()
+        Using menu As New WeldaVan.DataWindow.DataStore("d_list_system_reportsmenu_all", App.SharedInstance)
+            menu.SetFullState(Sybase.DataWindow.DataWindowFullState.FromByteArray(_cache.GetReportsMenu()))
+            Assert.Equal(CInt(connection.ExecuteScalar("select count(*) from dba.system_reportsmenu")), menu.RowCount)
+        End Using
+
+        Dim contno As Integer = 970000000 + New Random().Next(99999)
+        connection.ExecuteNonQuery("insert into dba.notepad (noteid, contno, usercode, notedatetime, notetext) values (?, ?, 'dba', '2026-03-01 09:30', 'First call')", contno, contno)
+        connection.ExecuteNonQuery("insert into dba.notepad (noteid, contno, usercode, notedatetime, notetext) values (?, ?, null, '2026-03-02 10:00', 'Sent the quote')", contno + 1, contno)
+        Try
+            Dim notepad = _cache.GetNotepad("contact", CStr(contno))
+            ' Newest first; a note without a user shows UNKNOWN.
+            Assert.Equal("[02 " & New Date(2026, 3, 2).ToString("MMM") & " 26 10:00 UNKNOWN] Sent the quote" & vbLf & vbLf &
+                         "[01 " & New Date(2026, 3, 1).ToString("MMM") & " 26 09:30 dba] First call" & vbLf & vbLf, notepad.Replace(vbCrLf, vbLf))
+        Finally
+            connection.ExecuteNonQuery("delete from dba.notepad where contno = ?", contno)
+        End Try
     End Sub
 
     <Fact>

@@ -9,11 +9,15 @@ Imports System.Windows.Forms
 Public Class SplashDriver
     Public ReadOnly Provider As New LoginProvider()
     Public ReadOnly Splash As Form
+    Private ReadOnly _uiThread As Thread
 
-    Public Sub New()
+    Shared Sub New()
         ' A host program handles the UI thread's exceptions (InitialiseAppObject hands them to 019's
         ' ExceptionManager). Mono's WinForms throws from its scroll code while the database list is zero wide.
         AddHandler Application.ThreadException, Sub(s, e) Debug.WriteLine(e.Exception)
+    End Sub
+
+    Public Sub New()
         Dim target = GetType(SplashDriver).Assembly.Location
         Dim t As New Thread(Sub() Provider.ShowSplash(False, target, "Tests")) With {.IsBackground = True}
         t.Start()
@@ -24,6 +28,7 @@ Public Class SplashDriver
             If Date.Now > until Then Throw New TimeoutException("the splash was not shown")
             Thread.Sleep(100)
         Loop
+        _uiThread = OnUi(Function() Thread.CurrentThread)
         ' The title slides in first.
         Thread.Sleep(1000)
     End Sub
@@ -41,8 +46,20 @@ Public Class SplashDriver
         Return CType(Splash.Invoke(f), T)
     End Function
 
+    ''' <summary>
+    ''' Closes the splash and ends its message loop. The splash keeps its loop alive after closing (a program
+    ''' shows it again on the same thread), but each test has a provider, and so a UI thread, of its own,
+    ''' and Mono's X11 driver hangs while several threads run message loops (an X event one thread waits
+    ''' for is read by another).
+    ''' </summary>
     Public Sub Close()
-        If Splash.IsHandleCreated Then Splash.Invoke(Sub() Provider.CloseSplash())
+        If Splash.IsHandleCreated Then
+            Splash.Invoke(Sub()
+                              Provider.CloseSplash()
+                              Application.ExitThread()
+                          End Sub)
+        End If
+        If Not _uiThread.Join(10000) Then Throw New TimeoutException("the splash's message loop did not end")
     End Sub
 
     Public Shared Function Member(target As Object, name As String) As Object

@@ -63,7 +63,10 @@ namespace Telerik.WinForms.Documents.Utils
             }
         }
 
-        public static void ThrowExceptionIfNotInRange<T>(T value, T min, T max, string parameterName) where T : IComparable<T>
+        /// <summary>
+        /// The bounds come first, as the callers pass them: (min, max, value, name).
+        /// </summary>
+        public static void ThrowExceptionIfNotInRange<T>(T min, T max, T value, string parameterName) where T : IComparable<T>
         {
             if (value.CompareTo(min) < 0 || value.CompareTo(max) > 0)
             {

@@ -100,7 +100,7 @@ Public Class Quote
     Public Property ForeignTaxValue As Integer?
 
     <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
-    Public Property SalesLedgerOrderPlacedOn As String
+    Public Property SalesLedgerOrderPlacedOnId As String
 
     <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
     Public Property Description As String
@@ -432,5 +432,11 @@ Public Class Quote
     ''' </summary>
     <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
     Public Property Division As Division
+
+    <JsonProperty(PropertyName:="QuoteLines@odata.count", NullValueHandling:=NullValueHandling.Ignore)>
+    Public Property LineCount As Integer?
+
+    <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+    Public Property QuoteLines As IEnumerable(Of QuoteLine)
 End Class
 End Namespace

@@ -41,6 +41,9 @@ Public Class QuoteLine
     Public Property AlternateLineReference As String
     <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
     Public Property Sequence As Decimal?
+
+    <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+    Public Property SalesAnalysis As String
     <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
     Public Property QuantityType As String
     <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>

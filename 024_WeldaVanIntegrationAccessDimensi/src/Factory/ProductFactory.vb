@@ -104,7 +104,7 @@ Namespace Factory
         ''' </summary>
         Private Function ExecuteHelper(Of T)(helper As AbstractHelper(Of T), item As T, creating As Boolean) As Boolean
             Dim errors = helper.Process(item, creating)
-            For Each err In errors
+            For Each err As String In errors
                 OnError(Me, New Exception(err))
             Next
 

@@ -84,7 +84,7 @@ Namespace Factory
             ' The helper receives the company's temp customer name option along with the account.
             Dim sledgerHelper = New Common.Helper.SalesLedgerHelper(AppObject, opco, GetSOPCompanyName(opco))
             Dim errors = sledgerHelper.Process(sledgerItem, creating)
-            For Each err In errors
+            For Each err As String In errors
                 OnError(Me, New Exception(err))
             Next
 

@@ -28,6 +28,20 @@ Namespace Models
         Public Property GeneralLedgerCode As String
         <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
         Public Property TypeId As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property CardAuthorisationCode As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property CardTransactionInfo As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property OperatingCompanyCode As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property DefaultJobCode As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property DefaultJobAnalysis As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property CustomerReference As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property OrderNumber As String
     End Class
 
     ''' <summary>

@@ -106,12 +106,45 @@ Namespace Models
     End Class
 
     ''' <summary>
-    ''' A CRM product (OData ProductItems), as ProductFactory reads it.
+    ''' A CRM product (OData ProductItems), as ProductFactory and the plug-ins' product helpers read it.
     ''' </summary>
     Public Class ProductItem
         Public Property OperatingCompanyCode As String
         Public Property ProductItemId As String
         Public Property CatalogueCode As String
+        ' What the plug-ins' product push (024's stock record procedure) reads; nulls are left out of a patch.
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property Description As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property InternalNotes As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property DecimalSellingPrice As Decimal?
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property DecimalCostPrice As Decimal?
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property AlternateReference1 As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property AlternateReference2 As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property AlternateReference3 As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property AlternateReference4 As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property Warranty As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property WarrantyDefault As Integer?
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property Barcode As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property BinLocation As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property Obsolete As Integer?
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property TemplateProductItemId As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property SalesAnalysis As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property PurchaseAnalysis As String
     End Class
 End Namespace
 
@@ -371,4 +404,20 @@ Public MustInherit Class ASyncIntegrationItem
     Protected Overrides Function GetNewVisualComponent() As IntegrationItemControl
         Return New ASyncIntegrationItemControl()
     End Function
+End Class
+
+''' <summary>
+''' The licensed modules an integration's import items are offered for (018's batch items), under the names
+''' the integrations use: each is the CRM module (PscrmModules) that PsSystem.IsModuleLicensed checks.
+''' </summary>
+Public NotInheritable Class ImportModules
+    Public Const ProductItems As PscrmModules = PscrmModules.ProductsAndPricing
+    Public Const StockManagement As PscrmModules = PscrmModules.InventoryRegister
+    Public Const MultipleCurrencies As PscrmModules = PscrmModules.SalesLedgerIntegration
+    Public Const SalesLedgerManagement As PscrmModules = PscrmModules.SalesLedgerIntegration
+    Public Const PurchaseLedgerManagement As PscrmModules = PscrmModules.PurchaseLedger
+    Public Const SalesHistory As PscrmModules = PscrmModules.SalesHistory
+    Public Const SalesPayments As PscrmModules = PscrmModules.SalesHistory
+    Public Const PurchaseHistory As PscrmModules = PscrmModules.PurchaseHistory
+    Public Const PurchasePayments As PscrmModules = PscrmModules.PurchaseHistory
 End Class

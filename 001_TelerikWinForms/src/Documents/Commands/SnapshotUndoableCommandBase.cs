@@ -113,7 +113,8 @@ namespace Telerik.WinForms.Documents.Commands
     {
         protected override void ExecuteInsertCore(InsertFieldCommandContext context)
         {
-            context.Document.InsertFieldPublicSubstitute(context.Field);
+            // The undoable path: the public substitute would run as a direct change and clear the history.
+            context.Document.InsertFieldRange(context.Field);
             if (context.Field.FieldStart != null && context.Style != null)
             {
                 context.Field.FieldStart.UpdateDefaultSpanStyle(context.Style);

@@ -172,12 +172,15 @@ namespace Telerik.WinForms.Documents.Model
                     return false;
                 }
 
-                if (this.RespectReadOnlyRanges && root.IsInNonEditableRange(inline))
+                // Only read-only ranges restrict editing: fields, hyperlinks, bookmarks and comments
+                // are ordinary content. Inside a read-only range nothing may change, and with
+                // deleting its markers may not go either.
+                if (this.RespectReadOnlyRanges && root.GetContainingAnnotationRanges<ReadOnlyRangeStart>(inline, s => s.Position.CompareTo(inline) < 0).Any())
                 {
                     return false;
                 }
 
-                if (isDeleting && this.RespectNonDeletableRanges && root.GetContainingNonDeletableRanges(inline).Any())
+                if (isDeleting && this.RespectNonDeletableRanges && root.GetContainingAnnotationRanges<ReadOnlyRangeStart>(inline, null, true).Any())
                 {
                     return false;
                 }

@@ -345,6 +345,8 @@ namespace Telerik.WinForms.Documents.Selection
             end.MoveToStartOfDocumentElement(annotationStart.End);
             end.MoveToNext();
 
+            // The range replaces whatever was selected before.
+            this.Clear();
             this.AddSelectionStart(start);
             this.AddSelectionEnd(end);
         }

@@ -796,7 +796,7 @@ Namespace Common.Helper
         Private Function pelnemexGetIndustry(opco As String, sledgerId As String) As String
             Dim industryText As String = Nothing
 
-            Using dr As IDataReader = App.GetConnectionFactory().GetConnectionManager().ExecuteReader(My.Resources.SQL_PelnemexGetIndustrySQL, sledgerId)
+            Using dr As IDataReader = App.GetConnectionFactory().GetConnectionManager().ExecuteReader(My.Resources.SQL_AdlibGetIndustrySQL, sledgerId)
                 While dr.Read()
                     industryText = GetString(dr.GetValue(0))
                 End While

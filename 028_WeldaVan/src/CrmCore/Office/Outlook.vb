@@ -28,13 +28,9 @@ Public Class Outlook
     ''' <param name="html">The HTML.</param>
     ''' <returns>The RTF.</returns>
     Private Shared Function HtmlToRtf(html As String) As String
-#If RICHTEXTEDITOR Then
         Dim provider As New RtfFormatProvider()
 
         Return provider.Export(New HtmlFormatProvider().Import(html))
-#Else
-        Throw New NotSupportedException("HTML to RTF needs the rich-text editor's format providers (001), which are not in the build yet.")
-#End If
     End Function
 
     ''' <summary>
