@@ -33,7 +33,7 @@ Public Class AgedDebtorsImportItem
 		Dim l_rtn As Long, li_row As Integer, l_report As Long
 
 		AppObject.GetLogger.WriteLine("Before connect to SDO Helper", LOG_SECTION)
-		Using oSdo As WeldaVan.Integration.SdoHelper = New WeldaVan.Integration.SdoHelper(GetSourceConnection(true).ConnectionName, AppObject)
+		Using oSdo As SdoHelper = New SdoHelper(GetSourceConnection(true).ConnectionName, AppObject)
 
 			Dim o As Object = Nothing
 			Dim o_agedBalances As Object = Nothing

@@ -238,7 +238,7 @@ Public Class ConfirmOfflineOrdersItem
     End Function
 
     Private Sub CreateOrUpdateLedgerIfRequired(sledgerId As String)
-        Using slFactory As New SalesLedgerFactory(_integrationExtension, _connection)
+        Using slFactory As New Factory.SalesLedgerFactory(_integrationExtension, _connection)
             ' The ledger is pushed to Sage only when it appears in the new-or-modified list. The
             ' id is compared case-insensitively.
             If slFactory.GetListOfNewOrModifiedLedgers(OperatingCompany).Where(Function(x) LCase(x.SalesLedgerId) = LCase(sledgerId)).FirstOrDefault IsNot Nothing Then
@@ -248,7 +248,7 @@ Public Class ConfirmOfflineOrdersItem
     End Sub
 
     Private Sub ConfigureQuoteLines(currencyDecimals As Integer, salesLedger As SalesLedger)
-        Using productFactory As New ProductFactory(_integrationExtension, _connection)
+        Using productFactory As New Factory.ProductFactory(_integrationExtension, _connection)
             ' Deleted lines are excluded, and ordering by Sequence keeps the Sage lines in quote
             ' order. The product's Department is expanded for the department fallback.
             Dim expectedLedgerUriString As String = $"QuoteLines?$Expand=ProductItem($Select=Department)&$Filter=QuoteId eq {_quote.QuoteId} AND StatusFlag ne 'D'&$orderby=Sequence"

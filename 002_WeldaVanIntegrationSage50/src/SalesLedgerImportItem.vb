@@ -82,11 +82,11 @@ Public Class SalesLedgerImportItem
         Return False
     End Function
     Private Sub CreateAndUpdateLedgersFromCRM()
-        Using salesLedgerFactory As New SalesLedgerFactory(_integrationExtension, Nothing)
+        Using salesLedgerFactory As New Factory.SalesLedgerFactory(_integrationExtension, Nothing)
 
             ' Each ledger has its own Try, so one failed upsert is reported and the remaining
             ' ledgers are still processed.
-            For Each mod_ledger As SalesLedgerFactory.ModifiedSalesLedger In salesLedgerFactory.GetListOfNewOrModifiedLedgers(OperatingCompany)
+            For Each mod_ledger As Factory.SalesLedgerFactory.ModifiedSalesLedger In salesLedgerFactory.GetListOfNewOrModifiedLedgers(OperatingCompany)
                 Try
                     ' Sets the current entity before the upsert, so it names this ledger if the
                     ' upsert fails.

@@ -17,6 +17,7 @@ Public Enum RetrievalMethod
     ' The names 018's items use: their report is retrieved whole (DynamicReport built by the item itself).
     Manually = RetrieveAll
     DynamicReport = RetrieveAll
+    AddedFrom = RetrieveAll
 End Enum
 Public Enum ImportType
     Standard = 1
@@ -25,6 +26,7 @@ Public Enum ImportType
     INSERT_ONLY = 3
     InsertUpdateOnly = 4
     Incremental = Standard
+    DeleteSelection = Standard
 End Enum
 ''' <summary>
 ''' Flags values are powers of two, so Or combines them without overlap.
@@ -69,4 +71,13 @@ Public Enum ImportProperties As Integer ' Integer: the plug-ins' option names ne
     AllowRenumber = 524288
     UseTransactionRange = 1048576
     Tables = 2097152
+    ' 002's names, the same way.
+    AllowSourceOnlyInsert = Insert
+    TrimStrings = 4194304
+    RTrimZeroes = 8388608
+    DeleteBlankRows = 16777216
+    SourceNoHeaderRow = 33554432
+    CreateDateTimesForDates = 67108864
+    BlankRowsNotImported = 134217728
+    AllowColumnValuesOverride = 268435456
 End Enum

@@ -57,26 +57,8 @@ Public Class ManagerTests
             logins.Profiles.Add(New LoginHandler.Profile With {.Id = 1, .Name = "Automation", .Token = Servers.Token})
             handler.SaveProfiles(logins)
 
-            Dim form As New MainForm()
-            Dim loginShown As Boolean
-            Dim login As EventHandler = Sub(s, e)
-                                            Dim dialog = Application.OpenForms.OfType(Of LoginForm)().FirstOrDefault()
-                                            If dialog Is Nothing OrElse loginShown Then Return
-                                            Dim profiles = DirectCast(dialog.Controls.Find("cmbProfiles", True).Single(), ComboBox)
-                                            If profiles.Items.Count = 0 Then Return
-                                            loginShown = True
-                                            profiles.SelectedItem = profiles.Items.Cast(Of Object).Single(Function(p) p.ToString() = "Automation")
-                                            DirectCast(dialog.Controls.Find("cbLogin", True).Single(), Button).PerformClick()
-                                        End Sub
-            AddHandler Application.Idle, login
-            form.Show()
+            Dim form = LoggedInMainForm()
             Dim extensions = DirectCast(form.Controls.Find("lstExtensions", True).Single(), ListBox)
-            Dim until = Date.Now.AddSeconds(60)
-            While Date.Now < until AndAlso extensions.Items.Count = 0 AndAlso _errors.Count = 0
-                Application.DoEvents()
-                Threading.Thread.Sleep(50)
-            End While
-            RemoveHandler Application.Idle, login
             form.Hide()
 
             Assert.True(_errors.Count = 0, String.Join(vbLf, _errors))
@@ -152,19 +134,34 @@ Public Class ManagerTests
 
     <Fact>
     Public Sub OpenSchedule_RunOnce_RunsTheScheduleAndLogsTheRun()
-        Dim id = CInt(Extension().CreateNewSchedule("Manager run", "UK").ScheduleItemID)
-        Using form = LoadedMainForm()
-            ' The schedule's screen (modal): run it once, wait for the run to be logged, close it.
+        Dim handler As New LoginHandler()
+        Dim cacheFile = handler.GetCacheFileName()
+        Dim cache = File.ReadAllBytes(cacheFile)
+        Try
+            Dim logins = handler.LoadProfiles()
+            logins.Profiles.RemoveAll(Function(p) p.Id = 1)
+            logins.Profiles.Add(New LoginHandler.Profile With {.Id = 1, .Name = "Automation", .Token = Servers.Token})
+            handler.SaveProfiles(logins)
+            Dim form = LoggedInMainForm()
+            Dim extensions = DirectCast(form.Controls.Find("lstExtensions", True).Single(), ListBox)
+            Dim extension = extensions.Items.Cast(Of ScheduleExtension).Single(Function(e) e.GetAssemblyName() = TestScheduleExtension.Id)
+            Dim id = CInt(extension.CreateNewSchedule("Manager run", "UK").ScheduleItemID)
+            extensions.SelectedIndex = -1
+            extensions.SelectedItem = extension
+            ' The user picks the schedule's row and opens it: the schedule's screen (modal); run it once, close it when
+            ' the run is logged and the screen has taken the run's end (Run Once enabled again).
+            DirectCast(form.Controls.Find("rvSchedules", True).Single(), WeldaVan.UI.DataWindow.ReportViewer).DataWindowControl.SetRow(1)
             WhenShown(Of ScheduleForm)(Sub(screen) DirectCast(screen.Controls.Find("cbRunOnce", True).Single(), Button).PerformClick())
-            WhenShown(Of ScheduleForm)(Sub(screen) screen.Close(), ready:=Function(screen) "C".Equals(Scalar("select status from dba.int_schedulerun where scheduleid = " & id)) OrElse _errors.Count > 0)
+            WhenShown(Of ScheduleForm)(Sub(screen) screen.Close(), ready:=Function(screen) _errors.Count > 0 OrElse ("C".Equals(Scalar("select status from dba.int_schedulerun where scheduleid = " & id)) AndAlso screen.Controls.Find("cbRunOnce", True).Single().Enabled))
             Click(form, "cbOpen")
-            ' Shown again once the screen closes; hidden before it goes (closing it ends the process).
             form.Hide()
-        End Using
 
-        Assert.True(_errors.Count = 0, String.Join(vbLf, _errors))
-        Assert.Equal("C", CStr(Scalar("select status from dba.int_schedulerun where scheduleid = " & id)))
-        Assert.Equal(1, CInt(Scalar("select count(*) from dba.int_message where scheduleid = " & id & " and messagetext = 'Service batch item ran'")))
+            Assert.True(_errors.Count = 0, String.Join(vbLf, _errors))
+            Assert.Equal("C", CStr(Scalar("select status from dba.int_schedulerun where scheduleid = " & id)))
+            Assert.Equal(1, CInt(Scalar("select count(*) from dba.int_message where scheduleid = " & id & " and messagetext = 'Service batch item ran'")))
+        Finally
+            File.WriteAllBytes(cacheFile, cache)
+        End Try
     End Sub
 
     <Fact>
@@ -211,6 +208,31 @@ Public Class ManagerTests
         End Try
     End Sub
 
+    ''' <summary>The main form shown and logged in through its login dialog with the saved profile "Automation".</summary>
+    Private Function LoggedInMainForm() As MainForm
+        Dim form As New MainForm()
+        Dim loginShown As Boolean
+        Dim login As EventHandler = Sub(s, e)
+                                        Dim dialog = Application.OpenForms.OfType(Of LoginForm)().FirstOrDefault()
+                                        If dialog Is Nothing OrElse loginShown Then Return
+                                        Dim profiles = DirectCast(dialog.Controls.Find("cmbProfiles", True).Single(), ComboBox)
+                                        If profiles.Items.Count = 0 Then Return
+                                        loginShown = True
+                                        profiles.SelectedItem = profiles.Items.Cast(Of Object).Single(Function(p) p.ToString() = "Automation")
+                                        DirectCast(dialog.Controls.Find("cbLogin", True).Single(), Button).PerformClick()
+                                    End Sub
+        AddHandler Application.Idle, login
+        form.Show()
+        Dim extensions = DirectCast(form.Controls.Find("lstExtensions", True).Single(), ListBox)
+        Dim until = Date.Now.AddSeconds(60)
+        While Date.Now < until AndAlso extensions.Items.Count = 0 AndAlso _errors.Count = 0
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        End While
+        RemoveHandler Application.Idle, login
+        Return form
+    End Function
+
     ''' <summary>The main form with its extensions loaded, as after the manager's login.</summary>
     Private Shared Function LoadedMainForm() As MainForm
         Dim form As New MainForm()
@@ -218,14 +240,6 @@ Public Class ManagerTests
         Dim extensions = DirectCast(form.Controls.Find("lstExtensions", True).Single(), ListBox)
         extensions.SelectedItem = extensions.Items.Cast(Of ScheduleExtension).Single(Function(e) e.GetAssemblyName() = TestScheduleExtension.Id)
         Return form
-    End Function
-
-    ''' <summary>The test plug-in's schedule extension as the extension loader loads it.</summary>
-    Private Function Extension() As ScheduleExtension
-        Using factory As New ScheduleExtensionFactory(_app)
-            factory.Initialise()
-            Return DirectCast(factory.GetExtension(UCase(TestScheduleExtension.Id)), ScheduleExtension)
-        End Using
     End Function
 
     ''' <summary>Clicks a button of the main form, which is not on screen (PerformClick needs a visible button).</summary>

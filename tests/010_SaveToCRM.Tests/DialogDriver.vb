@@ -13,6 +13,7 @@ Public Class DialogDriver
     Private ReadOnly _steps As New List(Of KeyValuePair(Of Type, Func(Of Form, Boolean)))
     Private ReadOnly _busy As New Dictionary(Of Form, KeyValuePair(Of Type, Func(Of Form, Boolean)))
     Private ReadOnly _done As New Dictionary(Of Form, Date)
+    Private ReadOnly _waiting As New Dictionary(Of Form, Date)
     Public ReadOnly Messages As New List(Of String)
     Public ReadOnly Answers As New Dictionary(Of String, String)
     Public ReadOnly Errors As New List(Of String)
@@ -44,7 +45,7 @@ Public Class DialogDriver
         For Each form In Application.OpenForms.Cast(Of Form).ToList()
             If Not form.Visible OrElse Not form.IsHandleCreated Then Continue For
             If _done.ContainsKey(form) Then
-                ' A form its step has finished with that is still open after 30 s waits for nothing: the job failed.
+                ' A dialog its step has finished with that is still open after 30 s waits for nothing: the job failed.
                 If form.Modal AndAlso Date.Now - _done(form) > TimeSpan.FromSeconds(30) Then
                     _done(form) = Date.MaxValue
                     Errors.Add(form.GetType().Name & " stayed open: " & String.Join(" | ", Texts(form)))
@@ -68,7 +69,16 @@ Public Class DialogDriver
                 Dim [step] As KeyValuePair(Of Type, Func(Of Form, Boolean)) = Nothing
                 If Not _busy.TryGetValue(form, [step]) Then
                     Dim index = _steps.FindIndex(Function(s) s.Key.IsInstanceOfType(form))
-                    If index < 0 Then Continue For
+                    If index < 0 Then
+                        ' A dialog no step expects is closed after 30 s, so the job fails instead of waiting.
+                        If Not _waiting.ContainsKey(form) Then _waiting(form) = Date.Now
+                        If form.Modal AndAlso Date.Now - _waiting(form) > TimeSpan.FromSeconds(30) Then
+                            _done(form) = Date.MaxValue
+                            Errors.Add(form.GetType().Name & " was not expected")
+                            form.BeginInvoke(New Action(AddressOf form.Close))
+                        End If
+                        Continue For
+                    End If
                     [step] = _steps(index)
                     _steps.RemoveAt(index)
                     _busy(form) = [step]

@@ -49,17 +49,22 @@ Public Class SplashDriver
     ''' <summary>
     ''' Closes the splash and ends its message loop. The splash keeps its loop alive after closing (a program
     ''' shows it again on the same thread), but each test has a provider, and so a UI thread, of its own,
-    ''' and Mono's X11 driver hangs while several threads run message loops (an X event one thread waits
-    ''' for is read by another).
+    ''' and Mono's X11 driver hangs while several threads run message loops (an X event that one thread
+    ''' waits for, such as the GraphicsExpose of a scroll, is read by another).
     ''' </summary>
     Public Sub Close()
         If Splash.IsHandleCreated Then
             Splash.Invoke(Sub()
                               Provider.CloseSplash()
-                              Application.ExitThread()
+                              ' Application.ExitThread posts its quit message to the closed splash, which drops it;
+                              ' it goes to a window of this thread instead.
+                              Dim swf = GetType(Control).Assembly
+                              Dim msg = swf.GetType("System.Windows.Forms.Msg")
+                              swf.GetType("System.Windows.Forms.XplatUI").GetMethod("PostMessage", BindingFlags.Static Or BindingFlags.NonPublic, Nothing, {GetType(IntPtr), msg, GetType(IntPtr), GetType(IntPtr)}, Nothing).
+                                  Invoke(Nothing, {New Control().Handle, [Enum].ToObject(msg, &H12), IntPtr.Zero, IntPtr.Zero}) ' WM_QUIT
                           End Sub)
         End If
-        If Not _uiThread.Join(10000) Then Throw New TimeoutException("the splash's message loop did not end")
+        If Not _uiThread.Join(10000) Then Throw New TimeoutException("loop: " & _uiThread.ThreadState.ToString() & " " & _uiThread.IsAlive & " " & _uiThread.Name)
     End Sub
 
     Public Shared Function Member(target As Object, name As String) As Object

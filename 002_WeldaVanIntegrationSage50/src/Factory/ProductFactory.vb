@@ -153,7 +153,7 @@ Public Class ProductFactory
                                               .FirstOrDefault()
         Try
             If _connection Is Nothing Then
-                _connection = InitConnection.InitialiseSageConnection(opco, ConnectionModule.Nominal, AppObject)
+                _connection = InitConnection.InitialiseSageConnection(opco, Database.ConnectionModule.Nominal, AppObject)
             End If
             ' Selects the record that the field reads and writes below act on.
             Dim productFound As Object = _connection.GetProduct(prodref)

@@ -112,7 +112,7 @@ Namespace Models
         Public Property OperatingCompanyCode As String
         Public Property ProductItemId As String
         Public Property CatalogueCode As String
-        ' What the plug-ins' product push (024's stock record procedure) reads; nulls are left out of a patch.
+        ' What the plug-ins' product push (024's stock record procedure, 002's Sage product) reads; nulls are left out of a patch.
         <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
         Public Property Description As String
         <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
@@ -145,6 +145,10 @@ Namespace Models
         Public Property SalesAnalysis As String
         <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
         Public Property PurchaseAnalysis As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property CategoryId As String
+        <JsonProperty(NullValueHandling:=NullValueHandling.Ignore)>
+        Public Property DefaultWarehouse As String
     End Class
 End Namespace
 

@@ -1,0 +1,63 @@
+Imports WeldaVan.Database
+
+''' <summary>
+''' 002's import items on 015's import engine: rows of the Sage 50 stand-in (schema sage, reached through the
+''' operating company's module connection as Sage's ODBC data source was) compared by key with the CRM's rows.
+''' </summary>
+Public Class ImportTests
+    Implements IDisposable
+
+    Private Const Opco As String = "T02"
+    Private Const ExtensionId As String = "WELDAVAN.INTEGRATION.SAGE50.INTEGRATIONEXTENSION"
+    Private ReadOnly _app As App = TestApp.Create()
+    Private ReadOnly _manager As ConnectionManager
+
+    Public Sub New()
+        ODataApi.EnsureStarted()
+        _manager = _app.GetConnectionFactory().GetConnectionManager()
+        Cleanup()
+        _manager.ExecuteNonQuery("insert into dba.system_dbconnections (connection_name, parameters) values ('T02SAGE', 'ConnectString=''DSN=WeldaVanCRM;UID=dba;PWD=sql''')")
+        _manager.ExecuteNonQuery("insert into dba.system_moduleconnections (module, opco, connection_name) values ('proditem', ?, 'T02SAGE')", Opco)
+        _manager.ExecuteNonQuery("insert into sage.currency (number, code, name, symbol, exchange_rate) values (9001, 'T2E', 'Euro', 'E', 1.1500), (9002, 'T2U', 'US Dollar', '$', 1.2500), (9003, 'T2Y', 'Yen', 'Y', 0)")
+        _manager.ExecuteNonQuery("insert into dba.fcurrency (opco_code, fcurrcode, fcurrdesc, fcurrrate, fcurrdec, obsolete) values (?, 'T2U', 'Dollar', 12500, 2, 0), (?, 'T2X', 'Gone', 10000, 2, 0)", Opco, Opco)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Cleanup()
+    End Sub
+
+    Private Sub Cleanup()
+        _manager.ExecuteNonQuery("delete from dba.system_extensions where extensionid = ?", ExtensionId)
+        _manager.ExecuteNonQuery("delete from dba.system_moduleconnections where opco = ?", Opco)
+        _manager.ExecuteNonQuery("delete from dba.system_dbconnections where connection_name = 'T02SAGE'")
+        _manager.ExecuteNonQuery("delete from sage.currency where number between 9001 and 9003")
+        _manager.ExecuteNonQuery("delete from dba.fcurrency where opco_code = ?", Opco)
+    End Sub
+
+    Private Function Currencies() As List(Of String)
+        Dim result As New List(Of String)
+        Using reader = _manager.ExecuteReader("select fcurrcode, fcurrdesc, fcurrrate, obsolete from dba.fcurrency where opco_code = ? order by fcurrcode", Opco)
+            While reader.Read()
+                result.Add(reader.GetString(0) & " " & reader.GetString(1) & " " & reader.GetValue(2).ToString() & " " & reader.GetValue(3).ToString())
+            End While
+        End Using
+        Return result
+    End Function
+
+    <Fact>
+    Public Sub Currencies_InsertsNewUpdatesChangedAndMarksRemovedObsolete()
+        Using item As New Sage50.CurrenciesImportItem(ConnectionModule.Products, _app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        ' A rate of 0 in Sage is taken as 1 (10000 in the CRM's scaled rate).
+        Assert.Equal({"T2E Euro 11500 0", "T2U US Dollar 12500 0", "T2X Gone 10000 1", "T2Y Yen 10000 0"}, Currencies())
+    End Sub
+
+    <Fact>
+    Public Sub Extension_LoadedByNameOffersTheItemsOfLicensedModulesOnly()
+        Dim offered As List(Of BatchIntegrationItem) = OfferedItems(_app, ExtensionId, "WeldaVan.Integration.Sage50.IntegrationExtension", GetType(WeldaVan.Integration.Sage50.IntegrationExtension).Assembly)
+        Assert.Equal(_app.GetPsSystem().IsModuleLicensed(PscrmModules.ProductsAndPricing), offered.Any(Function(i) TypeOf i Is Sage50.ProductItemsImportItem))
+        Assert.Equal(_app.GetPsSystem().IsModuleLicensed(PscrmModules.SalesLedgerIntegration), offered.Any(Function(i) TypeOf i Is Sage50.SalesLedgerImportItem))
+    End Sub
+End Class
