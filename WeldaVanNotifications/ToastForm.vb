@@ -43,6 +43,13 @@ Public Class ToastForm
         _closeTimer.Start()
     End Sub
 
+    ''' <summary>A toast does not take the focus from the window the user works in.</summary>
+    Protected Overrides ReadOnly Property ShowWithoutActivation As Boolean
+        Get
+            Return True
+        End Get
+    End Property
+
     Private Sub Toast_Click(sender As Object, e As EventArgs) Handles Me.Click
         Close()
         NotificationService.RunCommand(_command, False)

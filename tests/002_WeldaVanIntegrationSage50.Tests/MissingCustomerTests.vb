@@ -54,7 +54,7 @@ Public Class MissingCustomerTests
     <Fact>
     Public Sub MissingCustomer_GetsACompanyDivisionAndTheSageContactsOfItsAccount()
         Dim errors As New List(Of String)
-        Using item As New TestMissingCustomerImportItem(_app)
+        Using item As New TestMissingCustomerImportItem(_app) With {.OperatingCompany = "T02"}
             item.Initialise()
             Dim settings = item.GetIntegrationItemSettings()
             settings.CompanyType = settings.CompanyTypeList.Single(Function(k) k.Key = "T02C")

@@ -28,7 +28,13 @@ Public Class SplashDriver
             If Date.Now > until Then Throw New TimeoutException("the splash was not shown")
             Thread.Sleep(100)
         Loop
-        _uiThread = OnUi(Function() Thread.CurrentThread)
+        ' The splash's own thread, which 016 names; while the splash has no window Invoke runs on the caller.
+        Do
+            _uiThread = OnUi(Function() Thread.CurrentThread)
+            If _uiThread.Name = "ShowSplash" Then Exit Do
+            If Date.Now > until Then Throw New TimeoutException("the splash's thread was not reached")
+            Thread.Sleep(100)
+        Loop
         ' The title slides in first.
         Thread.Sleep(1000)
     End Sub
@@ -53,18 +59,32 @@ Public Class SplashDriver
     ''' waits for, such as the GraphicsExpose of a scroll, is read by another).
     ''' </summary>
     Public Sub Close()
-        If Splash.IsHandleCreated Then
-            Splash.Invoke(Sub()
-                              Provider.CloseSplash()
-                              ' Application.ExitThread posts its quit message to the closed splash, which drops it;
-                              ' it goes to a window of this thread instead.
-                              Dim swf = GetType(Control).Assembly
-                              Dim msg = swf.GetType("System.Windows.Forms.Msg")
-                              swf.GetType("System.Windows.Forms.XplatUI").GetMethod("PostMessage", BindingFlags.Static Or BindingFlags.NonPublic, Nothing, {GetType(IntPtr), msg, GetType(IntPtr), GetType(IntPtr)}, Nothing).
-                                  Invoke(Nothing, {New Control().Handle, [Enum].ToObject(msg, &H12), IntPtr.Zero, IntPtr.Zero}) ' WM_QUIT
-                          End Sub)
-        End If
-        If Not _uiThread.Join(10000) Then Throw New TimeoutException("loop: " & _uiThread.ThreadState.ToString() & " " & _uiThread.IsAlive & " " & _uiThread.Name)
+        Dim quitTarget As Control = Nothing
+        Dim closeSplash As Func(Of Boolean) =
+            Function()
+                If Thread.CurrentThread IsNot _uiThread Then Return False
+                Provider.CloseSplash()
+                quitTarget = New Control()
+                quitTarget.CreateControl()
+                Return True
+            End Function
+        For attempt = 1 To 50
+            Try
+                If CBool(Splash.Invoke(closeSplash)) Then Exit For
+            Catch ex As InvalidOperationException
+            End Try
+            Thread.Sleep(100)
+        Next
+        ' Application.ExitThread posts its quit message to the closed splash, which drops it; it goes to a window
+        ' of the splash's thread instead, again while a loop (such as a message box's) is left running.
+        Dim swf = GetType(Control).Assembly
+        Dim msg = swf.GetType("System.Windows.Forms.Msg")
+        Dim post = swf.GetType("System.Windows.Forms.XplatUI").GetMethod("PostMessage", BindingFlags.Static Or BindingFlags.NonPublic, Nothing, {GetType(IntPtr), msg, GetType(IntPtr), GetType(IntPtr)}, Nothing)
+        For attempt = 1 To 20
+            If quitTarget IsNot Nothing Then post.Invoke(Nothing, {quitTarget.Handle, [Enum].ToObject(msg, &H12), IntPtr.Zero, IntPtr.Zero}) ' WM_QUIT
+            If _uiThread.Join(500) Then Return
+        Next
+        Throw New TimeoutException("the splash's message loop did not end")
     End Sub
 
     Public Shared Function Member(target As Object, name As String) As Object

@@ -11,9 +11,8 @@ namespace WeldaVan.VersionSpecific.Tests
         [Fact]
         public void GetSystemOption_ReadsTheOptionThrough006()
         {
-            var app = XmlApiSession.Get();
-            XmlApiSession.Sql("insert into dba.options (\"option\", \"value\") values ('test026 option', 'forty-two') on conflict (\"option\") do update set \"value\" = excluded.\"value\"");
-            Assert.Equal("forty-two", app.GetSystemOption("test026 option"));
+            // The option is written before the shared session loads the options (XmlApiSession.Get).
+            Assert.Equal("forty-two", XmlApiSession.Get().GetSystemOption("test026 option"));
         }
 
         [Fact]

@@ -106,6 +106,8 @@ namespace WeldaVan.VersionSpecific.Tests
             {
                 if (app != null) return app;
                 Sql("insert into dba.system_comaddinregister (developerid, addinid, description) values (?, ?, 'tests of 026') on conflict do nothing", DeveloperId, AddinId);
+                // An option the tests read: 006 caches the options per session, so it is there before the session loads them.
+                Sql("insert into dba.options (\"option\", \"value\") values ('test026 option', 'forty-two') on conflict (\"option\") do update set \"value\" = excluded.\"value\"");
                 var a = NewApp("sql");
                 int rc = a.Initialise();
                 if (rc != 1) throw new InvalidOperationException("Initialise returned " + rc + ": " + a.GetLastException());

@@ -62,20 +62,28 @@ Public Class NotificationServiceTests
 
     <Fact>
     Public Sub AddMenuItem_PutsACheckableItemInTheTrayMenu_ThatRunsItsAction_AndRemoveMenuItemTakesItOut()
+        Dim received As New Concurrent.ConcurrentQueue(Of WindowAction)
+        WindowAction.RegisterReceiver(Nothing, Function(a)
+                                                   received.Enqueue(a)
+                                                   Return WindowAction.RESULT_OK
+                                               End Function)
         Using service As New NotificationService()
             service.Open()
-            Dim id = CallClient(Function(c) c.AddMenuItem("Do not disturb", "", MenuItemCheckState.Unchecked, New EmptyNotifyAction()))
+            Dim id = CallClient(Function(c) c.AddMenuItem("Do not disturb", "", MenuItemCheckState.Unchecked, New WindowActionNotifyAction With {.Action = "donotdisturb"}))
             Assert.True(WaitFor(Function() service.TrayMenu.Items.Count = 1))
             Dim item = DirectCast(service.TrayMenu.Items(0), ToolStripMenuItem)
             Assert.Equal("Do not disturb", item.Text)
 
             item.PerformClick()
             Assert.True(item.Checked)
+            Assert.True(WaitFor(Function() received.Count = 1))
+            Assert.Equal("donotdisturb", received.First().GetAction())
 
             Assert.True(CallClient(Function(c) c.RemoveMenuItem(id)))
             Assert.True(WaitFor(Function() service.TrayMenu.Items.Count = 0))
             Assert.False(CallClient(Function(c) c.RemoveMenuItem(id)))
         End Using
+        WindowAction.UnregisterReceiver()
     End Sub
 
     <Fact>
