@@ -10,8 +10,8 @@ Public Module Program
         Using service As New NotificationService()
             Try
                 service.Open()
-            Catch ex As ServiceModel.AddressAlreadyInUseException
-                ' Another copy already serves the CRM's programs.
+            Catch ex As Exception When TypeOf ex Is ServiceModel.AddressAlreadyInUseException OrElse TypeOf ex Is Net.Sockets.SocketException
+                ' Another copy already serves the CRM's programs (Mono reports the taken port as a SocketException).
                 Return
             End Try
             Application.Run(service)

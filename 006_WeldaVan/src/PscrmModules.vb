@@ -39,4 +39,12 @@ Public Enum PscrmModules
 	Problem = ProblemTracker
 	Lead = SalesLeadTracker
 	Quote = QuotationEngine
+	ElyzeEthosLegacyCrm = ProductsAndPricing
+	ElyzeEthosCrmFinance = SalesLedgerIntegration
+	ElyzeEthosCrmPurchase = PurchaseLedger
+	ElyzeEthosCrmSales = SalesHistory
+	ElyzeEthosCrmPurchase2 = PurchaseHistory
+	PSOL = ProductsAndPricing
+	MLFC = SalesLedgerIntegration
+	OfflineOrders = SalesOrderProcessing
 End Enum

@@ -59,13 +59,13 @@ Public Class SplashDriver
     ''' waits for, such as the GraphicsExpose of a scroll, is read by another).
     ''' </summary>
     Public Sub Close()
-        Dim quitTarget As Control = Nothing
+        Dim quitTarget As Control = Nothing, quitHandle As IntPtr
         Dim closeSplash As Func(Of Boolean) =
             Function()
                 If Thread.CurrentThread IsNot _uiThread Then Return False
                 Provider.CloseSplash()
                 quitTarget = New Control()
-                quitTarget.CreateControl()
+                quitHandle = quitTarget.Handle
                 Return True
             End Function
         For attempt = 1 To 50
@@ -81,9 +81,10 @@ Public Class SplashDriver
         Dim msg = swf.GetType("System.Windows.Forms.Msg")
         Dim post = swf.GetType("System.Windows.Forms.XplatUI").GetMethod("PostMessage", BindingFlags.Static Or BindingFlags.NonPublic, Nothing, {GetType(IntPtr), msg, GetType(IntPtr), GetType(IntPtr)}, Nothing)
         For attempt = 1 To 20
-            If quitTarget IsNot Nothing Then post.Invoke(Nothing, {quitTarget.Handle, [Enum].ToObject(msg, &H12), IntPtr.Zero, IntPtr.Zero}) ' WM_QUIT
-            If _uiThread.Join(500) Then Return
+            If quitTarget IsNot Nothing Then post.Invoke(Nothing, {quitHandle, [Enum].ToObject(msg, &H12), IntPtr.Zero, IntPtr.Zero}) ' WM_QUIT
+            If _uiThread.Join(500) Then Exit Sub
         Next
+        GC.KeepAlive(quitTarget)
         Throw New TimeoutException("the splash's message loop did not end")
     End Sub
 

@@ -13,6 +13,25 @@ Public Enum ConnectionModule As Short
 	MainAccountsAbra = ProductsAndPricing
 	SalesAccountsAbra = SalesLedger
 	PurchaseAccountsAbra = PurchaseLedger
+	' The accounting plug-ins' names (024 Access Dimensions, 018 Opera, 002 Sage 50).
+	Invoicing = SalesLedger
+	Payments = SalesLedger
+	Access = SalesLedger
+	Customers = SalesLedger
+	Nominal = SalesLedger
+	Purchase = PurchaseLedger
+	Stock = ProductsAndPricing
+	Muncher = ProductsAndPricing
+	Products = ProductsAndPricing
+	Prodical = ProductsAndPricing
+	Access3 = SalesOrderProcessing
+	Opera = SalesOrderProcessing
+	SalesOrders = SalesOrderProcessing
+	Sales = SalesOrderProcessing
+	SageSalesInvoicesFromTo = SalesHistory
+	VisualCRMERP = WeldaVanCrm
+	History = SalesHistory
+	Purchases = PurchaseHistory
 	''' <summary>
 	''' WeldaVanCrm is 0 and adds nothing, so All is 1+2+4+8+16+32 = 63 (&amp;H3F).
 	''' </summary>

@@ -24,7 +24,7 @@ Namespace Notifications
                     client = proxy.CreateChannel()
                     Return func.Invoke(client)
 
-                Catch ex As EndpointNotFoundException
+                Catch ex As Exception When TypeOf ex Is EndpointNotFoundException OrElse TypeOf ex Is Net.Sockets.SocketException
                     Telemetry.Value.TrackException(ex)
                     Process.Start("WeldaVan.UI.Notifications.exe")
                     Threading.Thread.Sleep(10000)
