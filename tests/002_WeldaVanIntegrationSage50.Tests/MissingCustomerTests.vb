@@ -12,7 +12,7 @@ Public Class TestMissingCustomerImportItem
 
     Public Overrides Function GetNewSourceReport() As DataWindow.DataStore
         Dim report As DataWindow.DataStore = MyBase.GetNewSourceReport()
-        report.AddSelectCriteria("sledger.opco = 'T02'")
+        report.AddSelectCriteria("sledger.opco = 'T2M'")
         Return report
     End Function
 End Class
@@ -28,24 +28,25 @@ Public Class MissingCustomerTests
     Private ReadOnly _manager As ConnectionManager
 
     Public Sub New()
+        ODataApi.EnsureStarted()
         _manager = _app.GetConnectionFactory().GetConnectionManager()
         Dispose()
         _manager.ExecuteNonQuery("insert into dba.system_dbconnections (connection_name, parameters) values ('T02SAGEC', 'ConnectString=''DSN=WeldaVanCRM;UID=dba;PWD=sql''')")
-        _manager.ExecuteNonQuery("insert into dba.system_moduleconnections (module, opco, connection_name) values ('sledger', 'T02', 'T02SAGEC')")
+        _manager.ExecuteNonQuery("insert into dba.system_moduleconnections (module, opco, connection_name) values ('sledger', 'T2M', 'T02SAGEC')")
         _manager.ExecuteNonQuery("insert into dba.comptype (comptypecd, description) values ('T02C', 'Customer (test)')")
         _manager.ExecuteNonQuery("insert into dba.role (rolecd, roledesc) values ('T02R', 'Buyer (test)')")
-        _manager.ExecuteNonQuery("insert into dba.sledger (opco, sledgerid, name, address1, address3, postcode, country) values ('T02', 'T02NEW', 'Newco Ltd', '1 High St', 'York', 'YO1 1AA', 'United Kingdom')")
+        _manager.ExecuteNonQuery("insert into dba.sledger (opco, sledgerid, name, address1, address3, postcode, country) values ('T2M', 'T02NEW', 'Newco Ltd', '1 High St', 'York', 'YO1 1AA', 'United Kingdom')")
         _manager.ExecuteNonQuery("insert into sage.customer_contact (account_ref, contact_name, telephone, e_mail) values ('T02NEW', 'Mrs Ann Baker', '01904 1', 't02.ann@example.com'), ('T02NEW', 'Mr Carl Dean', '01904 2', '')")
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        _manager.ExecuteNonQuery("delete from dba.contact where divno in (select divno from dba.division where opcompany = 'T02')")
-        _manager.ExecuteNonQuery("delete from dba.company where compno in (select compno from dba.division where opcompany = 'T02')")
-        _manager.ExecuteNonQuery("delete from dba.address where addrno in (select addrno from dba.division where opcompany = 'T02')")
-        _manager.ExecuteNonQuery("delete from dba.division where opcompany = 'T02'")
-        _manager.ExecuteNonQuery("delete from dba.sledger where opco = 'T02'")
+        _manager.ExecuteNonQuery("delete from dba.contact where divno in (select divno from dba.division where opcompany = 'T2M')")
+        _manager.ExecuteNonQuery("delete from dba.company where compno in (select compno from dba.division where opcompany = 'T2M')")
+        _manager.ExecuteNonQuery("delete from dba.address where addrno in (select addrno from dba.division where opcompany = 'T2M')")
+        _manager.ExecuteNonQuery("delete from dba.division where opcompany = 'T2M'")
+        _manager.ExecuteNonQuery("delete from dba.sledger where opco = 'T2M'")
         _manager.ExecuteNonQuery("delete from sage.customer_contact where account_ref = 'T02NEW'")
-        _manager.ExecuteNonQuery("delete from dba.system_moduleconnections where opco = 'T02'")
+        _manager.ExecuteNonQuery("delete from dba.system_moduleconnections where opco = 'T2M'")
         _manager.ExecuteNonQuery("delete from dba.system_dbconnections where connection_name = 'T02SAGEC'")
         _manager.ExecuteNonQuery("delete from dba.comptype where comptypecd = 'T02C'")
         _manager.ExecuteNonQuery("delete from dba.role where rolecd = 'T02R'")
@@ -54,7 +55,7 @@ Public Class MissingCustomerTests
     <Fact>
     Public Sub MissingCustomer_GetsACompanyDivisionAndTheSageContactsOfItsAccount()
         Dim errors As New List(Of String)
-        Using item As New TestMissingCustomerImportItem(_app) With {.OperatingCompany = "T02"}
+        Using item As New TestMissingCustomerImportItem(_app) With {.OperatingCompany = "T2M"}
             item.Initialise()
             Dim settings = item.GetIntegrationItemSettings()
             settings.CompanyType = settings.CompanyTypeList.Single(Function(k) k.Key = "T02C")
@@ -66,7 +67,7 @@ Public Class MissingCustomerTests
         Assert.True(errors.Count = 0, String.Join(vbLf, errors))
 
         Dim contacts As New List(Of String)
-        Using reader = _manager.ExecuteReader("select c.forename, c.surname, coalesce(c.email, ''), c.rolecd from dba.contact c join dba.division d on d.divno = c.divno where d.opcompany = 'T02' and d.oprano = 'T02NEW' order by c.surname")
+        Using reader = _manager.ExecuteReader("select c.forename, c.surname, coalesce(c.email, ''), c.rolecd from dba.contact c join dba.division d on d.divno = c.divno where d.opcompany = 'T2M' and d.oprano = 'T02NEW' order by c.surname")
             While reader.Read()
                 contacts.Add(String.Join(" ", Enumerable.Range(0, 4).Select(Function(i) reader.GetValue(i).ToString().Trim())))
             End While
