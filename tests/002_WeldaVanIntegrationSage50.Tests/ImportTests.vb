@@ -16,8 +16,7 @@ Public Class ImportTests
         ODataApi.EnsureStarted()
         _manager = _app.GetConnectionFactory().GetConnectionManager()
         Cleanup()
-        _manager.ExecuteNonQuery("insert into dba.system_dbconnections (connection_name, parameters) values ('T02SAGE', 'ConnectString=''DSN=WeldaVanCRM;UID=dba;PWD=sql''')")
-        _manager.ExecuteNonQuery("insert into dba.system_moduleconnections (module, opco, connection_name) values ('proditem', ?, 'T02SAGE')", Opco)
+        EnsureSageConnection(_manager)
         _manager.ExecuteNonQuery("insert into sage.currency (number, code, name, symbol, exchange_rate) values (9001, 'T2E', 'Euro', 'E', 1.1500), (9002, 'T2U', 'US Dollar', '$', 1.2500), (9003, 'T2Y', 'Yen', 'Y', 0)")
         _manager.ExecuteNonQuery("insert into dba.fcurrency (opco_code, fcurrcode, fcurrdesc, fcurrrate, fcurrdec, obsolete) values (?, 'T2U', 'Dollar', 12500, 2, 0), (?, 'T2X', 'Gone', 10000, 2, 0)", Opco, Opco)
     End Sub
@@ -28,10 +27,17 @@ Public Class ImportTests
 
     Private Sub Cleanup()
         _manager.ExecuteNonQuery("delete from dba.system_extensions where extensionid = ?", ExtensionId)
-        _manager.ExecuteNonQuery("delete from dba.system_moduleconnections where opco = ?", Opco)
-        _manager.ExecuteNonQuery("delete from dba.system_dbconnections where connection_name = 'T02SAGE'")
         _manager.ExecuteNonQuery("delete from sage.currency where number between 9001 and 9003")
         _manager.ExecuteNonQuery("delete from dba.fcurrency where opco_code = ?", Opco)
+    End Sub
+
+    ''' <summary>
+    ''' The tests' Sage connection and the modules mapped to it, made once and kept: 006 caches the connection rows for
+    ''' the process (PsSystem.GetConnectionName), so rows made after the first lookup are not seen.
+    ''' </summary>
+    Friend Shared Sub EnsureSageConnection(manager As ConnectionManager)
+        manager.ExecuteNonQuery("insert into dba.system_dbconnections (connection_name, parameters) values ('T02SAGE', 'ConnectString=''DSN=WeldaVanCRM;UID=dba;PWD=sql''') on conflict do nothing")
+        manager.ExecuteNonQuery("insert into dba.system_moduleconnections (module, opco, connection_name) values ('proditem', 'T02', 'T02SAGE'), ('sledger', 'T2M', 'T02SAGE') on conflict do nothing")
     End Sub
 
     Private Function Currencies() As List(Of String)

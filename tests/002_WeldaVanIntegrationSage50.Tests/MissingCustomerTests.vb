@@ -31,8 +31,7 @@ Public Class MissingCustomerTests
         ODataApi.EnsureStarted()
         _manager = _app.GetConnectionFactory().GetConnectionManager()
         Dispose()
-        _manager.ExecuteNonQuery("insert into dba.system_dbconnections (connection_name, parameters) values ('T02SAGEC', 'ConnectString=''DSN=WeldaVanCRM;UID=dba;PWD=sql''')")
-        _manager.ExecuteNonQuery("insert into dba.system_moduleconnections (module, opco, connection_name) values ('sledger', 'T2M', 'T02SAGEC')")
+        ImportTests.EnsureSageConnection(_manager)
         _manager.ExecuteNonQuery("insert into dba.comptype (comptypecd, description) values ('T02C', 'Customer (test)')")
         _manager.ExecuteNonQuery("insert into dba.role (rolecd, roledesc) values ('T02R', 'Buyer (test)')")
         _manager.ExecuteNonQuery("insert into dba.sledger (opco, sledgerid, name, address1, address3, postcode, country) values ('T2M', 'T02NEW', 'Newco Ltd', '1 High St', 'York', 'YO1 1AA', 'United Kingdom')")
@@ -46,8 +45,6 @@ Public Class MissingCustomerTests
         _manager.ExecuteNonQuery("delete from dba.division where opcompany = 'T2M'")
         _manager.ExecuteNonQuery("delete from dba.sledger where opco = 'T2M'")
         _manager.ExecuteNonQuery("delete from sage.customer_contact where account_ref = 'T02NEW'")
-        _manager.ExecuteNonQuery("delete from dba.system_moduleconnections where opco = 'T2M'")
-        _manager.ExecuteNonQuery("delete from dba.system_dbconnections where connection_name = 'T02SAGEC'")
         _manager.ExecuteNonQuery("delete from dba.comptype where comptypecd = 'T02C'")
         _manager.ExecuteNonQuery("delete from dba.role where rolecd = 'T02R'")
     End Sub

@@ -221,8 +221,15 @@ Public Class ShellTests
         If Ui(Function() FindControls(Of WeldaVan.CrmCore.UI.TaskList)(_host).Count()) = 0 Then Assert.True(ClickRibbonButton("TASKSPANEL"))
         Settle()
         Dim tasks = Ui(Function() FindControls(Of WeldaVan.CrmCore.UI.TaskList)(_host).Single())
-        Ui(Sub() tasks.RefreshList())
-        Dim item = Ui(Function() FindControls(Of WeldaVan.CrmCore.UI.TaskListItem)(tasks).SingleOrDefault(Function(i) i.ObjectType = "contact" AndAlso i.ObjectId = CStr(ContactNumber)))
+        ' RefreshList drops a call that comes within 500 ms of the panel's last retrieve.
+        Dim item As WeldaVan.CrmCore.UI.TaskListItem = Nothing
+        Dim deadline = Now.AddSeconds(30)
+        Do
+            Thread.Sleep(600)
+            Ui(Sub() tasks.RefreshList())
+            Settle()
+            item = Ui(Function() FindControls(Of WeldaVan.CrmCore.UI.TaskListItem)(tasks).SingleOrDefault(Function(i) i.ObjectType = "contact" AndAlso i.ObjectId = CStr(ContactNumber)))
+        Loop While item Is Nothing AndAlso Now < deadline
         Assert.NotNull(item)
         Assert.Equal(Today.AddDays(-1), item.DueDate)
         Assert.Contains("Shelltest", Ui(Function() item.ContactInfo))
