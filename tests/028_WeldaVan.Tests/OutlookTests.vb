@@ -4,7 +4,8 @@ Imports OutlookStandIn = Microsoft.Office.Interop.Outlook
 
 ''' <summary>
 ''' Mail from the CRM: CreateEmail hands the mail to the out-of-process sender, which puts it into Outlook
-''' (the stand-in keeps it), with the user properties that quick e-mail tagging sets for 010.
+''' (the stand-in keeps it), with the user properties that quick e-mail tagging sets for 010; appointments and
+''' tasks get the HTML template as an RTF body (001's format providers).
 ''' </summary>
 Public Class OutlookTests
     Implements IDisposable
@@ -38,6 +39,31 @@ Public Class OutlookTests
         Assert.True(mail.Displayed)
         Assert.Equal("msg-42", CStr(mail.UserProperties.Find("MessageID").Value))
         Assert.Equal(OutlookStandIn.OlUserPropertyType.olText, mail.UserProperties.Find("MessageID").Type)
+    End Sub
+
+    <Fact>
+    Public Sub CreateAppointmentAndTask_GiveTheItemsTheHtmlTemplateAsRtf()
+        TestApp.LoggedIn()
+        TestApp.WatchDialogs()
+        Dim outlook As New Outlook()
+
+        outlook.CreateAppointment("contact", "42", "Call back about the quote", "Ask about the delivery date", "Ann Helper", "Helper Ltd", "Monday")
+        outlook.CreateTask("contact", "42", "Send the brochure", "Post it first class", "Ann Helper", "Helper Ltd", "")
+
+        TestApp.AssertNoErrorDialogs()
+        Dim items = WaitForItems(2)
+        Dim appointment = Assert.IsType(Of OutlookStandIn.AppointmentItem)(items.Single(Function(i) i.Subject = "Call back about the quote"))
+        Dim task = Assert.IsType(Of OutlookStandIn.TaskItem)(items.Single(Function(i) i.Subject = "Send the brochure"))
+        Dim appointmentRtf = Text.Encoding.ASCII.GetString(appointment.RTFBody)
+        Dim taskRtf = Text.Encoding.ASCII.GetString(task.RTFBody)
+        Assert.StartsWith("{\rtf", appointmentRtf)
+        Assert.Contains("Call back about the quote", appointmentRtf)
+        Assert.Contains("You have been sent an appointment for a contact (42) for Ann Helper, Helper Ltd.", appointmentRtf)
+        Assert.Contains("Ask about the delivery date", appointmentRtf)
+        Assert.StartsWith("{\rtf", taskRtf)
+        Assert.Contains("You have been sent a task for a contact (42) for Ann Helper, Helper Ltd.", taskRtf)
+        Assert.Contains("Post it first class", taskRtf)
+        Assert.True(appointment.Displayed AndAlso task.Displayed)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -353,6 +353,14 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html.Parsing
             }
 
             this.CloseImplied(name);
+            if (this.Current.NodeName == "tr" && name != "td" && name != "th" && !RawTextElements.Contains(name))
+            {
+                // Content met in a row outside any cell goes into a cell of its own.
+                DomNode cell = new DomNode(NodeType.ELEMENT_NODE, "td", null);
+                this.Current.AppendChild(cell);
+                this.open.Add(cell);
+            }
+
             this.Current.AppendChild(element);
             if (VoidElements.Contains(name) || selfClosing)
             {
