@@ -173,9 +173,13 @@ Public Class ODataHelper
         Throw New InvalidOperationException("GetRequestValue failed 10 times")
     End Function
 
+    ''' <summary>The installation setting ODataApiAddress: another host for the API (this machine's stand-in), or "".</summary>
+    Private Shared Function ConfiguredAddress() As String
+        Return CStr(Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan", "ODataApiAddress", ""))
+    End Function
+
     Private Function GetBaseUrl() As String
-        ' The installation setting ODataApiAddress points the client at another host (this machine's stand-in).
-        Dim address As String = CStr(Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan", "ODataApiAddress", ""))
+        Dim address As String = ConfiguredAddress()
         If Not String.IsNullOrEmpty(address) Then Return address
         Return String.Format("{0}.{1}/", BASE_API_URL, Configuration.InstallationShared.Get365Domain())
     End Function
@@ -492,7 +496,7 @@ Public Class ODataHelper
         ' This call uses its own fixed host instead of GetBaseUrl and makes a single attempt.
         Dim baseUrl As String = "https://tenant.example/sites/api-batch-v1"
         ' The installation setting ODataApiAddress points it at another host, as GetBaseUrl does.
-        Dim address As String = CStr(Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan", "ODataApiAddress", ""))
+        Dim address As String = ConfiguredAddress()
         If Not String.IsNullOrEmpty(address) Then baseUrl = address.TrimEnd("/"c)
         Dim httpClient As New HttpClient()
         httpClient.DefaultRequestHeaders.Authorization = New AuthenticationHeaderValue("Bearer", AppObject.ODataToken)
