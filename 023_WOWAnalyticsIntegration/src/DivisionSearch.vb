@@ -15,6 +15,8 @@ Public Class DivisionSearch
     Sub New()
         InitializeComponent()
         _search = New WeldaVan.UI.CRM.Search.Configuration.DivisionSearch()
+        ' A division picked in the list (double-click or Enter) closes the dialog with OK, as in a search dialog.
+        _search.DrillDownServiceType = GetType(SearchFormDrilldown)
         scMain.SetSearch(_search)
 
         scMain.TitleBar.SetButtonVisible("close", False)

@@ -18,6 +18,7 @@ Public Class SaveTests
     Private ReadOnly _docType As String = "ST" & _prefix.Substring(5).ToUpper()
     Private ReadOnly _dialogs As New DialogDriver()
     Private ReadOnly _crm As New CrmFrame()
+    Private _recordTypes As String()
 
     Public Sub New()
         OutlookHost.App()
@@ -54,6 +55,7 @@ Public Class SaveTests
         Dim searched = False
         _dialogs.On(Of RecordSelect)(Function(dialog)
                                          Dim tree = Crm.Find(Of TreeView)(dialog, "tvType")
+                                         If _recordTypes Is Nothing Then _recordTypes = tree.Nodes.Cast(Of TreeNode).Select(Function(n) n.Text).ToArray()
                                          tree.SelectedNode = tree.Nodes.Cast(Of TreeNode).Single(Function(n) n.Text = tab)
                                          Crm.Find(Of TabControl)(dialog, "TabControl").SelectedTab = Crm.Find(Of TabPage)(dialog, If(tab = "Contact", "tabContact", "tabSuggested"))
                                          Dim search = Crm.Find(Of SearchControl)(dialog, If(tab = "Contact", "ContactSearchReportControl", "SuggestedSearchReportControl"))
@@ -97,6 +99,36 @@ Public Class SaveTests
         Dim kept = OutlookHost.App().GetNamespace("MAPI").GetItemFromID(mail.EntryID)
         Assert.Contains("Yellow Category", CType(kept, Outlook.MailItem).Categories)
         Assert.Equal({"openwindow contact " & _contno}, _crm.Actions)
+        ' The problem, lead and quote modules are not licensed here: the dialog offers no records of them.
+        Assert.Equal({"Suggested", "Contact"}, _recordTypes)
+    End Sub
+
+    <Fact>
+    Public Sub SaveToCrm_AnOpenMailOfACrmDocumentUpdatesThatDocumentWhenConfirmedAndIsSent()
+        Dim documentno = _ids.Next(100000000, 900000000)
+        Crm.Execute("insert into dba.document (documentno, contno, divno, description) values (?, ?, ?, 'Offer')", documentno, _contno, _divno)
+        ' A draft the CRM made for that document, open in its own window.
+        Dim messageId = Guid.NewGuid().ToString()
+        Dim mail = CType(OutlookHost.App().CreateItem(Outlook.OlItemType.olMailItem), Outlook.MailItem)
+        mail.To = "ann.tester@" & _prefix & ".example"
+        mail.Subject = "Your offer"
+        mail.Body = "Here is the offer."
+        mail.UserProperties.Add("MessageID", Outlook.OlUserPropertyType.olText).Value = messageId
+        SaveSetting(Crm.SettingsApp, messageId, "PSCRMObjectID01", CStr(documentno))
+        SaveSetting(Crm.SettingsApp, messageId, "PSCRMObjectType01", "document")
+        Dim inspector = OutlookHost.OpenInspector(mail)
+        _dialogs.Answers("already associated with a CRM document") = "Yes"
+        _dialogs.On(Of SaveConfirm)(Function(dialog) DialogDriver.Click(dialog, "OK_Button"))
+
+        OutlookHost.Click(inspector, "Save to CRM")
+
+        Assert.Empty(_dialogs.Errors)
+        Assert.Equal(0, _dialogs.PendingSteps)
+        Assert.Contains(_dialogs.Messages, Function(m) m.Contains("(id " & documentno & ")"))
+        ' That document took the mail (outgoing, with the mail file as its blob); no other was made, also not by the send.
+        Assert.Equal("Offer|Your offer|2|4", CStr(Crm.Scalar("select d.description || '|' || d.emailsubject || '|' || d.direction || '|' || d.storagetype from dba.document d join dba.documentblob b on b.documentno = d.documentno where d.documentno = ?", documentno)))
+        Assert.Equal(1, CInt(Crm.Scalar("select count(*) from dba.document where contno = ?", _contno)))
+        Assert.Equal("Outbox", mail.Folder)
     End Sub
 
     <Fact>

@@ -1,6 +1,9 @@
 Imports System.Collections
 Imports System.Reflection
 Imports WeldaVan.STS
+Imports WeldaVan.UI.CRM.Search
+Imports WeldaVan.UI.CRM.Search.Controls
+Imports WeldaVan.UI.DataWindow
 
 ' The tests show forms and dialogs and share one App: one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -50,6 +53,7 @@ Public Class WowTests
         Execute("delete from dba.company where compno in (select compno from dba.division where divname like ?)", _prefix & "%")
         Execute("delete from dba.address where addrno in (select addrno from dba.division where divname like ?)", _prefix & "%")
         Execute("delete from dba.division where divname like ?", _prefix & "%")
+        Execute("delete from dba.company where name like ?", _prefix & "%")
     End Sub
 
     Private Shared Sub Execute(sql As String, ParamArray args As Object())
@@ -99,6 +103,83 @@ Public Class WowTests
         Assert.Equal(0, _dialogs.PendingSteps)
         Assert.Equal(_prefix & "-p1", CStr(Scalar("select wowpermalink from dba.division where divname = ?", _prefix & " Acme Ltd")))
         Assert.Equal("True", GetSetting("WOWAnalytics", "Settings", "skiplinkprompt", "False"))
+    End Sub
+
+    ''' <summary>Searches the dialog's list for the prefix, then selects the row whose column holds the value; True once selected.</summary>
+    Private Function SearchAndPick(search As SearchControl, ByRef searched As Boolean, column As String, value As String) As Boolean
+        If Not searched Then
+            searched = True
+            search.SetSearchText(_prefix)
+            search.PerformSearch()
+            Return False
+        End If
+        Dim viewer = Descendants(search).OfType(Of ReportViewer).FirstOrDefault(Function(v) v.Visible AndAlso v.RowCount > 0)
+        If viewer Is Nothing Then Return False
+        Dim row = Enumerable.Range(1, viewer.RowCount).FirstOrDefault(Function(r) viewer.GetItem(r, column) = value)
+        If row = 0 Then Return False
+        viewer.DataWindowControl.SetRow(row)
+        Return search.CurrentRow() = row
+    End Function
+
+    Private Shared Function Find(Of T As Control)(parent As Control, name As String) As T
+        Return CType(parent.Controls.Find(name, True).Single(), T)
+    End Function
+
+    Private Shared Function Descendants(root As Control) As IEnumerable(Of Control)
+        Return root.Controls.Cast(Of Control)().SelectMany(Function(c) {c}.Concat(Descendants(c)))
+    End Function
+
+    <Fact>
+    Public Sub UnlinkedLead_PickingAnExistingDivisionSavesThePermalinkOnIt()
+        SaveSetting("WOWAnalytics", "Settings", "skiplinkprompt", "True")
+        Dim divno = _ids.Next(100000000, 900000000)
+        Execute("insert into dba.division (divno, divname) values (?, ?)", divno, _prefix & " existing")
+        Dim searched = False
+        ' The user finds the division and double-clicks its row.
+        _dialogs.On(Of DivisionSearch)(Function(dialog)
+                                           Dim search = Find(Of SearchControl)(dialog, "scMain")
+                                           If Not SearchAndPick(search, searched, "division_divno", CStr(divno)) Then Return False
+                                           Dim list = search.GetSelectedSearchType().GetSearchTypeControl(True)
+                                           dialog.BeginInvoke(New Action(Sub() list.DrillDown()))
+                                           Return True
+                                       End Function)
+
+        Assert.True(ClickCrmLink(_prefix & "-p5", "New lead"))
+
+        Assert.True(_dialogs.Errors.Count = 0, String.Join(vbLf, _dialogs.Errors))
+        Assert.Equal(0, _dialogs.PendingSteps)
+        Assert.Equal(_prefix & "-p5", CStr(Scalar("select wowpermalink from dba.division where divno = ?", divno)))
+        Assert.Equal(1, CInt(Scalar("select count(*) from dba.division where divname like ?", _prefix & "%")))
+        Assert.Empty(_actions)
+    End Sub
+
+    <Fact>
+    Public Sub UnlinkedLead_ANewDivisionOfAnExistingCompanyCreatesNoCompany()
+        SaveSetting("WOWAnalytics", "Settings", "skiplinkprompt", "True")
+        Dim compno = _ids.Next(100000000, 900000000)
+        Execute("insert into dba.company (compno, name) values (?, ?)", compno, _prefix & " Holdings")
+        Dim searched = False
+        ' "Use an existing company" opens the company search; the company picked there owns the new division.
+        _dialogs.On(Of DivisionSearch)(Function(dialog)
+                                           Dim existing = Find(Of RadioButton)(dialog, "RdoExistingCompany")
+                                           If Not existing.Checked Then
+                                               dialog.BeginInvoke(New Action(Sub() existing.Checked = True))
+                                               Return False
+                                           End If
+                                           If Application.OpenForms.OfType(Of SearchForm).Any() Then Return False
+                                           Return DialogDriver.Click(dialog, "btnCreate")
+                                       End Function)
+        _dialogs.On(Of SearchForm)(Function(dialog)
+                                       If Not SearchAndPick(dialog.GetSearchControl(), searched, "company_compno", CStr(compno)) Then Return False
+                                       Return DialogDriver.Click(dialog, "btnOK")
+                                   End Function)
+
+        Assert.True(ClickCrmLink(_prefix & "-p6", _prefix & " Branch"))
+
+        Assert.True(_dialogs.Errors.Count = 0, String.Join(vbLf, _dialogs.Errors))
+        Assert.Equal(0, _dialogs.PendingSteps)
+        Assert.Equal(compno & "|" & _prefix & "-p6", CStr(Scalar("select compno || '|' || wowpermalink from dba.division where divname = ?", _prefix & " Branch")))
+        Assert.Equal(1, CInt(Scalar("select count(*) from dba.company where name like ?", _prefix & "%")))
     End Sub
 
     <Fact>
