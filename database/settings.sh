@@ -32,6 +32,8 @@ for key, name, value in settings:
             out.write("<value name=%s\ntype=%s>%s</value>\n" % (quoteattr(n), quoteattr(t), escape(text)))
         out.write("</values>")
 PY
+# The services key Windows always has (027's ServiceManager lists the schedule services under it).
+$SUDO mkdir -p /etc/mono/registry/LocalMachine/system/currentcontrolset/services
 # The hosted queuing manager (message sender) is reached by name, queuingmanager.<EnvironmentDomain>; with the
 # domain localhost:8736 that name is this machine's (stubs/WeldaVan.MessageSenderService listens there).
 grep -q "queuingmanager.localhost" /etc/hosts || echo "127.0.0.1 queuingmanager.localhost" >> /etc/hosts

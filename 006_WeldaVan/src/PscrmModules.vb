@@ -47,4 +47,11 @@ Public Enum PscrmModules
 	PSOL = ProductsAndPricing
 	MLFC = SalesLedgerIntegration
 	OfflineOrders = SalesOrderProcessing
+	InventoryControl = ProductsAndPricing
+	ProductConverter = ProductsAndPricing
+	SalesLedger = SalesLedgerIntegration
+	Contracts = ServiceContracts
+	SalesOrders = SalesOrderProcessing
+	PRO_INVOICINGMODULE = SalesOrderProcessing
+	Expiry = InventoryRegister
 End Enum

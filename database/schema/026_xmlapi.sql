@@ -117,7 +117,7 @@ create table if not exists dba.licenserenewal (
 );
 create table if not exists dba.company (
   compno integer,
-  name varchar(128),
+  compname varchar(128),
   comptypecd varchar(30),
   owner varchar(30),
   addrno integer,

@@ -96,12 +96,12 @@ begin
     parent_id := null;
     if t = 'company' then
       return query select 'company'::varchar, c.compno::varchar, null::varchar, s,
-        'Company'::varchar, c.name::varchar, 'Type'::varchar, c.comptypecd::varchar,
+        'Company'::varchar, c.compname::varchar, 'Type'::varchar, c.comptypecd::varchar,
         'Account Manager'::varchar, c.owner::varchar, null::varchar, null::varchar
         from dba.company c where c.compno::varchar = id;
     elsif t = 'division' then
       return query select 'division'::varchar, d.divno::varchar, d.opcompany::varchar, s,
-        'Division'::varchar, d.divname::varchar, 'Company'::varchar, c.name::varchar,
+        'Division'::varchar, d.divname::varchar, 'Company'::varchar, c.compname::varchar,
         'Account Manager'::varchar, c.owner::varchar, null::varchar, null::varchar
         from dba.division d left join dba.company c on c.compno = d.compno where d.divno::varchar = id;
       select 'company', d.compno::varchar into parent_type, parent_id from dba.division d where d.divno::varchar = id;

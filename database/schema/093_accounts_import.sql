@@ -100,3 +100,8 @@ create table if not exists dba.role (
 );
 -- The purchase ledger account a division is linked to (015 DivisionImportItem, supplier side).
 alter table dba.division add column if not exists pledgerno varchar(30);
+-- When a division was made, and the "SingleCompany" mark the division import's finish gives a new division that is its
+-- company's only one, and that company (015 DivisionImportItem.OnFinished).
+alter table dba.division add column if not exists created timestamp default (now() at time zone 'utc');
+alter table dba.division add column if not exists combinedentity varchar(30);
+alter table dba.company add column if not exists combinedentity varchar(30);

@@ -157,7 +157,7 @@ Public Class WowTests
     Public Sub UnlinkedLead_ANewDivisionOfAnExistingCompanyCreatesNoCompany()
         SaveSetting("WOWAnalytics", "Settings", "skiplinkprompt", "True")
         Dim compno = _ids.Next(100000000, 900000000)
-        Execute("insert into dba.company (compno, name) values (?, ?)", compno, _prefix & " Holdings")
+        Execute("insert into dba.company (compno, compname) values (?, ?)", compno, _prefix & " Holdings")
         Dim searched = False
         ' "Use an existing company" opens the company search; the company picked there owns the new division.
         _dialogs.On(Of DivisionSearch)(Function(dialog)

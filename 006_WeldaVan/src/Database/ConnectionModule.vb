@@ -32,6 +32,34 @@ Public Enum ConnectionModule As Short
 	VisualCRMERP = WeldaVanCrm
 	History = SalesHistory
 	Purchases = PurchaseHistory
+	' 011 Exchequer's names: all of an Exchequer company's modules point at its one data directory.
+	Exchequer = ProductsAndPricing
+	ExchequerEnterprise = ProductsAndPricing
+	MERLIN = ProductsAndPricing
+	Basedata = ProductsAndPricing
+	MAIN = ProductsAndPricing
+	FIRST = ProductsAndPricing
+	ProspectNETModule = ProductsAndPricing
+	FirebirdADO = ProductsAndPricing
+	WeldaVan = ProductsAndPricing
+	Inventory = ProductsAndPricing
+	ExchequerSalesOrders = ProductsAndPricing
+	[Default] = ProductsAndPricing
+	Job = ProductsAndPricing
+	CUSTOMER = SalesLedger
+	Accounts = SalesLedger
+	Financials = SalesLedger
+	Transaction = SalesLedger
+	CUSTOMER_SEARCH = SalesLedger
+	CommonData = PurchaseLedger
+	SybaseADO = PurchaseLedger
+	Finance = SalesHistory
+	ImportSalesInvoices = SalesHistory
+	SDataConnect = SalesHistory
+	Departments = SalesHistory
+	Target = SalesHistory
+	Transactions = PurchaseHistory
+	SybaseCTree = PurchaseHistory
 	''' <summary>
 	''' WeldaVanCrm is 0 and adds nothing, so All is 1+2+4+8+16+32 = 63 (&amp;H3F).
 	''' </summary>

@@ -2,6 +2,7 @@ Namespace Database
 Public Enum CriteriaMatchType
 	Exact = 1
 	Equal = Exact
+	EqualTo = Exact
 	Pattern = 2
 	SoundsLike = 3
 	GreaterThan = 4
