@@ -84,6 +84,9 @@ Public Class ListOfServicesForm
                         ls_serviceName = l_controller.ServiceName
                     Catch ioe As InvalidOperationException
                         Continue For
+                    Catch nie As NotImplementedException
+                        ' No service control manager here (Mono's ServiceController): the service cannot be asked either.
+                        Continue For
                     End Try
                     Dim lo_profileId As Object = Me._serviceManager.GetProfileIdFromServiceName(l_controller.ServiceName)
                     Dim li_tempScheduleId As Integer = Me._serviceManager.GetScheduleIdFromServiceName(l_controller.ServiceName)

@@ -31,6 +31,9 @@ Public Class RunTestsPage
       Me.WizardForm.SetCancelEnabled(False)
       _testsRun = False
       Me.LoadTests()
+      ' Mono answers InvokeRequired False for a control with no handle of its own (.NET asks its parent), so the page
+      ' gets its handle before the worker thread asks.
+      If Not Me.IsHandleCreated Then Me.CreateHandle()
       Dim thread As Threading.Thread = New Threading.Thread(AddressOf Me.ProcessTests)
       thread.Start()
       Return MyBase.OnSetActive()

@@ -12,6 +12,12 @@ Public Class ValidationWizard
 
     Private _finalErrorCount As Integer
 
+    Public Sub New()
+        InitializeComponent()
+        ' The pages in the order Next walks them; RunTestsPage goes straight to FinishPage when no error is left.
+        Me.Controls.AddRange(New Control() {New WelcomePage(), New RunTestsPage(), New ValidationErrorPage(), New FinishPage()})
+    End Sub
+
     Public ReadOnly Property Errors() As List(Of ValidationErrorItem)
         Get
             Return _errors

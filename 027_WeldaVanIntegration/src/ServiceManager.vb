@@ -352,6 +352,9 @@ Public Class ServiceManager
             Return Nothing
         Catch ex As InvalidOperationException
             Return Nothing
+        Catch ex As NotImplementedException
+            ' No service control manager here (Mono's ServiceController): no monitor service is found.
+            Return Nothing
         End Try
     End Function
 

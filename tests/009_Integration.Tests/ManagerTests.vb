@@ -208,6 +208,97 @@ Public Class ManagerTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ValidateSetup_RunsTheExtensionsValidationItemsAndShowsTheResults()
+        ' 024 (Access Dimensions) registered as an integration extension in the extensions folder; its one connection fails.
+        Const access As String = "WeldaVan.Integration.AccessDimensions.IntegrationExtension"
+        Execute("delete from dba.system_extensions where extensionid = '" & UCase(access) & "'")
+        Execute("insert into dba.system_extensions (extensionid, applicationname, initialisationobject, obsolete) values ('" & UCase(access) & "', 'Integration:IntegrationExtension', '" & access & "', 0)")
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WeldaVan.Integration.AccessDimensions.dll"), Path.Combine(StandardRetrievalEngine.GetExtensionsFolderLocation(), "weldavan.integration.accessdimensions.DLL"), True)
+        Execute("insert into dba.system_dbsystem (systemcode, description, extensionid) values ('T09ACCESS', 'Access Dimensions', '" & access & "')")
+        Execute("insert into dba.system_dbconnections (connection_name, parameters, dbsystem) values ('T09BAD', 'DSN=NoSuchAccessDimensions;UID=dba;PWD=sql', 'T09ACCESS')")
+        Execute("insert into dba.system_moduleconnections (module, opco, connection_name) values ('sledger', 'T09', 'T09BAD')")
+        ManagerSettingsInPlace()
+        Dim results As Dictionary(Of String, String) = Nothing
+        Dim firstError As String = Nothing
+        Try
+            Using form = LoadedMainForm()
+                ' Welcome -> Next runs the tests; once they have run (Next enabled again) -> Next shows the first error left.
+                WhenShown(Of ValidationWizard)(Sub(wizard) wizard.m_nextButton.PerformClick())
+                WhenShown(Of ValidationWizard)(Sub(wizard)
+                                                   results = DirectCast(wizard.Controls.Find("lvMain", True).Single(), ListView).Items.Cast(Of ListViewItem).ToDictionary(Function(i) i.Text, Function(i) i.SubItems(1).Text)
+                                                   wizard.m_nextButton.PerformClick()
+                                                   firstError = wizard.Controls.Find("lblErrorTitle", True).Single().Text
+                                                   wizard.m_cancelButton.PerformClick()
+                                               End Sub, ready:=Function(wizard) wizard.Controls.Find("lvMain", True).Single().Visible AndAlso wizard.m_nextButton.Enabled)
+                MenuItem(form, "ValidateSetupToolStripMenuItem").PerformClick()
+            End Using
+        Finally
+            Execute("delete from dba.system_moduleconnections where opco = 'T09'")
+            Execute("delete from dba.system_dbconnections where connection_name = 'T09BAD'")
+            Execute("delete from dba.system_dbsystem where systemcode = 'T09ACCESS'")
+            Execute("delete from dba.system_extensions where extensionid = '" & UCase(access) & "'")
+        End Try
+
+        Assert.True(_errors.Count = 0, String.Join(vbLf, _errors))
+        Assert.Equal("Passed.", results("CRM Settings & Profiles"))
+        Assert.Equal("Passed.", results("Options & Settings"))
+        Assert.Equal("There was an error.", results("Access Connections"))
+        Assert.Equal("Unable to connect to Access Dimensions", firstError)
+    End Sub
+
+    <Fact>
+    Public Sub ValidateSetup_WithNothingLeftToFix_GoesStraightToTheFinish()
+        ManagerSettingsInPlace()
+        Using form = LoadedMainForm()
+            WhenShown(Of ValidationWizard)(Sub(wizard) wizard.m_nextButton.PerformClick())
+            ' Once the tests have run: Next skips the error page; Close (Cancel anywhere else).
+            WhenShown(Of ValidationWizard)(Sub(wizard)
+                                               wizard.m_nextButton.PerformClick()
+                                               If wizard.Controls.Find("FinishPage", True).Single().Visible Then wizard.m_finishButton.PerformClick() Else wizard.m_cancelButton.PerformClick()
+                                           End Sub, ready:=Function(wizard) wizard.Controls.Find("lvMain", True).Single().Visible AndAlso wizard.m_nextButton.Enabled)
+            Assert.Equal("2", form.LoadValidationWizard())
+        End Using
+        Assert.True(_errors.Count = 0, String.Join(vbLf, _errors))
+    End Sub
+
+    ''' <summary>The manager's own settings in place, so its two validation items pass.</summary>
+    Private Sub ManagerSettingsInPlace()
+        SetValue("SOFTWARE\WeldaVan", "BaseDataPath", Path.GetTempPath())
+        SetValue("SOFTWARE\WeldaVan\Integration", "ServiceLocation", "/opt/weldavan/ZalbeZa.exe")
+        SetValue("SOFTWARE\WeldaVan\Integration", "LogFileLocation", "/var/log/weldavan")
+        SetValue("SOFTWARE\WeldaVan\Integration", "InstallUtilLocation", "/usr/lib/mono/4.5/installutil.exe")
+    End Sub
+
+    <Fact>
+    Public Sub ListOfServices_OffersToStartTheMonitorAndLeavesOutServicesNoServiceManagerAnswersFor()
+        ' A schedule service as its installer registers it; there is no service control manager here to ask about it.
+        Const service As String = "SYSTEM\CurrentControlSet\Services\WeldaVan Automation - (1:9009)"
+        Using k = Registry.LocalMachine.CreateSubKey(service)
+            k.SetValue("ImagePath", """/opt/weldavan/ZalbeZa.exe"" -sid 9009 -profile 1")
+            k.SetValue("CRM Profile", 1)
+            k.Flush()
+        End Using
+        Dim rows As Integer = -1
+        Dim links As Dictionary(Of String, Boolean) = Nothing
+        Try
+            Using form = LoadedMainForm()
+                WhenShown(Of ListOfServicesForm)(Sub(dialog)
+                                                     rows = DirectCast(dialog.Controls.Find("rvMain", True).Single(), WeldaVan.UI.DataWindow.ReportViewer).RowCount
+                                                     links = {"llStartMonitor", "llStopMonitor", "llRemoveMonitor", "llStartService"}.ToDictionary(Function(n) n, Function(n) dialog.Controls.Find(n, True).Single().Enabled)
+                                                     dialog.Close()
+                                                 End Sub)
+                MenuItem(form, "ListOfServicesToolStripMenuItem").PerformClick()
+            End Using
+        Finally
+            Registry.LocalMachine.DeleteSubKeyTree(service, False)
+        End Try
+
+        Assert.True(_errors.Count = 0, String.Join(vbLf, _errors))
+        Assert.Equal(0, rows)
+        Assert.Equal({True, False, False, False}, {links("llStartMonitor"), links("llStopMonitor"), links("llRemoveMonitor"), links("llStartService")})
+    End Sub
+
     ''' <summary>The main form shown and logged in through its login dialog with the saved profile "Automation".</summary>
     Private Function LoggedInMainForm() As MainForm
         Dim form As New MainForm()

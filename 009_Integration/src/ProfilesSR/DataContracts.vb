@@ -2,23 +2,11 @@ Imports System.Runtime.Serialization
 
 Namespace ProfilesSR
     ''' <summary>
-    ''' Reply of GetProfileStunnelData (the contract 029 reads the same way). No code here reads its members; they
-    ''' travel in ExtensionData.
+    ''' Reply of GetProfileStunnelData under the name the generated client gives it: 029's contract (the linked
+    ''' Profiles/ProfileStunnelData.vb), one contract read the same way.
     ''' </summary>
     <Serializable, DataContract(Name:="ProfileStunnelData", [Namespace]:="http://schemas.datacontract.org/2004/07/BraberexManagementService")>
     Public Class ProfileStunnelData
-        Implements IExtensibleDataObject
-
-        <NonSerialized>
-        Private extensionDataField As ExtensionDataObject
-
-        Public Property ExtensionData() As ExtensionDataObject Implements IExtensibleDataObject.ExtensionData
-            Get
-                Return Me.extensionDataField
-            End Get
-            Set(value As ExtensionDataObject)
-                Me.extensionDataField = value
-            End Set
-        End Property
+        Inherits Global.Integration.Profiles.ProfileStunnelData
     End Class
 End Namespace
