@@ -262,3 +262,7 @@ begin
    where cucode = code;
   return 0;
 end $$;
+
+-- A stock record's physical and allocated quantities (024's Stock Levels).
+alter table dbo.stk_stock add column if not exists stk_physical numeric(14,4) default 0;
+alter table dbo.stk_stock add column if not exists stk_allocated numeric(14,4) default 0;

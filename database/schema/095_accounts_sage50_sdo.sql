@@ -120,3 +120,38 @@ create table if not exists sage.sales_order_item (
   delivery_date date,
   primary key (order_number, item_number)
 );
+-- Stock levels of a stock record (Sage 50 has one stock location) and the departments (Sage's department numbers).
+alter table sage.stock add column if not exists qty_in_stock numeric(14,4) default 0;
+alter table sage.stock add column if not exists qty_allocated numeric(14,4) default 0;
+create table if not exists sage.department (
+  number integer primary key,
+  name varchar(60)
+);
+create table if not exists dba.department (
+  opco varchar(30) not null,
+  department integer not null,
+  description varchar(60),
+  primary key (opco, department)
+);
+-- Countries with their EU membership (Sage's country codes); a CRM VAT country's home/EC/registered flags.
+create table if not exists sage.country (
+  code varchar(2) primary key,
+  name varchar(60),
+  eu_member integer default 0
+);
+alter table dba.vatcountry add column if not exists vathome varchar(1) default '0';
+alter table dba.vatcountry add column if not exists ecmember varchar(1) default '0';
+alter table dba.vatcountry add column if not exists vatregistered varchar(1) default '0';
+-- Stock categories and supplier accounts (the purchase ledger).
+create table if not exists sage.stock_cat (
+  number integer primary key,
+  name varchar(60)
+);
+create table if not exists sage.purchase_ledger (
+  account_ref varchar(8) primary key,
+  name varchar(60),
+  address_1 varchar(60), address_2 varchar(60), address_3 varchar(60), address_4 varchar(60), address_5 varchar(60),
+  telephone varchar(30),
+  fax varchar(30),
+  e_mail varchar(255)
+);

@@ -44,3 +44,33 @@ create or replace view sys.syscolumns as
          upper(c.table_schema)::varchar as creator,
          c.table_name::varchar as tname
   from information_schema.columns c;
+-- The stock levels 011 imports per product and warehouse (StockByWarehouseImportItem) besides physical stock and sales
+-- orders: free stock, stock on order, and the quantity decimals the quantities are scaled by.
+alter table dba.stockbywarehouse add column if not exists freestock numeric(14,4);
+alter table dba.stockbywarehouse add column if not exists onorder numeric(14,4);
+alter table dba.stockbywarehouse add column if not exists qtydecimals integer;
+-- What 011's product import brings from Exchequer's stock records besides the columns proditem has.
+alter table dba.proditem add column if not exists binlocation varchar(30);
+alter table dba.proditem add column if not exists costcentre varchar(10);
+alter table dba.proditem add column if not exists department varchar(10);
+alter table dba.proditem add column if not exists unitweight integer;
+alter table dba.proditem add column if not exists unitweightdecimals integer;
+alter table dba.proditem add column if not exists unitweightdesc varchar(10);
+-- What 011's sales ledger import brings from Exchequer's customer accounts besides the columns sledger has.
+alter table dba.sledger add column if not exists address5 varchar(128);
+alter table dba.sledger add column if not exists lastinvoice date;
+alter table dba.sledger add column if not exists lastreceipt date;
+alter table dba.sledger add column if not exists invoiceto varchar(30);
+alter table dba.sledger add column if not exists departmentcode varchar(10);
+alter table dba.sledger add column if not exists costcentercode varchar(10);
+alter table dba.sledger add column if not exists exch_glcode integer;
+-- The sales ledger's extra (user defined) fields: one row a ledger, which the sales ledger import makes.
+create table if not exists dba.sledger_xtra (
+  opco varchar(30) not null,
+  sledgerid varchar(30) not null,
+  primary key (opco, sledgerid)
+);
+-- SQL Anywhere's SPACE(n) and HASH(s) (MD5 by default, 32 lower-case hex characters) as 011's items' generated reports
+-- use them for their customsort key columns, as 000_core.sql gives today() and getdate().
+create or replace function dba.space(n integer) returns text language sql immutable as $$ select repeat(' ', n) $$;
+create or replace function dba.hash(s text) returns text language sql immutable as $$ select md5(s) $$;
