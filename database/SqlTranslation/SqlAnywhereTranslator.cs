@@ -37,7 +37,19 @@ namespace WeldaVan.SqlTranslation
             s = RewriteAliasReferences(s);
             s = RewriteUpdate(s, literals);
             s = RewriteTop(s);
-            s = RewriteOnExisting(s, literals);
+            // A compound statement sent as one batch (BEGIN ... END) runs as its statements, one by one.
+            var compound = Regex.Match(s, @"^\s*begin\s+(.*?);?\s*end\s*;?\s*$", Opt | RegexOptions.Singleline);
+            if (compound.Success)
+            {
+                var statements = new List<string>();
+                foreach (string statement in compound.Groups[1].Value.Split(';'))
+                    if (statement.Trim().Length > 0) statements.Add(RewriteOnExisting(statement.Trim(), literals));
+                s = string.Join("; ", statements);
+            }
+            else
+            {
+                s = RewriteOnExisting(s, literals);
+            }
 
             return Unmask(s, literals);
         }
@@ -244,19 +256,32 @@ namespace WeldaVan.SqlTranslation
         // the table's primary key (PostgreSQL names it <table>_pkey).
         private static string RewriteOnExisting(string s, List<string> literals)
         {
-            var m = Regex.Match(s, @"^(\s*insert\s+into\s+)([\w.""" + Mark + @"]+)\s*(\(([^)]*)\))?\s*on\s+existing\s+(update|skip|error)\s+", Opt);
+            var m = Regex.Match(s, @"^(\s*insert\s+into\s+)([\w.""" + Mark + @"]+)\s*(\(([^)]*)\))?\s*on\s+existing\s+(update|skip|error)\s+(with\s+auto\s+name\s+)?", Opt);
             if (!m.Success) return s;
             string table = m.Groups[2].Value;
             string rest = s.Substring(m.Index + m.Length);
-            string head = m.Groups[1].Value + table + (m.Groups[3].Success ? " " + m.Groups[3].Value : "") + " ";
+            string columns = m.Groups[3].Success ? " " + m.Groups[3].Value : "";
+            if (m.Groups[6].Success)
+            {
+                // WITH AUTO NAME: the select's item names are the table's columns ("x AS y" names y).
+                var items = Regex.Match(rest, @"^\s*select\s+(.*?)\s+from\s", Opt | RegexOptions.Singleline);
+                if (items.Success)
+                {
+                    var names = new List<string>();
+                    foreach (string item in items.Groups[1].Value.Split(','))
+                        names.Add(Regex.Match(item.Trim(), @"[\w" + Mark + @"]+$").Value);
+                    columns = " (" + string.Join(", ", names) + ")";
+                }
+            }
+            string head = m.Groups[1].Value + table + columns + " ";
             string mode = m.Groups[5].Value.ToLowerInvariant();
             if (mode == "error") return head + rest;
             string bare = Unmask(table, literals);
             bare = bare.Substring(bare.LastIndexOf('.') + 1);
             string conflict = " on conflict on constraint " + bare.Trim('"') + "_pkey do ";
-            if (mode == "skip" || !m.Groups[4].Success) return head + rest.TrimEnd().TrimEnd(';') + conflict + "nothing";
+            if (mode == "skip" || columns.Length == 0) return head + rest.TrimEnd().TrimEnd(';') + conflict + "nothing";
             var sets = new List<string>();
-            foreach (string col in m.Groups[4].Value.Split(','))
+            foreach (string col in columns.Trim().Trim('(', ')').Split(','))
                 sets.Add(col.Trim() + " = excluded." + col.Trim());
             return head + rest.TrimEnd().TrimEnd(';') + conflict + "update set " + string.Join(", ", sets);
         }
