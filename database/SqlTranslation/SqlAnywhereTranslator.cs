@@ -174,7 +174,7 @@ namespace WeldaVan.SqlTranslation
                 aliases.Add(a.Groups[2].Value);
                 exprs.Add(a.Groups[1].Value.Trim());
             }
-            if (!refers) return s;
+            if (!refers) return RewriteWhereAliases(s, from, aliases, exprs);
             var end = Regex.Match(s.Substring(from + 4), @"\b(where|group|order|having|limit|union)\b", Opt);
             int stop = end.Success ? from + 4 + end.Index : s.Length;
             string fromList = s.Substring(from + 4, stop - from - 4).TrimEnd();
@@ -183,6 +183,23 @@ namespace WeldaVan.SqlTranslation
             for (int i = 0; i < exprs.Count; i++)
                 laterals.Append(", lateral (select ").Append(exprs[i]).Append(" as ").Append(aliases[i]).Append(") x").Append(i + 1);
             return s.Substring(0, m.Length) + string.Join(", ", aliases) + " from" + fromList + laterals + " " + s.Substring(stop);
+        }
+
+        // A select-list alias named in WHERE (SQL Anywhere resolves it there, PostgreSQL does not) becomes its expression.
+        private static string RewriteWhereAliases(string s, int from, List<string> aliases, List<string> exprs)
+        {
+            var where = Regex.Match(s.Substring(from), @"\bwhere\b", Opt);
+            if (!where.Success) return s;
+            int start = from + where.Index + where.Length;
+            var end = Regex.Match(s.Substring(start), @"\b(group|order|having|limit|union)\b", Opt);
+            int stop = end.Success ? start + end.Index : s.Length;
+            string clause = s.Substring(start, stop - start);
+            for (int i = 0; i < aliases.Count; i++)
+            {
+                if (Regex.IsMatch(exprs[i], @"(^|\.)" + Regex.Escape(aliases[i]) + "$", Opt)) continue;
+                clause = Regex.Replace(clause, @"(?<![\w." + Mark + @"])" + Regex.Escape(aliases[i]) + @"(?![\w(.])", "(" + exprs[i] + ")", Opt);
+            }
+            return s.Substring(0, start) + clause + s.Substring(stop);
         }
 
         // update t set t.c = v ... from t, u where ...: PostgreSQL takes no table name before a SET column, and the
