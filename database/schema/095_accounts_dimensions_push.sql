@@ -266,3 +266,59 @@ end $$;
 -- A stock record's physical and allocated quantities (024's Stock Levels).
 alter table dbo.stk_stock add column if not exists stk_physical numeric(14,4) default 0;
 alter table dbo.stk_stock add column if not exists stk_allocated numeric(14,4) default 0;
+
+-- Supplier accounts (024's Purchase Ledger) and stock categories (Product Categories).
+create table if not exists dbo.pl_accounts (
+  sucode varchar(10) primary key,
+  suname varchar(60),
+  suaddress text,
+  supostcode varchar(20),
+  suphone varchar(30),
+  sufax varchar(30),
+  suemail varchar(255),
+  su_currency_code varchar(10),
+  su_do_not_use smallint default 0
+);
+create table if not exists dbo.stk_category (
+  cat_code varchar(30) primary key,
+  cat_description varchar(60)
+);
+
+-- The contacts of customer and supplier accounts (024's missing customer/supplier imports make CRM contacts of them).
+create table if not exists dbo.sl_contacts (
+  cucode varchar(10) not null,
+  contact_id integer not null,
+  address_id varchar(30),
+  title varchar(20), forename varchar(60), surname varchar(60), salutation varchar(60), jobtitle varchar(60),
+  email varchar(255), mobile varchar(30), do_not_email smallint default 0,
+  primary key (cucode, contact_id)
+);
+create table if not exists dbo.pl_contacts (
+  sucode varchar(10) not null,
+  contact_id integer not null,
+  address_id varchar(30),
+  title varchar(20), forename varchar(60), surname varchar(60), salutation varchar(60), jobtitle varchar(60),
+  email varchar(255), mobile varchar(30), do_not_email smallint default 0,
+  primary key (sucode, contact_id)
+);
+-- A delivery location taken from an accounts system: its operating company, ledger, the accounts system's address id
+-- (024's missing customers link contacts to it; the delivery address sync keeps it), and whether it is obsolete.
+alter table dba.deliverylocations add column if not exists opco varchar(30);
+alter table dba.deliverylocations add column if not exists sledgerid varchar(30);
+alter table dba.deliverylocations add column if not exists accountsid varchar(30);
+alter table dba.deliverylocations add column if not exists obsolete integer default 0;
+-- A stock record's category (024's Stock Items); a CRM product's type, private memo and web catalogue flag.
+alter table dbo.stk_stock add column if not exists stk_category varchar(30);
+alter table dba.proditem add column if not exists prodtype varchar(10);
+alter table dba.proditem add column if not exists privatememo text;
+alter table dba.proditem add column if not exists webcatalog varchar(1) default '0';
+-- The delivery addresses of customer accounts (024's Delivery Address Sync).
+create table if not exists dbo.sl_addresses (
+  ad_acc_code varchar(10) not null,
+  ad_code varchar(30) not null,
+  ad_name varchar(128),
+  ad_address text,
+  ad_postcode varchar(20),
+  ad_country varchar(60),
+  primary key (ad_acc_code, ad_code)
+);

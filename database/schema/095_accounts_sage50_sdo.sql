@@ -155,3 +155,52 @@ create table if not exists sage.purchase_ledger (
   fax varchar(30),
   e_mail varchar(255)
 );
+-- The extra-fields rows the master-data imports of 002 and 024 make for every row at their finish (key columns only;
+-- dba.sledger_xtra is 098_exchequer.sql's).
+create table if not exists dba.pledger_xtra (
+  opco varchar(30) not null,
+  pledgerid varchar(30) not null,
+  primary key (opco, pledgerid)
+);
+create table if not exists dba.prodcatg_xtra (
+  opco_code varchar(30) not null,
+  prodcateg varchar(30) not null,
+  primary key (opco_code, prodcateg)
+);
+create table if not exists dba.proditem_xtra (
+  opco_code varchar(30) not null,
+  prodref varchar(40) not null,
+  primary key (opco_code, prodref)
+);
+-- A stock record's average and last discounted purchase prices (002's Products: the cost the CRM takes by option).
+alter table sage.stock add column if not exists average_cost_price numeric(14,4);
+alter table sage.stock add column if not exists last_disc_purchase_price numeric(14,4);
+-- The CRM's sales order history: order headers taken from the accounts system (002's Sales Order Headers).
+create table if not exists dba.salesorder_header (
+  opco varchar(30) not null,
+  ordernumber varchar(20) not null,
+  sledgerid varchar(30),
+  orderdate date,
+  customerorderref varchar(60),
+  deliveryname varchar(128),
+  despatchdate date,
+  netvalue numeric(14,2),
+  taxvalue numeric(14,2),
+  carriage numeric(14,2),
+  primary key (opco, ordernumber)
+);
+-- The CRM's sales order history: the order lines (002's Sales Orders).
+create table if not exists dba.salesorder (
+  opco varchar(30) not null,
+  ordernumber varchar(20) not null,
+  itemnumber integer not null,
+  sledgerid varchar(30),
+  orderdate date,
+  prodref varchar(40),
+  description varchar(255),
+  qty numeric(14,4),
+  unitprice numeric(14,4),
+  netvalue numeric(14,2),
+  taxcode varchar(10),
+  primary key (opco, ordernumber, itemnumber)
+);

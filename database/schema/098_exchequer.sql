@@ -74,3 +74,34 @@ create table if not exists dba.sledger_xtra (
 -- use them for their customsort key columns, as 000_core.sql gives today() and getdate().
 create or replace function dba.space(n integer) returns text language sql immutable as $$ select repeat(' ', n) $$;
 create or replace function dba.hash(s text) returns text language sql immutable as $$ select md5(s) $$;
+-- The CRM's copies of Exchequer's cost centres, departments and general ledger codes (011's imports of them).
+create table if not exists zaccounts.exch_cost_centre (
+  opco_code varchar(30) not null,
+  code varchar(10) not null,
+  description varchar(60),
+  obsolete integer default 0,
+  cataloguecode varchar(30),
+  primary key (opco_code, code)
+);
+create table if not exists zaccounts.exch_department (
+  opco_code varchar(30) not null,
+  code varchar(10) not null,
+  description varchar(60),
+  obsolete integer default 0,
+  cataloguecode varchar(30),
+  primary key (opco_code, code)
+);
+create table if not exists zaccounts.exch_general_ledger (
+  opco_code varchar(30) not null,
+  glcode integer not null,
+  description varchar(60),
+  gltype varchar(20),
+  glparent integer,
+  obsolete integer default 0,
+  primary key (opco_code, glcode)
+);
+-- A product category's parent category, which 011's product category import brings from Exchequer's stock groups.
+alter table dba.prodcatg add column if not exists parentcateg varchar(30);
+-- What 011's purchase ledger import brings from Exchequer's supplier accounts besides the columns pledger has.
+alter table dba.pledger add column if not exists balance bigint;
+alter table dba.pledger add column if not exists lastinvoice date;
