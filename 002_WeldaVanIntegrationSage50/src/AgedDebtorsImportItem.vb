@@ -91,14 +91,14 @@ Public Class AgedDebtorsImportItem
 			Finally
 				' Runs even when a row fails, and before the Using block disposes the SDO helper.
 				AppObject.GetLogger.WriteLine("About to destroy COM objects", LOG_SECTION)
-				If o IsNot Nothing Then
+				If o IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(o) Then
 					AppObject.GetLogger.WriteLine("Before Release COM object SalesRecord", LOG_SECTION)
 					' FinalReleaseComObject drops every reference the wrapper holds, so the
 					' variable is cleared and the wrapper is not touched again.
 					System.Runtime.InteropServices.Marshal.FinalReleaseComObject(o)
 					o = Nothing
 				End If
-				If o_agedBalances IsNot Nothing Then
+				If o_agedBalances IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(o_agedBalances) Then
 					AppObject.GetLogger.WriteLine("Before Release COM object Aged Balances", LOG_SECTION)
 					System.Runtime.InteropServices.Marshal.FinalReleaseComObject(o_agedBalances)
 					o_agedBalances = Nothing

@@ -31,7 +31,7 @@ Public Class ConfirmOfflineOrdersItem
         If _connection IsNot Nothing Then
             ' The reference is cleared after release so the next CreateOrder opens a new
             ' connection.
-            Runtime.InteropServices.Marshal.FinalReleaseComObject(_connection)
+            If Runtime.InteropServices.Marshal.IsComObject(_connection) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(_connection)
             _connection = Nothing
         End If
         _removedQuoteLines = Nothing

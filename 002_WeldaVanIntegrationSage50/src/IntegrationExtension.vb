@@ -290,4 +290,13 @@ Public Class IntegrationExtension
         ll_list.Add(New LogSection("sageintegration.sdohelper", "Sage Aged Debtors"))
         Return ll_list
     End Function
+
+    ' The factories the CRM asks an extension for (007's product push, 028's credit check) are this plug-in's own.
+    Public Overrides Function GetProductFactory() As WeldaVan.Integration.ProductFactory
+        Return New Factory.ProductFactory(Me)
+    End Function
+
+    Public Overrides Function GetSalesLedgerFactory() As WeldaVan.Integration.SalesLedgerFactory
+        Return New Factory.SalesLedgerFactory(Me)
+    End Function
 End Class

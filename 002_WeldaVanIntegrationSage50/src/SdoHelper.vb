@@ -170,7 +170,7 @@ Public Class SdoHelper
             End If
 
         Finally
-            If Not io_workSpace Is Nothing Then
+            If Not io_workSpace Is Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(io_workSpace) Then
                 Runtime.InteropServices.Marshal.FinalReleaseComObject(io_workSpace)
             End If
             ' Setting the field to Nothing makes a second Close skip the workspace.
@@ -178,7 +178,7 @@ Public Class SdoHelper
         End Try
 
         ' The engine is released after the workspace it created.
-        If Not io_sdoEngine Is Nothing Then
+        If Not io_sdoEngine Is Nothing AndAlso Runtime.InteropServices.Marshal.IsComObject(io_sdoEngine) Then
             Runtime.InteropServices.Marshal.FinalReleaseComObject(io_sdoEngine)
             io_sdoEngine = Nothing
         End If
@@ -194,7 +194,7 @@ Public Class SdoHelper
             Return o_systemData.Fields.Item(field).Value
         Finally
             '' ALWAYS release COM object
-            Runtime.InteropServices.Marshal.FinalReleaseComObject(o_systemData)
+            If Runtime.InteropServices.Marshal.IsComObject(o_systemData) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(o_systemData)
             o_systemData = Nothing
         End Try
     End Function

@@ -99,7 +99,7 @@ Public Class VatCountryImportItem
 		Dim ls_result As String = o_setupData.Fields.Item("CUSTOMER_COUNTRY_CODE").Value
 		' Releases the COM object now rather than when the garbage collector runs. The field value
 		' has already been copied into a String.
-		Marshal.ReleaseComObject(o_setupData)
+		If Marshal.IsComObject(o_setupData) Then Marshal.ReleaseComObject(o_setupData)
 		o_setupData = Nothing
 
 		Return ls_result

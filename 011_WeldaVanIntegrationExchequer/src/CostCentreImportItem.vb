@@ -35,7 +35,7 @@ Public Class CostCentreImportItem
     Public Overrides Function GetNewTargetReport() As WeldaVan.DataWindow.DataStore
         Dim ds = DirectCast(GetTargetDataStoreFactory(), WeldaVan.DataWindow.DataStoreFactory).
                               GetUpdateableReport("zaccounts.exch_cost_centre",
-                                                  GetTargetColumns, , , "customsort")
+                                                  GetTargetColumns, Nothing, Nothing, "customsort")
         ds.AddSelectCriteria(String.Format("opco = '{0}'", Replace(OperatingCompany, "'", "''")))
         Return ds
     End Function

@@ -33,7 +33,7 @@ Public Class DepartmentImportItem
     Public Overrides Function GetNewTargetReport() As WeldaVan.DataWindow.DataStore
         Dim ds = DirectCast(GetTargetDataStoreFactory(), WeldaVan.DataWindow.DataStoreFactory).
                               GetUpdateableReport("zaccounts.exch_department",
-                                                  GetTargetColumns, , , "customsort")
+                                                  GetTargetColumns, Nothing, Nothing, "customsort")
         ds.AddSelectCriteria(String.Format("opco = '{0}'", Replace(OperatingCompany, "'", "''")))
         Return ds
     End Function

@@ -23,7 +23,7 @@ Public Class GeneralLedgerImportItem
     Public Overrides Function GetNewTargetReport() As WeldaVan.DataWindow.DataStore
         Dim ds = DirectCast(GetTargetDataStoreFactory(), WeldaVan.DataWindow.DataStoreFactory).
                               GetUpdateableReport("zaccounts.exch_general_ledger",
-                                                  GetTargetColumns, , , "customsort")
+                                                  GetTargetColumns, Nothing, Nothing, "customsort")
         ds.AddSelectCriteria(String.Format("opco = '{0}'", Replace(OperatingCompany, "'", "''")))
         Return ds
     End Function

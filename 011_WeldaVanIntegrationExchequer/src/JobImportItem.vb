@@ -68,11 +68,11 @@ Public Class JobImportItem
     End Sub
 
     Public Overrides Function GetNewSourceReport() As WeldaVan.DataWindow.DataStore
-        Return CType(GetSourceDataStoreFactory(), DataStoreFactory).GetUpdateableReport("zaccounts.exch_jc_job", GetSourceColumns)
+        Return CType(GetSourceDataStoreFactory(), Import.DataStoreFactory).GetUpdateableReport("zaccounts.exch_jc_job", GetSourceColumns)
     End Function
 
     Public Overrides Function GetNewTargetReport() As WeldaVan.DataWindow.DataStore
-        Dim ds As WeldaVan.DataWindow.DataStore = CType(GetTargetDataStoreFactory(), DataStoreFactory).GetUpdateableReport("zaccounts.exch_jc_job", GetTargetColumns, Nothing, Nothing, "customsort")
+        Dim ds As WeldaVan.DataWindow.DataStore = CType(GetTargetDataStoreFactory(), Import.DataStoreFactory).GetUpdateableReport("zaccounts.exch_jc_job", GetTargetColumns, Nothing, Nothing, "customsort")
 
         ' With a custom range, the target is limited to the same code range that the source
         ' reads. The comparison is a string comparison in SQL.

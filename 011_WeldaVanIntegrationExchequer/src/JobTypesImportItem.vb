@@ -70,7 +70,7 @@ Public Class JobTypesImportItem
                     ' Only the code is trimmed here, with no uppercasing. This matches the
                     ' target expression hash(string(opco_code, code)), which uses the stored
                     ' code as is.
-                    SourceReport.SetItem(IRow, "customsort", ImportItem.HashString(OperatingCompany & stCode))
+                    SourceReport.SetItem(IRow, "customsort", HashString(OperatingCompany & stCode))
                     SourceReport.SetItem(IRow, "exch_jc_job_type_code", stCode)
                     Dim myJTName As String = Trim(IJT.jtName)
 

@@ -22,7 +22,7 @@ Public Class PriceListCustomerImportItem
     End Sub
 
 	Public Overrides Function GetNewSourceReport() As WeldaVan.DataWindow.DataStore
-        Return CType(Me.GetDataStoreFactory(), DataStoreFactory).GetUpdateableReport("pricelist", Me.GetTableColumns())
+        Return CType(Me.GetDataStoreFactory(), Import.DataStoreFactory).GetUpdateableReport("pricelist", Me.GetTableColumns())
     End Function
 
     Private Function GetTableColumns() As List(Of String)
@@ -86,7 +86,7 @@ Public Class PriceListCustomerImportItem
         reportArguments.Add(New KeyValuePair(Of String, String)("to_range", "string"))
         reportArguments.Add(New KeyValuePair(Of String, String)("userange", "number"))
 
-        Dim report As WeldaVan.DataWindow.DataStore = CType(Me.GetDataStoreFactory(), DataStoreFactory).GetUpdateableReport("pricelist", Me.GetTargetColumns(), clause, reportArguments, "customsort asc")
+        Dim report As WeldaVan.DataWindow.DataStore = CType(Me.GetDataStoreFactory(), Import.DataStoreFactory).GetUpdateableReport("pricelist", Me.GetTargetColumns(), clause, reportArguments, "customsort asc")
         report.Modify("pricelist_currencycode.initial='empty'")
         Return report
     End Function

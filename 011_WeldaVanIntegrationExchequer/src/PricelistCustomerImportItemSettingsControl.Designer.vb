@@ -3,7 +3,7 @@ Partial Class PricelistCustomerImportItemSettingsControl
     Inherits Import.FromToImportItemSettingsControl
 
     'Form overrides dispose to clean up the component list.
-    <Diagnostics.DebuggerNonUserCode()> _
+    <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Try
             If disposing AndAlso components IsNot Nothing Then

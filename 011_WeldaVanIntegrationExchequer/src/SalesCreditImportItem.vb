@@ -228,7 +228,7 @@ Public Class SalesCreditImportItem
         Dim stockConverter As New StockConverter(Me.ExchequerToolkit, LOG_SECTION, AppObject)
 
         Try
-            enableStockConverter = AppObject.GetPsSystem.IsModuleLicensed(WeldaVan.MibelorModules.ProductConverter)
+            enableStockConverter = AppObject.GetPsSystem.IsModuleLicensed(MibelorModules.ProductConverter)
             ll_selldecimals = stockConverter.SellDecimals
 
             SCR = CType(Me.ExchequerToolkit.Transaction, ITransaction5)

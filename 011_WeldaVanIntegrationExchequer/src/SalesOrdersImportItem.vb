@@ -679,7 +679,7 @@ Public Class FCurrencyImportItem
         Dim lt_cols As List(Of String)
         Dim lt_newcols As New List(Of String)
 
-        lt_cols = CType(Me.GetTargetDataStoreFactory, DataStoreFactory).GetUpdateableColumns("fcurrency", ab_includeOpco)
+        lt_cols = CType(Me.GetTargetDataStoreFactory, Import.DataStoreFactory).GetUpdateableColumns("fcurrency", ab_includeOpco)
 
         ' The operating company column is listed only for the target; rounding method is
         ' listed only when the target table has it.

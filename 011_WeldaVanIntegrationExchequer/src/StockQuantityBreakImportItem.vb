@@ -48,7 +48,7 @@ Public Class StockQuantityBreakImportItem : Inherits ExchequerImportItem
     End Property
 
     Public Overrides Function GetNewSourceReport() As WeldaVan.DataWindow.DataStore
-        Return CType(GetSourceDataStoreFactory(), DataStoreFactory).GetUpdateableReport("zaccounts.exch_sp_stockqtybreak", GetTableColumns())
+        Return CType(GetSourceDataStoreFactory(), Import.DataStoreFactory).GetUpdateableReport("zaccounts.exch_sp_stockqtybreak", GetTableColumns())
     End Function
 
     Private Function GetTableColumns() As List(Of String)
@@ -85,7 +85,7 @@ Public Class StockQuantityBreakImportItem : Inherits ExchequerImportItem
         sl_extraArgs.Add(New KeyValuePair(Of String, String)("userange", "number"))
 
         ' Ordered by customsort to match TargetAlreadySorted.
-        Return CType(GetTargetDataStoreFactory(), DataStoreFactory).GetUpdateableReport("zaccounts.exch_sp_stockqtybreak", GetTargetColumns(), whClause, sl_extraArgs, "customsort asc")
+        Return CType(GetTargetDataStoreFactory(), Import.DataStoreFactory).GetUpdateableReport("zaccounts.exch_sp_stockqtybreak", GetTargetColumns(), whClause, sl_extraArgs, "customsort asc")
 
     End Function
 

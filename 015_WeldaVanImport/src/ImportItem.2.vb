@@ -9,6 +9,25 @@ Public Enum RangeType
     Alphanumeric = UseRange
     SortWise = UseRange
     AutoIncrement = AutoRange
+    ' 011's names.
+    Range = UseRange
+    KeyRange = UseRange
+    Custom = UseRange
+    Numeric = UseRange
+    Limited = UseRange
+    IncludeRange = UseRange
+    FromTo = UseRange
+    CustomRange = UseRange
+    Manual = UseRange
+    Auto = AutoRange
+    All = AllData
+    FullRange = AllData
+End Enum
+''' <summary>
+''' What an item's load returns when it ends early because a stop was requested (011's items; a full load returns 1).
+''' </summary>
+Public Enum LoopReturnCode
+    EndProcess = 1
 End Enum
 Public Enum RetrievalMethod
     RetrieveAll = 1
@@ -18,6 +37,15 @@ Public Enum RetrievalMethod
     Manually = RetrieveAll
     DynamicReport = RetrieveAll
     AddedFrom = RetrieveAll
+    ' 011's names: its items fill their source themselves (LoadSource) or retrieve it whole.
+    ByIndex = RetrieveAll
+    ByRowPosition = RetrieveAll
+    ChangeLogRequired = RetrieveAll
+    ClipperIntegration = RetrieveAll
+    Custom = RetrieveAll
+    DataWindow = RetrieveAll
+    LoadByStaticList = RetrieveAll
+    Retrieve = RetrieveAll
 End Enum
 Public Enum ImportType
     Standard = 1
@@ -27,6 +55,9 @@ Public Enum ImportType
     InsertUpdateOnly = 4
     Incremental = Standard
     DeleteSelection = Standard
+    ' 011's names.
+    Update = Standard
+    iSync = Standard
 End Enum
 ''' <summary>
 ''' Flags values are powers of two, so Or combines them without overlap.
@@ -80,4 +111,56 @@ Public Enum ImportProperties As Integer ' Integer: the plug-ins' option names ne
     CreateDateTimesForDates = 67108864
     BlankRowsNotImported = 134217728
     AllowColumnValuesOverride = 268435456
+    ' 011's names: the three operations (and the row results of comparing keys), and item options without engine
+    ' behaviour, which share one bit (those an item adds up with "+" take other behaviour-free bits).
+    UpdateTargetRow = Update
+    Updates = Update
+    UpdateExisting = Update
+    SupportsUpdate = Update
+    AmendedInSource = Update
+    RowChanged = Update
+    LoadChanged = Update
+    Duplicates = Update
+    InsertTargetRow = Insert
+    InsertRow = Insert
+    Inserts = Insert
+    AllowAdd = Insert
+    Create = Insert
+    NewRow = Insert
+    NewInSource = Insert
+    LoadNew = Insert
+    DeleteTargetRow = Delete
+    DeleteRow = Delete
+    Deletes = Delete
+    DeleteNotInSource = Delete
+    CheckForDeletedRecords = Delete
+    AllowClear = Delete
+    AllowInsertEdit = Insert Or Update
+    All = StandardAll
+    NoChange = 0
+    NoChanges = 0
+    ItemOptions = 536870912
+    Compare = ItemOptions
+    SupportsFilters = ItemOptions
+    NewDatasources = ItemOptions
+    MergingSource = ItemOptions
+    PreviewRequired = ItemOptions
+    RangesSupported = ItemOptions
+    ImportSpecificsEditable = ShowCreate
+    UsesImportMode = ShowUpdate
+    UsesOverwriteFlag = ShowSkip
+    OverwriteFlagEnabled = UseMigrationPhases
+    SourceFilters = ItemOptions
+    UseTransaction = ItemOptions
+    TargetFilter = ItemOptions
+    ManageLineItemNumber = ItemOptions
+    UseSourceTargetTranslation = ItemOptions
+    UseTargetSourceTranslation = ItemOptions
+    IsMergeImportItem = ItemOptions
+    IntegrationItem = ItemOptions
+    Financial = ItemOptions
+    ReportGrowth = ItemOptions
+    AllowIDJoin = ItemOptions
+    AllowSourceMultipleMatch = ItemOptions
+    PerformCatalogueMatching = ItemOptions
 End Enum

@@ -18,4 +18,29 @@ Public Class AccessConnection
         MyBase.New(connectionName, app, connectionFactory)
     End Sub
 
+    ' Access Dimensions speaks SQL Server; the SQL Server syntax sent through this connection is rewritten for the
+    ' PostgreSQL stand-in (AccessSqlServerSyntax) before the shared rewrite, and the connections it hands out (one-off
+    ' ones too, whose commands the callers write themselves) rewrite their commands' text when they run.
+    Public Overrides Function TranslateSql(ByVal sql As String) As String
+        Return MyBase.TranslateSql(AccessSqlServerSyntax.Rewrite(sql))
+    End Function
+
+    Protected Overrides Function GetNewConnection() As IDbConnection
+        Return New AccessDbConnection(GetOdbcConnection())
+    End Function
+
+    Protected Overrides Function PrepareConnection(ByVal sql As String, ByVal args() As Object, Optional ByVal forceNewConnection As Boolean = False) As IDbCommand
+        Dim command As IDbCommand = MyBase.PrepareConnection(sql, Nothing, forceNewConnection)
+        If args IsNot Nothing Then
+            For i = 0 To UBound(args)
+                command.Parameters.Add(New System.Data.Odbc.OdbcParameter("@arg" & i, args(i)))
+            Next
+        End If
+        Return command
+    End Function
+
+    Protected Overrides Function PrepareConnection(ByVal sql As String, ByVal transaction As IDbTransaction, ByVal args() As Object, Optional ByVal forceNewConnection As Boolean = False) As IDbCommand
+        Return MyBase.PrepareConnection(TranslateSql(sql), transaction, args, forceNewConnection)
+    End Function
+
 End Class

@@ -275,4 +275,13 @@ Public Class IntegrationExtension
         ' Every call creates a new AccessConnection for the given name and factory.
         Return New AccessConnection(connectionName, AppObject, connectionFactory)
     End Function
+
+    ' The factories the CRM asks an extension for (007's product push, 028's credit check) are this plug-in's own.
+    Public Overrides Function GetProductFactory() As WeldaVan.Integration.ProductFactory
+        Return New Factory.ProductFactory(Me)
+    End Function
+
+    Public Overrides Function GetSalesLedgerFactory() As WeldaVan.Integration.SalesLedgerFactory
+        Return New Factory.SalesLedgerFactory(Me)
+    End Function
 End Class

@@ -19,6 +19,7 @@ Public Class SelectWarehouseOffline
 
         ' This call is required by the designer.
         InitializeComponent()
+        _opco = as_opco
         ' Set after InitializeComponent, which assigns Nothing to these names.
         Me.CompatibilityName = "w_response_select_warehouse_offline"
         Me.btnOK.CompatibilityName = "cb_ok"

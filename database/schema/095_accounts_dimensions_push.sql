@@ -322,3 +322,6 @@ create table if not exists dbo.sl_addresses (
   ad_country varchar(60),
   primary key (ad_acc_code, ad_code)
 );
+-- A price record's product text and notes (024's Price Items).
+alter table dbo.prc_price_recs add column if not exists pr_text text;
+alter table dbo.prc_price_recs add column if not exists pr_notes text;

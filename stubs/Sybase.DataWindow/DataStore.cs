@@ -621,6 +621,8 @@ namespace Sybase.DataWindow
                 catch (FormatException) { }
             }
             var rows = Data.Primary;
+            // A row inserted into an empty DataWindow with a connected transaction fetches its empty drop-downs.
+            if (rows.Count == 0 && _transaction != null && _transaction.IsConnected) RetrieveDropDowns(_transaction);
             Data.Version++;
             int number = beforeRow <= 0 || beforeRow > rows.Count ? rows.Count + 1 : beforeRow;
             rows.Insert(number - 1, row);
@@ -817,6 +819,8 @@ namespace Sybase.DataWindow
         public void SetItem(int row, short column, object value) => Set(row, ColumnIndex(column), value);
         public void SetItemString(int row, string column, string value) => Set(row, ColumnIndex(column), value);
         public void SetItemString(int row, short column, string value) => Set(row, ColumnIndex(column), value);
+        public void SetItemSqlString(int row, string column, System.Data.SqlTypes.SqlString value) => Set(row, ColumnIndex(column), value.IsNull ? null : value.Value);
+        public void SetItemSqlString(int row, short column, System.Data.SqlTypes.SqlString value) => Set(row, ColumnIndex(column), value.IsNull ? null : value.Value);
         public void SetItemDouble(int row, string column, double value) => Set(row, ColumnIndex(column), value);
         public void SetItemDouble(int row, short column, double value) => Set(row, ColumnIndex(column), value);
         public void SetItemDecimal(int row, string column, decimal value) => Set(row, ColumnIndex(column), value);
@@ -1113,6 +1117,8 @@ namespace Sybase.DataWindow
         }
         internal void SetDataWindowObjectName(string name) => _dataWindowObject = name ?? "";
         internal void SetDefinition(DwDefinition definition) { Definition = definition; _children.Clear(); }
+
+        internal IEnumerable<KeyValuePair<string, DataWindowChild>> Children => _children;
 
         public int ImportString(string text) => ImportString(text, FileSaveAsType.Text);
 

@@ -27,11 +27,18 @@ namespace Sybase.DataWindow
                     try { schema = reader.GetSchemaTable(); } catch (Exception) { }
                     var selectItems = SelectItems(sql);
                     string singleTable = SingleTable(sql);
+                    // A select list of one "table.*" names its columns table_column, as the painter expands it.
+                    var star = selectItems != null && selectItems.Count == 1 ? Regex.Match(selectItems[0].Replace("\"", ""), @"^(?:\w+\.)?(?<table>\w+)\.\*$") : Match.Empty;
                     for (int i = 0; i < reader.FieldCount; i++)
                     {
                         string type = ColumnType(reader, schema, i);
                         string name, dbname;
-                        if (selectItems != null && selectItems.Count == reader.FieldCount) (name, dbname) = NameOf(selectItems[i], singleTable, i);
+                        if (star.Success)
+                        {
+                            string table = star.Groups["table"].Value.ToLowerInvariant(), column = reader.GetName(i).ToLowerInvariant();
+                            name = table + "_" + column; dbname = table + "." + column;
+                        }
+                        else if (selectItems != null && selectItems.Count == reader.FieldCount) (name, dbname) = NameOf(selectItems[i], singleTable, i);
                         else { name = reader.GetName(i); dbname = singleTable == null ? name : singleTable + "." + name; }
                         if (string.IsNullOrEmpty(name)) name = "compute_" + (i + 1).ToString("0000", CultureInfo.InvariantCulture);
                         columns.Add((Unique(columns.Select(c => c.name), name.ToLowerInvariant()), type, dbname));

@@ -92,6 +92,15 @@ namespace Sybase.DataWindow
                         }
                     }
                 }
+                // The drop-down DataWindows go with their parent's state (definition and rows).
+                var children = store.Children.Where(c => c.Value.Definition != null).ToList();
+                w.Write(children.Count);
+                foreach (var child in children)
+                {
+                    w.Write(child.Key);
+                    byte[] bytes = Write(child.Value).Bytes;
+                    w.Write(bytes.Length); w.Write(bytes);
+                }
                 w.Flush();
                 return new DataWindowFullState(ms.ToArray());
             }
@@ -123,6 +132,14 @@ namespace Sybase.DataWindow
                 store.SetDataWindowObjectName(name);
                 store.SetDefinition(definition);
                 store.Data = data;
+                if (r.BaseStream.Position >= r.BaseStream.Length) return;
+                int childCount = r.ReadInt32();
+                for (int i = 0; i < childCount; i++)
+                {
+                    string column = r.ReadString();
+                    var childState = new DataWindowFullState(r.ReadBytes(r.ReadInt32()));
+                    Read(store.GetChild(column), childState);
+                }
             }
         }
 

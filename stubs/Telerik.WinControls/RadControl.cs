@@ -95,17 +95,30 @@ namespace Telerik.WinControls
         public void PerformLayout()
         {
             this.layoutPending = false;
-            if (this.rootElement == null)
+            // A layout asked for while one is running (an element updating itself from its own
+            // measure) is taken in by the running one.
+            if (this.rootElement == null || this.inLayout)
             {
                 return;
             }
 
-            Size size = this.control != null ? this.control.ClientSize : this.rootElement.Size;
-            this.rootElement.Measure(size);
-            this.rootElement.Arrange(new RectangleF(PointF.Empty, size));
+            this.inLayout = true;
+            try
+            {
+                Size size = this.control != null ? this.control.ClientSize : this.rootElement.Size;
+                this.rootElement.Measure(size);
+                this.rootElement.Arrange(new RectangleF(PointF.Empty, size));
+            }
+            finally
+            {
+                this.inLayout = false;
+            }
+
             this.layoutPending = false;
             this.rootElement.RaiseLayoutUpdated();
         }
+
+        private bool inLayout;
 
         internal bool LayoutPending { get { return this.layoutPending; } }
 

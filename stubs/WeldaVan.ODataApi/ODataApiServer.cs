@@ -1,7 +1,7 @@
 // Stands in for the CRM's hosted OData API (https://api-batch-v1.<domain>/), which cannot be had here.
 // A small working replacement: JSON over HTTP on loopback (HttpListener), backed by the CRM database
 // through ODBC. Entity sets map to tables (property names = column names, matched without case):
-//   GET   <Set>[?$filter=a eq 'x' and b eq 1&$select=a,b&$orderby=a&$top=n]  -> {"value":[rows]}
+//   GET   <Set>[?$filter=a eq 'x' and (b eq 1 or c ne 2)&$select=a,b&$orderby=a&$top=n]  -> {"value":[rows]}
 //   GET   <Set>(<key>) / <Set>(k1=v1,k2=v2)                                   -> {"value":[row]}
 //   POST  <Set>  body {..}                                                     -> the inserted row
 //   PATCH <Set>(<key>)  body {..}                                              -> the updated row
@@ -33,6 +33,12 @@ namespace WeldaVan.ODataApi
                 { "AutomationScheduleRuns", ("dba.automationscheduleruns", new[] { "schedulerunid" }) },
                 { "AutomationMessages", ("dba.automationmessages", new[] { "messageid" }) },
                 { "AutomationScheduleSettings", ("dba.automationschedulesettings", new[] { "scheduleid", "section", "name" }) },
+                { "ProductItems", ("dba.productitems", new[] { "operatingcompanycode", "productitemid" }) },
+                { "SalesLedgers", ("dba.salesledgers", new[] { "operatingcompanycode", "salesledgerid" }) },
+                { "Quotes", ("dba.quotes", new[] { "quoteid" }) },
+                { "PaymentReceipts", ("dba.paymentreceipts", new[] { "paymentid" }) },
+                { "PaymentTypeCurrencies", ("dba.paymenttypecurrencies", new[] { "typecode", "operatingcompanycode", "currencycode" }) },
+                { "ForeignCurrencies", ("dba.foreigncurrencies", new[] { "operatingcompanycode", "currencycode" }) },
             };
 
         private readonly HttpListener _listener = new HttpListener();
@@ -207,8 +213,9 @@ namespace WeldaVan.ODataApi
             if (text.Equals("null", StringComparison.OrdinalIgnoreCase)) return DBNull.Value;
             if (text.Equals("true", StringComparison.OrdinalIgnoreCase)) return 1;
             if (text.Equals("false", StringComparison.OrdinalIgnoreCase)) return 0;
-            if (long.TryParse(text, out long l)) return l;
-            if (decimal.TryParse(text, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, out decimal d)) return d;
+            // A number goes to the database as text, which PostgreSQL reads as the compared column's type
+            // (flags such as TempAccount are character columns there).
+            if (decimal.TryParse(text, System.Globalization.NumberStyles.Number, System.Globalization.CultureInfo.InvariantCulture, out _)) return text;
             throw new ArgumentException("Not a literal: " + text);
         }
 
@@ -233,18 +240,19 @@ namespace WeldaVan.ODataApi
             foreach (var k in keys ?? new List<KeyValuePair<string, object>>()) { where.Add(Quote(Column(columns, k.Key)) + " = ?"); args.Add(k.Value); }
             if (options.TryGetValue("$filter", out string filter))
             {
-                // Comparisons joined by "and": <property> eq|ne|gt|ge|lt|le <literal>
-                foreach (string term in Regex.Split(filter, @"\s+and\s+", RegexOptions.IgnoreCase))
+                // Comparisons <property> eq|ne|gt|ge|lt|le <literal>, joined by and/or/not and parentheses.
+                string condition = Regex.Replace(filter, @"([A-Za-z_]\w*)\s+(eq|ne|gt|ge|lt|le)\s+('(?:[^']|'')*'|[^\s()]+)|\b(and|or|not)\b|([()])|(\S+)", t =>
                 {
-                    var t = Regex.Match(term.Trim(), @"^([A-Za-z_]\w*)\s+(eq|ne|gt|ge|lt|le)\s+(.+)$", RegexOptions.IgnoreCase);
-                    if (!t.Success) throw new ArgumentException("Filter not supported: " + term);
+                    if (t.Groups[6].Success) throw new ArgumentException("Filter not supported: " + filter);
+                    if (!t.Groups[1].Success) return " " + t.Value.ToLowerInvariant() + " ";
                     object value = Literal(t.Groups[3].Value);
                     string col = Quote(Column(columns, t.Groups[1].Value));
                     string op = t.Groups[2].Value.ToLowerInvariant();
-                    if (value == DBNull.Value) { where.Add(col + (op == "ne" ? " is not null" : " is null")); continue; }
-                    where.Add(col + " " + new Dictionary<string, string> { { "eq", "=" }, { "ne", "<>" }, { "gt", ">" }, { "ge", ">=" }, { "lt", "<" }, { "le", "<=" } }[op] + " ?");
+                    if (value == DBNull.Value) return col + (op == "ne" ? " is not null" : " is null");
                     args.Add(value);
-                }
+                    return col + " " + new Dictionary<string, string> { { "eq", "=" }, { "ne", "<>" }, { "gt", ">" }, { "ge", ">=" }, { "lt", "<" }, { "le", "<=" } }[op] + " ?";
+                }, RegexOptions.IgnoreCase);
+                where.Add("(" + condition + ")");
             }
             string select = options.TryGetValue("$select", out string sel)
                 ? string.Join(", ", sel.Split(',').Select(s => Quote(Column(columns, s.Trim()))))
@@ -312,7 +320,9 @@ namespace WeldaVan.ODataApi
         private static void Update(OdbcConnection conn, string table, List<KeyValuePair<string, object>> keys, JObject body)
         {
             string[] columns = Columns(conn, table);
-            var props = body.Properties().Where(p => !p.Name.StartsWith("@")).ToList();
+            // The entity's key comes from the URL: key properties in the body are left alone.
+            var props = body.Properties().Where(p => !p.Name.StartsWith("@") && !keys.Any(k => k.Key.Equals(p.Name, StringComparison.OrdinalIgnoreCase))).ToList();
+            if (props.Count == 0) return;
             string sql = "update " + table + " set " + string.Join(", ", props.Select(p => Quote(Column(columns, p.Name)) + " = ?")) +
                          " where " + string.Join(" and ", keys.Select(k => Quote(Column(columns, k.Key)) + " = ?"));
             using (var cmd = new OdbcCommand(sql, conn))

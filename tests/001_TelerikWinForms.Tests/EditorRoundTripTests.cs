@@ -5,7 +5,9 @@ using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx;
 using Telerik.WinForms.Documents.FormatProviders.Rtf;
 using Telerik.WinForms.Documents.FormatProviders.Txt;
 using Telerik.WinForms.Documents.Lists;
+using Telerik.WinForms.Documents;
 using Telerik.WinForms.Documents.Model;
+using Telerik.WinForms.Documents.Model.Notes;
 using Xunit;
 
 namespace Telerik.WinControls.RichTextEditor.Tests
@@ -146,7 +148,13 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             using (MemoryStream output = new MemoryStream())
             {
                 new DocxFormatProvider().Export(document, output);
-                Assert.Equal(2, new DocxFormatProvider().Import(output.ToArray()).EnumerateChildrenOfType<FieldRangeStart>().Count());
+                RadDocument imported = new DocxFormatProvider().Import(output.ToArray());
+                Assert.Equal(2, imported.EnumerateChildrenOfType<FieldRangeStart>().Count());
+
+                // The fields come back with empty results; each record's values still go where the fields stand.
+                imported.MeasureAndArrangeInDefaultSize();
+                imported.MailMergeDataSource.ItemsSource = new[] { new Customer { Name = "Ann", City = "Oslo" } };
+                Assert.Equal("Dear Ann from Oslo!", Text(imported.MailMerge(false)).Trim());
             }
         }
 
@@ -163,6 +171,69 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             Assert.True(editor.Delete(false));
             Assert.Equal(string.Empty, Text(document));
             Assert.Empty(document.EnumerateChildrenOfType<HyperlinkRangeStart>());
+        }
+
+        private static RadDocumentEditor EditWithTrackedChanges(out RadDocument document)
+        {
+            RadDocumentEditor editor = CreateEditor("The cat sat", out document);
+            document.IsTrackChangesEnabled = true;
+            document.CaretPosition.MoveToLastPositionInDocument();
+            editor.Insert(" down");
+            DocumentPosition start = new DocumentPosition(document);
+            for (int i = 0; i < 4; i++)
+            {
+                start.MoveToNext();
+            }
+
+            DocumentPosition end = new DocumentPosition(start);
+            for (int i = 0; i < 4; i++)
+            {
+                end.MoveToNext();
+            }
+
+            document.Selection.SetSelectionStart(start);
+            document.Selection.AddSelectionEnd(end);
+            editor.Delete(false);
+            return editor;
+        }
+
+        [Fact]
+        public void TrackedChangesAreKeptUntilAcceptedOrRejected()
+        {
+            RadDocument document;
+            RadDocumentEditor editor = EditWithTrackedChanges(out document);
+            Assert.Equal("The cat sat down", Text(document));
+            Assert.Equal(2, document.GetAllRevisions().Count());
+            editor.AcceptAllRevisions();
+            Assert.Equal("The sat down", Text(document));
+            Assert.Empty(document.GetAllRevisions());
+
+            editor = EditWithTrackedChanges(out document);
+            editor.RejectAllRevisions();
+            Assert.Equal("The cat sat", Text(document));
+        }
+
+        [Fact]
+        public void FootnoteIsNumberedAndKeptInDocx()
+        {
+            RadDocument document;
+            RadDocumentEditor editor = CreateEditor("Body text", out document);
+            document.CaretPosition.MoveToLastPositionInDocument();
+            editor.InsertFootnote();
+            Note note = document.EnumerateChildrenOfType<FootnoteRangeStart>().Single().Note;
+            note.Body.MeasureAndArrangeInDefaultSize();
+            note.Body.CaretPosition.MoveToLastPositionInDocument();
+            new RadDocumentEditor(note.Body).Insert("A note");
+            Assert.Equal("Body text1", Text(document));
+            Assert.Equal("1 A note", Text(note.Body));
+
+            using (MemoryStream output = new MemoryStream())
+            {
+                new DocxFormatProvider().Export(document, output);
+                RadDocument imported = new DocxFormatProvider().Import(output.ToArray());
+                imported.MeasureAndArrangeInDefaultSize();
+                Assert.Equal("1 A note", Text(imported.EnumerateChildrenOfType<FootnoteRangeStart>().Single().Note.Body));
+            }
         }
     }
 }

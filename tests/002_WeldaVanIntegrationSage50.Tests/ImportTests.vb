@@ -38,6 +38,14 @@ Public Class ImportTests
     Friend Shared Sub EnsureSageConnection(manager As ConnectionManager)
         manager.ExecuteNonQuery("insert into dba.system_dbconnections (connection_name, parameters) values ('T02SAGE', 'ConnectString=''DSN=WeldaVanCRM;UID=dba;PWD=sql''') on conflict do nothing")
         manager.ExecuteNonQuery("insert into dba.system_moduleconnections (module, opco, connection_name) values ('proditem', 'T02', 'T02SAGE'), ('sledger', 'T2M', 'T02SAGE') on conflict do nothing")
+        ' Sage Data Objects and the order connector take the company's data path, user and password from it.
+        manager.ExecuteNonQuery("insert into dba.system_dbconnections (connection_name, parameters) values ('T02SDO', 'ConnectString=''DSN=WeldaVanCRM;datapath=WeldaVanCRM;uid=dba;pwd=sql;''') on conflict do nothing")
+        manager.ExecuteNonQuery("insert into dba.system_moduleconnections (module, opco, connection_name) values ('sledger', 'T2A', 'T02SDO'), ('proditem', 'T2A', 'T02SDO'), ('quotation_sop', 'T2A', 'T02SDO'), ('pledger', 'T2A', 'T02SDO') on conflict do nothing")
+        ' The company's options (read once per process as the connection rows are): its products' cost is Sage's last
+        ' purchase price.
+        manager.ExecuteNonQuery("insert into dba.options_homecurrency (option, opco_code, value) select 'Use Default Cost on Product Items', 'T2A', '2' where not exists (select 1 from dba.options_homecurrency where option = 'Use Default Cost on Product Items' and opco_code = 'T2A')")
+        ' The Sage ODBC data source as Sage 50 v27's installation registers it: SdoHelper takes the SDO version from it.
+        Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\ODBC\ODBC.INI\WeldaVanCRM", "Driver", "C:\Windows\SysWOW64\S27DBC32.DLL")
     End Sub
 
     Private Function Currencies() As List(Of String)
@@ -53,7 +61,7 @@ Public Class ImportTests
     <Fact>
     Public Sub Currencies_InsertsNewUpdatesChangedAndMarksRemovedObsolete()
         Using item As New Sage50.CurrenciesImportItem(ConnectionModule.Products, _app) With {.OperatingCompany = Opco}
-            Dim errors As List(Of String) = RunImport(item)
+            Dim errors As List(Of String) = RunScheduled(item)
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
         ' A rate of 0 in Sage is taken as 1 (10000 in the CRM's scaled rate).

@@ -18,6 +18,23 @@ Public Class TestMissingCustomerImportItem
 End Class
 
 ''' <summary>
+''' 002's missing supplier import as a schedule runs it, restricted to the tests' operating company.
+''' </summary>
+Public Class TestMissingSupplierImportItem
+    Inherits Sage50.MissingSupplierImportItem
+
+    Public Sub New(app As App)
+        MyBase.New(app)
+    End Sub
+
+    Public Overrides Function GetNewSourceReport() As DataWindow.DataStore
+        Dim report As DataWindow.DataStore = MyBase.GetNewSourceReport()
+        report.AddSelectCriteria("pledger.opco = 'T2M'")
+        Return report
+    End Function
+End Class
+
+''' <summary>
 ''' A CRM sales ledger without a division gets a company, address and division, and the Sage contacts of its account
 ''' (sage.customer_contact, read through the operating company's Sage connection) become its contacts.
 ''' </summary>
@@ -44,6 +61,7 @@ Public Class MissingCustomerTests
         _manager.ExecuteNonQuery("delete from dba.address where addrno in (select addrno from dba.division where opcompany = 'T2M')")
         _manager.ExecuteNonQuery("delete from dba.division where opcompany = 'T2M'")
         _manager.ExecuteNonQuery("delete from dba.sledger where opco = 'T2M'")
+        _manager.ExecuteNonQuery("delete from dba.pledger where opco = 'T2M'")
         _manager.ExecuteNonQuery("delete from sage.customer_contact where account_ref = 'T02NEW'")
         _manager.ExecuteNonQuery("delete from dba.comptype where comptypecd = 'T02C'")
         _manager.ExecuteNonQuery("delete from dba.role where rolecd = 'T02R'")
@@ -70,5 +88,25 @@ Public Class MissingCustomerTests
             End While
         End Using
         Assert.Equal({"Ann Baker t02.ann@example.com T02R", "Carl Dean  T02R"}, contacts)
+    End Sub
+
+    <Fact>
+    Public Sub MissingSupplier_GetsACompanyAddressAndDivisionForItsLedgerWithoutContacts()
+        _manager.ExecuteNonQuery("insert into dba.pledger (opco, pledgerid, name, address1, postcode, closed) values ('T2M', 'T02SUP', 'Supplyco Ltd', '3 Mill Rd', 'HX1 1AA', '0')")
+        Dim errors As New List(Of String)
+        Using item As New TestMissingSupplierImportItem(_app) With {.OperatingCompany = "T2M"}
+            item.Initialise()
+            Dim settings = item.GetIntegrationItemSettings()
+            settings.CompanyType = settings.CompanyTypeList.Single(Function(k) k.Key = "T02C")
+            settings.RoleCode = settings.RoleCodeList.Single(Function(k) k.Key = "T02R")
+            settings.AccountManager = settings.AccountMgrList.Single(Function(k) k.Key = "dba")
+            AddHandler item.IntegrationError, Sub(s, e) errors.Add(e.ErrorObject.ToString())
+            item.Start()
+        End Using
+        Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        Using reader = _manager.ExecuteReader("select d.divname, a.postcode, (select count(*) from dba.contact c where c.divno = d.divno) from dba.division d join dba.address a on a.addrno = d.addrno where d.opcompany = 'T2M' and d.pledgerno = 'T02SUP'")
+            Assert.True(reader.Read())
+            Assert.Equal("Supplyco Ltd|HX1 1AA|0", String.Join("|", Enumerable.Range(0, 3).Select(Function(i) reader.GetValue(i).ToString().Trim())))
+        End Using
     End Sub
 End Class

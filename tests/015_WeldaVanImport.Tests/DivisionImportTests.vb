@@ -1,19 +1,22 @@
 Imports WeldaVan.Database
 
 ''' <summary>
-''' A missing-customer import as the integrations write one on 015's DivisionImportItem (cf. 002's and 024's): each
-''' CRM sales ledger account without a division gets a company, an address and a division linked to the ledger.
-''' The test's item reads only its own operating company's ledgers.
+''' A missing-customer or missing-supplier import as the integrations write one on 015's DivisionImportItem (cf. 002's
+''' and 024's): each CRM sales (purchase) ledger account without a division gets a company, an address and a division
+''' linked to the ledger. The test's item reads only its own operating company's ledgers.
 ''' </summary>
-Public Class TestCustomerImportItem
+Public Class TestDivisionImportItem
     Inherits Common.DivisionImportItem
 
-    Public Sub New(app As App)
+    Private ReadOnly _ledger As Common.DivisionImportLedger
+
+    Public Sub New(app As App, ledger As Common.DivisionImportLedger)
         MyBase.New(app)
+        _ledger = ledger
     End Sub
 
     Public Overrides Function GetLedgerType() As Common.DivisionImportLedger
-        Return Common.DivisionImportLedger.Customer
+        Return _ledger
     End Function
 
     Public Overrides Function ImportContacts(ai_row As Integer) As Long
@@ -22,7 +25,7 @@ Public Class TestCustomerImportItem
 
     Public Overrides Function GetNewSourceReport() As DataWindow.DataStore
         Dim report As DataWindow.DataStore = MyBase.GetNewSourceReport()
-        report.AddSelectCriteria("sledger.opco = 'T15'")
+        report.AddSelectCriteria(If(_ledger = Common.DivisionImportLedger.Customer, "sledger", "pledger") & ".opco = 'T15'")
         Return report
     End Function
 End Class
@@ -46,27 +49,47 @@ Public Class DivisionImportTests
         _manager.ExecuteNonQuery("delete from dba.address where addrno in (select addrno from dba.division where opcompany = 'T15')")
         _manager.ExecuteNonQuery("delete from dba.division where opcompany = 'T15'")
         _manager.ExecuteNonQuery("delete from dba.sledger where opco = 'T15'")
+        _manager.ExecuteNonQuery("delete from dba.pledger where opco = 'T15'")
         _manager.ExecuteNonQuery("delete from dba.comptype where comptypecd = 'T15C'")
         _manager.ExecuteNonQuery("delete from dba.role where rolecd = 'T15R'")
     End Sub
 
-    <Fact>
-    Public Sub MissingCustomer_GetsACompanyAddressAndDivisionForItsLedger()
+    Private Function Import(ledger As Common.DivisionImportLedger) As List(Of String)
         Dim errors As New List(Of String)
-        Using item As New TestCustomerImportItem(_app)
+        Using item As New TestDivisionImportItem(_app, ledger)
             item.Initialise()
             Dim settings = item.GetIntegrationItemSettings()
             settings.CompanyType = settings.CompanyTypeList.Single(Function(k) k.Key = "T15C")
             settings.RoleCode = settings.RoleCodeList.Single(Function(k) k.Key = "T15R")
             settings.AccountManager = settings.AccountMgrList.Single(Function(k) k.Key = "dba")
             AddHandler item.IntegrationError, Sub(s, e) errors.Add(e.ErrorObject.ToString())
+            ' As a schedule runs it: its finish marks a new division that is its company's only one.
+            item.PreStart()
             item.Start()
+            item.PostFinish()
         End Using
-        Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        Return errors
+    End Function
 
-        Using reader = _manager.ExecuteReader("select c.name, c.comptypecd, a.address1, a.postcode, d.divname, d.account_mgr from dba.division d join dba.company c on c.compno = d.compno join dba.address a on a.addrno = d.addrno where d.opcompany = 'T15' and d.oprano = 'T15NEW'")
+    <Fact>
+    Public Sub MissingCustomer_GetsACompanyAddressAndDivisionForItsLedger()
+        Dim errors As List(Of String) = Import(Common.DivisionImportLedger.Customer)
+        Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        Using reader = _manager.ExecuteReader("select c.compname, c.comptypecd, a.address1, a.postcode, d.divname, d.account_mgr, d.combinedentity, c.combinedentity from dba.division d join dba.company c on c.compno = d.compno join dba.address a on a.addrno = d.addrno where d.opcompany = 'T15' and d.oprano = 'T15NEW'")
             Assert.True(reader.Read(), "No division was made for the ledger")
-            Assert.Equal({"Newco Ltd", "T15C", "1 High St", "YO1 1AA", "Newco Ltd", "dba"}, Enumerable.Range(0, 6).Select(Function(i) reader.GetValue(i).ToString()).ToArray())
+            Assert.Equal({"Newco Ltd", "T15C", "1 High St", "YO1 1AA", "Newco Ltd", "dba", "SingleCompany", "SingleCompany"}, Enumerable.Range(0, 8).Select(Function(i) reader.GetValue(i).ToString()).ToArray())
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MissingSupplier_GetsADivisionLinkedToItsPurchaseLedgerUnlessItsCurrencyIsUnknown()
+        _manager.ExecuteNonQuery("insert into dba.pledger (opco, pledgerid, name, address1, postcode, currencycode) values ('T15', 'T15SUP', 'Supplyco Ltd', '2 Mill Lane', 'LS1 2BB', ''), ('T15', 'T15XYZ', 'Faraway Ltd', '', '', 'XYZ')")
+        Dim errors As List(Of String) = Import(Common.DivisionImportLedger.Supplier)
+        Assert.Contains("The currency 'XYZ' doesn't exist", errors.Single())
+        Assert.Equal(0, CInt(_manager.ExecuteScalar("select count(*) from dba.division where pledgerno = 'T15XYZ'")))
+        Using reader = _manager.ExecuteReader("select d.divname, d.oprano, a.postcode from dba.division d join dba.address a on a.addrno = d.addrno where d.opcompany = 'T15' and d.pledgerno = 'T15SUP'")
+            Assert.True(reader.Read(), "No division was made for the supplier")
+            Assert.Equal({"Supplyco Ltd", "", "LS1 2BB"}, Enumerable.Range(0, 3).Select(Function(i) reader.GetValue(i).ToString()).ToArray())
         End Using
     End Sub
 End Class

@@ -25,7 +25,7 @@ Public Class CustomSearchTests
             _manager.ExecuteNonQuery("insert into dba.contact (contno, forename, surname) values (?, 'Ann', ?)", _ids.Next(100000000, 900000000), _prefix & name)
         Next
         For Each name In {_prefix & "Alpha", _prefix & "Beta", "Other " & _prefix}
-            _manager.ExecuteNonQuery("insert into dba.company (compno, name) values (?, ?)", _ids.Next(100000000, 900000000), name)
+            _manager.ExecuteNonQuery("insert into dba.company (compno, compname) values (?, ?)", _ids.Next(100000000, 900000000), name)
         Next
         _manager.ExecuteNonQuery("delete from dba.system_customsearch where searchid in (901901, 901902)")
         _manager.ExecuteNonQuery("insert into dba.system_customsearch (searchid, objecttype, displayname, reportid, argumentsform, querymode, sequence, ""lock"") values " &
@@ -39,7 +39,7 @@ Public Class CustomSearchTests
         _manager.ExecuteNonQuery("delete from dba.system_customsearch where searchid in (901901, 901902)")
         _manager.ExecuteNonQuery("delete from dba.system_dwlayout where dwname = 'd_list_company'")
         _manager.ExecuteNonQuery("delete from dba.contact where surname like ?", _prefix & "%")
-        _manager.ExecuteNonQuery("delete from dba.company where name like ?", "%" & _prefix & "%")
+        _manager.ExecuteNonQuery("delete from dba.company where compname like ?", "%" & _prefix & "%")
         For Each objectType In {"contact", "company"}
             Registry.CurrentUser.OpenSubKey("Software\WeldaVan\WeldaVan CRM 7\Search\" & objectType, True)?.DeleteValue("SelectedIndex", False)
         Next

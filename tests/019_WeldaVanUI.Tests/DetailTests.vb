@@ -46,7 +46,7 @@ Public Class DetailTests
         _manager = _app.GetConnectionFactory().GetConnectionManager()
         _manager.ExecuteNonQuery("insert into dba.""user"" (usercode, username) values ('UI019AM', 'Account manager') on conflict do nothing")
         _manager.ExecuteNonQuery("insert into dba.address (addrno, address1, postcode) values (?, '1 High Street', 'AB1 2CD')", _addrno)
-        _manager.ExecuteNonQuery("insert into dba.company (compno, name, owner, addrno) values (?, 'Acme Ltd', 'UI019AM', ?)", _compno, _addrno)
+        _manager.ExecuteNonQuery("insert into dba.company (compno, compname, owner, addrno) values (?, 'Acme Ltd', 'UI019AM', ?)", _compno, _addrno)
         _manager.ExecuteNonQuery("insert into dba.division (divno, divname, compno, addrno, opcompany, oprano, fcurrcode) values (?, 'Acme North', ?, ?, 'UI', 'UI019L', 'EUR')", _divno, _compno, _addrno)
         _manager.ExecuteNonQuery("insert into dba.sledger (opco, sledgerid, name, compoundoveralldiscount, overalldiscount, settlementdiscount1, settlementdiscount2, settlementdays1, settlementdays2) values ('UI', 'UI019L', 'Acme North', -1, 5, 2.5, 0, 10, 0)")
         _manager.ExecuteNonQuery("insert into dba.contact (contno, divno, addrno, forename, surname) values (?, ?, ?, 'Ann', 'Smith')", _contno, _divno, _addrno)
@@ -58,7 +58,7 @@ Public Class DetailTests
         _manager.ExecuteNonQuery("delete from dba.quotehdr where quoteno = ? or contno = ?", _quoteno, _contno)
         _manager.ExecuteNonQuery("delete from dba.contact where divno = ?", _divno)
         _manager.ExecuteNonQuery("delete from dba.division where divno = ?", _divno)
-        _manager.ExecuteNonQuery("delete from dba.sledger where opco = 'UI' and sledgerid = 'UI019L'")
+        _manager.ExecuteNonQuery("delete from dba.sledger where opco in ('UI', 'UK') and sledgerid = 'UI019L'")
         _manager.ExecuteNonQuery("delete from dba.company where compno = ?", _compno)
         _manager.ExecuteNonQuery("delete from dba.address where addrno = ? or address1 = 'UI019 new address'", _addrno)
         TestApp.AssertNoErrorDialogs()
@@ -90,7 +90,7 @@ Public Class DetailTests
             report.SetItem(1, "company_compname", "Acme Holdings Ltd")
             Assert.Equal(1, detail.Save({report.GetFullState()}))
         End Using
-        Assert.Equal("Acme Holdings Ltd", _manager.ExecuteScalar("select name from dba.company where compno = ?", _compno))
+        Assert.Equal("Acme Holdings Ltd", _manager.ExecuteScalar("select compname from dba.company where compno = ?", _compno))
     End Sub
 
     <Fact>
@@ -170,6 +170,63 @@ Public Class DetailTests
 
             Assert.Equal(1, detail.Save({report.GetFullState()}))
             Assert.Equal("UI", _manager.ExecuteScalar("select opco_code from dba.quotehdr where quoteno = ?", CInt(detail.GetObjectId())))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewQuote_ForADivisionWithLedgersInTwoCompanies_TakesTheLedgerTheUserPicks()
+        ' The division's account is in a second operating company's ledger too.
+        _manager.ExecuteNonQuery("insert into dba.sledger (opco, sledgerid, name, compoundoveralldiscount, overalldiscount, settlementdiscount1, settlementdiscount2, settlementdays1, settlementdays2) values ('UK', 'UI019L', 'Acme North (UK)', 0, 7.5, 1, 0, 30, 0)")
+        Dim ancestor = Parents({"contact", CStr(_contno), ""}, {"division", CStr(_divno), ""}, {"company", CStr(_compno), "UI019AM"})
+        Dim offered As String() = Nothing
+        Dim user As New Timer() With {.Interval = 200}
+        AddHandler user.Tick, Sub()
+                                  Dim dialog = Application.OpenForms.OfType(Of WeldaVan.UI.CrmCore.Dialog.SelectSledgerForQuoteForm)().FirstOrDefault(Function(f) f.Visible)
+                                  If dialog Is Nothing Then Return
+                                  user.Stop()
+                                  Dim ledgers = TestApp.Find(Of WeldaVan.UI.DataWindow.ReportViewer)(dialog, "rvMain")
+                                  offered = Enumerable.Range(1, ledgers.RowCount).Select(Function(r) CStr(ledgers.GetItem(r, "opco"))).ToArray()
+                                  ledgers.DataWindowControl.SetRow(Array.IndexOf(offered, "UK") + 1)
+                                  TestApp.Find(Of System.Windows.Forms.Button)(dialog, "cbOK").PerformClick()
+                              End Sub
+        user.Start()
+        Using detail As New QuoteDetail()
+            Try
+                detail.CreateNew(ancestor)
+            Finally
+                user.Dispose()
+            End Try
+            Dim report = detail.GetDetailReport()
+            Assert.Equal({"UI", "UK"}, offered)
+            Assert.Equal("UK", report.GetItem(1, "quotehdr_opco_code"))
+            Assert.Equal("UI019L", report.GetItem(1, "quotehdr_targetledger"))
+            ' The picked ledger's own discount terms.
+            Assert.Equal(7.5D, CDec(report.GetItem(1, "quotehdr_overalldiscountpercent")))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub NewDivision_UnderItsCompany_AndNewLead_UnderItsContact_AreSavedWithNewNumbers()
+        Using detail As New DivisionDetail()
+            detail.CreateNew(Parents({"company", CStr(_compno), "UI019AM"}))
+            Dim report = detail.GetDetailReport()
+            Dim address = detail.GetDetail2Report()
+            Assert.Equal(CStr(_compno), report.GetItem(1, "division_compno"))
+            report.SetItem(1, "division_divname", "Acme South")
+            address.SetItem(1, "address_address1", "UI019 new address")
+
+            Assert.Equal(1, detail.Save({report.GetFullState(), address.GetFullState()}))
+            Assert.Equal("Acme South|UI019 new address", _manager.ExecuteScalar("select d.divname || '|' || a.address1 from dba.division d join dba.address a on a.addrno = d.addrno where d.divno = ?", CInt(detail.GetObjectId())))
+            _manager.ExecuteNonQuery("delete from dba.division where divno = ?", CInt(detail.GetObjectId()))
+        End Using
+        Using detail As New LeadDetail()
+            detail.CreateNew(Parents({"contact", CStr(_contno), ""}, {"division", CStr(_divno), ""}, {"company", CStr(_compno), "UI019AM"}))
+            Dim report = detail.GetDetailReport()
+            report.SetItem(1, "lead_description", "UI019 new lead")
+
+            Assert.Equal(1, detail.Save({report.GetFullState()}))
+            Assert.Equal(_contno & "|" & _divno & "|UI019 new lead", _manager.ExecuteScalar("select contno || '|' || divno || '|' || description from dba.lead where leadno = ?", CInt(detail.GetObjectId())))
+            _manager.ExecuteNonQuery("delete from dba.lead where leadno = ?", CInt(detail.GetObjectId()))
         End Using
     End Sub
 End Class

@@ -14,6 +14,17 @@ Public Module PluginTests
         Return errors
     End Function
 
+    ''' <summary>An import item run as a schedule runs each of its items: PreStart, Start, PostFinish (its finish).</summary>
+    Public Function RunScheduled(item As Import.ImportItem) As List(Of String)
+        Dim errors As New List(Of String)
+        item.Initialise()
+        AddHandler item.IntegrationError, Sub(s, e) errors.Add(e.ErrorObject.ToString())
+        item.PreStart()
+        item.Start()
+        item.PostFinish()
+        Return errors
+    End Function
+
     Public Function OfferedItems(app As App, extensionId As String, initialisationObject As String, assembly As Reflection.Assembly) As List(Of BatchIntegrationItem)
         app.GetConnectionFactory().GetConnectionManager().ExecuteNonQuery("insert into dba.system_extensions (extensionid, applicationname, initialisationobject, obsolete) values (?, 'Integration:IntegrationExtension', ?, 0)", extensionId, initialisationObject)
         Dim folder As String = StandardRetrievalEngine.GetExtensionsFolderLocation()

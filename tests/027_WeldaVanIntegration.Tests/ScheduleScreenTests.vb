@@ -31,7 +31,7 @@ Public Class ScheduleScreenTests
                 Application.DoEvents()
 
                 Dim list = DirectCast(screen.Controls.Find("lvMain", True).Single(), ListView)
-                Assert.Equal({"Currencies", "Prices", "Stock", "Discounts"}, list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+                Assert.Equal({"Currencies", "Prices", "Stock", "Discounts", "Orders"}, list.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
                 Assert.True(list.Items.Cast(Of ListViewItem).All(Function(i) i.Checked))
 
                 list.Items(2).Checked = False

@@ -49,7 +49,7 @@ Public Class ScheduleTests
             Dim reloaded As ScheduleItem = extension.GetSchedule(id)
             Assert.Equal(New TimeSpan(7, 30, 0), reloaded.StartTime.TimeOfDay)
             Assert.Equal(New TimeSpan(19, 0, 0), reloaded.EndTime.TimeOfDay)
-            Assert.Equal({True, True, False, True}, reloaded.BatchIntegrationItems.Select(Function(i) i.GetIntegrationItemSettings().Active))
+            Assert.Equal({True, True, False, True, True}, reloaded.BatchIntegrationItems.Select(Function(i) i.GetIntegrationItemSettings().Active))
 
             extension.RemoveSchedule(id)
             Using fresh As New ScheduleExtensionFactory(_app)
@@ -68,6 +68,8 @@ Public Class ScheduleTests
             schedule.BatchIntegrationItems.Single(Function(i) i.GetTitle() = "Stock").GetIntegrationItemSettings().SaveSettings()
         End Using
         _manager.ExecuteNonQuery("insert into dba.int_excludedbatchitem (scheduleid, name) values (?, ?)", id, "WeldaVan.Integration.Tests.Discounts")
+        _manager.ExecuteNonQuery("delete from dba.quotehdr where quoteno = 92702")
+        _manager.ExecuteNonQuery("insert into dba.quotehdr (quoteno, opco_code, value) values (92702, 'UK', 5000)")
 
         Dim run As ScheduleItem = ScheduleExtensionFactory.GetScheduleItem(id, _app)
         Dim completed As New Threading.ManualResetEventSlim()
@@ -86,5 +88,9 @@ Public Class ScheduleTests
         Dim failed As Integer = messages.FindIndex(Function(m) m.StartsWith("E: ") AndAlso m.Contains("The price list could not be read"))
         Assert.InRange(imported, 0, failed - 1)
         Assert.DoesNotContain(messages, Function(m) m.Contains("Stock") OrElse m.Contains("Discounts"))
+        ' The quote whose confirmation the core refused is put on hold under the logged error's id.
+        Dim refused = _manager.ExecuteScalar("select messageid from dba.int_message where scheduleid = ? and messagetext = 'The order could not be confirmed'", id)
+        Assert.Equal("COREFAILURE: " & CStr(refused), CStr(_manager.ExecuteScalar("select pluginonhold from dba.quotehdr where quoteno = 92702")))
+        _manager.ExecuteNonQuery("delete from dba.quotehdr where quoteno = 92702")
     End Sub
 End Class

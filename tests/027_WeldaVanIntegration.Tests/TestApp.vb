@@ -15,6 +15,8 @@ Public Module AutomationHost
     Public Sub EnsureStarted()
         SyncLock GetType(AutomationHost)
             If _started Then Return
+            ' A Windows process always has its own TEMP (an import spools its blocks under it); Mono's has none.
+            If Environment.GetEnvironmentVariable("TEMP") Is Nothing Then Environment.SetEnvironmentVariable("TEMP", IO.Path.Combine(IO.Path.GetTempPath(), "weldavan-automation-" & Process.GetCurrentProcess().Id))
             If Reflection.Assembly.GetEntryAssembly() Is Nothing Then AppDomain.CurrentDomain.ExecuteAssembly(GetType(AutomationHost).Assembly.Location)
             _started = True
         End SyncLock

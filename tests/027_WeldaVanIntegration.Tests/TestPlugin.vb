@@ -47,11 +47,11 @@ Public Class TestScheduleItem
     Public Overrides Function GetAvailableBatchItems() As List(Of BatchIntegrationItem)
         Return New List(Of BatchIntegrationItem) From {
             New TestBatchItem(AppObject, "Currencies"), New TestBatchItem(AppObject, "Prices"),
-            New TestBatchItem(AppObject, "Stock"), New TestBatchItem(AppObject, "Discounts")}
+            New TestBatchItem(AppObject, "Stock"), New TestBatchItem(AppObject, "Discounts"), New TestBatchItem(AppObject, "Orders")}
     End Function
 End Class
 
-''' <summary>Reports that it ran; "Prices" fails.</summary>
+''' <summary>Reports that it ran; "Prices" fails; "Orders" finds the CRM core refused to confirm quote 92702.</summary>
 Public Class TestBatchItem
     Inherits BatchIntegrationItem
 
@@ -68,6 +68,7 @@ Public Class TestBatchItem
 
     Public Overrides Sub Start()
         If _title = "Prices" Then Throw New ApplicationException("The price list could not be read")
+        If _title = "Orders" Then ScheduleItem.HandleOrderConfirmationFailure(92702, "The order could not be confirmed")
         OnMessage(_title & " imported")
     End Sub
 End Class
@@ -76,13 +77,15 @@ End Class
 Public Class TestIntegrationExtension
     Inherits IntegrationExtension
 
+    Public Const Id As String = "WeldaVan.Integration.Tests.TestIntegrationExtension"
+
     Public Sub New(app As App)
         MyBase.New(app)
     End Sub
 
     Public Overrides ReadOnly Property ExtensionName As String
         Get
-            Return "WeldaVan.Integration.Tests.TestIntegrationExtension"
+            Return Id
         End Get
     End Property
 
@@ -100,5 +103,64 @@ Public Class TestIntegrationExtension
 
     Public Overrides Function GetFriendlyName() As String
         Return "Test integration"
+    End Function
+
+    Public Overrides Function GetProductFactory() As ProductFactory
+        Return New TestProductFactory(Me)
+    End Function
+
+    Public Overrides Function GetValidationItems() As IEnumerable(Of Validation.ValidationItem)
+        Return New List(Of Validation.ValidationItem) From {New ScheduleExtensionRegisteredItem(AppObject)}
+    End Function
+End Class
+
+''' <summary>The plug-in's check that its schedule extension is registered; the automatic solution registers it.</summary>
+Public Class ScheduleExtensionRegisteredItem
+    Inherits Validation.ValidationItem
+
+    Public Sub New(app As App)
+        MyBase.New(app)
+    End Sub
+
+    Public Overrides ReadOnly Property Name As String
+        Get
+            Return "Schedule extension registered"
+        End Get
+    End Property
+
+    Protected Overrides Sub Start()
+        Dim manager = AppObject.GetConnectionFactory().GetConnectionManager()
+        If CInt(manager.ExecuteScalar("select count(*) from dba.system_extensions where extensionid = ?", UCase(TestScheduleExtension.Id))) > 0 Then Return
+        ErrorList.Add(New Validation.ValidationErrorItem("Not registered", "The schedule extension is not registered", New List(Of Validation.SolutionItem) From {
+            New Validation.SolutionItem(AppObject, "Register", "Register the schedule extension",
+                Sub() manager.ExecuteNonQuery("insert into dba.system_extensions (extensionid, applicationname, initialisationobject, obsolete) values (?, 'Integration:ScheduleExtension', ?, 0)",
+                                              UCase(TestScheduleExtension.Id), TestScheduleExtension.Id)) With {.AutoApplyPriority = 1},
+            New Validation.SolutionItem(AppObject, "Ask", "Ask the administrator", Sub() Throw New Validation.SolutionFailedException("Only by hand"))}))
+    End Sub
+End Class
+
+''' <summary>The plug-in's product push: the accounts system holds the products listed in Accounts; what is pushed is recorded.</summary>
+Public Class TestProductFactory
+    Inherits ProductFactory
+
+    Public ReadOnly Accounts As New HashSet(Of String)
+    Public ReadOnly Pushed As New List(Of String)
+
+    Public Sub New(extension As IntegrationExtension)
+        MyBase.New(extension)
+    End Sub
+
+    Public Overrides Function DoesProductExist(opco As String, prodref As String) As Boolean
+        Return Accounts.Contains(prodref)
+    End Function
+
+    Public Overrides Function CreateProduct(opco As String, prodref As String) As Integer
+        Pushed.Add("create " & prodref)
+        Return 1
+    End Function
+
+    Public Overrides Function UpdateProduct(opco As String, prodref As String) As Integer
+        Pushed.Add("update " & prodref)
+        Return 1
     End Function
 End Class

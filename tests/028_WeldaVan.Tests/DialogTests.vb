@@ -45,8 +45,147 @@ Public Class DialogTests
         Assert.Equal("1", select1.GetIsEmail())
     End Sub
 
+
+    Private ReadOnly _id As Integer = New Random(Guid.NewGuid().GetHashCode()).Next(100000000, 900000000)
+
+    Private Shared Sub PickRow(viewer As ReportViewer, column As String, value As String)
+        Dim row = Enumerable.Range(1, viewer.RowCount).First(Function(r) viewer.GetItem(r, column) = value)
+        viewer.DataWindowControl.SetRow(row)
+    End Sub
+
+    Private Shared Function Values(viewer As ReportViewer, column As String) As List(Of String)
+        Return Enumerable.Range(1, viewer.RowCount).Select(Function(r) CStr(viewer.GetItem(r, column))).ToList()
+    End Function
+
+    Private Shared Function TakeDialogTexts() As String
+        Dim texts As New List(Of String)
+        Dim text As String = Nothing
+        While TestApp.UnexpectedDialogs.TryDequeue(text)
+            texts.Add(text)
+        End While
+        Return String.Join(vbLf, texts)
+    End Function
+
+    <Fact>
+    Public Sub ProblemStatusChange_LogsTheStatusTheUserPicks_AnOriginatorsStatusOnlyForTheOriginator()
+        _manager.ExecuteNonQuery("insert into dba.probstts (probsttscd, description) values ('S028OPEN', 'Open'), ('S028FIXED', 'Fixed'), ('S028CLOSED', 'Closed') on conflict do nothing")
+        _manager.ExecuteNonQuery("insert into dba.psttsseq (fromsttscd, tosttscd, hook) values ('S028OPEN', 'S028FIXED', 'none'), ('S028OPEN', 'S028CLOSED', 'closebyoriginator') on conflict do nothing")
+        _manager.ExecuteNonQuery("insert into dba.psttsdtl (probsttscd, psttsdtlcd, description) values ('S028FIXED', 'S028PATCH', 'Patched'), ('S028FIXED', 'S028WORK', 'Worked round'), ('S028CLOSED', 'S028DONE', 'Done') on conflict do nothing")
+        _manager.ExecuteNonQuery("insert into dba.problem (probno, description, probsttscd) values (?, 'Shell problem', 'S028OPEN')", _id)
+        Dim stillOpen As Boolean
+        Dim details As List(Of String) = Nothing
+        Dim refusal As String = Nothing
+
+        Using Answer(Of ProblemStatusChange)(Sub(dialog)
+                                                 Dim statuses = TestApp.Find(Of ReportViewer)(dialog, "rvProbStts")
+                                                 Dim detail = TestApp.Find(Of ReportViewer)(dialog, "rvProbSttsDtl")
+                                                 ' The problem was raised by someone else: closing it is the originator's.
+                                                 PickRow(statuses, "psttsseq_tosttscd", "S028CLOSED")
+                                                 TestApp.Find(Of System.Windows.Forms.Button)(dialog, "btnOK").PerformClick()
+                                                 refusal = TakeDialogTexts()
+                                                 stillOpen = dialog.Visible AndAlso dialog.DialogResult = DialogResult.None
+                                                 PickRow(statuses, "psttsseq_tosttscd", "S028FIXED")
+                                                 details = Values(detail, "psttsdtlcd")
+                                                 PickRow(detail, "psttsdtlcd", "S028WORK")
+                                                 TestApp.Find(Of System.Windows.Forms.Button)(dialog, "btnOK").PerformClick()
+                                             End Sub)
+            Dim result = New WeldaVan.CrmCore.Dialog.DialogFactory().ChangeProblemStatus(_id, "S028OPEN", "someoneelse")
+            Assert.Equal("S028FIXED|S028WORK|none", result.GetStatusCode() & "|" & result.GetDetailCode() & "|" & result.GetHookUsed())
+        End Using
+        ' The refusal is a message box over the dialog (Mono's message box paints its text: only its title is readable).
+        Assert.StartsWith(WeldaVan.UI.Config.ApplicationTitle & ":", refusal)
+        Assert.True(stillOpen)
+        Assert.Equal({"S028PATCH", "S028WORK"}, details)
+        Assert.Equal("S028OPEN>S028FIXED/S028WORK by dba", CStr(_manager.ExecuteScalar("select fromstatus || '>' || tostatus || '/' || tosttsdtl || ' by ' || ""user"" from dba.pactnlog where probno = ?", _id)))
+    End Sub
+
+    <Fact>
+    Public Sub LeadStatusChange_LogsTheStatusTheUserPicks()
+        _manager.ExecuteNonQuery("insert into dba.leadstts (leadsttscd, description) values ('S028NEW', 'New'), ('S028WON', 'Won'), ('S028LOST', 'Lost') on conflict do nothing")
+        _manager.ExecuteNonQuery("insert into dba.lsttsseq (fromsttscd, tosttscd, hook) values ('S028NEW', 'S028WON', ''), ('S028NEW', 'S028LOST', 'none') on conflict do nothing")
+        _manager.ExecuteNonQuery("insert into dba.lsttsdtl (leadsttscd, lsttsdtlcd, description) values ('S028WON', 'S028PRICE', 'On price'), ('S028LOST', 'S028LATE', 'Too late') on conflict do nothing")
+        _manager.ExecuteNonQuery("insert into dba.lead (leadno, description, leadsttscd) values (?, 'Shell lead', 'S028NEW')", _id)
+
+        Using Answer(Of LeadStatusChange)(Sub(dialog)
+                                              PickRow(TestApp.Find(Of ReportViewer)(dialog, "rvLeadStts"), "lsttsseq_tosttscd", "S028WON")
+                                              TestApp.Find(Of System.Windows.Forms.Button)(dialog, "btnOK").PerformClick()
+                                          End Sub)
+            Dim result = New WeldaVan.CrmCore.Dialog.DialogFactory().ChangeLeadStatus(_id, "S028NEW")
+            Assert.Equal("S028WON|S028PRICE", result.GetStatusCode() & "|" & result.GetDetailCode())
+        End Using
+        Assert.Equal("S028NEW>S028WON/S028PRICE by dba", CStr(_manager.ExecuteScalar("select fromstatus || '>' || tostatus || '/' || tosttsdtl || ' by ' || ""user"" from dba.lactnlog where leadno = ?", _id)))
+    End Sub
+
+    <Fact>
+    Public Sub VatCode_ReturnsTheCodeTheUserPicksFromTheOperatingCompanysCodes()
+        _manager.ExecuteNonQuery("insert into dba.vatrate (opco_code, taxcode, description, rate) values ('UK', 'S028', 'Shell rate', 5), ('S028', 'S028X', 'Other company', 7) on conflict do nothing")
+        Dim codes As List(Of String) = Nothing
+        Using Answer(Of WeldaVan.CrmCore.Dialog.SelectVATCOdeOffline)(Sub(dialog)
+                                                                         Dim viewer = TestApp.Find(Of ReportViewer)(dialog, "rvOfflineVATCodes")
+                                                                         codes = Values(viewer, "vatrate_taxcode")
+                                                                         PickRow(viewer, "vatrate_taxcode", "S028")
+                                                                         TestApp.Find(Of System.Windows.Forms.Button)(dialog, "btnOK").PerformClick()
+                                                                     End Sub)
+            Assert.Equal("S028", New WeldaVan.CrmCore.Dialog.DialogFactory().GetVatCode("UK", 0))
+        End Using
+        Assert.DoesNotContain("S028X", codes)
+    End Sub
+
+    <Fact>
+    Public Sub Warehouse_ReturnsTheOperatingCompanysWarehouseTheUserPicks()
+        _manager.ExecuteNonQuery("insert into dba.warehouse (opco, warehousecode, warehousename, obsolete) values ('UK', 'S028WH', 'Shell store', 0), ('UK', 'S028OLD', 'Closed store', 1)")
+        Using dialog As New SelectWarehouseOffline("UK")
+            Dim codes As List(Of String) = Nothing
+            Assert.Equal(DialogResult.OK, TestApp.ShowDialogAndClick(dialog, "btnOK", Sub()
+                                                                                      Dim viewer = TestApp.Find(Of ReportViewer)(dialog, "rvOfflineWarehouse")
+                                                                                      codes = Values(viewer, "warehousecode")
+                                                                                      PickRow(viewer, "warehousecode", "S028WH")
+                                                                                  End Sub))
+            Assert.Equal("S028WH", dialog.WarehouseCode)
+            Assert.DoesNotContain("S028OLD", codes)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub Model_ReturnsTheModelAccountTheUserPicks_OnlyTheCompanysModelAccountsListed()
+        _manager.ExecuteNonQuery("insert into dba.sledger (opco, sledgerid, name, ismodelaccount) values ('UK', 'S028MODEL', 'Shell model', '1'), ('UK', 'S028PLAIN', 'Shell customer', '0'), ('S028', 'S028ELSE', 'Other model', '1')")
+        Using dialog As New SelectModelOffline("UK")
+            Dim accounts As List(Of String) = Nothing
+            Assert.Equal(DialogResult.OK, TestApp.ShowDialogAndClick(dialog, "btnOK", Sub()
+                                                                                      Dim viewer = TestApp.Find(Of ReportViewer)(dialog, "rvModelAccount")
+                                                                                      accounts = Values(viewer, "sledger_sledgerid")
+                                                                                      PickRow(viewer, "sledger_sledgerid", "S028MODEL")
+                                                                                  End Sub))
+            Assert.Equal("S028MODEL", dialog.SledgerID)
+            Assert.DoesNotContain("S028PLAIN", accounts)
+            Assert.DoesNotContain("S028ELSE", accounts)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub RelationshipType_ReturnsTheTypeTheUserPicks_FromTheRecordsTypes()
+        _manager.ExecuteNonQuery("insert into dba.relationshiptype (relationship_code, from_object_type, to_object_type, description) values ('S028WORKS', 'contact', 'company', 'Works for'), ('S028OWNS', 'company', 'company', 'Owns') on conflict do nothing")
+        Using dialog As New SelectRelationshipType("contact")
+            Dim types As List(Of String) = Nothing
+            Assert.Equal(DialogResult.OK, TestApp.ShowDialogAndClick(dialog, "btnOK", Sub()
+                                                                                      Dim viewer = TestApp.Find(Of ReportViewer)(dialog, "rvRelationshipType")
+                                                                                      types = Values(viewer, "relationship_code")
+                                                                                      PickRow(viewer, "relationship_code", "S028WORKS")
+                                                                                  End Sub))
+            Assert.Equal("S028WORKS", dialog.RelationshipTypeCode)
+            Assert.DoesNotContain("S028OWNS", types)
+        End Using
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         _manager.ExecuteNonQuery("delete from dba.doctype where doctypecd like 'S028%'")
+        _manager.ExecuteNonQuery("delete from dba.pactnlog where probno = ?", _id)
+        _manager.ExecuteNonQuery("delete from dba.problem where probno = ?", _id)
+        _manager.ExecuteNonQuery("delete from dba.lactnlog where leadno = ?", _id)
+        _manager.ExecuteNonQuery("delete from dba.lead where leadno = ?", _id)
+        _manager.ExecuteNonQuery("delete from dba.vatrate where taxcode like 'S028%'")
+        _manager.ExecuteNonQuery("delete from dba.warehouse where warehousecode like 'S028%'")
+        _manager.ExecuteNonQuery("delete from dba.sledger where sledgerid like 'S028%'")
         TestApp.AssertNoErrorDialogs()
     End Sub
 End Class

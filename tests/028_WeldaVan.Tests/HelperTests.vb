@@ -13,8 +13,15 @@ Public Class HelperTests
     Private ReadOnly _manager As WeldaVan.Database.ConnectionManager = _app.GetConnectionFactory().GetConnectionManager()
     Private ReadOnly _id As Integer = New Random(Guid.NewGuid().GetHashCode()).Next(100000000, 900000000)
 
+    Private Const OdbcExtensionId As String = "WELDAVAN.INTEGRATION.ODBCCOMPAT.INTEGRATIONEXTENSION"
+
     Public Sub New()
         TestApp.WatchDialogs()
+        ' Operating company S28's accounts connection (the CRM module's connection: module '') and its system's
+        ' extension, made before this process first reads the connection rows (006 keeps them once read).
+        _manager.ExecuteNonQuery("insert into dba.system_dbsystem (systemcode, description, extensionid) values ('S28ODBC', 'ODBC accounts (shell tests)', ?) on conflict do nothing", OdbcExtensionId)
+        _manager.ExecuteNonQuery("insert into dba.system_dbconnections (connection_name, parameters, dbsystem) values ('S28ACCOUNTS', 'DSN=WeldaVanCRM;UID=dba;PWD=sql', 'S28ODBC') on conflict do nothing")
+        _manager.ExecuteNonQuery("insert into dba.system_moduleconnections (module, opco, connection_name) values ('', 'S28', 'S28ACCOUNTS') on conflict do nothing")
     End Sub
 
     <Fact>
@@ -53,6 +60,65 @@ Public Class HelperTests
         Assert.Equal("Helper plc|EUR|1", CStr(_manager.ExecuteScalar("select opco_desc || '|' || currcode || '|' || cast(consolidationrate as integer) from dba.homecurrency where opco_code = ?", opco)))
     End Sub
 
+    <Fact>
+    Public Sub SalesLedgerNotes_AreReadFromTheOperaLedgerThroughItsConnection()
+        ' A named connection is looked up among the registered extensions (through the OData API) first.
+        ODataApi.EnsureStarted()
+        ' The Opera company's connection: its tables are the stand-in's schema opera.
+        _manager.ExecuteNonQuery("insert into dba.system_dbconnections (connection_name, parameters) values ('S28OPERA', 'DSN=WeldaVanCRM;UID=dba;PWD=sql;ConnSettings={set search_path to opera,dba,public}') on conflict do nothing")
+        Dim account = "H" & (_id Mod 1000000).ToString()
+        _manager.ExecuteNonQuery("insert into opera.sname (sn_account, sn_name, sn_memo) values (?, 'Helper Ltd', 'Pays on the 30th'), (?, 'No notes', null)", account, account & "N")
+
+        Dim helper As New OperaHelper()
+        Assert.Equal("Pays on the 30th", helper.GetSalesLedgerNotes("S28OPERA", account))
+        Assert.Equal("", helper.GetSalesLedgerNotes("S28OPERA", account & "N"))
+    End Sub
+
+    ''' <summary>
+    ''' What the message box the code shows says (Mono's message box paints its text; the text it was given is in its
+    ''' msgbox_text field); the box is closed as the user's OK.
+    ''' </summary>
+    Private Shared Function MessagesDuring(work As Action) As List(Of String)
+        Dim told As New List(Of String)
+        TestApp.ExpectedDialogs.TryAdd(WeldaVan.UI.Config.ApplicationTitle, True)
+        Dim watcher As New System.Windows.Forms.Timer() With {.Interval = 200}
+        AddHandler watcher.Tick, Sub()
+                                     Dim box = System.Windows.Forms.Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name.Contains("MessageBox"))
+                                     If box Is Nothing Then Return
+                                     told.Add(CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
+                                     box.Close()
+                                 End Sub
+        watcher.Start()
+        Try
+            work()
+        Finally
+            watcher.Dispose()
+            Dim ignored As Boolean
+            TestApp.ExpectedDialogs.TryRemove(WeldaVan.UI.Config.ApplicationTitle, ignored)
+        End Try
+        Return told
+    End Function
+
+    <Fact>
+    Public Sub CreditCheck_ThroughTheCompanysAccountsExtension_WarnsForAnAccountOnStop_RefusesAnUnknownAccountOrACompanyWithoutOne()
+        ODataApi.EnsureStarted()
+        ' The accounts extension (020's ODBC one) registered and placed where 006's loader finds it.
+        _manager.ExecuteNonQuery("insert into dba.system_extensions (extensionid, applicationname, initialisationobject, obsolete) values (?, 'Integration:IntegrationExtension', 'WeldaVan.Integration.OdbcCompat.IntegrationExtension', 0) on conflict do nothing", OdbcExtensionId)
+        Dim folder As String = WeldaVan.Extensibility.StandardRetrievalEngine.GetExtensionsFolderLocation()
+        IO.Directory.CreateDirectory(folder)
+        IO.File.Copy(GetType(WeldaVan.Integration.OdbcCompat.IntegrationExtension).Assembly.Location, IO.Path.Combine(folder, "WeldaVan.Integration.OdbcCompat.dll"), True)
+        _manager.ExecuteNonQuery("insert into dba.sledger (opco, sledgerid, name, onstop, closed, balance, creditlimit) values ('S28', ?, 'Helper Ltd', '1', '0', 5000, 100000)", "H" & (_id Mod 1000000).ToString())
+        Dim helper As New QuoteHelper()
+        Dim result As Boolean
+
+        Assert.Equal({"This account is currently on stop"}, MessagesDuring(Sub() result = helper.PerformCreditCheckForQuoteCreation("S28", "H" & (_id Mod 1000000).ToString(), 1)))
+        Assert.True(result)
+        Assert.Equal({"The sales ledger NOSUCH in operating company S28 cannot be loaded."}, MessagesDuring(Sub() result = helper.PerformCreditCheckForQuoteCreation("S28", "NOSUCH", 1)))
+        Assert.False(result)
+        Assert.Equal({"Failed to load extension to perform credit checks."}, MessagesDuring(Sub() result = helper.PerformCreditCheckForQuoteCreation("S28NONE", "ACC1", 1)))
+        Assert.False(result)
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         _manager.ExecuteNonQuery("delete from dba.contact where contno = ?", _id)
         _manager.ExecuteNonQuery("delete from dba.address where addrno = ?", _id)
@@ -60,6 +126,8 @@ Public Class HelperTests
         _manager.ExecuteNonQuery("delete from dba.documentblob where documentno = ?", _id)
         _manager.ExecuteNonQuery("delete from dba.document where documentno = ?", _id)
         _manager.ExecuteNonQuery("delete from dba.homecurrency where opco_code = ?", "H" & (_id Mod 100000).ToString())
+        _manager.ExecuteNonQuery("delete from opera.sname where sn_account like ?", "H" & (_id Mod 1000000).ToString() & "%")
+        _manager.ExecuteNonQuery("delete from dba.sledger where opco = 'S28'")
         TestApp.AssertNoErrorDialogs()
     End Sub
 End Class

@@ -91,6 +91,19 @@ Public Class ShellTests
         End Using
     End Sub
 
+    Private Shared Function Scalar(sql As String, ParamArray values As Object()) As Object
+        Using c As New OdbcConnection("DSN=WeldaVanCRM;UID=dba;PWD=sql")
+            c.Open()
+            Using cmd = c.CreateCommand()
+                cmd.CommandText = sql
+                For Each value In values
+                    cmd.Parameters.Add(New OdbcParameter With {.Value = value})
+                Next
+                Return cmd.ExecuteScalar()
+            End Using
+        End Using
+    End Function
+
     ''' <summary>Sends a window a message as Windows would (a click of the mouse ...).</summary>
     Private Sub Send(target As Control, msg As UInteger)
         Ui(Sub() WeldaVan.UI.Native.NativeMethods.SendMessage(target.Handle, msg, IntPtr.Zero, IntPtr.Zero))
@@ -186,18 +199,136 @@ Public Class ShellTests
         Assert.Equal(tabsBefore - 1, Ui(Function() tabs.Pages.Count))
     End Sub
 
+    ''' <summary>Waits on the test's thread until the shell's UI thread finds what is looked for.</summary>
+    Private Function WaitFor(Of T As Class)(find As Func(Of T), seconds As Integer) As T
+        Dim deadline = Now.AddSeconds(seconds)
+        Do
+            Dim found = Ui(find)
+            If found IsNot Nothing OrElse Now > deadline Then Return found
+            Thread.Sleep(200)
+        Loop
+    End Function
+
     <Fact>
-    Public Sub NewRecord_OpensTheForm_WithTheUnlicensedRecordKindsClosed()
+    Public Sub NewRecord_OpensTheForm_WithTheUnlicensedRecordKindsClosed_ARequiredFieldLeftEmptyGivesTheScreensMessage()
         Assert.True(ClickRibbonButton("NEWRECORD"))
         Settle()
         Dim form = Ui(Function() System.Windows.Forms.Application.OpenForms.OfType(Of WeldaVan.CrmCore.UI.General.NewRecordForm)().Single())
+        Dim surname = "Newrec" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Try
             ' The licence tables ship empty: businesses and individuals (modules crm_account, crm_contact) stay closed.
-            Assert.False(Ui(Function() form.Controls.Find("rbBusiness", True).Single().Enabled))
+            Dim business = Ui(Function() CType(form.Controls.Find("rbBusiness", True).Single(), RadioButton))
+            Assert.False(Ui(Function() business.Enabled))
             Assert.False(Ui(Function() form.Controls.Find("rbIndividual", True).Single().Enabled))
+
+            ' Behind the licence: a business with its contact, the company name left empty.
+            Ui(Sub() business.Checked = True)
+            Dim main = Ui(Function() CType(form.Controls.Find("rvMain", True).Single(), WeldaVan.UI.DataWindow.ReportViewer))
+            Dim address = Ui(Function() CType(form.Controls.Find("rvAddress", True).Single(), WeldaVan.UI.DataWindow.ReportViewer))
+            ' The one operating company is filled in.
+            Assert.Equal("UK", Ui(Function() main.GetItem(1, "division_opcompany")))
+            Ui(Sub()
+                   main.SetItem(1, "contact_forename", "Nora")
+                   main.SetItem(1, "contact_surname", surname)
+                   main.SetItem(1, "company_owner", "dba")
+                   address.SetItem(1, "address_address1", "2 Mill Lane")
+                   address.SetItem(1, "address_postcode", "LS2 2BB")
+               End Sub)
+            Dim ok = Ui(Function() CType(form.Controls.Find("cbOK", True).Single(), System.Windows.Forms.Button))
+            Dim click = Tasks.Task.Run(Sub() Ui(Sub() ok.PerformClick()))
+            Dim box = WaitFor(Function() System.Windows.Forms.Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.GetType().Name.Contains("MessageBox")), 30)
+            Assert.NotNull(box)
+            ' Mono's message box paints its text; the text it was given is in its msgbox_text field.
+            Dim text = Ui(Function() CStr(box.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(box)))
+            Assert.Equal("Please fill in the required fields:" & vbCrLf & "company_compname", text)
+            Ui(Sub() box.Close())
+            Assert.True(click.Wait(TimeSpan.FromSeconds(30)))
+            Assert.True(Ui(Function() form.Visible))
+            Assert.Equal(0L, Scalar("select count(*) from dba.contact where surname = ?", surname))
+
+            ' Filled in: the company, its division and the contact are saved with the address, and the contact opens.
+            Ui(Sub() main.SetItem(1, "company_compname", "Newrec Ltd"))
+            click = Tasks.Task.Run(Sub() Ui(Sub() ok.PerformClick()))
+            Assert.True(click.Wait(TimeSpan.FromSeconds(60)), "the save did not end")
+            Settle()
+            Assert.Equal("Nora|Newrec Ltd|UK|dba|2 Mill Lane|true", CStr(Scalar("select c.forename || '|' || co.compname || '|' || d.opcompany || '|' || d.account_mgr || '|' || a.address1 || '|' || (c.addrno = d.addrno) from dba.contact c join dba.division d on d.divno = c.divno join dba.company co on co.compno = d.compno join dba.address a on a.addrno = c.addrno where c.surname = ?", surname)))
+            Assert.False(Ui(Function() form.Visible))
+            Dim detail = Ui(Function() _frame.ActiveSheet)
+            Assert.Equal("w_sheet_detail_contact", Ui(Function() detail.Name))
+            Assert.Equal(CStr(Scalar("select contno from dba.contact where surname = ?", surname)), Ui(Function() detail.Detail.GetObjectId()))
         Finally
-            Ui(Sub() form.Close())
+            Ui(Sub() If Not form.IsDisposed Then form.Close())
+            Execute("delete from dba.address where addrno in (select addrno from dba.contact where surname = ?)", surname)
+            Execute("delete from dba.company where compno in (select d.compno from dba.division d join dba.contact c on c.divno = d.divno where c.surname = ?)", surname)
+            Execute("delete from dba.division where divno in (select divno from dba.contact where surname = ?)", surname)
+            Execute("delete from dba.contact where surname = ?", surname)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub Backstage_ExportsTheListAsCsv_ThroughTheSaveDialog()
+        Assert.True(ClickRibbonButton("CONTACTS"))
+        Settle()
+        Dim file = Path.Combine(Path.GetTempPath(), "weldavancrm-export-" & Guid.NewGuid().ToString("N") & ".csv")
+        Try
+            ' The ribbon's application button opens the backstage menu; the user picks "CSV with headers" and exports.
+            Ui(Sub() _host.Ribbon.RibbonBarElement.ApplicationButtonElement.PerformClick())
+            Dim backstage = Ui(Function() FindControls(Of UserControl)(_host).Single(Function(c) c.GetType().Name = "BackstageViewMenu"))
+            Assert.True(Ui(Function() backstage.Visible))
+            Ui(Sub()
+                   Dim formats = CType(backstage.Controls.Find("lstSaveAs", True).Single(), ListBox)
+                   formats.SelectedItem = formats.Items.Cast(Of WeldaVan.UI.CustomListBox.ListItem)().Single(Function(i) i.Text = "CSV with headers")
+               End Sub)
+            Dim export = Ui(Function() CType(backstage.Controls.Find("btnExport", True).Single(), System.Windows.Forms.Button))
+            ' The backstage's Export page (the button is on it).
+            Ui(Sub()
+                   Dim page As Control = export
+                   While Not TypeOf page Is RadPageViewPage
+                       page = page.Parent
+                   End While
+                   CType(page.Parent, RadPageView).SelectedPage = CType(page, RadPageViewPage)
+               End Sub)
+            Assert.True(Ui(Function() export.Visible))
+            Dim click = Tasks.Task.Run(Sub() Ui(Sub() export.PerformClick()))
+            ' The frame program's pfc_saveas asks for the file.
+            Dim dialog = WaitFor(Function() System.Windows.Forms.Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso FindControls(Of ComboBox)(f).Any(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)), 30)
+            Assert.NotNull(dialog)
+            Ui(Sub()
+                   FindControls(Of ComboBox)(dialog).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = file
+                   FindControls(Of System.Windows.Forms.Button)(dialog).First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+               End Sub)
+            Assert.True(click.Wait(TimeSpan.FromSeconds(30)), "the export did not end")
+            Assert.False(Ui(Function() backstage.Visible))
+            Dim lines = IO.File.ReadAllLines(file)
+            Assert.Contains("surname", lines(0))
+            Assert.Contains(lines, Function(l) l.Contains("Shelltest"))
+        Finally
+            If IO.File.Exists(file) Then IO.File.Delete(file)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A key pressed on the keyboard: the key-down message goes into Mono's queue of window messages (its XplatUI
+    ''' driver), where the message loop hands it to the message filters as Windows does.
+    ''' </summary>
+    Private Sub PressKey(target As Control, key As Keys)
+        Dim xplat = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI")
+        Dim msg = [Enum].ToObject(GetType(Control).Assembly.GetType("System.Windows.Forms.Msg"), &H100)
+        Ui(Sub() xplat.GetMethod("PostMessage", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public, Nothing, {GetType(IntPtr), msg.GetType(), GetType(IntPtr), GetType(IntPtr)}, Nothing).Invoke(Nothing, {target.Handle, msg, New IntPtr(CInt(key)), IntPtr.Zero}))
+    End Sub
+
+    <Fact>
+    Public Sub KeyboardShortcut_EscapeClosesTheSelectedWindow()
+        Assert.True(ClickRibbonButton("LEADS"))
+        Settle()
+        Dim list = Ui(Function() _frame.ActiveSheet)
+        Dim sheets = Ui(Function() _frame.Sheets.Count())
+        ' The user is in the list.
+        Ui(Sub() list.Viewer.DataWindowControl.Focus())
+        PressKey(list.Viewer.DataWindowControl, Keys.Escape)
+        Settle()
+        Assert.True(Ui(Function() list.IsDisposed), "Escape left the window open")
+        Assert.Equal(sheets - 1, Ui(Function() _frame.Sheets.Count()))
     End Sub
 
     <Fact>

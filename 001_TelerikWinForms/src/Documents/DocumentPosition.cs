@@ -27,6 +27,7 @@ namespace Telerik.WinForms.Documents
         private int anchorCharactersOffset;
         private bool anchorHasMovedToNext;
         private InlineLayoutBox anchorToInlineBox;
+        private AnnotationMarkerLayoutBox anchoredFromMarkerBox;
         private bool isAnchoredToNextFormattingSymbol;
         private bool shouldResetOnRemoveAnchor;
         private HierarchicalIndex currentBoxHierarchicalIndex;
@@ -485,6 +486,7 @@ namespace Telerik.WinForms.Documents
                 // that is not read-only and then a read-only box, gives an offset of 3 + 4 = 7
                 // before the read-only box.
                 this.anchorCharactersOffset = currentBox.PositionsCountInBox - positionCopy.GetCurrentPositionInSpan();
+                this.anchoredFromMarkerBox = currentBox as AnnotationMarkerLayoutBox;
                 this.anchorHasMovedToNext = positionCopy.MoveToNextInline();
                 currentBox = positionCopy.GetCurrentInlineBox();
                 while (!currentBox.IsReadonly)
@@ -537,6 +539,20 @@ namespace Telerik.WinForms.Documents
             }
             else
             {
+                // A marker the position stood on that the change removed no longer has its
+                // position, so it is not counted back from the anchor.
+                if (this.anchoredFromMarkerBox != null && this.anchoredFromMarkerBox.IsRemoved && this.anchoredFromMarkerBox != this.anchorToInlineBox)
+                {
+                    this.anchorCharactersOffset -= this.anchoredFromMarkerBox.PositionsCountInBox;
+                    if (this.anchorCharactersOffset == 0)
+                    {
+                        // Nothing stood between the marker and the anchor: the position is the
+                        // anchor's start.
+                        this.anchorHasMovedToNext = false;
+                        this.anchorCharactersOffset = this.anchorToInlineBox.PositionsCountInBox;
+                    }
+                }
+
                 this.MoveToInline(this.anchorToInlineBox, 0, null);
                 // When anchoring moved forward at least one box, the anchor box itself was not
                 // counted in the offset. Stepping back once lines the count up again.

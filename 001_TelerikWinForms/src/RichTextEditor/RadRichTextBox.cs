@@ -308,14 +308,11 @@ namespace Telerik.WinForms.RichTextEditor
         /// <value></value>
         /// <returns></returns>
         [VsbBrowsable(true)]
-        public Color BorderColor
+        public System.Drawing.Color BorderColor
         {
             get
             {
-                // BorderColorProperty is registered with typeof(Color) and a Color default. The
-                // unboxing cast therefore succeeds unless a value of another type is stored under
-                // the same key.
-                return (Color)this.GetValue(BorderColorProperty);
+                return (System.Drawing.Color)this.GetValue(BorderColorProperty);
             }
             set
             {
@@ -331,15 +328,14 @@ namespace Telerik.WinForms.RichTextEditor
         [EditorBrowsable(EditorBrowsableState.Never)]
         [VsbBrowsable(true)]
         [Browsable(false)]
-        public Color SelectionFillColor
+        public System.Drawing.Color SelectionFillColor
         {
             get
             {
                 // SelectionFillColorProperty is declared further down, which is fine here. Static
                 // readonly fields are initialized before any instance exists, so this getter never
-                // sees a null key. The value registered for that property is typed Color, so the
-                // unboxing cast holds.
-                return (Color)this.GetValue(RadRichTextBox.SelectionFillColorProperty);
+                // sees a null key.
+                return (System.Drawing.Color)this.GetValue(RadRichTextBox.SelectionFillColorProperty);
             }
             set
             {
@@ -363,14 +359,12 @@ namespace Telerik.WinForms.RichTextEditor
         [Browsable(false)]
         [VsbBrowsable(true)]
         [EditorBrowsable(EditorBrowsableState.Never)]
-        public Color SelectionStrokeColor
+        public System.Drawing.Color SelectionStrokeColor
         {
             get
             {
                 // As with SelectionFillColor, the property key is declared below this accessor.
-                // The registered type is Color, so the cast cannot fail for values set through
-                // this setter.
-                return (Color)this.GetValue(RadRichTextBox.SelectionStrokeColorProperty);
+                return (System.Drawing.Color)this.GetValue(RadRichTextBox.SelectionStrokeColorProperty);
             }
             set
             {

@@ -186,7 +186,7 @@ Public Class ProductFactory
         If _connection IsNot Nothing AndAlso Not sharedConnection Then
             ' Releases every runtime reference to the COM object. Setting the field to Nothing
             ' makes the next call open a new connection.
-            Runtime.InteropServices.Marshal.FinalReleaseComObject(_connection)
+            If Runtime.InteropServices.Marshal.IsComObject(_connection) Then Runtime.InteropServices.Marshal.FinalReleaseComObject(_connection)
             _connection = Nothing
         End If
     End Sub

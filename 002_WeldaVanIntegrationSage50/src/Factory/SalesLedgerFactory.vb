@@ -192,7 +192,7 @@ Namespace Factory
         ''' </summary>
         Private Sub CleanupConnection()
             If _connection IsNot Nothing AndAlso sharedConnection = False Then
-                Marshal.FinalReleaseComObject(_connection)
+                If Marshal.IsComObject(_connection) Then Marshal.FinalReleaseComObject(_connection)
                 _connection = Nothing
             End If
         End Sub

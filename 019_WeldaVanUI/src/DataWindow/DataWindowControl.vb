@@ -126,6 +126,13 @@ Namespace DataWindow
             If store.IsCreated Then
                 MyBase.Create(store.Describe("DataWindow.Syntax"))
                 store.ShareData(Me)
+                ' Sharing leaves the drop-downs out: the control's drop-downs show the rows of the store's.
+                For Each column As String In store.GetControlObjects(WeldaVan.DataWindow.ControlType.Column).Keys
+                    If store.Describe(column & ".Edit.Style") = "dddw" AndAlso store.GetChild(column).RowCount > 0 Then
+                        MyBase.GetChild(column).SetFullState(store.GetChild(column).GetFullState())
+                        store.GetChild(column).ShareData(MyBase.GetChild(column))
+                    End If
+                Next
             End If
             ApplyServices()
         End Sub

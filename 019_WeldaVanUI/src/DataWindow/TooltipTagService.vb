@@ -630,7 +630,6 @@ Namespace DataWindow
             Dim urlTag As String = Registry.GetValue(REGISTRYLOCATION, "HTMLEditor", "1")
             If urlTag = "0" Then Return
 
-#If RICHTEXTEDITOR Then
             Dim text As String
             Dim ls_HTMLTargetColumn As String
             Dim t As HtmlEditor
@@ -658,9 +657,6 @@ Namespace DataWindow
             Else
                 Return    'no dataColumn set up
             End If
-#Else
-            Throw New NotSupportedException("Editing an HTML column needs the rich text editor (001), which is not in this build.")
-#End If
         End Sub
 
         ''' <summary>

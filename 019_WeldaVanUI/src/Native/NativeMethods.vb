@@ -451,7 +451,8 @@ Namespace Native
         End Function
 
         Public Shared Function GetActiveWindow() As IntPtr
-            Dim active = Form.ActiveForm
+            ' Without a window manager (a bare X display) no form is marked active: the form holding the focus is.
+            Dim active = If(Form.ActiveForm, Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.ContainsFocus))
             Return If(active Is Nothing, IntPtr.Zero, active.Handle)
         End Function
 

@@ -22,12 +22,7 @@ Public Class QuoteHelper
                 Dim integrationExtensionId As String = SharedInstance.GetPsSystem().GetExtensionID(opco, Database.ConnectionModule.CRM)
                 ' The extension is chosen per opco for the CRM module; Nothing stops quote
                 ' creation with an error message.
-#If INTEGRATION Then
                 Dim integrationExtension As WeldaVan.Integration.IntegrationExtension = CType(extFactory.GetExtension(integrationExtensionId), WeldaVan.Integration.IntegrationExtension)
-#Else
-                ' The accounts integration framework (027) is not in the build yet, so no extension can check.
-                Dim integrationExtension As Object = Nothing
-#End If
 
                 If integrationExtension Is Nothing Then
                     MessageBox.Show(WeldaVan.UI.Config.ParentForm, "Failed to load extension to perform credit checks.", WeldaVan.UI.Config.ApplicationTitle, MessageBoxButtons.OK, MessageBoxIcon.Error)

@@ -24,11 +24,11 @@ namespace Telerik.WinForms.Documents.TextSearch
 
         public DocumentPosition EndPosition { get; private set; }
 
-        /// <summary>Selects the range in the document (the caret goes to its end).</summary>
+        /// <summary>Selects the range in the document (the caret goes to its end first: moving it clears a selection).</summary>
         public void SetSelection(RadDocument document)
         {
-            document.Selection.SetSelection(this.StartPosition, this.EndPosition);
             document.CaretPosition.MoveToPosition(this.EndPosition);
+            document.Selection.SetSelection(this.StartPosition, this.EndPosition);
         }
     }
 

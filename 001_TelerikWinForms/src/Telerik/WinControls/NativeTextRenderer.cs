@@ -22,11 +22,12 @@ namespace Telerik.WinControls
     /// <summary>
     /// Draws text with GDI (TextRenderer) on a graphics surface, one call per string, and reads
     /// the Unicode ranges a font covers. Stand-in for the core's renderer; only what the
-    /// rich-text editor calls.
+    /// rich-text editor calls. As with GDI on a device context, points are in the surface's own
+    /// (control) coordinates: the graphics' world transform is not applied to them.
     /// </summary>
     public class NativeTextRenderer : IDisposable
     {
-        private const TextFormatFlags DrawFlags = TextFormatFlags.NoPadding | TextFormatFlags.NoPrefix | TextFormatFlags.NoClipping | TextFormatFlags.PreserveGraphicsTranslateTransform;
+        private const TextFormatFlags DrawFlags = TextFormatFlags.NoPadding | TextFormatFlags.NoPrefix | TextFormatFlags.NoClipping;
 
         private Graphics graphics;
 
@@ -42,7 +43,16 @@ namespace Telerik.WinControls
                 return;
             }
 
-            TextRenderer.DrawText(this.graphics, text, font, point, color, DrawFlags);
+            System.Drawing.Drawing2D.GraphicsState state = this.graphics.Save();
+            try
+            {
+                this.graphics.ResetTransform();
+                TextRenderer.DrawText(this.graphics, text, font, point, color, DrawFlags);
+            }
+            finally
+            {
+                this.graphics.Restore(state);
+            }
         }
 
         private float scaleX = 1f;
@@ -83,9 +93,18 @@ namespace Telerik.WinControls
                 return;
             }
 
-            using (SolidBrush brush = new SolidBrush(color))
+            System.Drawing.Drawing2D.GraphicsState state = this.graphics.Save();
+            try
             {
-                this.graphics.DrawString(text, font, brush, new RectangleF(point, new SizeF(Math.Max(size.Width, 1), Math.Max(size.Height, 1))), StringFormat.GenericTypographic);
+                this.graphics.ResetTransform();
+                using (SolidBrush brush = new SolidBrush(color))
+                {
+                    this.graphics.DrawString(text, font, brush, new RectangleF(point, new SizeF(Math.Max(size.Width, 1), Math.Max(size.Height, 1))), StringFormat.GenericTypographic);
+                }
+            }
+            finally
+            {
+                this.graphics.Restore(state);
             }
         }
 
@@ -99,6 +118,7 @@ namespace Telerik.WinControls
             System.Drawing.Drawing2D.GraphicsState state = this.graphics.Save();
             try
             {
+                this.graphics.ResetTransform();
                 this.graphics.ScaleTransform(this.scaleX, this.scaleY);
                 using (SolidBrush brush = new SolidBrush(color))
                 {

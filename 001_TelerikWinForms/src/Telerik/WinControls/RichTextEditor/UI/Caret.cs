@@ -91,6 +91,20 @@ namespace Telerik.WinControls.RichTextEditor.UI
             }
         }
 
+        /// <summary>
+        /// The element tree disposes its elements through this; the blink timer goes with the
+        /// caret, so it no longer ticks on a closed editor.
+        /// </summary>
+        protected override void DisposeManagedResources()
+        {
+            if (this.timer != null)
+            {
+                this.Dispose(true);
+            }
+
+            base.DisposeManagedResources();
+        }
+
         public PointF Position
         {
             get

@@ -724,12 +724,13 @@ namespace Telerik.WinControls.RichTextEditor.UI
 
         internal void AdjustScrollOffsets()
         {
-            this.HorizontalScrollOffset = Math.Max(this.HorizontalScrollOffset, this.Owner.HorizontalScrollBar.Minimum);
             // A WinForms scroll bar's largest reachable Value is Maximum - LargeChange + 1. The
-            // offsets are kept inside that range.
+            // offsets are kept inside that range; where the content is smaller than the view,
+            // Minimum wins.
             this.HorizontalScrollOffset = Math.Min(this.HorizontalScrollOffset, this.Owner.HorizontalScrollBar.Maximum - this.Owner.HorizontalScrollBar.LargeChange + 1);
-            this.VerticalScrollOffset = Math.Max(this.VerticalScrollOffset, this.Owner.VerticalScrollBar.Minimum);
+            this.HorizontalScrollOffset = Math.Max(this.HorizontalScrollOffset, this.Owner.HorizontalScrollBar.Minimum);
             this.VerticalScrollOffset = Math.Min(this.VerticalScrollOffset, this.Owner.VerticalScrollBar.Maximum - this.Owner.VerticalScrollBar.LargeChange + 1);
+            this.VerticalScrollOffset = Math.Max(this.VerticalScrollOffset, this.Owner.VerticalScrollBar.Minimum);
             this.Owner.HorizontalScrollBar.Value = (int)this.HorizontalScrollOffset;
             this.Owner.VerticalScrollBar.Value = (int)this.VerticalScrollOffset;
         }

@@ -320,6 +320,14 @@ namespace Telerik.WinControls.RichTextEditor.UI
                 // graphics are already in local coordinates.
                 underlayGraphics.FillRectangle(this.Background, new System.Drawing.Rectangle(System.Drawing.Point.Empty, this.Bounds.Size));
             }
+            else if (this.BackColor.A > 0)
+            {
+                // Without a Background brush the element's BackColor fills it (a page is white).
+                using (SolidBrush fill = new SolidBrush(this.BackColor))
+                {
+                    underlayGraphics.FillRectangle(fill, new System.Drawing.Rectangle(System.Drawing.Point.Empty, this.Bounds.Size));
+                }
+            }
 
             // This assumes the graphics is a RadGdiGraphics; any other IGraphics throws an
             // InvalidCastException here.

@@ -1,0 +1,249 @@
+using System;
+using System.Drawing;
+using System.IO;
+using System.Linq;
+using System.Text;
+using System.Windows.Forms;
+using Telerik.WinControls.UI;
+using Telerik.WinForms.Documents.FormatProviders.Txt;
+using Telerik.WinForms.Documents.Layout;
+using Telerik.WinForms.Documents.Model;
+using Telerik.WinForms.Documents.Proofing;
+using Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs;
+using Xunit;
+
+namespace Telerik.WinControls.RichTextEditor.Tests
+{
+    /// <summary>
+    /// The editor's dialogs (run under xvfb-run), each opened from the editor as its ribbon or menu opens it, filled in
+    /// as a user would and confirmed; the document shows the result.
+    /// </summary>
+    public sealed class DialogTests : IDisposable
+    {
+        private readonly Form form = new Form { Size = new Size(900, 600) };
+        private readonly RadRichTextEditor editor = new RadRichTextEditor { Dock = DockStyle.Fill };
+
+        public DialogTests()
+        {
+            this.form.Controls.Add(this.editor);
+            this.form.Show();
+            this.boxCloser.Tick += CloseMessageBoxes;
+            this.boxCloser.Start();
+        }
+
+        private readonly Timer boxCloser = new Timer { Interval = 100 };
+
+        /// <summary>Message boxes a dialog raises on the way (such as "done") are closed as a user would.</summary>
+        private static void CloseMessageBoxes(object sender, EventArgs e)
+        {
+            foreach (Form box in Application.OpenForms.Cast<Form>().Where(f => f.GetType().Name == "MessageBoxForm").ToList())
+            {
+                box.Close();
+            }
+        }
+
+        public void Dispose()
+        {
+            this.boxCloser.Dispose();
+            foreach (Form open in Application.OpenForms.Cast<Form>().Where(f => f != this.form).ToList())
+            {
+                open.Close();
+            }
+
+            this.form.Dispose();
+        }
+
+        private void Load(string text)
+        {
+            this.editor.Document = new TxtFormatProvider().Import(text);
+            Application.DoEvents();
+            this.editor.Document.Selection.SelectAll();
+        }
+
+        private string Text()
+        {
+            return new TxtFormatProvider().Export(this.editor.Document);
+        }
+
+        /// <summary>Answers the dialog of type T once it shows (a modal dialog runs its own message loop).</summary>
+        private static void WhenShown<T>(Action<T> answer) where T : Form
+        {
+            bool answered = false;
+            EventHandler idle = null;
+            idle = (s, e) =>
+            {
+                T dialog = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible);
+                if (dialog == null)
+                {
+                    if (answered)
+                    {
+                        Application.Idle -= idle;
+                    }
+
+                    return;
+                }
+
+                if (!answered)
+                {
+                    answered = true;
+                    answer(dialog);
+                }
+            };
+            Application.Idle += idle;
+        }
+
+        /// <summary>The index-th control of type T in the dialog, in the order the dialog lays them out.</summary>
+        private static T Find<T>(Control parent, int index = 0) where T : Control
+        {
+            return All(parent).OfType<T>().ElementAt(index);
+        }
+
+        private static System.Collections.Generic.IEnumerable<Control> All(Control parent)
+        {
+            foreach (Control child in parent.Controls)
+            {
+                yield return child;
+                foreach (Control inner in All(child))
+                {
+                    yield return inner;
+                }
+            }
+        }
+
+        private static void Click(Control dialog, string text)
+        {
+            All(dialog).OfType<Button>().Single(b => b.Text == text).PerformClick();
+        }
+
+        [Fact]
+        public void FontDialogMakesTheSelectionBoldAndLarger()
+        {
+            this.Load("Some words");
+            WhenShown<FontPropertiesDialog>(dialog =>
+            {
+                Find<NumericUpDown>(dialog).Value = 20;
+                Find<CheckBox>(dialog).CheckState = CheckState.Checked;
+                Click(dialog, "Ok");
+            });
+            this.editor.ShowFontPropertiesDialog();
+
+            Span span = this.editor.Document.EnumerateChildrenOfType<Span>().First();
+            Assert.Equal(Telerik.WinControls.RichTextEditor.UI.FontWeights.Bold, span.FontWeight);
+            Assert.Equal(Unit.PointToDip(20), span.FontSize, 3);
+        }
+
+        [Fact]
+        public void ParagraphDialogCentresAndSpacesTheParagraph()
+        {
+            this.Load("A paragraph");
+            WhenShown<ParagraphPropertiesDialog>(dialog =>
+            {
+                ComboBox alignment = Find<ComboBox>(dialog);
+                alignment.SelectedItem = alignment.Items.Cast<object>().Single(i => i.Equals(RadTextAlignment.Center));
+                Find<NumericUpDown>(dialog, 4).Value = 24;
+                Click(dialog, "Ok");
+            });
+            this.editor.ShowParagraphPropertiesDialog();
+
+            Paragraph paragraph = this.editor.Document.EnumerateChildrenOfType<Paragraph>().Single();
+            Assert.Equal(RadTextAlignment.Center, paragraph.TextAlignment);
+            Assert.Equal(Unit.PointToDip(24), paragraph.SpacingAfter, 3);
+        }
+
+        [Fact]
+        public void FindReplaceDialogReplacesEveryMatch()
+        {
+            this.Load("cat and cat");
+            this.editor.Document.Selection.Clear();
+            this.editor.ShowFindReplaceDialog();
+            FindReplaceDialog dialog = Application.OpenForms.OfType<FindReplaceDialog>().Single();
+            Find<TextBox>(dialog, 0).Text = "cat";
+            Find<TextBox>(dialog, 1).Text = "dog";
+            Click(dialog, "Replace all");
+
+            Assert.Equal("dog and dog", this.Text());
+        }
+
+        [Fact]
+        public void InsertTableDialogInsertsATableOfTheGivenSize()
+        {
+            this.Load("Before");
+            this.editor.Document.CaretPosition.MoveToLastPositionInDocument();
+            WhenShown<InsertTableDialog>(dialog =>
+            {
+                Find<NumericUpDown>(dialog, 0).Value = 3;
+                Find<NumericUpDown>(dialog, 1).Value = 2;
+                Click(dialog, "Ok");
+            });
+            this.editor.ShowInsertTableDialog();
+
+            Table table = this.editor.Document.EnumerateChildrenOfType<Table>().Single();
+            Assert.Equal(2, table.Rows.Count);
+            Assert.Equal(3, table.Rows.First.Cells.Count);
+        }
+
+        [Fact]
+        public void InsertSymbolWindowInsertsTheChosenSymbol()
+        {
+            this.Load("x");
+            this.editor.Document.CaretPosition.MoveToLastPositionInDocument();
+            this.editor.ShowInsertSymbolWindow();
+            InsertSymbolDialog window = Application.OpenForms.OfType<InsertSymbolDialog>().Single();
+            ListView symbols = Find<ListView>(window);
+            ListViewItem item = symbols.Items.Cast<ListViewItem>().First(i => (char)i.Tag == '§');
+            item.Selected = true;
+            Click(window, "Insert");
+
+            Assert.Equal("x§", this.Text());
+            Click(window, "Close");
+            window.Dispose();
+        }
+
+        [Fact]
+        public void InsertHyperlinkDialogLinksTheText()
+        {
+            this.Load("See ");
+            this.editor.Document.Selection.Clear();
+            this.editor.Document.CaretPosition.MoveToLastPositionInDocument();
+            WhenShown<InsertHyperlinkDialog>(dialog =>
+            {
+                Find<TextBox>(dialog, 0).Text = "our site";
+                Find<TextBox>(dialog, 1).Text = "http://example.com/";
+                Click(dialog, "Ok");
+            });
+            this.editor.ShowInsertHyperlinkDialog();
+
+            Assert.Equal("See our site", this.Text());
+            HyperlinkRangeStart link = this.editor.Document.EnumerateChildrenOfType<HyperlinkRangeStart>().Single();
+            Assert.Equal("http://example.com/", link.HyperlinkInfo.NavigateUri);
+        }
+
+        [Fact]
+        public void SpellingDialogChangesAMisspeltWordToASuggestion()
+        {
+            DoubleMetaphone metaphone = new DoubleMetaphone();
+            string lines = string.Concat(new[] { "a", "word", "here" }.Select(w => w + ":" + metaphone.Encode(w) + ":" + metaphone.Encode(w, true) + "\r\n"));
+            RadDictionary dictionary = new RadDictionary();
+            using (MemoryStream words = new MemoryStream(Encoding.UTF8.GetBytes(lines + "\r\n")))
+            {
+                dictionary.Load(words);
+            }
+
+            DocumentSpellChecker checker = (DocumentSpellChecker)this.editor.SpellChecker;
+            checker.SpellCheckingCulture = System.Globalization.CultureInfo.CurrentCulture;
+            checker.AddDictionary(dictionary, checker.SpellCheckingCulture);
+            this.Load("a wrod here");
+            this.editor.Document.Selection.Clear();
+            this.editor.Document.CaretPosition.MoveToFirstPositionInDocument();
+            WhenShown<SpellCheckingDialog>(dialog =>
+            {
+                ListBox suggestions = Find<ListBox>(dialog);
+                suggestions.SelectedItem = "word";
+                Click(dialog, "Change");
+            });
+            this.editor.ShowSpellCheckingDialog();
+
+            Assert.Equal("a word here", this.Text());
+        }
+    }
+}

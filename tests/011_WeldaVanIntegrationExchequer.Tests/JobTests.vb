@@ -1,0 +1,47 @@
+Imports WeldaVan.Database
+
+''' <summary>
+''' 011's job factory writes the CRM's jobs into Exchequer through the connection of the operating company, which 006
+''' opens with the registered extension (the toolkit on the company's data directory).
+''' </summary>
+<Collection("Exchequer company")>
+Public Class JobTests
+    Implements IDisposable
+
+    Private ReadOnly _app As App = TestApp.Create()
+    Private ReadOnly _manager As ConnectionManager
+
+    Public Sub New()
+        ODataApi.EnsureStarted()
+        _manager = _app.GetConnectionFactory().GetConnectionManager()
+        EnsureCompany(_manager)
+        Dispose()
+        _manager.ExecuteNonQuery("insert into zaccounts.exch_jc_job_type (opco_code, code, description) values (?, 'INST', 'Installation')", Opco)
+        _manager.ExecuteNonQuery("insert into zaccounts.exch_jc_job (opco_code, code, description, type_code, contact, quoted_price, quotedcurrdec, cataloguecode) values (?, 'T11JOB1', 'Boiler install', 'INST', 'Ann Baker', 125050, 2, 'OFFLINE')", Opco)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _manager.ExecuteNonQuery("delete from zaccounts.exch_jc_job where opco_code = ?", Opco)
+        _manager.ExecuteNonQuery("delete from zaccounts.exch_jc_job_type where opco_code = ?", Opco)
+    End Sub
+
+    <Fact>
+    Public Sub Job_IsCreatedInExchequerOnceAndTheNextCodeSkipsIt()
+        Dim factory As New JobFactory(_app)
+        Using jobs As DataWindow.DataStore = factory.GetNewJobDataStore()
+            jobs.AddSelectCriteria("opco_code = 'T11'")
+            jobs.Retrieve()
+            Assert.Equal(1, jobs.RowCount)
+
+            Assert.False(factory.JobExists(Opco, "T11JOB1"))
+            factory.CreateJob(jobs, 1)
+            Assert.True(factory.JobExists(Opco, "T11JOB1"))
+            Assert.Equal("T11JOB2", factory.GetNextJobCode(Opco, "T11JOB"))
+            ' A code Exchequer already has is not created twice.
+            Assert.Throws(Of InvalidOperationException)(Sub() factory.CreateJob(jobs, 1))
+        End Using
+        Dim stored As String = IO.File.ReadAllText(IO.Path.Combine(DataDirectory, "jobs.json"))
+        Assert.Contains("""jrDesc"": ""Boiler install""", stored)
+        Assert.Contains("""jrQuotePrice"": 1250.5", stored)
+    End Sub
+End Class
