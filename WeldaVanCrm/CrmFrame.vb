@@ -13,7 +13,7 @@ Imports WeldaVan.UI.Detail
 ''' DoAction message by reading what to open from the CRM object (GetLastActionType, GetLastAction,
 ''' GetSelectedReportStructure, GetAdminTableStructure) and its Close message by closing; it opens
 ''' a list (a ReportViewer over the named DataWindow) or a record's detail screen (a 019 detail
-''' through ComDetail) in a sheet or the shell's new record form, tells the CRM which sheet is selected, and receives WindowAction
+''' through ComDetail, else the web detail through the SheetFactory) in a sheet or the shell's new record form, tells the CRM which sheet is selected, and receives WindowAction
 ''' requests (open a record, dial) from this and other processes.
 ''' </summary>
 Public Class CrmFrame
@@ -157,13 +157,19 @@ Public Class CrmFrame
 
     ''' <summary>
     ''' Opens the detail screen of a record: the 019 detail of the object type (contact gives
-    ''' ContactDetail ...) loaded through ComDetail and handed to the shell.
+    ''' ContactDetail ...) loaded through ComDetail and handed to the shell; a type without one opens
+    ''' the web detail (028 SheetFactory.GetHtmlDetail).
     ''' </summary>
     Public Function OpenDetail(objectType As String, objectId As String) As Sheet
         Dim detailType = GetDetailType(objectType)
-        If detailType Is Nothing Then Throw New NotSupportedException("No detail screen for records of type '" & objectType & "'.")
+        Dim opener = Me.ActiveSheet
         Dim sheet As New Sheet(Me, "w_sheet_detail_" & LCase(objectType), objectType & " " & objectId)
-        sheet.ShowDetail(CType(Activator.CreateInstance(detailType), BaseDetail), objectId)
+        If detailType Is Nothing Then
+            ' A record type without a detail screen of its own opens the web app's detail (its parent: the window it was opened from).
+            sheet.ShowHtmlDetail(_crm.GetSheetFactory().GetHtmlDetail(objectType, objectId, If(opener Is Nothing, 0, opener.Handle.ToInt32())))
+        Else
+            sheet.ShowDetail(CType(Activator.CreateInstance(detailType), BaseDetail), objectId)
+        End If
         Return sheet
     End Function
 
@@ -318,6 +324,13 @@ Public Class Sheet
         ' The sheet is activated first (the CRM learns of the window), then the detail is handed to the shell.
         _frame.Client.Activate(Me)
         _frame.Host?.SetDetail(Me.Handle.ToInt32(), _comDetail)
+    End Sub
+
+    ''' <summary>The web detail (028's HtmlDetailControl) placed in the sheet's body.</summary>
+    Public Sub ShowHtmlDetail(detail As HtmlDetailControl)
+        ShowWithTitleBar()
+        detail.Initialise(_body.Handle.ToInt32())
+        _frame.Client.Activate(Me)
     End Sub
 
     ''' <summary>The frame program's pfc_saveas: asks for the file, then saves the list in the type.</summary>

@@ -56,7 +56,7 @@ create table dba.system_messagequeue (
 create view sys.systable as
   select c.oid::bigint as table_id, c.relname::varchar(128) as table_name, n.nspname::varchar(128) as creator
     from pg_class c join pg_namespace n on n.oid = c.relnamespace
-   where c.relkind in ('r', 'v') and n.nspname = 'dba';
+   where c.relkind in ('r', 'v') and n.nspname in ('dba', 'zaccounts');
 create view sys.syscolumn as
   select a.attrelid::bigint as table_id, a.attnum::integer as column_id, a.attname::varchar(128) as column_name,
          pg_get_expr(d.adbin, d.adrelid)::varchar(255) as "default",

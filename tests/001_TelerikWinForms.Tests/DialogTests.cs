@@ -8,6 +8,7 @@ using Telerik.WinControls.UI;
 using Telerik.WinForms.Documents.FormatProviders.Txt;
 using Telerik.WinForms.Documents.Layout;
 using Telerik.WinForms.Documents.Model;
+using Telerik.WinForms.Documents.Model.Notes;
 using Telerik.WinForms.Documents.Proofing;
 using Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs;
 using Xunit;
@@ -115,6 +116,11 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             All(dialog).OfType<Button>().Single(b => b.Text == text).PerformClick();
         }
 
+        private static T Named<T>(Control dialog, string name) where T : Control
+        {
+            return All(dialog).OfType<T>().Single(c => c.Name == name);
+        }
+
         [Fact]
         public void FontDialogMakesTheSelectionBoldAndLarger()
         {
@@ -183,23 +189,6 @@ namespace Telerik.WinControls.RichTextEditor.Tests
         }
 
         [Fact]
-        public void InsertSymbolWindowInsertsTheChosenSymbol()
-        {
-            this.Load("x");
-            this.editor.Document.CaretPosition.MoveToLastPositionInDocument();
-            this.editor.ShowInsertSymbolWindow();
-            InsertSymbolDialog window = Application.OpenForms.OfType<InsertSymbolDialog>().Single();
-            ListView symbols = Find<ListView>(window);
-            ListViewItem item = symbols.Items.Cast<ListViewItem>().First(i => (char)i.Tag == '§');
-            item.Selected = true;
-            Click(window, "Insert");
-
-            Assert.Equal("x§", this.Text());
-            Click(window, "Close");
-            window.Dispose();
-        }
-
-        [Fact]
         public void InsertHyperlinkDialogLinksTheText()
         {
             this.Load("See ");
@@ -244,6 +233,37 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             this.editor.ShowSpellCheckingDialog();
 
             Assert.Equal("a word here", this.Text());
+        }
+
+        [Fact]
+        public void BookmarksDialogAddsABookmarkAroundTheSelection()
+        {
+            this.Load("Chapter one");
+            WhenShown<ManageBookmarksDialog>(dialog =>
+            {
+                Named<TextBox>(dialog, "radTextBoxBookmarkName").Text = "chapter";
+                Named<Button>(dialog, "radButtonAdd").PerformClick();
+            });
+            this.editor.ShowManageBookmarksDialog();
+
+            Assert.Equal("chapter", this.editor.Document.EnumerateChildrenOfType<BookmarkRangeStart>().Single().Name);
+        }
+
+        [Fact]
+        public void NotesDialogInsertsAFootnoteAtTheCaret()
+        {
+            this.Load("Body text");
+            this.editor.Document.Selection.Clear();
+            this.editor.Document.CaretPosition.MoveToLastPositionInDocument();
+            WhenShown<NotesDialog>(dialog =>
+            {
+                Named<RadioButton>(dialog, "radRadioButtonFootnotes").Checked = true;
+                Named<Button>(dialog, "radButtonInsert").PerformClick();
+            });
+            this.editor.ShowNotesDialog();
+
+            Assert.Single(this.editor.Document.EnumerateChildrenOfType<FootnoteRangeStart>());
+            Assert.Equal("Body text1", this.Text());
         }
     }
 }

@@ -41,6 +41,8 @@ Public Class ImportTests
         ' Sage Data Objects and the order connector take the company's data path, user and password from it.
         manager.ExecuteNonQuery("insert into dba.system_dbconnections (connection_name, parameters) values ('T02SDO', 'ConnectString=''DSN=WeldaVanCRM;datapath=WeldaVanCRM;uid=dba;pwd=sql;''') on conflict do nothing")
         manager.ExecuteNonQuery("insert into dba.system_moduleconnections (module, opco, connection_name) values ('sledger', 'T2A', 'T02SDO'), ('proditem', 'T2A', 'T02SDO'), ('quotation_sop', 'T2A', 'T02SDO'), ('pledger', 'T2A', 'T02SDO') on conflict do nothing")
+        ' The purchase order items' module (ConnectionModule.VisualCRMERP) is the CRM's own, whose module name is ''.
+        manager.ExecuteNonQuery("insert into dba.system_moduleconnections (module, opco, connection_name) values ('', 'T2A', 'T02SDO') on conflict do nothing")
         ' The company's options (read once per process as the connection rows are): its products' cost is Sage's last
         ' purchase price.
         manager.ExecuteNonQuery("insert into dba.options_homecurrency (option, opco_code, value) select 'Use Default Cost on Product Items', 'T2A', '2' where not exists (select 1 from dba.options_homecurrency where option = 'Use Default Cost on Product Items' and opco_code = 'T2A')")

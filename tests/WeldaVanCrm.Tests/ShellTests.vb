@@ -426,6 +426,82 @@ Public Class ShellTests
         End Try
     End Sub
 
+    ''' <summary>The browser stand-ins that have a window (Mono keeps every window of the process in its Hwnd table, by handle).</summary>
+    Private Function Browsers() As List(Of CefSharp.WinForms.ChromiumWebBrowser)
+        Return Ui(Function()
+                      Dim hwnd = GetType(Control).Assembly.GetType("System.Windows.Forms.Hwnd")
+                      Dim windows = CType(hwnd.GetField("windows", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing), Hashtable)
+                      SyncLock windows
+                          Return windows.Keys.OfType(Of IntPtr)().Select(AddressOf ControlOf).OfType(Of CefSharp.WinForms.ChromiumWebBrowser)().Distinct().ToList()
+                      End SyncLock
+                  End Function)
+    End Function
+
+    Private Shared Function ControlOf(handle As IntPtr) As Control
+        Try
+            Return Control.FromHandle(handle)
+        Catch ex As InvalidCastException
+            ' A window subclassed by another NativeWindow (the shell's hold on the frame).
+            Return Nothing
+        End Try
+    End Function
+
+    <Fact>
+    Public Sub WebDetail_CreatesTheBrowserForTheWebAppsPage_AndWaitsForItsReadyCall_TheShellStaysUsable()
+        ' A record type with no detail screen of its own opens the web app's detail.
+        Execute("insert into dba.system_object (objecttype, tableowner, tablename, friendlyname, explorerpicture) values ('webtest', 'dba', 'lead', 'Web test', 5) on conflict do nothing")
+        Try
+            Dim page = "https://liassets.example/crm/" & CStr(Scalar("select dba.db_webui_version()")) & "/index.html"
+            ' The process's first shell made one at its start (InitaliseCef), waiting for the page too.
+            Dim before = Browsers()
+            WeldaVan.UI.WindowAction.LoadRecordInWeldaVanCRM("webtest", "7")
+            Settle()
+            Dim sheet = Ui(Function() _frame.ActiveSheet)
+            Assert.Equal("w_sheet_detail_webtest", Ui(Function() sheet.Name))
+            Dim detail = Ui(Function() FindControls(Of HtmlDetailControl)(sheet).Single())
+            Assert.True(Ui(Function() detail.Visible))
+            Assert.Equal("7", detail.GetObjectId())
+            Dim browser As CefSharp.WinForms.ChromiumWebBrowser = Nothing
+            Dim deadline = Now.AddSeconds(30)
+            Do
+                Thread.Sleep(200)
+                browser = Browsers().Except(before).SingleOrDefault()
+            Loop While browser Is Nothing AndAlso Now < deadline
+            Assert.NotNull(browser)
+            Assert.Equal(page, browser.Address)
+            Assert.True(Ui(Function() browser.IsBrowserInitialized))
+            Assert.IsType(Of WeldaVan.CrmCore.Cef.Browser.AppHostChannel)(browser.JavascriptObjects("AppHost"))
+            ' Only the page's script calls AppHost.Ready; until then the browser is not placed in the detail.
+            Assert.Null(Ui(Function() browser.Parent))
+            ' The wait is on a pool thread: the shell goes on (a list opens).
+            Assert.True(ClickRibbonButton("DIVISIONS"))
+            Settle()
+            Assert.Equal("w_sheet_list", Ui(Function() _frame.ActiveSheet.Name))
+        Finally
+            Execute("delete from dba.system_object where objecttype = 'webtest'")
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Dashboard_ShowsTheBrowserAtItsAddressInTheWindow_AnotherAddressLoadsInTheSameBrowser()
+        ' The frame program's dashboard window: a sheet holding the dashboard control, given its address.
+        Dim dashboard = Ui(Function()
+                               Dim sheet As New Sheet(_frame, "w_sheet_dashboard", "Dashboard")
+                               _frame.Client.Activate(sheet)
+                               Dim control As New DashboardControl()
+                               control.Initialise(sheet.Handle.ToInt32())
+                               control.SetUrl("https://crm.example/dashboard/sales")
+                               Return control
+                           End Function)
+        Dim browser = Ui(Function() FindControls(Of CefSharp.WinForms.ChromiumWebBrowser)(dashboard).Single())
+        Assert.Equal("https://crm.example/dashboard/sales", browser.Address)
+        Assert.True(Ui(Function() browser.Visible AndAlso dashboard.Visible AndAlso browser.IsBrowserInitialized))
+        Assert.Equal(Ui(Function() dashboard.ClientSize), Ui(Function() browser.Size))
+        Ui(Sub() dashboard.SetUrl("https://crm.example/dashboard/service"))
+        Assert.Same(browser, Ui(Function() FindControls(Of CefSharp.WinForms.ChromiumWebBrowser)(dashboard).Single()))
+        Assert.Equal("https://crm.example/dashboard/service", browser.Address)
+    End Sub
+
     <Fact>
     Public Sub ClosingTheFrame_ClosesTheShell()
         Ui(Sub() _frame.Close())

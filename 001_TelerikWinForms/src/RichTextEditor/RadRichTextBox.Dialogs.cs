@@ -372,11 +372,12 @@ namespace Telerik.WinForms.RichTextEditor
                 };
 
             this.SynchronizeDialogFormSettings(this.ManageBookmarksDialog);
+            // The dialog takes the list, then the Add, Delete and Go To actions.
             this.ManageBookmarksDialog.ShowDialog(
                 sortBookmarksCallback,
-                selectBookmarkCallBack,
+                this.InsertBookmark,
                 this.DeleteBookmark,
-                name => RadRichTextEditorHelper.ScrollToBookmark(this, this.Document.GetBookmarkByName(name)),
+                selectBookmarkCallBack,
                 this);
         }
 

@@ -90,6 +90,13 @@ namespace Telerik.WinControls.RichTextEditor.UI
         {
             get
             {
+                // A presenter taken out of its editor's element tree (its caret update was
+                // deferred past that) has no focus.
+                if (this.ElementTree == null)
+                {
+                    return false;
+                }
+
                 object focusedElement = this.ElementTree.ComponentTreeHandler.Behavior.FocusedElement;
                 DocumentPagePresenter presenter = this.GetFocusedPresenter();
                 if (presenter != null && focusedElement == (object)presenter.GetCaretUI())
