@@ -66,31 +66,20 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             return new TxtFormatProvider().Export(this.editor.Document);
         }
 
-        /// <summary>Answers the dialog of type T once it shows (a modal dialog runs its own message loop).</summary>
+        /// <summary>Answers the dialog of type T once it shows (a modal dialog runs its own message loop, where timers still tick).</summary>
         private static void WhenShown<T>(Action<T> answer) where T : Form
         {
-            bool answered = false;
-            EventHandler idle = null;
-            idle = (s, e) =>
+            Timer timer = new Timer { Interval = 50 };
+            timer.Tick += (s, e) =>
             {
                 T dialog = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible);
-                if (dialog == null)
+                if (dialog != null)
                 {
-                    if (answered)
-                    {
-                        Application.Idle -= idle;
-                    }
-
-                    return;
-                }
-
-                if (!answered)
-                {
-                    answered = true;
+                    timer.Dispose();
                     answer(dialog);
                 }
             };
-            Application.Idle += idle;
+            timer.Start();
         }
 
         /// <summary>The index-th control of type T in the dialog, in the order the dialog lays them out.</summary>
