@@ -53,7 +53,7 @@ Public Class WowTests
         Execute("delete from dba.company where compno in (select compno from dba.division where divname like ?)", _prefix & "%")
         Execute("delete from dba.address where addrno in (select addrno from dba.division where divname like ?)", _prefix & "%")
         Execute("delete from dba.division where divname like ?", _prefix & "%")
-        Execute("delete from dba.company where name like ?", _prefix & "%")
+        Execute("delete from dba.company where compname like ?", _prefix & "%")
     End Sub
 
     Private Shared Sub Execute(sql As String, ParamArray args As Object())
@@ -179,7 +179,7 @@ Public Class WowTests
         Assert.True(_dialogs.Errors.Count = 0, String.Join(vbLf, _dialogs.Errors))
         Assert.Equal(0, _dialogs.PendingSteps)
         Assert.Equal(compno & "|" & _prefix & "-p6", CStr(Scalar("select compno || '|' || wowpermalink from dba.division where divname = ?", _prefix & " Branch")))
-        Assert.Equal(1, CInt(Scalar("select count(*) from dba.company where name like ?", _prefix & "%")))
+        Assert.Equal(1, CInt(Scalar("select count(*) from dba.company where compname like ?", _prefix & "%")))
     End Sub
 
     <Fact>
