@@ -56,3 +56,36 @@ create table if not exists zaccounts.dimensions_sys_lookup_text (
   user_text varchar(255),
   primary key (opco, origin, primary_code)
 );
+-- Bills of materials (stk_assembly: a parent stock record's components) and account-specific prices (prc_acc_specific:
+-- an account's price of a stock record) — 024's Bill of Materials and Sales Ledger Acc Specific items. The CRM keeps
+-- the components in dba.bom and the account prices as its sales-ledger price lists (dba.pricelist, type S).
+create table if not exists dbo.stk_assembly (
+  ass_parent_code varchar(15) not null,
+  ass_component_code varchar(15) not null,
+  ass_qty numeric(14,4),
+  primary key (ass_parent_code, ass_component_code)
+);
+create table if not exists dbo.prc_acc_specific (
+  pas_account varchar(10) not null,
+  pas_stock_code varchar(15) not null,
+  pas_price numeric(14,4),
+  primary key (pas_account, pas_stock_code)
+);
+create table if not exists dba.bom (
+  opco varchar(30) not null,
+  customsort varchar(40) not null,
+  parentref varchar(40),
+  componentref varchar(40),
+  quantity numeric(14,4),
+  primary key (opco, customsort)
+);
+-- The CRM's copy of Access's sales order statuses (the SOP lookup texts; 024's Order Status, which marks removed ones
+-- obsolete).
+create table if not exists zaccounts.dimensions_orderstatus (
+  opco varchar(30) not null,
+  code varchar(10) not null,
+  description varchar(255),
+  sequence integer,
+  obsolete integer default 0,
+  primary key (opco, code)
+);

@@ -120,7 +120,8 @@ create table if not exists dba.salestrans (
 );
 -- Sage's purchase orders (status O while open, C once complete; posted_code 1 once its invoice is posted) and their
 -- lines; the CRM's open orders (purchaseorder) and complete ones (purchaseinvoice, posted 1 or 0), order number as
--- eight digits.
+-- eight digits. 024's purchase order items update the CRM's order lines by customsort (quantities scaled as the CRM
+-- keeps them, the warehouse).
 create table if not exists sage.purchase_order (
   order_number integer primary key,
   account_ref varchar(8) not null,
@@ -153,6 +154,13 @@ create table if not exists dba.purchaseorder (
   qty numeric(14,4),
   unitprice numeric(14,4),
   netvalue numeric(14,2),
+  customsort varchar(80),
+  warehousecode varchar(30),
+  inv_orderqty numeric(14,4),
+  inv_invoiceqty numeric(14,4),
+  qtydelivered numeric(14,4),
+  qtydecimals integer,
+  inv_extendeddesc text,
   primary key (opco, orderno, inv_line)
 );
 create table if not exists dba.purchaseinvoice (
@@ -179,3 +187,10 @@ create table if not exists dba.salespayment (
   amount numeric(14,2),
   primary key (opco, invoiceno)
 );
+-- The order header's delivery address lines and the quote it came from (024's Sales Order Headers split the Access
+-- address into the lines; quoteno is the CRM's own, which the import leaves alone).
+alter table dba.salesorder_header add column if not exists deliveryaddress1 varchar(60);
+alter table dba.salesorder_header add column if not exists deliveryaddress2 varchar(60);
+alter table dba.salesorder_header add column if not exists deliveryaddress3 varchar(60);
+alter table dba.salesorder_header add column if not exists deliveryaddress4 varchar(60);
+alter table dba.salesorder_header add column if not exists quoteno integer;

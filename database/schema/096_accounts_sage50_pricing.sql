@@ -38,3 +38,51 @@ create table if not exists dba.discmatrix (
   qtydiscount6 numeric(8,4), qtydiscount7 numeric(8,4), qtydiscount8 numeric(8,4), qtydiscount9 numeric(8,4), qtydiscount10 numeric(8,4),
   primary key (opco, discountgroup, discountmatrix, discounttype)
 );
+-- Sage's own price lists and prices as they are (002's Sage50 Price List / Sage50 Price items, offered when the CRM
+-- has zaccounts.sage50_price_list and sage50_price): the record dates and deleted flag, a price's calculation and
+-- rounding. The CRM's copies are per operating company.
+alter table sage.price_list add column if not exists record_create_date timestamp;
+alter table sage.price_list add column if not exists record_modify_date timestamp;
+alter table sage.price_list add column if not exists record_deleted integer default 0;
+alter table sage.price add column if not exists calc_value numeric(14,4);
+alter table sage.price add column if not exists calc_method integer default 0;
+alter table sage.price add column if not exists rounder_method integer default 0;
+alter table sage.price add column if not exists rounder_direction integer default 0;
+alter table sage.price add column if not exists rounder_multiple_of numeric(14,4) default 0;
+alter table sage.price add column if not exists rounder_adjustment numeric(14,4) default 0;
+alter table sage.price add column if not exists record_create_date timestamp;
+alter table sage.price add column if not exists record_modify_date timestamp;
+alter table sage.price add column if not exists record_deleted integer default 0;
+create schema if not exists zaccounts;
+create table if not exists zaccounts.sage50_price_list (
+  opco_code varchar(30) not null,
+  type char(1) not null,
+  pricing_ref varchar(30) not null,
+  name varchar(60),
+  currency integer,
+  has_static_prices integer,
+  record_create_date timestamp,
+  record_modify_date timestamp,
+  record_deleted integer,
+  primary key (opco_code, type, pricing_ref)
+);
+create table if not exists zaccounts.sage50_price (
+  opco_code varchar(30) not null,
+  price_id integer not null,
+  type char(1),
+  pricing_ref varchar(30),
+  stock_code varchar(30),
+  calc_value numeric(14,4),
+  calc_method integer,
+  stored_price numeric(14,4),
+  rounder_method integer,
+  rounder_direction integer,
+  rounder_multiple_of numeric(14,4),
+  rounder_adjustment numeric(14,4),
+  record_create_date timestamp,
+  record_modify_date timestamp,
+  record_deleted integer,
+  primary key (opco_code, price_id)
+);
+-- SQL Anywhere's string(): its arguments' text joined (a null adds nothing); the price list's key expression uses it.
+create or replace function dba.string(variadic a text[]) returns text language sql immutable as $$ select array_to_string(a, '') $$;

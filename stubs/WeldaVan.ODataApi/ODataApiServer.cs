@@ -6,6 +6,8 @@
 //   POST  <Set>  body {..}                                                     -> the inserted row
 //   PATCH <Set>(<key>)  body {..}                                              -> the updated row
 //   GET   SystemOptions/GetSystemOption(option='X',operatingCompany='UK',userCode='') -> {"value":"..."}
+//   GET   <Set>...?$expand=Nav($expand=...;$select=...;$filter=...;$orderby=...)  (the Navigations below)
+//   GET   Quotes(<id>)/GetExpectedLedger(), POST ProductItems/GetPrices()  (SQL functions of 097_integration_odata.sql)
 // Later parts add their entity sets to EntitySets.
 using System;
 using System.Collections.Generic;
@@ -36,9 +38,23 @@ namespace WeldaVan.ODataApi
                 { "ProductItems", ("dba.productitems", new[] { "operatingcompanycode", "productitemid" }) },
                 { "SalesLedgers", ("dba.salesledgers", new[] { "operatingcompanycode", "salesledgerid" }) },
                 { "Quotes", ("dba.quotes", new[] { "quoteid" }) },
+                { "QuoteLines", ("dba.quotelines", new[] { "lineid" }) },
                 { "PaymentReceipts", ("dba.paymentreceipts", new[] { "paymentid" }) },
                 { "PaymentTypeCurrencies", ("dba.paymenttypecurrencies", new[] { "typecode", "operatingcompanycode", "currencycode" }) },
                 { "ForeignCurrencies", ("dba.foreigncurrencies", new[] { "operatingcompanycode", "currencycode" }) },
+            };
+
+        /// <summary>$expand: "table/Property" -> (related table, this row's columns, the related columns, a collection?).</summary>
+        public static readonly Dictionary<string, (string Table, string[] From, string[] To, bool Many)> Navigations =
+            new Dictionary<string, (string, string[], string[], bool)>(StringComparer.OrdinalIgnoreCase)
+            {
+                { "dba.quotes/Contact", ("dba.contacts", new[] { "contactid" }, new[] { "contactid" }, false) },
+                { "dba.quotes/Division", ("dba.divisions", new[] { "divisionid" }, new[] { "divisionid" }, false) },
+                { "dba.quotes/ForeignCurrency", ("dba.currencies", new[] { "operatingcompanycode", "currencycode" }, new[] { "operatingcompanycode", "currencycode" }, false) },
+                { "dba.quotes/QuoteLines", ("dba.quotelines", new[] { "quoteid" }, new[] { "quoteid" }, true) },
+                { "dba.contacts/Address", ("dba.addresses", new[] { "addressid" }, new[] { "addressid" }, false) },
+                { "dba.divisions/Address", ("dba.addresses", new[] { "addressid" }, new[] { "addressid" }, false) },
+                { "dba.quotelines/ProductItem", ("dba.productitems", new[] { "operatingcompanycode", "productitemid" }, new[] { "operatingcompanycode", "productitemid" }, false) },
             };
 
         private readonly HttpListener _listener = new HttpListener();
@@ -127,6 +143,12 @@ namespace WeldaVan.ODataApi
             var function = Regex.Match(path, @"^SystemOptions/GetSystemOption\((.*)\)$", RegexOptions.IgnoreCase);
             if (function.Success)
                 return new JObject { ["@odata.context"] = "$metadata#Edm.String", ["value"] = GetSystemOption(ParseKeys(function.Groups[1].Value, null)) };
+
+            var expected = Regex.Match(path, @"^Quotes\((.*)\)/GetExpectedLedger\(\)$", RegexOptions.IgnoreCase);
+            if (expected.Success)
+                return new JObject { ["@odata.context"] = "$metadata#Edm.String", ["value"] = (string)Scalar("select dba.quote_expectedledger(?)", Literal(expected.Groups[1].Value)) };
+            if (Regex.IsMatch(path, @"^ProductItems/GetPrices\(\)$", RegexOptions.IgnoreCase) && request.HttpMethod == "POST")
+                return GetPrices(ReadBody(request));
 
             var m = Regex.Match(path, @"^([A-Za-z_]+)(?:\((.*)\))?$");
             if (!m.Success || !EntitySets.TryGetValue(m.Groups[1].Value, out var set))
@@ -279,6 +301,7 @@ namespace WeldaVan.ODataApi
                         rows.Add(row);
                     }
             }
+            if (options.TryGetValue("$expand", out string expand)) Expand(conn, table, rows, expand);
             return rows;
         }
 
@@ -335,6 +358,76 @@ namespace WeldaVan.ODataApi
 
         private static object Value(JToken token) =>
             token.Type == JTokenType.Null ? DBNull.Value : (object)((JValue)token).Value;
+
+        /// <summary>
+        /// Adds each row's related entities: $expand=A,B($expand=C;$select=x,y;$filter=...;$orderby=...).
+        /// </summary>
+        private static void Expand(OdbcConnection conn, string table, JArray rows, string expand)
+        {
+            foreach (string item in SplitOutside(expand, ','))
+            {
+                var e = Regex.Match(item.Trim(), @"^(\w+)(?:\((.*)\))?$", RegexOptions.Singleline);
+                if (!e.Success || !Navigations.TryGetValue(table + "/" + e.Groups[1].Value, out var nav))
+                    throw new ArgumentException("Expand not supported: " + item);
+                var options = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
+                if (e.Groups[2].Success)
+                    foreach (string option in SplitOutside(e.Groups[2].Value, ';'))
+                    {
+                        int eq = option.IndexOf('=');
+                        options[option.Substring(0, eq).Trim()] = option.Substring(eq + 1);
+                    }
+                foreach (JObject row in rows)
+                {
+                    var keys = nav.From.Select((c, i) => new KeyValuePair<string, object>(nav.To[i], Value(row.GetValue(c, StringComparison.OrdinalIgnoreCase) ?? JValue.CreateNull()))).ToList();
+                    var related = keys.Any(k => k.Value == DBNull.Value) ? new JArray() : Select(conn, nav.Table, keys, options);
+                    row[e.Groups[1].Value] = nav.Many ? related : related.Count > 0 ? related[0] : JValue.CreateNull();
+                }
+            }
+        }
+
+        /// <summary>Splits at the separators that stand outside parentheses and quotes.</summary>
+        private static IEnumerable<string> SplitOutside(string text, char separator)
+        {
+            int depth = 0, start = 0;
+            bool quoted = false;
+            for (int i = 0; i < text.Length; i++)
+            {
+                char c = text[i];
+                if (c == '\'') quoted = !quoted;
+                else if (!quoted && c == '(') depth++;
+                else if (!quoted && c == ')') depth--;
+                else if (!quoted && depth == 0 && c == separator) { yield return text.Substring(start, i - start); start = i + 1; }
+            }
+            if (start < text.Length) yield return text.Substring(start);
+        }
+
+        private object Scalar(string sql, params object[] args)
+        {
+            using (var conn = new OdbcConnection(_connectionString))
+            using (var cmd = new OdbcCommand(sql, conn))
+            {
+                conn.Open();
+                foreach (var a in args) cmd.Parameters.AddWithValue("@p", a);
+                object value = cmd.ExecuteScalar();
+                return value == DBNull.Value ? null : value;
+            }
+        }
+
+        /// <summary>ProductItems/GetPrices(): each requested product's discount on the quote, in the order asked.</summary>
+        private JObject GetPrices(JObject body)
+        {
+            var prices = new JArray();
+            foreach (JObject product in body["Products"] ?? new JArray())
+            {
+                object discount = Scalar("select dba.quote_productdiscount(?, ?, ?)", (string)body["QuoteId"], (string)product["ProductReference"], (string)product["Quantity"]);
+                prices.Add(new JObject
+                {
+                    ["OperatingCompanyCode"] = body["OperatingCompanyCode"], ["ProductReference"] = product["ProductReference"],
+                    ["Quantity"] = product["Quantity"], ["Discount"] = JToken.FromObject(discount ?? 0m)
+                });
+            }
+            return new JObject { ["value"] = prices };
+        }
 
         /// <summary>The operating company's value of a system option, else the general one, else "".</summary>
         private string GetSystemOption(List<KeyValuePair<string, object>> args)

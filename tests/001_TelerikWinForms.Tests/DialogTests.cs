@@ -254,5 +254,74 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             Assert.Single(this.editor.Document.EnumerateChildrenOfType<FootnoteRangeStart>());
             Assert.Equal("Body text1", this.Text());
         }
+
+        [Fact]
+        public void TableBordersDialogGivesEveryEdgeTheDefaultBorderWithAll()
+        {
+            this.Load("Before");
+            this.editor.Document.CaretPosition.MoveToLastPositionInDocument();
+            this.editor.InsertTable(2, 2);
+            Table table = this.editor.Document.EnumerateChildrenOfType<Table>().Single();
+            this.editor.Document.CaretPosition.MoveToStartOfDocumentElement(table.Rows.First.Cells.First);
+            Assert.Equal(Telerik.WinForms.Documents.Model.BorderStyle.Single, table.Borders.InsideVertical.Style);
+            WhenShown<TableBordersDialog>(dialog =>
+            {
+                Control tableTab = Find<Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs.TableBorders.TableBordersProperties>(dialog);
+                Named<Telerik.WinControls.UI.RadToggleButton>(tableTab, "btnNoneBorder").IsChecked = true;
+                Click(dialog, "Ok");
+            });
+            this.editor.ShowTableBordersDialog();
+            Assert.Equal(Telerik.WinForms.Documents.Model.BorderStyle.None, table.Borders.InsideVertical.Style);
+
+            WhenShown<TableBordersDialog>(dialog =>
+            {
+                Control tableTab = Find<Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs.TableBorders.TableBordersProperties>(dialog);
+                Named<Telerik.WinControls.UI.RadToggleButton>(tableTab, "btnNoneBorder").IsChecked = true;
+                Named<Telerik.WinControls.UI.RadToggleButton>(tableTab, "btnAllBorder").IsChecked = true;
+                Click(dialog, "Ok");
+            });
+            this.editor.ShowTableBordersDialog();
+
+            TableBorders borders = table.Borders;
+            foreach (Border edge in new[] { borders.Top, borders.Bottom, borders.Left, borders.Right, borders.InsideHorizontal, borders.InsideVertical })
+            {
+                Assert.Equal(Telerik.WinForms.Documents.Model.BorderStyle.Single, edge.Style);
+                Assert.Equal(1f, edge.Thickness);
+            }
+        }
+
+        [Fact]
+        public void TablePropertiesDialogCentresTheTable()
+        {
+            this.Load("Before");
+            this.editor.Document.CaretPosition.MoveToLastPositionInDocument();
+            this.editor.InsertTable(2, 2);
+            Table table = this.editor.Document.EnumerateChildrenOfType<Table>().Single();
+            this.editor.Document.CaretPosition.MoveToStartOfDocumentElement(table.Rows.First.Cells.First);
+            WhenShown<TablePropertiesDialog>(dialog =>
+            {
+                Named<Telerik.WinControls.UI.RadToggleButton>(dialog, "alignLeftButton").IsChecked = false;
+                Named<Telerik.WinControls.UI.RadToggleButton>(dialog, "alignCenterButton").IsChecked = true;
+                Click(dialog, "Ok");
+            });
+            this.editor.ShowTablePropertiesDialog();
+
+            Assert.Equal(RadHorizontalAlignment.Center, table.HorizontalAlignment);
+        }
+
+        [Fact]
+        public void InsertSymbolWindowInsertsTheChosenSymbolAtTheCaret()
+        {
+            this.Load("Sign: ");
+            this.editor.Document.Selection.Clear();
+            this.editor.Document.CaretPosition.MoveToLastPositionInDocument();
+            this.editor.ShowInsertSymbolWindow();
+            InsertSymbolDialog window = Application.OpenForms.OfType<InsertSymbolDialog>().Single();
+            Find<ListView>(window).Items.Cast<ListViewItem>().First(i => (char)i.Tag == '#').Selected = true;
+            Click(window, Telerik.WinForms.RichTextEditor.LocalizationManager.GetString("Documents_InsertSymbolDialog_Insert"));
+            window.Hide();
+
+            Assert.Equal("Sign: #", this.Text());
+        }
     }
 }

@@ -44,4 +44,24 @@ Public Class JobTests
         Assert.Contains("""jrDesc"": ""Boiler install""", stored)
         Assert.Contains("""jrQuotePrice"": 1250.5", stored)
     End Sub
+
+    <Fact>
+    Public Sub JobImport_SendsTheOfflineJobsToExchequerAndBringsExchequersJobsBack()
+        WriteFile("system", "{'Currencies': [{'scSymbol': 'GBP'}, {'scSymbol': 'GBP'}]}")
+        WriteFile("customers", "[{'acCode': 'ACME01'}]")
+        WriteFile("jobs", "[{'jrCode': 'T11EXJ', 'jrDesc': 'Site survey', 'jrAcCode': 'ACME01', 'jrStartDate': '20260105', 'jrQuotePrice': 99.99, 'jrQuotePriceCurr': 1}]")
+        Using item As New JobImportItem(_app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        Dim jobs As New List(Of String)
+        Using reader = _manager.ExecuteReader("select code, description, sledger_code, quoted_price, start_date, cataloguecode from zaccounts.exch_jc_job where opco_code = ? order by code", Opco)
+            While reader.Read()
+                jobs.Add(String.Join("|", Enumerable.Range(0, 6).Select(Function(i) If(reader.IsDBNull(i), "", If(TypeOf reader.GetValue(i) Is Date, CDate(reader.GetValue(i)).ToString("yyyy-MM-dd"), reader.GetValue(i).ToString())))))
+            End While
+        End Using
+        ' Exchequer's job comes in (catalogue SYSTEM); the CRM's offline job is sent to Exchequer and keeps its catalogue.
+        Assert.Equal({"T11EXJ|Site survey|ACME01|9999|2026-01-05|SYSTEM", "T11JOB1|Boiler install||125050||OFFLINE"}, jobs)
+        Assert.Contains("T11JOB1", IO.File.ReadAllText(IO.Path.Combine(DataDirectory, "jobs.json")))
+    End Sub
 End Class

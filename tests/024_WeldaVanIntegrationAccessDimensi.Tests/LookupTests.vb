@@ -2,7 +2,8 @@ Imports WeldaVan.Database
 
 ''' <summary>
 ''' 024's ledger lookups: Access's sales and purchase analysis codes, sales ledger terms, VAT statuses and lookup
-''' texts (schema dbo of the stand-in) into the CRM's copies per operating company (schema zaccounts).
+''' texts (schema dbo of the stand-in) into the CRM's copies per operating company (schema zaccounts); and its bills
+''' of materials and account-specific prices, taken by From/To range into dba.bom and dba.pricelist (type S).
 ''' </summary>
 Public Class LookupTests
     Implements IDisposable
@@ -37,6 +38,10 @@ Public Class LookupTests
         _manager.ExecuteNonQuery("delete from dbo.sl_terms where terms_code like 'T24T%'")
         _manager.ExecuteNonQuery("delete from dbo.sys_vat_status where vat_status_code like 'T24V%'")
         _manager.ExecuteNonQuery("delete from dbo.sys_lookup_text where txt_origin = 'T24'")
+        _manager.ExecuteNonQuery("delete from dbo.stk_assembly where ass_parent_code like 'T24K%'")
+        _manager.ExecuteNonQuery("delete from dbo.prc_acc_specific where pas_account like 'T24K%'")
+        _manager.ExecuteNonQuery("delete from dba.bom where opco = ?", Opco)
+        _manager.ExecuteNonQuery("delete from dba.pricelist where opco_code = ?", Opco)
         For Each table As String In {"sl_analysis", "pl_analysis", "sl_terms", "vatstatus", "sys_lookup_text"}
             _manager.ExecuteNonQuery("delete from zaccounts.dimensions_" & table & " where opco = ?", Opco)
         Next
@@ -68,5 +73,28 @@ Public Class LookupTests
         Assert.Equal({"T24T1 30 days 30"}, Rows("select code, description, days from zaccounts.dimensions_sl_terms where opco = ? and code like 'T24T%'"))
         Assert.Equal({"T24V1 Registered"}, Rows("select code, description from zaccounts.dimensions_vatstatus where opco = ? and code like 'T24V%'"))
         Assert.Equal({"T24 1 Entered", "T24 2 Picked"}, Rows("select origin, primary_code, user_text from zaccounts.dimensions_sys_lookup_text where opco = ? and origin = 'T24' order by primary_code"))
+    End Sub
+
+    <Fact>
+    Public Sub BillsOfMaterialsAndAccountPrices_TakeTheRangeFromTheSettingsAndDropRemovedRows()
+        _manager.ExecuteNonQuery("insert into dbo.stk_assembly (ass_parent_code, ass_component_code, ass_qty) values ('T24KKIT', 'T24KA', 2), ('T24KKIT', 'T24KB', 1), ('T24KZZ', 'T24KA', 9)")
+        _manager.ExecuteNonQuery("insert into dbo.prc_acc_specific (pas_account, pas_stock_code, pas_price) values ('T24KC1', 'T24KA', 4.125), ('T24KZ9', 'T24KA', 1)")
+        _manager.ExecuteNonQuery("insert into dba.bom (opco, customsort, parentref, componentref, quantity) values (?, 'T24KKIT|T24KA', 'T24KKIT', 'T24KA', 1), (?, 'T24KKIT|T24KC', 'T24KKIT', 'T24KC', 1)", Opco, Opco)
+        _manager.ExecuteNonQuery("insert into dba.pricelist (opco_code, pricelisttype, sledgerid, pricelistcode, prodref, currencycode, sellingprice) values (?, 'S', 'T24KC1', '*', 'T24KB', '*', 5)", Opco)
+        For Each item As AccessDimensions.AccessImportItem In {New AccessDimensions.StockAssembliesImportItem(_app, ConnectionModule.Invoicing), New AccessDimensions.SalesLedgerSpecificImportItem(_app, ConnectionModule.Invoicing)}
+            Using item
+                item.OperatingCompany = Opco
+                item.Initialise()
+                ' The settings screen's range: codes from T24KA to T24KP.
+                Dim settings = DirectCast(item.GetIntegrationItemSettings(), WeldaVan.Import.FromToImportItemSettings)
+                settings.From = "T24KA"
+                settings.To = "T24KP"
+                settings.RangeType = WeldaVan.Import.RangeType.UseRange
+                Dim errors As List(Of String) = RunScheduled(item)
+                Assert.True(errors.Count = 0, item.GetTitle() & ": " & String.Join(vbLf, errors))
+            End Using
+        Next
+        Assert.Equal({"T24KKIT T24KA 2.0000", "T24KKIT T24KB 1.0000"}, Rows("select parentref, componentref, quantity from dba.bom where opco = ? order by customsort"))
+        Assert.Equal({"S T24KC1 * T24KA * 413"}, Rows("select pricelisttype, sledgerid, pricelistcode, prodref, currencycode, sellingprice from dba.pricelist where opco_code = ?"))
     End Sub
 End Class

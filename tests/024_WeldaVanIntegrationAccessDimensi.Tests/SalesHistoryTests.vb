@@ -38,6 +38,10 @@ Public Class SalesHistoryTests
         _manager.ExecuteNonQuery("delete from dbo.ord_header where oh_order_number like 'T24HO%'")
         _manager.ExecuteNonQuery("delete from dbo.stk_stock where stkcode like 'T24H%'")
         _manager.ExecuteNonQuery("delete from dba.salestrans where opco = ?", Opco)
+        _manager.ExecuteNonQuery("delete from dba.salesorder_header where opco = ?", Opco)
+        _manager.ExecuteNonQuery("delete from dbo.sl_addresses where ad_acc_code = 'T24HC'")
+        _manager.ExecuteNonQuery("delete from dbo.sys_lookup_text where txt_origin = 'SOP' and txt_primary in ('7', '8')")
+        _manager.ExecuteNonQuery("delete from zaccounts.dimensions_orderstatus where opco = ?", Opco)
     End Sub
 
     Private Function Rows(sql As String) As List(Of String)
@@ -92,5 +96,32 @@ Public Class SalesHistoryTests
         ' The fully invoiced line and the order no longer open are not among them; the invoices' rows stay.
         Assert.Equal({"T24HO2 T24HC PO-9 T24H1 500 100 200 2 300"},
                      Rows("select inv_orderno, inv_account, custref, prodref, inv_orderqty, inv_invoiceqty, qtydelivered, qtydecimals, inv_price from dba.salestrans where opco = ? and invoiceno is null order by customsort"))
+    End Sub
+
+    <Fact>
+    Public Sub SalesOrderHeaders_TakeTheOrdersWithTheirDeliveryAddressLinesAndKeepTheQuote()
+        _manager.ExecuteNonQuery("insert into dbo.sl_addresses (ad_acc_code, ad_code, ad_name, ad_address) values ('T24HC', 'D1', 'Depot', 'Unit 1' || chr(13) || 'Long Road' || chr(13) || 'Town')")
+        _manager.ExecuteNonQuery("update dbo.ord_header set oh_del_code = 'D1', oh_net = 7, oh_vat = 1.4 where oh_order_number = 'T24HO1'")
+        _manager.ExecuteNonQuery("insert into dba.salesorder_header (opco, ordernumber, netvalue, quoteno) values (?, 'T24HO1', 1, 77), (?, 'T24HO8', 8, null)", Opco, Opco)
+        Using item As New AccessDimensions.SalesOrderHeadersImportItem(_app, ConnectionModule.SalesHistory) With {.OperatingCompany = Opco}
+            item.Initialise()
+            item.GetIntegrationItemSettings().ValidateSettings()
+            Dim errors As List(Of String) = RunScheduled(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        Assert.Equal({"T24HO1 T24HC 2026-11-20 Depot Unit 1 Long Road Town  7 1.4 77"},
+                     Rows("select ordernumber, sledgerid, to_char(orderdate, 'YYYY-MM-DD'), deliveryname, deliveryaddress1, deliveryaddress2, deliveryaddress3, coalesce(deliveryaddress4, ''), netvalue, taxvalue, quoteno from dba.salesorder_header where opco = ? order by ordernumber"))
+    End Sub
+
+    <Fact>
+    Public Sub OrderStatus_TakesTheOrderLookupTextsInNumberOrderAndMarksRemovedOnesObsolete()
+        _manager.ExecuteNonQuery("insert into dbo.sys_lookup_text (txt_origin, txt_primary, txt_user_text) values ('SOP', '7', 'Picked'), ('SOP', '8', 'Despatched')")
+        _manager.ExecuteNonQuery("insert into zaccounts.dimensions_orderstatus (opco, code, description, sequence, obsolete) values (?, '8', 'Old', 8, 0), (?, '9', 'Gone', 9, 0)", Opco, Opco)
+        Using item As New AccessDimensions.OrderStatusImportItem(_app, ConnectionModule.SalesHistory) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunScheduled(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        Assert.Equal({"7 Picked 7 0", "8 Despatched 8 0", "9 Gone 9 1"},
+                     Rows("select code, description, sequence, obsolete from zaccounts.dimensions_orderstatus where opco = ? and code in ('7', '8', '9') order by sequence"))
     End Sub
 End Class

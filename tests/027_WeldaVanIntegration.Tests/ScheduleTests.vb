@@ -25,6 +25,10 @@ Public Class ScheduleTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         _manager.ExecuteNonQuery("delete from dba.system_extensions where extensionid = ?", _extensionId)
+        Const Ours As String = " where scheduleid in (select scheduleid from dba.int_schedule where extensionid = ?)"
+        For Each table In {"automationschedulesettings", "int_excludedbatchitem", "int_message", "int_schedulerun", "int_schedule"}
+            _manager.ExecuteNonQuery("delete from dba." & table & Ours, TestScheduleExtension.Id)
+        Next
     End Sub
 
     Private Function LoadExtension(factory As ScheduleExtensionFactory) As ScheduleExtension

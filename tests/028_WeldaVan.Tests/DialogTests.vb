@@ -177,6 +177,88 @@ Public Class DialogTests
         End Using
     End Sub
 
+    Private Shared Function AddressBox(dialog As Form, side As String, field As String) As TextBox
+        Return dialog.Controls.OfType(Of GroupBox)().Single(Function(g) g.Text = side).Controls.OfType(Of TextBox)().Single(Function(t) t.Name = field)
+    End Function
+
+    Private Shared Sub ClickButton(dialog As Form, text As String)
+        dialog.Controls.OfType(Of FlowLayoutPanel)().Single().Controls.OfType(Of Button)().Single(Function(b) b.Text = text).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub AddressChange_ForADivision_CopiesTheEditedCrmAddressToTheLedgerAccount_AndSavesBoth_OtherRecordTypesRefused()
+        Dim account = "S028" & (_id Mod 100000).ToString()
+        _manager.ExecuteNonQuery("insert into dba.address (addrno, address1, postcode, country) values (?, '1 Old Road', 'LS1 1AA', 'United Kingdom')", _id)
+        _manager.ExecuteNonQuery("insert into dba.division (divno, divname, opcompany, addrno) values (?, 'Old Name Ltd', 'UK', ?)", _id, _id)
+        _manager.ExecuteNonQuery("insert into dba.sledger (opco, sledgerid, name, address1, postcode, country, countrycode, tempaccount) values ('UK', ?, 'Ledger Name Ltd', '9 Ledger Street', 'M1 1AA', 'United Kingdom', 'GB', 1)", account)
+        Dim details As New WeldaVan.CrmCore.AddressUtilities.AddressDetails() With {.AddressNo = _id, .Name = "Old Name Ltd", .SLAccount = account, .Address1 = "1 Old Road", .Postcode = "LS1 1AA", .Country = "GB", .Phone = "0113 000000"}
+        Dim factory As New WeldaVan.CrmCore.Dialog.DialogFactory()
+        Dim ledgerShown As String = Nothing
+
+        Using Answer(Of WeldaVan.CrmCore.AddressUtilities.AddressChangeForm)(Sub(dialog)
+                                                                                ledgerShown = AddressBox(dialog, "Account address", "Address1").Text
+                                                                                AddressBox(dialog, "CRM address", "Address1").Text = "5 New Road"
+                                                                                AddressBox(dialog, "CRM address", "Name").Text = "New Name Ltd"
+                                                                                ClickButton(dialog, "Copy to account >>")
+                                                                                ClickButton(dialog, "Save")
+                                                                            End Sub)
+            Assert.Equal(1, factory.LoadAddressChange("division", _id, "UK", details))
+        End Using
+
+        Assert.Equal("9 Ledger Street", ledgerShown)
+        Assert.Equal("5 New Road|United Kingdom", CStr(_manager.ExecuteScalar("select address1 || '|' || country from dba.address where addrno = ?", _id)))
+        Assert.Equal("New Name Ltd|0113 000000", CStr(_manager.ExecuteScalar("select divname || '|' || phone from dba.division where divno = ?", _id)))
+        ' The account takes the copied address; a temporary account stays temporary.
+        Assert.Equal("New Name Ltd|5 New Road|GB|1", CStr(_manager.ExecuteScalar("select name || '|' || address1 || '|' || countrycode || '|' || tempaccount from dba.sledger where opco = 'UK' and sledgerid = ?", account)))
+        Assert.Equal(-1, factory.LoadAddressChange("company", _id, "UK", details))
+    End Sub
+
+    <Fact>
+    Public Sub AddressChange_ForAConsumer_SplitsTheNameIntoTitleForenamesAndSurname()
+        Dim account = "S028" & (_id Mod 100000).ToString()
+        _manager.ExecuteNonQuery("insert into dba.address (addrno, address1, postcode) values (?, '2 Home Lane', 'YO1 1AA')", _id)
+        _manager.ExecuteNonQuery("insert into dba.contact (contno, divno, addrno, forename, surname) values (?, 0, ?, 'J', 'Smith')", _id, _id)
+        _manager.ExecuteNonQuery("insert into dba.sledger (opco, sledgerid, name, address1, postcode, tempaccount) values ('UK', ?, 'J Smith', '2 Home Lane', 'YO1 1AA', 0)", account)
+        Dim details As New WeldaVan.CrmCore.AddressUtilities.AddressDetails() With {.AddressNo = _id, .Name = "J Smith", .SLAccount = account, .Address1 = "2 Home Lane", .Postcode = "YO1 1AA"}
+
+        Using Answer(Of WeldaVan.CrmCore.AddressUtilities.AddressChangeForm)(Sub(dialog)
+                                                                                AddressBox(dialog, "CRM address", "Name").Text = "Mrs Jane Ann Smith"
+                                                                                ClickButton(dialog, "Save")
+                                                                            End Sub)
+            Assert.Equal(1, New WeldaVan.CrmCore.Dialog.DialogFactory().LoadAddressChange("b2c", _id, "UK", details))
+        End Using
+
+        Assert.Equal("Mrs|Jane Ann|Smith", CStr(_manager.ExecuteScalar("select title || '|' || forename || '|' || surname from dba.contact where contno = ?", _id)))
+        Assert.Equal("J Smith|2", CStr(_manager.ExecuteScalar("select name || '|' || tempaccount from dba.sledger where opco = 'UK' and sledgerid = ?", account)))
+    End Sub
+
+    <Fact>
+    Public Sub DeliveryAddress_ForAQuote_FillsTheBlankAddressFromTheDivision_AndSavesIt()
+        Dim opco = "D" & (_id Mod 100000).ToString()
+        _manager.ExecuteNonQuery("insert into dba.address (addrno, address1, address2, postcode) values (?, '1 High Street', 'Leeds', 'LS1 1AA')", _id)
+        ' The operating company's "Deliver to" template lays out the lines.
+        _manager.ExecuteNonQuery("insert into dba.options_homecurrency (""option"", opco_code, ""value"") values ('Deliver to', ?, '[DN][#NL][A1][#NL][A2]')", opco)
+        _manager.ExecuteNonQuery("insert into dba.division (divno, divname, opcompany, addrno) values (?, 'Northern Works', ?, ?)", _id, opco, _id)
+        _manager.ExecuteNonQuery("insert into dba.contact (contno, divno, addrno, forename, surname) values (?, ?, ?, 'Ann', 'Page')", _id, _id, _id)
+        _manager.ExecuteNonQuery("insert into dba.quotehdr (quoteno, contno, opco_code) values (?, ?, ?)", _id, _id, opco)
+        ' A client reads the system options once, when it starts; one started now sees the new option. (An earlier
+        ' test in this process may have read them already.)
+        GetType(PsSystem).GetField("_systemOptionsReport", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(App.SharedInstance.GetPsSystem(), Nothing)
+        Try
+            Using Answer(Of EvtaRo.DeliveryAddressForm)(Sub(dialog) dialog.BeginInvoke(New Action(AddressOf TestApp.Find(Of Button)(dialog, "cbOK").PerformClick)))
+                ' The frame program's window owns the dialog.
+                Using owner As New Form()
+                    owner.CreateControl()
+                    Assert.Equal(DialogResult.OK, New WeldaVan.CrmCore.AddressUtilities.CrmAddressHelper().ShowAddressDialog(_id, owner.Handle.ToInt64()))
+                End Using
+            End Using
+            Assert.Equal("Northern Works|1 High Street|Leeds|LS1 1AA", CStr(_manager.ExecuteScalar("select concat_ws('|', deliveryaddress1, deliveryaddress2, deliveryaddress3, deliverypostcode) from dba.quotehdr where quoteno = ?", _id)))
+        Finally
+            _manager.ExecuteNonQuery("delete from dba.quotehdr where quoteno = ?", _id)
+            _manager.ExecuteNonQuery("delete from dba.options_homecurrency where opco_code = ?", opco)
+        End Try
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         _manager.ExecuteNonQuery("delete from dba.doctype where doctypecd like 'S028%'")
         _manager.ExecuteNonQuery("delete from dba.pactnlog where probno = ?", _id)
@@ -186,6 +268,9 @@ Public Class DialogTests
         _manager.ExecuteNonQuery("delete from dba.vatrate where taxcode like 'S028%'")
         _manager.ExecuteNonQuery("delete from dba.warehouse where warehousecode like 'S028%'")
         _manager.ExecuteNonQuery("delete from dba.sledger where sledgerid like 'S028%'")
+        _manager.ExecuteNonQuery("delete from dba.contact where contno = ?", _id)
+        _manager.ExecuteNonQuery("delete from dba.division where divno = ?", _id)
+        _manager.ExecuteNonQuery("delete from dba.address where addrno = ?", _id)
         TestApp.AssertNoErrorDialogs()
     End Sub
 End Class

@@ -41,6 +41,22 @@ Public Class HelperTests
     End Sub
 
     <Fact>
+    Public Sub DivisionAndDeliveryLocationAddresses_ComeWithTheContactsNameAndDivision_AnUnknownLocationGivesAnEmptyAddress()
+        _manager.ExecuteNonQuery("insert into dba.address (addrno, address1, postcode) values (?, '3 Works Road', 'HD1 1AA')", _id)
+        _manager.ExecuteNonQuery("insert into dba.division (divno, divname, opcompany, addrno) values (?, 'Helper works', 'UK', ?)", _id, _id)
+        _manager.ExecuteNonQuery("insert into dba.contact (contno, divno, forename, surname) values (?, ?, 'Bo', 'Helper')", _id, _id)
+        _manager.ExecuteNonQuery("insert into dba.deliverylocations (locationid, divno, locationname, locaddress1, postcode, opco) values (?, ?, 'Goods in', 'Dock 4', 'HD2 2BB', 'XX')", _id, _id)
+        Dim helper As New CrmAddressHelper()
+
+        Dim division = helper.GetDivisionAddressByDivision(_id, _id)
+        Assert.Equal("3 Works Road|HD1 1AA|Helper works|UK|Bo Helper", String.Join("|", division.AddressLine1, division.Postcode, division.DivisionName, division.OperatingCompany, division.ContactName))
+        ' The location's company gives way to the contact's division's.
+        Dim location = helper.GetDeliveryLocationAddress(_id, _id)
+        Assert.Equal("Goods in|Dock 4|HD2 2BB|Helper works|UK|Bo Helper", String.Join("|", location.LocationName, location.AddressLine1, location.Postcode, location.DivisionName, location.OperatingCompany, location.ContactName))
+        Assert.Null(helper.GetDeliveryLocationAddress(_id + 1, _id).AddressLine1)
+    End Sub
+
+    <Fact>
     Public Sub DocumentBlob_StoredThroughTheHelper_IsReadBack()
         _manager.ExecuteNonQuery("insert into dba.document (documentno, description, statusflag) values (?, 'Helper document', 'A')", _id)
         Dim helper As New BlobHelper()
@@ -48,6 +64,17 @@ Public Class HelperTests
 
         Assert.Equal(1, helper.SetDocumentBlob(_id, content))
         Assert.Equal(content, helper.GetDocumentBlob(_id))
+    End Sub
+
+    <Fact>
+    Public Sub MailmergeBlob_StoredThroughTheHelper_IsReadBackAndReplaced_AnUnknownMailMergeGivesNothing()
+        _manager.ExecuteNonQuery("insert into dba.mailmerge (mailmergeid, description) values (?, 'Helper mail merge')", _id)
+        Dim helper As New BlobHelper()
+
+        Assert.Equal(1, helper.SetMailmergeBlob(_id, Text.Encoding.UTF8.GetBytes("Dear <<forename>>")))
+        Assert.Equal(1, helper.SetMailmergeBlob(_id, Text.Encoding.UTF8.GetBytes("Dear <<title>> <<surname>>")))
+        Assert.Equal("Dear <<title>> <<surname>>", Text.Encoding.UTF8.GetString(helper.GetMailmergeBlob(_id)))
+        Assert.Null(helper.GetMailmergeBlob(_id + 1))
     End Sub
 
     <Fact>
@@ -120,9 +147,12 @@ Public Class HelperTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        _manager.ExecuteNonQuery("delete from dba.deliverylocations where locationid = ?", _id)
         _manager.ExecuteNonQuery("delete from dba.contact where contno = ?", _id)
         _manager.ExecuteNonQuery("delete from dba.address where addrno = ?", _id)
         _manager.ExecuteNonQuery("delete from dba.division where divno = ?", _id)
+        _manager.ExecuteNonQuery("delete from dba.mailmergeblob where mailmergeid = ?", _id)
+        _manager.ExecuteNonQuery("delete from dba.mailmerge where mailmergeid = ?", _id)
         _manager.ExecuteNonQuery("delete from dba.documentblob where documentno = ?", _id)
         _manager.ExecuteNonQuery("delete from dba.document where documentno = ?", _id)
         _manager.ExecuteNonQuery("delete from dba.homecurrency where opco_code = ?", "H" & (_id Mod 100000).ToString())

@@ -37,6 +37,38 @@ Public Class SearchTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ContactSearchDialog_ReturnsTheRecordTheUserFindsAndPicks()
+        Dim contno = New Random(Guid.NewGuid().GetHashCode()).Next(100000000, 900000000)
+        _manager.ExecuteNonQuery("insert into dba.contact (contno, divno, forename, surname) values (?, 0, 'Sam', ?)", contno, _surname)
+        Dim dialog = New ComSearchFactory().GetSearchDialog("contact")
+        Dim searched = False
+        Dim driver As New Timer() With {.Interval = 200}
+        Dim deadline = Stopwatch.StartNew()
+        AddHandler driver.Tick, Sub()
+                                    Dim form = Application.OpenForms.OfType(Of WeldaVan.UI.CRM.Search.ReportDialog)().FirstOrDefault(Function(f) f.Visible)
+                                    If form Is Nothing Then Return
+                                    Dim search = form.GetSearchControl()
+                                    If deadline.Elapsed > TimeSpan.FromSeconds(60) Then
+                                        driver.Stop()
+                                        form.Close()
+                                    ElseIf Not searched Then
+                                        searched = True
+                                        search.SetSearchText(_surname)
+                                        search.PerformSearch()
+                                    ElseIf search.GetRowCount() = 1 Then
+                                        driver.Stop()
+                                        TestApp.Find(Of Button)(form, "btnOK").PerformClick()
+                                    End If
+                                End Sub
+        driver.Start()
+        Using driver
+            Assert.Equal(1, dialog.ShowDialog())
+        End Using
+        Assert.Equal({CStr(contno)}, dialog.GetSelectedIds())
+        Assert.Equal("contact", dialog.GetSelectedType())
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         _manager.ExecuteNonQuery("delete from dba.contact where surname = ?", _surname)
         TestApp.AssertNoErrorDialogs()

@@ -502,6 +502,61 @@ Public Class ShellTests
         Assert.Equal("https://crm.example/dashboard/service", browser.Address)
     End Sub
 
+    ''' <summary>A click on a link of the window (the link label's LinkClicked).</summary>
+    Private Shared Sub ClickLink(window As Control, name As String)
+        Dim link = window.Controls.Find(name, True).Single()
+        GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(link, {New LinkLabelLinkClickedEventArgs(Nothing)})
+    End Sub
+
+    <Fact>
+    Public Sub ClearData_DeletesTheProfileConfiguration_AndTheProfileServiceWritesItAnewForTheContact()
+        ' The contact of the sign-in (a saved login has none): the fixture's contact 1.
+        Dim client = CType(GetType(CrmHostForm).GetProperty("ClientInfo", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).GetValue(_host), WeldaVan.STS.ClientInfo)
+        client.Contno = 1
+        client.CWSKey = ServiceFixture.CwsKey
+        Dim before = If(IO.File.Exists(_fx.ProfilesXml), IO.File.GetLastWriteTimeUtc(_fx.ProfilesXml), Date.MinValue)
+        Thread.Sleep(1100)
+        ' The backstage's Clear data link opens the dialog (modal, on the shell's thread).
+        Ui(Sub() _host.Ribbon.RibbonBarElement.ApplicationButtonElement.PerformClick())
+        Dim backstage = Ui(Function() FindControls(Of UserControl)(_host).Single(Function(c) c.GetType().Name = "BackstageViewMenu"))
+        _host.BeginInvoke(New Action(Sub() ClickLink(backstage, "llblClearData")))
+        Dim dialog = WaitFor(Function() System.Windows.Forms.Application.OpenForms.OfType(Of ClearDataDialog)().FirstOrDefault(Function(f) f.Visible), 30)
+        Assert.NotNull(dialog)
+        Ui(Sub()
+               ClickLink(dialog, "llblSelectNone")
+               CType(dialog.Controls.Find("chkProfilesXml", True).Single(), CheckBox).Checked = True
+               CType(dialog.Controls.Find("cbApply", True).Single(), Button).PerformClick()
+           End Sub)
+        Try
+            Assert.True(IO.File.Exists(_fx.ProfilesXml))
+            Assert.True(IO.File.GetLastWriteTimeUtc(_fx.ProfilesXml) > before)
+            Assert.Contains("Test Contact", IO.File.ReadAllText(_fx.ProfilesXml))
+            ' Only the profiles were cleared: the other items were left.
+            Assert.False(Ui(Function() CType(dialog.Controls.Find("chkLogs", True).Single(), CheckBox).Checked))
+        Finally
+            Ui(Sub() dialog.Close())
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Backstage_ListsTheOperatingCompaniesAndTheLogin_AboutShowsTheApisVersion()
+        Ui(Sub() _host.Ribbon.RibbonBarElement.ApplicationButtonElement.PerformClick())
+        Dim backstage = Ui(Function() FindControls(Of UserControl)(_host).Single(Function(c) c.GetType().Name = "BackstageViewMenu"))
+        ' The operating companies of the database, code and name (the shipped one: UK).
+        Dim opcos = Ui(Function() backstage.Controls.Find("pnlOpcos", True).Single().Controls.Cast(Of Control)().Select(Function(p) String.Join("|", p.Controls.Cast(Of Control)().Reverse().Select(Function(l) l.Text))).ToList())
+        Assert.Contains("UK|" & CStr(Scalar("select opco_desc from dba.homecurrency where opco_code = 'UK'")), opcos)
+        Assert.Equal("Connected to Profile 1", Ui(Function() backstage.Controls.Find("lblConnectedTo", True).Single().Text))
+        Assert.Equal("consolidated", Ui(Function() backstage.Controls.Find("lblPublisher", True).Single().Text))
+
+        ' About (a modal dialog on the shell's thread).
+        _host.BeginInvoke(New Action(Sub() CType(backstage.Controls.Find("btnAboutCRM", True).Single(), Button).PerformClick()))
+        Dim about = WaitFor(Function() System.Windows.Forms.Application.OpenForms.OfType(Of AboutDialog)().FirstOrDefault(Function(f) f.Visible), 30)
+        Assert.NotNull(about)
+        Assert.Equal("Prospect CRM © (" & WeldaVan.Utilities.FormatVersionNumber(App.SharedInstance.GetVersionFromApp()) & ")", Ui(Function() about.Controls.Find("lblVersion", True).Single().Text))
+        Ui(Sub() CType(about.Controls.Find("btnOK", True).Single(), Button).PerformClick())
+        Assert.True(Ui(Function() about.IsDisposed OrElse Not about.Visible))
+    End Sub
+
     <Fact>
     Public Sub ClosingTheFrame_ClosesTheShell()
         Ui(Sub() _frame.Close())

@@ -73,6 +73,12 @@ namespace Telerik.WinForms.Documents.Model
             return new Table();
         }
 
+        /// <summary>A table takes its properties (such as the grid borders) from its table style, and copies keep the style name.</summary>
+        internal override bool UseStyleToEvaluateProperties
+        {
+            get { return true; }
+        }
+
         protected override void CopyPropertiesFromOverride(DocumentElement fromElement)
         {
             this.properties.CopyPropertiesFrom(((Table)fromElement).properties);
