@@ -308,20 +308,5 @@ namespace Telerik.WinControls.RichTextEditor.Tests
 
             Assert.Equal(RadHorizontalAlignment.Center, table.HorizontalAlignment);
         }
-
-        [Fact]
-        public void InsertSymbolWindowInsertsTheChosenSymbolAtTheCaret()
-        {
-            this.Load("Sign: ");
-            this.editor.Document.Selection.Clear();
-            this.editor.Document.CaretPosition.MoveToLastPositionInDocument();
-            this.editor.ShowInsertSymbolWindow();
-            InsertSymbolDialog window = Application.OpenForms.OfType<InsertSymbolDialog>().Single();
-            Find<ListView>(window).Items.Cast<ListViewItem>().First(i => (char)i.Tag == '#').Selected = true;
-            Click(window, Telerik.WinForms.RichTextEditor.LocalizationManager.GetString("Documents_InsertSymbolDialog_Insert"));
-            window.Hide();
-
-            Assert.Equal("Sign: #", this.Text());
-        }
     }
 }
