@@ -164,17 +164,17 @@ namespace WeldaVan.SqlTranslation
             if (from < 0) return s;
             var aliases = new List<string>();
             var exprs = new List<string>();
-            bool refers = false;
+            bool refers = false, plain = false;
             foreach (string item in items)
             {
                 var a = Regex.Match(item, @"^(.*?)\s*\bas\s+(\w+)\s*$", Opt | RegexOptions.Singleline);
-                if (!a.Success) return s;
+                if (!a.Success) { plain = true; continue; }
                 foreach (string earlier in aliases)
                     if (Regex.IsMatch(a.Groups[1].Value, @"(?<![\w." + Mark + @"])" + Regex.Escape(earlier) + @"(?![\w(])", Opt)) refers = true;
                 aliases.Add(a.Groups[2].Value);
                 exprs.Add(a.Groups[1].Value.Trim());
             }
-            if (!refers) return RewriteWhereAliases(s, from, aliases, exprs);
+            if (!refers || plain) return RewriteWhereAliases(s, from, aliases, exprs);
             var end = Regex.Match(s.Substring(from + 4), @"\b(where|group|order|having|limit|union)\b", Opt);
             int stop = end.Success ? from + 4 + end.Index : s.Length;
             string fromList = s.Substring(from + 4, stop - from - 4).TrimEnd();
