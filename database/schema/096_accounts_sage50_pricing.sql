@@ -84,5 +84,3 @@ create table if not exists zaccounts.sage50_price (
   record_deleted integer,
   primary key (opco_code, price_id)
 );
--- SQL Anywhere's string(): its arguments' text joined (a null adds nothing); the price list's key expression uses it.
-create or replace function dba.string(variadic a text[]) returns text language sql immutable as $$ select array_to_string(a, '') $$;

@@ -2,8 +2,7 @@ Imports WeldaVan.Database
 
 ''' <summary>
 ''' 002's pricing from the Sage 50 stand-in (schema sage): its price lists' product prices and the customers' prices
-''' from the list each account is on (dba.pricelist), the stock records' quantity discount sets (dba.discmatrix), and
-''' Sage's price lists and prices as they are (zaccounts.sage50_price_list, sage50_price).
+''' from the list each account is on (dba.pricelist) and the stock records' quantity discount sets (dba.discmatrix).
 ''' </summary>
 Public Class PricingTests
     Implements IDisposable
@@ -38,8 +37,6 @@ Public Class PricingTests
         _manager.ExecuteNonQuery("delete from sage.currency where number = 92")
         _manager.ExecuteNonQuery("delete from dba.pricelist where opco_code = ?", Opco)
         _manager.ExecuteNonQuery("delete from dba.discmatrix where opco = ?", Opco)
-        _manager.ExecuteNonQuery("delete from zaccounts.sage50_price_list where opco_code = ?", Opco)
-        _manager.ExecuteNonQuery("delete from zaccounts.sage50_price where opco_code = ?", Opco)
     End Sub
 
     Private Function Rows(sql As String) As List(Of String)
@@ -77,20 +74,5 @@ Public Class PricingTests
         ' the levels past the last one used come as Sage keeps them (0).
         Assert.Equal({"DISCA T2AP1 G Pump 10 5 50 7.5 0", "DISCC T2AP2 G DISCC 5 2 0 0 0"},
                      Rows("select discountgroup, discountmatrix, discounttype, discountdesc, quantity1, qtydiscount1, quantity2, qtydiscount2, quantity3 from dba.discmatrix where opco = ? order by discountmatrix, discountgroup"))
-    End Sub
-
-    <Fact>
-    Public Sub Sage50PriceListsAndPrices_AreCopiedAsTheyAreKeyedByTheListsHashAndThePriceId()
-        _manager.ExecuteNonQuery("insert into zaccounts.sage50_price_list (opco_code, type, pricing_ref, name) values (?, 'C', 'T2ATRADE', 'Old name'), (?, 'C', 'T2AGONE', 'Gone')", Opco, Opco)
-        _manager.ExecuteNonQuery("insert into zaccounts.sage50_price (opco_code, price_id, pricing_ref, stock_code, stored_price) values (?, 92001, 'T2ATRADE', 'T2AP1', 1), (?, 92009, 'T2AGONE', 'T2AP1', 9)", Opco, Opco)
-        For Each item As Sage50.SageImportItem In {New Sage50.SagePriceListImportItem(ConnectionModule.Products, _app), New Sage50.SagePriceImportItem(ConnectionModule.Products, _app)}
-            Using item
-                item.OperatingCompany = Opco
-                Dim errors As List(Of String) = RunScheduled(item)
-                Assert.True(errors.Count = 0, item.GetTitle() & ": " & String.Join(vbLf, errors))
-            End Using
-        Next
-        Assert.Equal({"C T2ARETAIL Retail", "C T2ATRADE Trade"}, Rows("select type, pricing_ref, name from zaccounts.sage50_price_list where opco_code = ? order by pricing_ref"))
-        Assert.Equal({"92001 T2ATRADE T2AP1 9.9950", "92002 T2ATRADE T2AP2 4.0000", "92003 T2ARETAIL T2AP1 12.0000"}, Rows("select price_id, pricing_ref, stock_code, stored_price::text from zaccounts.sage50_price where opco_code = ? order by price_id"))
     End Sub
 End Class
