@@ -48,6 +48,8 @@ Public Class DetailTests
         _manager.ExecuteNonQuery("insert into dba.address (addrno, address1, postcode) values (?, '1 High Street', 'AB1 2CD')", _addrno)
         _manager.ExecuteNonQuery("insert into dba.company (compno, compname, owner, addrno) values (?, 'Acme Ltd', 'UI019AM', ?)", _compno, _addrno)
         _manager.ExecuteNonQuery("insert into dba.division (divno, divname, compno, addrno, opcompany, oprano, fcurrcode) values (?, 'Acme North', ?, ?, 'UI', 'UI019L', 'EUR')", _divno, _compno, _addrno)
+        ' A run that ended without its Dispose leaves the ledgers behind.
+        _manager.ExecuteNonQuery("delete from dba.sledger where opco in ('UI', 'UK') and sledgerid = 'UI019L'")
         _manager.ExecuteNonQuery("insert into dba.sledger (opco, sledgerid, name, compoundoveralldiscount, overalldiscount, settlementdiscount1, settlementdiscount2, settlementdays1, settlementdays2) values ('UI', 'UI019L', 'Acme North', -1, 5, 2.5, 0, 10, 0)")
         _manager.ExecuteNonQuery("insert into dba.contact (contno, divno, addrno, forename, surname) values (?, ?, ?, 'Ann', 'Smith')", _contno, _divno, _addrno)
         _manager.ExecuteNonQuery("insert into dba.quotehdr (quoteno, contno, divno, opco_code, salesperson) values (?, ?, ?, 'UK', 'UI019AM')", _quoteno, _contno, _divno)
