@@ -92,6 +92,17 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
             this.Activate();
         }
 
+        /// <summary>A window opened without blocking (ShowOver) hides when the user closes it, so it can be shown again.</summary>
+        protected override void OnFormClosing(FormClosingEventArgs e)
+        {
+            base.OnFormClosing(e);
+            if (!this.Modal && e.CloseReason == CloseReason.UserClosing)
+            {
+                e.Cancel = true;
+                this.Hide();
+            }
+        }
+
         /// <summary>Applies the dialog's values; false keeps the dialog open.</summary>
         protected virtual bool Apply()
         {

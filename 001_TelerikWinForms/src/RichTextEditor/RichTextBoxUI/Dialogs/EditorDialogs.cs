@@ -690,16 +690,6 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
             return false;
         }
 
-        protected override void OnFormClosing(FormClosingEventArgs e)
-        {
-            base.OnFormClosing(e);
-            if (e.CloseReason == CloseReason.UserClosing)
-            {
-                e.Cancel = true;
-                this.Hide();
-            }
-        }
-
         private class ReferenceItem
         {
             public ReferenceItem(object target, string text)

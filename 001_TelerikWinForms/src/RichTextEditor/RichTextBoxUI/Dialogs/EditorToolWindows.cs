@@ -79,16 +79,6 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
             this.InsertSelected();
             return false;
         }
-
-        protected override void OnFormClosing(FormClosingEventArgs e)
-        {
-            base.OnFormClosing(e);
-            if (e.CloseReason == CloseReason.UserClosing)
-            {
-                e.Cancel = true;
-                this.Hide();
-            }
-        }
     }
 
     /// <summary>
@@ -196,16 +186,6 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
         {
             this.FindNext();
             return false;
-        }
-
-        protected override void OnFormClosing(FormClosingEventArgs e)
-        {
-            base.OnFormClosing(e);
-            if (e.CloseReason == CloseReason.UserClosing)
-            {
-                e.Cancel = true;
-                this.Hide();
-            }
         }
     }
 
