@@ -35,6 +35,8 @@ create table if not exists sage.setup (
   qty_decimals integer default 2,
   price_decimals integer default 2
 );
+-- Whether the Foreign Trader module is on (the order connector then takes orders in other currencies).
+alter table sage.setup add column if not exists foreign_trader integer default 0;
 -- The aged debtors of an operating company's accounts (002's Aged Debtors import).
 create table if not exists dba.ageddebtors (
   opco varchar(30) not null,

@@ -92,16 +92,23 @@ create table if not exists zaccounts.exch_department (
   primary key (opco_code, code)
 );
 create table if not exists zaccounts.exch_general_ledger (
-  opco_code varchar(30) not null,
+  opco varchar(30) not null,
   glcode integer not null,
   description varchar(60),
   gltype varchar(20),
   glparent integer,
   obsolete integer default 0,
-  primary key (opco_code, glcode)
+  primary key (opco, glcode)
 );
 -- A product category's parent category, which 011's product category import brings from Exchequer's stock groups.
 alter table dba.prodcatg add column if not exists parentcateg varchar(30);
 -- What 011's purchase ledger import brings from Exchequer's supplier accounts besides the columns pledger has.
 alter table dba.pledger add column if not exists balance bigint;
 alter table dba.pledger add column if not exists lastinvoice date;
+-- A VAT rate a country type (H home, U/R/N abroad) and transaction type (S standard, U ...) of a tax code, as the
+-- accounting systems' VAT rate imports write them (011's: 4 x 2 rates of each of Exchequer's 25 VAT codes); rows with
+-- none given are home, standard.
+alter table dba.vatrate add column if not exists countrytype varchar(1) not null default 'H';
+alter table dba.vatrate add column if not exists transactiontype varchar(1) not null default 'S';
+alter table dba.vatrate drop constraint if exists vatrate_pkey;
+alter table dba.vatrate add primary key (opco_code, countrytype, transactiontype, taxcode);

@@ -41,8 +41,8 @@ namespace AcsSop
         public object GetCustomerField(string field) => GetField("sales_ledger", "account_ref", _customer, field);
         public bool PutCustomerField(string field, object value) => PutField("sales_ledger", "account_ref", _customer, field, value);
 
-        /// <summary>Whether the selected customer trades in a currency other than the base currency (number 1).</summary>
-        public bool ForeignTrader => Convert.ToInt32(GetCustomerField("CURRENCY") ?? 1, CultureInfo.InvariantCulture) > 1;
+        /// <summary>Whether the company's Sage has the Foreign Trader module on (sage.setup.foreign_trader = 1).</summary>
+        public bool ForeignTrader => Convert.ToInt32(Scalar("select coalesce(max(foreign_trader), 0) from sage.setup", null), CultureInfo.InvariantCulture) == 1;
 
         // Products (stock records).
         public bool GetProduct(string stockCode) => Select("stock", "stock_code", stockCode, ref _product);

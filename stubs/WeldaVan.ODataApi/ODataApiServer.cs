@@ -54,6 +54,7 @@ namespace WeldaVan.ODataApi
                 { "dba.quotes/QuoteLines", ("dba.quotelines", new[] { "quoteid" }, new[] { "quoteid" }, true) },
                 { "dba.contacts/Address", ("dba.addresses", new[] { "addressid" }, new[] { "addressid" }, false) },
                 { "dba.divisions/Address", ("dba.addresses", new[] { "addressid" }, new[] { "addressid" }, false) },
+                { "dba.salesledgers/Currency", ("dba.currencies", new[] { "operatingcompanycode", "currencycode" }, new[] { "operatingcompanycode", "currencycode" }, false) },
                 { "dba.quotelines/ProductItem", ("dba.productitems", new[] { "operatingcompanycode", "productitemid" }, new[] { "operatingcompanycode", "productitemid" }, false) },
             };
 

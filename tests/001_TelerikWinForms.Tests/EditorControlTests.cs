@@ -3,6 +3,8 @@ using System.Linq;
 using System.Windows.Forms;
 using Telerik.WinControls.UI;
 using Telerik.WinForms.Documents.FormatProviders.Txt;
+using Telerik.WinForms.Documents.Model;
+using Telerik.WinForms.Documents.UI.Annotations;
 using Xunit;
 
 // Windows Forms on Mono is not thread-safe: test classes that make windows must not run side by side.
@@ -68,6 +70,80 @@ namespace Telerik.WinControls.RichTextEditor.Tests
                 Application.DoEvents();
                 System.Threading.Thread.Sleep(20);
             }
+        }
+
+        private static Form Show(string text, out RadRichTextEditor editor)
+        {
+            Form form = new Form { Size = new Size(1000, 700) };
+            editor = new RadRichTextEditor { Dock = DockStyle.Fill };
+            form.Controls.Add(editor);
+            form.Show();
+            editor.Document = new TxtFormatProvider().Import(text);
+            Pump();
+            return form;
+        }
+
+        private static void Pump()
+        {
+            for (int i = 0; i < 10; i++)
+            {
+                Application.DoEvents();
+            }
+        }
+
+        [Fact]
+        public void CommentIsShownBesideThePageUntilDeleted()
+        {
+            RadRichTextEditor editor;
+            using (Show("Check this word", out editor))
+            {
+                editor.Document.Selection.SelectAll();
+                editor.InsertComment(new Comment(new TxtFormatProvider().Import("Spelling?")) { Author = "Ann" });
+                editor.ShowComments = true;
+                Pump();
+                CommentBalloon balloon = editor.RichTextBoxElement.FindDescendant<CommentBalloon>();
+                Assert.Equal("Spelling?", balloon.Comment.Content.Trim());
+
+                editor.Document.Selection.Clear();
+                editor.Document.CaretPosition.MoveToFirstPositionInDocument();
+                editor.Document.CaretPosition.MoveToNextInline();
+                editor.DeleteComment();
+                Pump();
+                Assert.Empty(editor.Document.EnumerateChildrenOfType<CommentRangeStart>());
+                Assert.Null(editor.RichTextBoxElement.FindDescendant<CommentBalloon>());
+                Assert.Equal("Check this word", new TxtFormatProvider().Export(editor.Document));
+            }
+        }
+
+        [Fact]
+        public void HeaderTypedOnThePageShowsOnEveryPageButADifferentFirstPage()
+        {
+            RadRichTextEditor editor;
+            using (Show(string.Join("\r\n", Enumerable.Range(1, 120)), out editor))
+            {
+                editor.ScaleFactor = new System.Drawing.SizeF(0.25f, 0.25f);
+                editor.Document.CaretPosition.MoveToFirstPositionInDocument();
+                editor.FocusHeader();
+                Pump();
+                System.IO.File.WriteAllText("/tmp/rte001-h.txt", "active same=" + (editor.RichTextBoxElement.ActiveEditor == editor.RichTextBoxElement) + " edit=" + editor.IsInHeaderFooterEditMode + "\n");
+                editor.RichTextBoxElement.ActiveEditor.Insert("Minutes");
+                System.IO.File.AppendAllText("/tmp/rte001-h.txt", "main=" + new TxtFormatProvider().Export(editor.Document).Substring(0, 12) + " headers=" + string.Join("|", PageHeaders(editor)) + "\n");
+                editor.IsInHeaderFooterEditMode = false;
+                Pump();
+                System.IO.File.WriteAllLines("/tmp/rte001-tree.txt", editor.RichTextBoxElement.ChildrenHierarchy.Select(e => e.GetType().Name + " " + e.Visibility + " " + e.Bounds));
+                Assert.Equal("Minutes", new TxtFormatProvider().Export(editor.Document.Sections.First.Headers.Default.Body));
+                Assert.Equal(new[] { "Minutes", "Minutes", "Minutes" }, PageHeaders(editor));
+
+                editor.ChangeDifferentFirstPageHeaderFooter(true);
+                Pump();
+                Assert.Equal(new[] { "", "Minutes", "Minutes" }, PageHeaders(editor));
+            }
+        }
+
+        private static string[] PageHeaders(RadRichTextEditor editor)
+        {
+            return editor.RichTextBoxElement.ChildrenHierarchy.OfType<Telerik.WinControls.RichTextEditor.UI.HeaderPresenter>()
+                .Select(h => new TxtFormatProvider().Export(h.FindDescendant<Telerik.WinForms.RichTextEditor.RadRichTextBox>().Document)).ToArray();
         }
     }
 }

@@ -235,5 +235,35 @@ namespace Telerik.WinControls.RichTextEditor.Tests
                 Assert.Equal("1 A note", Text(imported.EnumerateChildrenOfType<FootnoteRangeStart>().Single().Note.Body));
             }
         }
+
+        [Fact]
+        public void TableRowsAndColumnsAreInsertedDeletedAndCellsMerged()
+        {
+            RadDocument document;
+            RadDocumentEditor editor = CreateEditor("abc", out document);
+            document.CaretPosition.MoveToLastPositionInDocument();
+            editor.InsertTable(2, 2);
+            Table table = document.EnumerateChildrenOfType<Table>().Single();
+            document.CaretPosition.MoveToStartOfDocumentElement(table.Rows.First.Cells.First);
+            editor.Insert("A1");
+            editor.InsertTableRowBelow();
+            editor.InsertTableColumnToTheRight();
+            Assert.Equal(3, table.Rows.Count);
+            Assert.All(table.Rows, row => Assert.Equal(3, row.Cells.Count));
+
+            document.CaretPosition.MoveToStartOfDocumentElement(table.Rows.Last.Cells.Last);
+            editor.DeleteTableRow();
+            editor.DeleteTableColumn();
+            Assert.Equal(2, table.Rows.Count);
+            Assert.All(table.Rows, row => Assert.Equal(2, row.Cells.Count));
+
+            document.Selection.Clear();
+            document.Selection.AddTableCellToSelection(table.Rows.First.Cells.First);
+            document.Selection.AddTableCellToSelection(table.Rows.First.Cells.Last);
+            editor.MergeTableCells();
+            TableCell merged = table.Rows.First.Cells.Single();
+            Assert.Equal(2, merged.ColumnSpan);
+            Assert.Equal("A1", Text(document).Split(new[] { "\r\n" }, System.StringSplitOptions.None)[1].Trim());
+        }
     }
 }

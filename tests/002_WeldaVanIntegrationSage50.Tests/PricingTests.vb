@@ -37,6 +37,8 @@ Public Class PricingTests
         _manager.ExecuteNonQuery("delete from sage.currency where number = 92")
         _manager.ExecuteNonQuery("delete from dba.pricelist where opco_code = ?", Opco)
         _manager.ExecuteNonQuery("delete from dba.discmatrix where opco = ?", Opco)
+        _manager.ExecuteNonQuery("delete from zaccounts.sage50_price_list where opco_code = ?", Opco)
+        _manager.ExecuteNonQuery("delete from zaccounts.sage50_price where opco_code = ?", Opco)
     End Sub
 
     Private Function Rows(sql As String) As List(Of String)
@@ -74,5 +76,22 @@ Public Class PricingTests
         ' the levels past the last one used come as Sage keeps them (0).
         Assert.Equal({"DISCA T2AP1 G Pump 10 5 50 7.5 0", "DISCC T2AP2 G DISCC 5 2 0 0 0"},
                      Rows("select discountgroup, discountmatrix, discounttype, discountdesc, quantity1, qtydiscount1, quantity2, qtydiscount2, quantity3 from dba.discmatrix where opco = ? order by discountmatrix, discountgroup"))
+    End Sub
+
+    <Fact>
+    Public Sub SagePriceListsAndPrices_AreCopiedAsSageKeepsThemMatchedByListAndPriceId()
+        _manager.ExecuteNonQuery("insert into zaccounts.sage50_price_list (opco_code, type, pricing_ref, name, currency) values (?, 'C', 'T2ATRADE', 'Old name', 92), (?, 'C', 'T2AOLD', 'Gone', 92)", Opco, Opco)
+        _manager.ExecuteNonQuery("insert into zaccounts.sage50_price (opco_code, price_id, type, pricing_ref, stock_code, stored_price) values (?, 92003, 'C', 'T2ARETAIL', 'T2AP1', 11), (?, 92009, 'C', 'T2AOLD', 'T2AP1', 1)", Opco, Opco)
+        For Each item As Sage50.SageImportItem In {New Sage50.SagePriceListImportItem(ConnectionModule.Products, _app), New Sage50.SagePriceImportItem(ConnectionModule.Products, _app)}
+            Using item
+                item.OperatingCompany = Opco
+                Dim errors As List(Of String) = RunScheduled(item)
+                Assert.True(errors.Count = 0, item.GetTitle() & ": " & String.Join(vbLf, errors))
+            End Using
+        Next
+        Assert.Equal({"C T2ARETAIL Retail 92", "C T2ATRADE Trade 92"},
+                     Rows("select type, pricing_ref, name, currency from zaccounts.sage50_price_list where opco_code = ? order by pricing_ref"))
+        Assert.Equal({"92001 T2ATRADE T2AP1 10", "92002 T2ATRADE T2AP2 4", "92003 T2ARETAIL T2AP1 12"},
+                     Rows("select price_id, pricing_ref, stock_code, stored_price from zaccounts.sage50_price where opco_code = ? and price_id between 92001 and 92009 order by price_id"))
     End Sub
 End Class

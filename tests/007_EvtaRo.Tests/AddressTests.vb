@@ -47,6 +47,8 @@ Public Class AddressTests
         lo_db.ExecuteNonQuery("insert into dba.division (divno, divname, opcompany, addrno) values (?, 'Northern Works', ?, ?)", li_id, ls_opco, li_id)
         lo_db.ExecuteNonQuery("insert into dba.contact (contno, divno, addrno, forename, surname) values (?, ?, ?, 'Ann', 'Page')", li_id, li_id, li_id)
         lo_db.ExecuteNonQuery("insert into dba.quotehdr (quoteno, contno, opco_code) values (?, ?, ?)", li_id, li_id, ls_opco)
+        ' The client sees the new option once its cache summary is reloaded (the refresh thread does it every minute).
+        App.SharedInstance.GetCacheManager().ReloadCache()
         Dim lo_user As New System.Windows.Forms.Timer With {.Interval = 100}
         AddHandler lo_user.Tick, Sub()
                                      Dim lo_dialog = System.Windows.Forms.Application.OpenForms.OfType(Of EvtaRo.DeliveryAddressForm)().FirstOrDefault(Function(f) f.Visible)

@@ -167,7 +167,7 @@ Public Class FrameworkTests
     End Sub
 
     <Fact>
-    Public Sub GridColumnWidthsAreKeptForTheUser()
+    Public Sub GridColumnOrderAndWidthsAreKeptForTheUser()
         Dim dwName = "d_list_contact"
         Dim context = "test012_" & Guid.NewGuid().ToString("N").Substring(0, 8)
         Assert.Equal(1, _cache.GetDwManager().SaveGridStylesColumnWidths(dwName, context, "contno=120,,bad,surname=x"))
@@ -182,6 +182,40 @@ Public Class FrameworkTests
         End While
         Assert.Equal("contno=120", CStr(saved))
         connection.ExecuteNonQuery("delete from dba.system_dwlayout where dwname = ? and context = ?", dwName, context)
+
+        ' Column order: in the choose/move columns dialog the user takes the first column out and puts it back (last).
+        Dim columns As String() = Nothing
+        Dim user As New Timer() With {.Interval = 100}
+        AddHandler user.Tick, Sub()
+                                  Dim dialog = System.Windows.Forms.Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Name = "ChooseMoveColumns")
+                                  If dialog Is Nothing Then Return
+                                  user.Stop()
+                                  Try
+                                      Dim shown = CType(dialog.Controls.Find("lstVisibleItems", True).Single(), ListBox)
+                                      Dim hidden = CType(dialog.Controls.Find("lstAvailableItems", True).Single(), ListBox)
+                                      columns = shown.Items.Cast(Of Object)().Select(Function(i) CStr(CallByName(i, "ColumnName", CallType.Get))).ToArray()
+                                      shown.SelectedIndex = 0
+                                      CType(dialog.Controls.Find("btnLeft", True).Single(), Button).PerformClick()
+                                      hidden.SelectedIndex = hidden.Items.Count - 1
+                                      CType(dialog.Controls.Find("btnRight", True).Single(), Button).PerformClick()
+                                      CType(dialog.Controls.Find("cbOK", True).Single(), Button).PerformClick()
+                                  Catch ex As Exception
+                                      dialog.Close()
+                                  End Try
+                              End Sub
+        Try
+            user.Start()
+            Using report As New WeldaVan.DataWindow.DataStore(dwName, App.SharedInstance)
+                _cache.GetDwManager().ChooseMoveColumns(dwName, report.GetFullState().ToByteArray())
+            End Using
+            Dim order = connection.ExecuteScalar("select string_agg(objectname, ',' order by propertyvalue::int) from dba.system_dwlayout where dwname = ? and context = '' and usercode = 'dba' and propertyname = 'ps_pos'", dwName)
+            Assert.Equal(String.Join(",", columns.Skip(1).Concat({columns(0)})), CStr(order))
+        Finally
+            user.Dispose()
+            connection.ExecuteNonQuery("delete from dba.system_dwlayout where dwname = ? and context = '' and usercode = 'dba'", dwName)
+            ' The dialog keeps its "always pop up" choice as the user's setting.
+            connection.ExecuteNonQuery("delete from dba.system_usersettings where usercode = 'dba' and sectionname = 'ChooseMoveColumns'")
+        End Try
     End Sub
 
 End Class

@@ -74,4 +74,28 @@ Public Class PushTests
         Assert.Equal(1, CInt(_manager.ExecuteScalar("select count(*) from dbo.prc_price_recs where prcode = 'T24PROD' and prc_price_line = 1")))
         Assert.Equal("SYSTEM", _manager.ExecuteScalar("select cataloguecode from dba.proditem where opco_code = ? and prodref = 'T24PROD'", Opco))
     End Sub
+
+    <Fact>
+    Public Sub SalesLedgerPush_CreatesTheAccountWithTheModelsDefaultsAndEcTermsAndClearsTheOfflineFlags()
+        Dim errors As New List(Of String)
+        Using factory As SalesLedgerFactory = New AccessDimensions.IntegrationExtension(_app).GetSalesLedgerFactory()
+            AddHandler factory.IntegrationError, Sub(s, e) errors.Add(e.ErrorObject.ToString())
+            Assert.False(factory.DoesSalesLedgerExist(Opco, "T24C02"))
+            factory.CreateSalesLedger(Opco, "T24C02")
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+            Assert.True(factory.DoesSalesLedgerExist(Opco, "T24C02"))
+
+            factory.CreateSalesLedger(Opco, "T24C02")
+            Assert.Contains(errors, Function(e) e.Contains("Account T24C02 already exists"))
+        End Using
+        Using reader = _manager.ExecuteReader("select cuname, replace(cuaddress, chr(13), ''), cupostcode, cu_country, cuphone, cuemail, cu_currency_code, cu_export_code, cu_country_code, cu_ec_delivery, cu_ec_trn_nature, cu_ec_trn_mode, cusort, cuuser1, cuuser2, cuuser3, cucontact, cusalute, cu_tax_code, cu_credit_limit::text, cu_user_created from dbo.sl_accounts where cucode = 'T24C02'")
+            Assert.True(reader.Read())
+            Assert.Equal({"Pushed customer", "1 Rue" & vbLf & "Lyon", "69001", "France", "0400", "a@b.fr", "T24R", "E", "T4F", "EXW", "11", "3", "MS", "M1", "M2", "M3", "Model contact", "Dear", "T1", "2500", "dba"},
+                         Enumerable.Range(0, 21).Select(Function(i) reader.GetString(i)).ToArray())
+        End Using
+        Using reader = _manager.ExecuteReader("select modifiedoffline::text, tempaccount from dba.sledger where opco = ? and sledgerid = 'T24C02'", Opco)
+            Assert.True(reader.Read())
+            Assert.Equal({"0", "0"}, {reader.GetString(0), reader.GetString(1)})
+        End Using
+    End Sub
 End Class

@@ -146,8 +146,27 @@ Public Class HelperTests
         Assert.False(result)
     End Sub
 
+    <Fact>
+    Public Sub QuoteAddLines_AGivenPriceAndDescriptionReplaceTheProducts_AnUnknownProductIsRefused()
+        ' Multi-line order entry's call (MultiLineOrderEntrySearchService): each line takes its product's description and
+        ' price unless the user gave one; the lines follow the quote's last one.
+        Dim product = "Q" & _id
+        _manager.ExecuteNonQuery("insert into dba.quotehdr (quoteno, opco_code) values (?, 'UK')", _id)
+        _manager.ExecuteNonQuery("insert into dba.proditem (opco_code, prodref, proddesc, prodsell, selldecimals, prodcost, costdecimals) values ('UK', ?, 'Helper widget', 1250, 2, 500, 2)", product)
+        Dim sql = "CALL dba.api_business_quotehdr_addlines(?, ?)"
+        Dim lines = "<addlines><line><prodref>" & product & "</prodref><qty>3</qty></line><line><prodref>" & product & "</prodref><price>9.5</price><desc>Fitted &amp; tested</desc><qty>2</qty></line></addlines>"
+        Assert.Equal(2, CInt(_manager.ExecuteScalar(sql, _id, lines)))
+        Dim quote = "select string_agg(cast(lineno as integer) || ':' || ""desc"" || ':' || price, '|' order by lineno) from dba.quotelne where quoteno = ?"
+        Assert.Equal("1:Helper widget:1250|2:Fitted & tested:950", CStr(_manager.ExecuteScalar(quote, _id)))
+        Assert.ThrowsAny(Of Exception)(Function() _manager.ExecuteScalar(sql, _id, "<addlines><line><prodref>NOSUCH</prodref><qty>1</qty></line></addlines>"))
+        Assert.Equal("1:Helper widget:1250|2:Fitted & tested:950", CStr(_manager.ExecuteScalar(quote, _id)))
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         _manager.ExecuteNonQuery("delete from dba.deliverylocations where locationid = ?", _id)
+        _manager.ExecuteNonQuery("delete from dba.quotelne where quoteno = ?", _id)
+        _manager.ExecuteNonQuery("delete from dba.quotehdr where quoteno = ?", _id)
+        _manager.ExecuteNonQuery("delete from dba.proditem where prodref = ?", "Q" & _id)
         _manager.ExecuteNonQuery("delete from dba.contact where contno = ?", _id)
         _manager.ExecuteNonQuery("delete from dba.address where addrno = ?", _id)
         _manager.ExecuteNonQuery("delete from dba.division where divno = ?", _id)

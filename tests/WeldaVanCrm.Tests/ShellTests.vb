@@ -318,6 +318,36 @@ Public Class ShellTests
     End Sub
 
     <Fact>
+    Public Sub Backstage_PrintsTheListThroughThePrintDialog_ToThePdfPrinter()
+        ' The machine's printer: CUPS with its PDF printer (cups-pdf writes each job to ~/PDF).
+        Dim pdfs = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Dim before = If(Directory.Exists(pdfs), Directory.GetFiles(pdfs, "*.pdf"), New String() {})
+        Assert.True(ClickRibbonButton("CONTACTS"))
+        Settle()
+        Ui(Sub() _host.Ribbon.RibbonBarElement.ApplicationButtonElement.PerformClick())
+        Dim backstage = Ui(Function() FindControls(Of UserControl)(_host).Single(Function(c) c.GetType().Name = "BackstageViewMenu"))
+        ' The backstage's Print entry: the frame's pfc_print asks for the printer (Mono's print dialog, modal).
+        Dim click = Tasks.Task.Run(Sub() Ui(Sub() CType(backstage.Controls.Find("lstPrint", True).Single(), ListBox).SelectedIndex = 0))
+        Dim dialog = WaitFor(Function() System.Windows.Forms.Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.Text = "Print"), 30)
+        Try
+            Assert.NotNull(dialog)
+            Ui(Sub() FindControls(Of System.Windows.Forms.Button)(dialog).First(Function(b) b.Text.Replace("&", "") = "OK").PerformClick())
+            Assert.True(click.Wait(TimeSpan.FromSeconds(30)), "the print did not end")
+        Finally
+            If dialog IsNot Nothing AndAlso Not click.IsCompleted Then Ui(Sub() dialog.Close())
+        End Try
+        Dim printed As String() = {}
+        Dim deadline = Now.AddSeconds(30)
+        Do
+            Thread.Sleep(300)
+            If Directory.Exists(pdfs) Then printed = Directory.GetFiles(pdfs, "*.pdf").Except(before).ToArray()
+        Loop While printed.Length = 0 AndAlso Now < deadline
+        Assert.Single(printed)
+        Assert.True(New FileInfo(printed(0)).Length > 0)
+        IO.File.Delete(printed(0))
+    End Sub
+
+    <Fact>
     Public Sub KeyboardShortcut_EscapeClosesTheSelectedWindow()
         Assert.True(ClickRibbonButton("LEADS"))
         Settle()
@@ -555,6 +585,102 @@ Public Class ShellTests
         Assert.Equal("Prospect CRM © (" & WeldaVan.Utilities.FormatVersionNumber(App.SharedInstance.GetVersionFromApp()) & ")", Ui(Function() about.Controls.Find("lblVersion", True).Single().Text))
         Ui(Sub() CType(about.Controls.Find("btnOK", True).Single(), Button).PerformClick())
         Assert.True(Ui(Function() about.IsDisposed OrElse Not about.Visible))
+    End Sub
+
+    <Fact>
+    Public Sub MultiLineOrderEntry_QuantitiesEnteredOnSeveralLines_AreAddedToTheQuote()
+        Dim prefix = "ML" & Guid.NewGuid().ToString("N").Substring(0, 8).ToUpper()
+        Dim quote = CInt(Scalar("select coalesce(max(quoteno), 0) + 1000 from dba.quotehdr"))
+        Execute("insert into dba.quotehdr (quoteno, opco_code) values (?, 'UK')", quote)
+        For Each p In {"A", "B", "C"}
+            Execute("insert into dba.proditem (opco_code, prodref, proddesc, prodsell, selldecimals, prodcost, costdecimals) values ('UK', ?, ?, 1250, 2, 500, 2)", prefix & p, "Mloe " & p)
+        Next
+        ' The installation's quote product search: a custom product search over the quote product report.
+        Dim searchId = CInt(Scalar("select coalesce(max(searchid), 0) + 1 from dba.system_customsearch"))
+        Execute("insert into dba.system_customsearch (searchid, objecttype, displayname, reportid, argumentsform, querymode, sequence) values (?, 'proditem', 'Quote products', 'd_list_proditem_forquote', '', '0', 1)", searchId)
+        Dim result As Integer = -2
+        Try
+            ' The quote window's product search (as the frame program opened it): the product search dialog with the
+            ' quote's multi-line order entry service (a modal dialog on the shell's thread).
+            _host.BeginInvoke(New Action(Sub()
+                                             Dim search = New WeldaVan.CrmCore.Search.ComSearchFactory().GetSearchDialog("proditem")
+                                             Dim service As New WeldaVan.CrmCore.Search.MultiLineOrderEntrySearchService()
+                                             service.SetQuoteNo(quote)
+                                             search.SetService(service)
+                                             result = search.ShowDialog()
+                                         End Sub))
+            Dim dialog = WaitFor(Function() System.Windows.Forms.Application.OpenForms.OfType(Of WeldaVan.UI.CRM.Search.ReportDialog)().FirstOrDefault(Function(f) f.Visible), 30)
+            Assert.NotNull(dialog)
+            Dim control = Ui(Function() dialog.GetSearchControl())
+            Ui(Sub()
+                   Dim searches = CType(control.Controls.Find("cmbSearches", True).Single(), ComboBox)
+                   searches.SelectedIndex = searches.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString() = "Quote products")
+                   ' Multi-line entry is offered for a report with a quantity column.
+                   Dim multiLine = FindControls(Of CheckBox)(dialog).Single(Function(c) c.Text = "Enable Multi-Line Entry")
+                   Assert.True(multiLine.Enabled)
+                   multiLine.Checked = True
+                   control.Controls.Find("txtSearch", True).Single().Text = prefix
+                   control.PerformSearch()
+               End Sub)
+            Dim viewer = Ui(Function() FindControls(Of WeldaVan.UI.DataWindow.ReportViewer)(dialog).First(Function(v) v.Visible AndAlso v.DataWindowControl.GetControls().Contains("quotelne_qty")))
+            Dim deadline = Now.AddSeconds(30)
+            While Ui(Function() viewer.RowCount) < 3 AndAlso Now < deadline
+                Thread.Sleep(200)
+            End While
+            Assert.Equal(3, Ui(Function() viewer.RowCount))
+            ' The quantity column is shown for entry; the user gives two of the three products a quantity.
+            Assert.Equal("1", Ui(Function() viewer.Describe("quotelne_qty.Visible")))
+            Ui(Sub()
+                   viewer.SetItem(1, "quotelne_qty", 3)
+                   viewer.SetItem(3, "quotelne_qty", 2)
+                   dialog.ButtonOK.PerformClick()
+               End Sub)
+            deadline = Now.AddSeconds(30)
+            While result = -2 AndAlso Now < deadline
+                Thread.Sleep(200)
+            End While
+            ' The lines went to the quote; the dialog closed without a single pick.
+            Assert.Equal(0, result)
+            Dim lines As New List(Of String)
+            Using c As New OdbcConnection("DSN=WeldaVanCRM;UID=dba;PWD=sql")
+                c.Open()
+                Using cmd = c.CreateCommand()
+                    cmd.CommandText = "select cn_ref, ""desc"", qty, price from dba.quotelne where quoteno = ? order by lineno"
+                    cmd.Parameters.Add(New OdbcParameter With {.Value = quote})
+                    Using r = cmd.ExecuteReader()
+                        While r.Read()
+                            lines.Add(String.Join("|", r.GetString(0), r.GetString(1), CDec(r.GetValue(2)).ToString("0"), r.GetValue(3)))
+                        End While
+                    End Using
+                End Using
+            End Using
+            Assert.Equal({prefix & "A|Mloe A|3|1250", prefix & "C|Mloe C|2|1250"}, lines)
+        Finally
+            Execute("delete from dba.quotelne where quoteno = ?", quote)
+            Execute("delete from dba.quotehdr where quoteno = ?", quote)
+            Execute("delete from dba.proditem where prodref like ?", prefix & "%")
+            Execute("delete from dba.system_customsearch where searchid = ?", searchId)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Backstage_LoadedPlugins_ListsThePluginsTheShellKnows()
+        Ui(Sub() _host.Ribbon.RibbonBarElement.ApplicationButtonElement.PerformClick())
+        Dim backstage = Ui(Function() FindControls(Of UserControl)(_host).Single(Function(c) c.GetType().Name = "BackstageViewMenu"))
+        ' The link opens the list (a modal dialog on the shell's thread).
+        _host.BeginInvoke(New Action(Sub() ClickLink(backstage, "llblLoadedPlugins")))
+        Dim dialog = WaitFor(Function() System.Windows.Forms.Application.OpenForms.OfType(Of WeldaVan.CrmCore.Integration.LoadedPluginsForm)().FirstOrDefault(Function(f) f.Visible), 30)
+        Assert.NotNull(dialog)
+        Try
+            Dim plugins = Ui(Function() CType(dialog.Controls.Find("rvPlugins", True).Single(), WeldaVan.UI.DataWindow.ReportViewer))
+            Assert.Equal({"pluginname", "pluginstatus", "pluginversion", "plugindesc"}, Ui(Function() plugins.DataWindowControl.GetControls().Where(Function(c) c.StartsWith("plugin") AndAlso Not c.EndsWith("_t")).ToArray()))
+            ' Behind the xml_api licence no plug-in is loaded (the host's plug-in details are empty): the list is empty.
+            Assert.Equal("", _host.GetEventManager().GetPluginDetails())
+            Assert.Equal(0, Ui(Function() plugins.RowCount))
+        Finally
+            Ui(Sub() CType(dialog.Controls.Find("cbClose", True).Single(), Button).PerformClick())
+        End Try
+        Assert.True(Ui(Function() dialog.IsDisposed OrElse Not dialog.Visible))
     End Sub
 
     <Fact>

@@ -87,10 +87,20 @@ Namespace CrmCore.Search
 
     Private _ids As String() = New String() {}
     Private _type As String = ""
+    Private _service As SearchService
+
+    ''' <summary>
+    ''' The service the dialog's searches run with (a quote's MultiLineOrderEntrySearchService), handed to its search
+    ''' control before the searches load.
+    ''' </summary>
+    Public Sub SetService(service As SearchService)
+      _service = service
+    End Sub
 
     Public Function ShowDialog() As Integer
       Try
         Using dialog As New ReportDialog
+          If _service IsNot Nothing Then dialog.GetSearchControl().SetService(_service)
           dialog.SetSearch(_search)
           If dialog.ShowDialog(WeldaVan.UI.Config.ParentForm()) <> DialogResult.OK Then Return 0
           _ids = dialog.GetDrillDownIds()

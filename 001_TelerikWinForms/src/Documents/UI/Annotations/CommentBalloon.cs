@@ -32,6 +32,7 @@ namespace Telerik.WinForms.Documents.UI.Annotations
             this.CommentRichTextBox = new RadRichTextBox();
             this.CommentRichTextBox.IsSpellCheckingEnabled = false;
             this.CommentRichTextBox.IsSelectionMiniToolBarEnabled = false;
+            this.CommentRichTextBox.LayoutMode = DocumentLayoutMode.Flow;
             this.Children.Add(this.CommentRichTextBox);
         }
 
