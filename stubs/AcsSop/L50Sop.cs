@@ -147,16 +147,16 @@ namespace AcsSop
 
         private void Insert(string table, Dictionary<string, string> fields, OdbcTransaction transaction)
         {
-            var columns = fields.Keys.Select(f => Column(table, f)).ToList();
+            var columns = fields.Keys.Select(f => Column(table, f, transaction)).ToList();
             Scalar("insert into sage." + table + " (" + string.Join(", ", columns.Select(c => "\"" + c.Name + "\"")) + ") values (" +
                    string.Join(", ", columns.Select(c => "cast(nullif(?, '') as " + c.Type + ")")) + ")", transaction, fields.Values.ToArray());
         }
 
         /// <summary>The column of a Sage field (its name in lower case) and its type; a name that is none throws.</summary>
-        private (string Name, string Type) Column(string table, string field)
+        private (string Name, string Type) Column(string table, string field, OdbcTransaction transaction = null)
         {
             string name = (field ?? "").ToLowerInvariant();
-            object type = Scalar("select data_type from information_schema.columns where table_schema = 'sage' and table_name = ? and column_name = ?", null, table, name);
+            object type = Scalar("select data_type from information_schema.columns where table_schema = 'sage' and table_name = ? and column_name = ?", transaction, table, name);
             if (type == null || type is DBNull) throw new ArgumentException("Field " + field + " is not a field of " + table + ".");
             return (name, (string)type);
         }

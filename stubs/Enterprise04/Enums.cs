@@ -5,7 +5,8 @@ namespace Enterprise04
     public enum TAccountIndex { acIdxCode = 0, accIdxCode = 0, acIdxOurRef = 2 }
     public enum TAccountStatus { asActive = 0, asOpen = 0, acOpen = 0, asOnHold = 1, acOnHold = 1, asOnStop = 2, asClosed = 3, acClosed = 3, accClosed = 3, asInActive = 4, asDeleted = 5 }
     public enum TCCDeptIndex { CostCCIdx = 0, cdIdxCode = 0, cdIdxName = 1 }
-    public enum TDiscountType { dtPriceBand = 0, dtValue = 1, dtMarkUp = 2, dtMarkUpM = 3, dtNewPrice = 4, dtQtyBreak = 5 }
+    // As 011 reads them: 0 a new price (band + price), 1 a band discount percentage, 2/3 a mark-up, 4 quantity breaks, 5 a value off.
+    public enum TDiscountType { dtNewPrice = 0, dtPriceBand = 1, dtMarkUp = 2, dtMarkUpM = 3, dtQtyBreak = 4, dtValue = 5 }
     public enum TDocTypes
     {
         dtSIN = 0, dtSRC = 1, dtSCR = 2, dtSJI = 3, dtSJC = 4, dtSRF = 5, dtSRI = 6, dtSQU = 7, dtSOR = 8, dtSDN = 9,

@@ -119,16 +119,19 @@ namespace Enterprise04
         [JsonIgnore] public INotes thNotes { get { return Child("thNotes", () => ChildRecord.Over<INotes>(Own.Notes, this)); } }
         [JsonIgnore] public IMatching thMatching { get { return Child("thMatching", () => ChildRecord.Over<IMatching>(Own.Matching, this)); } }
 
-        /// <summary>Net, VAT and their base-currency values; what is left to pay; settlement discount taken (none here).</summary>
+        /// <summary>
+        /// Net, the VAT-inclusive total (ttTotalVAT, as 011's order import reads it: tax = it less net) and their
+        /// base-currency values; what is left to pay; settlement discount taken (none here).
+        /// </summary>
         public double thTotals(TTransTotalsType type)
         {
             double rate = thCompanyRate != 0 ? thCompanyRate : toolkit.SystemSetup.ssCurrency(thCurrency).scCompanyRate;
             if (rate == 0) rate = 1;
             switch (type)
             {
-                case TTransTotalsType.ttTotalVAT: return Math.Round(VatTotal, 2);
+                case TTransTotalsType.ttTotalVAT: return Math.Round(NetTotal + VatTotal, 2);
                 case TTransTotalsType.ttBaseCoTotalNet: return Math.Round(NetTotal / rate, 2);
-                case TTransTotalsType.ttBaseCoTotalVAT: return Math.Round(VatTotal / rate, 2);
+                case TTransTotalsType.ttBaseCoTotalVAT: return Math.Round((NetTotal + VatTotal) / rate, 2);
                 case TTransTotalsType.thTotLeft: return Math.Round(NetTotal + VatTotal - Own.thAmountPaid, 2);
                 case TTransTotalsType.thSettleDiscTaken: return 0;
                 default: return Math.Round(NetTotal, 2);

@@ -308,5 +308,21 @@ namespace Telerik.WinControls.RichTextEditor.Tests
 
             Assert.Equal(RadHorizontalAlignment.Center, table.HorizontalAlignment);
         }
+
+        [Fact]
+        public void InsertSymbolWindowInsertsTheChosenCharacter()
+        {
+            this.Load("Sign: ");
+            this.editor.Document.Selection.Clear();
+            this.editor.Document.CaretPosition.MoveToLastPositionInDocument();
+            this.editor.ShowInsertSymbolWindow();
+            InsertSymbolDialog window = Application.OpenForms.OfType<InsertSymbolDialog>().Single();
+            Find<ListView>(window).Items.Cast<ListViewItem>().First(i => i.Text == "#").Selected = true;
+            Click(window, "Insert");
+            window.Close();
+
+            Assert.False(window.Visible);
+            Assert.Equal("Sign: #", this.Text());
+        }
     }
 }

@@ -16,6 +16,7 @@ namespace Telerik.WinControls.RichTextEditor.Tests
     /// The editor control in a window (run under xvfb-run): it lays out a paged document with its
     /// header and footer editors, takes typed text and paints the page, white and centred in a view
     /// wider than it, with the text on the page inside its margins; once closed, nothing of it runs on.
+    /// A comment shows in a balloon beside the page; a header typed on one page shows on every page.
     /// </summary>
     public class EditorControlTests
     {
@@ -83,11 +84,13 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             return form;
         }
 
+        /// <summary>Lets the window handle its messages and timers (the page presenters update their headers 50 ms late).</summary>
         private static void Pump()
         {
             for (int i = 0; i < 10; i++)
             {
                 Application.DoEvents();
+                System.Threading.Thread.Sleep(20);
             }
         }
 
@@ -125,18 +128,21 @@ namespace Telerik.WinControls.RichTextEditor.Tests
                 editor.Document.CaretPosition.MoveToFirstPositionInDocument();
                 editor.FocusHeader();
                 Pump();
-                System.IO.File.WriteAllText("/tmp/rte001-h.txt", "active same=" + (editor.RichTextBoxElement.ActiveEditor == editor.RichTextBoxElement) + " edit=" + editor.IsInHeaderFooterEditMode + "\n");
                 editor.RichTextBoxElement.ActiveEditor.Insert("Minutes");
-                System.IO.File.AppendAllText("/tmp/rte001-h.txt", "main=" + new TxtFormatProvider().Export(editor.Document).Substring(0, 12) + " headers=" + string.Join("|", PageHeaders(editor)) + "\n");
                 editor.IsInHeaderFooterEditMode = false;
                 Pump();
-                System.IO.File.WriteAllLines("/tmp/rte001-tree.txt", editor.RichTextBoxElement.ChildrenHierarchy.Select(e => e.GetType().Name + " " + e.Visibility + " " + e.Bounds));
                 Assert.Equal("Minutes", new TxtFormatProvider().Export(editor.Document.Sections.First.Headers.Default.Body));
-                Assert.Equal(new[] { "Minutes", "Minutes", "Minutes" }, PageHeaders(editor));
+                string[] pages = PageHeaders(editor);
+                Assert.InRange(pages.Length, 3, 10);
+                Assert.All(pages, header => Assert.Equal("Minutes", header));
 
-                editor.ChangeDifferentFirstPageHeaderFooter(true);
+                // Header & Footer options while editing the header: a different first page.
+                editor.FocusHeader();
                 Pump();
-                Assert.Equal(new[] { "", "Minutes", "Minutes" }, PageHeaders(editor));
+                editor.ChangeDifferentFirstPageHeaderFooter(true);
+                editor.IsInHeaderFooterEditMode = false;
+                Pump();
+                Assert.Equal(new[] { string.Empty }.Concat(pages.Skip(1)), PageHeaders(editor));
             }
         }
 

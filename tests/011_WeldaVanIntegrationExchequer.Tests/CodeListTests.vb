@@ -1,7 +1,7 @@
 Imports WeldaVan.Database
 
 ''' <summary>
-''' 011's imports of Exchequer's code lists (cost centres, departments, general ledger codes) into the CRM's copies in
+''' 011's imports of Exchequer's code lists (cost centres, departments, general ledger codes, job types and job analyses) into the CRM's copies in
 ''' schema zaccounts, and of its VAT rates.
 ''' </summary>
 <Collection("Exchequer company")>
@@ -23,6 +23,8 @@ Public Class CodeListTests
         _manager.ExecuteNonQuery("delete from zaccounts.exch_department where opco_code = ?", Opco)
         _manager.ExecuteNonQuery("delete from zaccounts.exch_general_ledger where opco = ?", Opco)
         _manager.ExecuteNonQuery("delete from dba.vatrate where opco_code = ?", Opco)
+        _manager.ExecuteNonQuery("delete from zaccounts.exch_jc_job_type where opco_code = ?", Opco)
+        _manager.ExecuteNonQuery("delete from zaccounts.exch_jc_analysis where opco_code = ?", Opco)
     End Sub
 
     Private Function Rows(sql As String) As List(Of String)
@@ -83,5 +85,25 @@ Public Class CodeListTests
         ' Standard transactions carry the rate at home and in the rest of the EU; type U also to U countries.
         Assert.Equal({"H|S|Standard|17.5", "H|U|Standard|17.5", "N|S|Standard|0", "N|U|Standard|0", "R|S|Standard|17.5", "R|U|Standard|17.5", "U|S|Standard|0", "U|U|Standard|17.5"},
                      Rows("select countrytype, transactiontype, description, trim_scale(rate) from dba.vatrate where opco_code = ? and taxcode = 'S' order by 1, 2"))
+    End Sub
+
+    <Fact>
+    Public Sub JobTypes_ComeFromTheToolkitsJobCosting()
+        WriteFile("jobtypes", "[{'jtCode': 'INST', 'jtName': 'Installation'}, {'jtCode': 'SVC', 'jtName': ''}]")
+        Using item As New JobTypesImportItem(_app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        Assert.Equal({"INST|Installation", "SVC|SVC"}, Rows("select code, description from zaccounts.exch_jc_job_type where opco_code = ? order by code"))
+    End Sub
+
+    <Fact>
+    Public Sub JobAnalyses_ComeFromTheToolkitsJobCostingWithTheirLedgerCodes()
+        WriteFile("jobanalyses", "[{'anCode': 'LAB', 'anDescription': 'Labour', 'anType': 2, 'anLineType': 1, 'anPandLGL': 5000}]")
+        Using item As New JobAnalysesImportItem(_app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        Assert.Equal({"LAB|Labour|2|1|5000"}, Rows("select code, description, type, line_type, pnl_ledger_code from zaccounts.exch_jc_analysis where opco_code = ? order by code"))
     End Sub
 End Class

@@ -1,0 +1,69 @@
+Imports WeldaVan.Database
+
+''' <summary>
+''' 011's pricing imports: Exchequer's stock price bands and customers' special prices into the
+''' CRM's copies in schema zaccounts.
+''' </summary>
+<Collection("Exchequer company")>
+Public Class PricingTests
+    Implements IDisposable
+
+    Private ReadOnly _app As App = TestApp.Create()
+    Private ReadOnly _manager As ConnectionManager
+
+    Public Sub New()
+        ODataApi.EnsureStarted()
+        _manager = _app.GetConnectionFactory().GetConnectionManager()
+        EnsureCompany(_manager)
+        Dispose()
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        _manager.ExecuteNonQuery("delete from zaccounts.exch_sp_priceband where opco_code = ?", Opco)
+        _manager.ExecuteNonQuery("delete from zaccounts.exch_sp_accountdiscount where opco_code = ?", Opco)
+    End Sub
+
+    Private Function Rows(sql As String) As List(Of String)
+        Dim result As New List(Of String)
+        Using reader = _manager.ExecuteReader(sql, Opco)
+            While reader.Read()
+                result.Add(String.Join("|", Enumerable.Range(0, reader.FieldCount).Select(Function(i) reader.GetValue(i).ToString())))
+            End While
+        End Using
+        Return result
+    End Function
+
+    <Fact>
+    Public Sub PriceBands_AreTheStockItemsPricedBandsAndALaterRunUpdatesThem()
+        WriteFile("system", "{'Currencies': [{}, {'scSymbol': 'GBP'}]}")
+        WriteFile("stock", "[{'stCode': 'T11PUMP', 'stType': 1, 'SalesBands': {'A': {'stPrice': 99.5, 'stCurrency': 1}, 'B': {'stPrice': 0}, 'C': {'stPrice': 89, 'stCurrency': 1}}}]")
+        Using item As New StockPriceBandsImportItem(_app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        ' A band without a price is none.
+        Assert.Equal({"T11PUMP|A|GBP|99.5", "T11PUMP|C|GBP|89"}, Rows("select prodref, band, currencycode, trim_scale(price) from zaccounts.exch_sp_priceband where opco_code = ? order by band"))
+
+        WriteFile("stock", "[{'stCode': 'T11PUMP', 'stType': 1, 'SalesBands': {'A': {'stPrice': 105, 'stCurrency': 1}, 'C': {'stPrice': 89, 'stCurrency': 1}}}]")
+        Using item As New StockPriceBandsImportItem(_app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        Assert.Equal({"T11PUMP|A|GBP|105", "T11PUMP|C|GBP|89"}, Rows("select prodref, band, currencycode, trim_scale(price) from zaccounts.exch_sp_priceband where opco_code = ? order by band"))
+    End Sub
+
+    <Fact>
+    Public Sub AccountDiscounts_AreTheCustomersSpecialPricesAndTheirQuantityBreaks()
+        WriteFile("system", "{'Currencies': [{}, {'scSymbol': 'GBP'}]}")
+        WriteFile("customers", "[{'acCode': 'ACME01', 'Discounts': [{'adStockCode': 'T11PUMP', 'adType': 5, 'adCurrency': 1, 'adDiscValue': 7.5}, " &
+                  "{'adStockCode': 'T11VALVE', 'adType': 4, 'QtyBreaks': [{'qbQuantityFrom': 5, 'qbQuantityTo': 20, 'qbType': 0, 'qbCurrency': 1, 'qbPriceBand': 'B', 'qbPrice': 12}]}]}, " &
+                  "{'acCode': 'STOP01', 'acAccStatus': 2, 'Discounts': [{'adStockCode': 'T11PUMP', 'adType': 5, 'adCurrency': 1, 'adDiscValue': 9}]}]")
+        Using item As New AccountDiscountImportItem(_app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        ' An account on stop gets no special prices; a quantity-break discount is one row a break.
+        Assert.Equal({"ACME01|T11PUMP|0|GBP|5|7.5", "ACME01|T11VALVE|5|GBP|0|12"},
+                     Rows("select sledgerid, stockcode, trim_scale(startqty), currencycode, typecode, trim_scale(case typecode when 5 then discountvalue else price end) from zaccounts.exch_sp_accountdiscount where opco_code = ? order by stockcode"))
+    End Sub
+End Class
