@@ -223,7 +223,7 @@ Public Class ConfirmOfflineOrdersItem
     ''' <remarks></remarks>
     Private Sub CreateOrUpdateLedgerIfRequired(ByVal sledgerId As String)
 
-        Using factory As SalesLedgerFactory = New SalesLedgerFactory(_integrationExtension)
+        Using factory As Factory.SalesLedgerFactory = New Factory.SalesLedgerFactory(_integrationExtension)
 
             AddHandler factory.Message, Sub(sender As Object, e As MessageEventArgs)
                                             MyBase.OnMessage(e.Message)
@@ -275,7 +275,7 @@ Public Class ConfirmOfflineOrdersItem
         ' "ordsvc". First throws when there is no UID segment.
         Dim ls_uid = lsa_connstr.Where(Function(x) x.StartsWith("UID=", StringComparison.OrdinalIgnoreCase)).First.Split("="c)(1)
 
-        Using productFactory As ProductFactory = New ProductFactory(_integrationExtension)
+        Using productFactory As Factory.ProductFactory = New Factory.ProductFactory(_integrationExtension)
 
             AddHandler productFactory.Message, Sub(sender As Object, e As MessageEventArgs)
                                                    MyBase.OnMessage(e.Message)

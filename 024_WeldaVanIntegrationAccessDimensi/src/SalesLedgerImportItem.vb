@@ -58,7 +58,7 @@ Public Class SalesLedgerImportItem
 
 		' The factory's message and error events are forwarded to this item's log. The handlers go
 		' away when the factory is disposed.
-		Using ledgerFactory As New SalesLedgerFactory(_integrationExtension)
+		Using ledgerFactory As New Factory.SalesLedgerFactory(_integrationExtension)
 			AddHandler ledgerFactory.Message,
 							Sub(sender As Object, e As MessageEventArgs)
 								OnMessage(e.Message)

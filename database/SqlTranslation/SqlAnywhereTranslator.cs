@@ -33,6 +33,7 @@ namespace WeldaVan.SqlTranslation
             // sortkey(name, collation) orders by the name without case, byte by byte.
             s = Regex.Replace(s, @"(?<![\w.])sortkey\s*\(([^()]*?),\s*\d+\s*\)", "upper($1) collate \"C\"", Opt);
             s = RewriteIfNull(s);
+            s = RewriteTrimOfNumber(s);
             s = RewriteIfExpression(s);
             s = RewriteAliasReferences(s);
             s = RewriteUpdate(s, literals);
@@ -125,6 +126,21 @@ namespace WeldaVan.SqlTranslation
                     ? "(case when (" + args[0] + ") is null then (" + args[1] + ") else (" + args[2] + ") end)"
                     : "coalesce(" + string.Join(",", args) + ")";
                 s = s.Substring(0, m.Index) + repl + s.Substring(close + 1);
+            }
+            return s;
+        }
+
+        // trim(cast(x as decimal(p, s))): SQL Anywhere trims the number's text; PostgreSQL trims only text.
+        private static string RewriteTrimOfNumber(string s)
+        {
+            var re = new Regex(@"(?<![\w.])trim\s*\(", Opt);
+            var number = new Regex(@"^\s*cast\s*\(.*\bas\s+(decimal|numeric)\b[^()]*(\([^()]*\))?\s*\)\s*$", Opt | RegexOptions.Singleline);
+            for (Match m = re.Match(s); m.Success; m = re.Match(s, m.Index + m.Length))
+            {
+                var args = new List<string>();
+                int close = Arguments(s, m.Index + m.Length - 1, args);
+                if (close < 0 || args.Count != 1 || !number.IsMatch(args[0])) continue;
+                s = s.Substring(0, m.Index + m.Length) + "(" + args[0] + ")::varchar" + s.Substring(close);
             }
             return s;
         }

@@ -112,3 +112,107 @@ alter table dba.vatrate add column if not exists countrytype varchar(1) not null
 alter table dba.vatrate add column if not exists transactiontype varchar(1) not null default 'S';
 alter table dba.vatrate drop constraint if exists vatrate_pkey;
 alter table dba.vatrate add primary key (opco_code, countrytype, transactiontype, taxcode);
+-- The CRM's copies of Exchequer's job analysis codes and the catalogue of its job types (011's job costing imports).
+alter table zaccounts.exch_jc_job_type add column if not exists cataloguecode varchar(30);
+create table if not exists zaccounts.exch_jc_analysis (
+  opco_code varchar(30) not null,
+  code varchar(10) not null,
+  description varchar(60),
+  type integer,
+  line_type integer,
+  pnl_ledger_code integer,
+  wip_ledger_code integer,
+  cataloguecode varchar(30),
+  primary key (opco_code, code)
+);
+-- The CRM's copy of Exchequer's stock price bands (011's StockPriceBandsImportItem): a product's price in band A..H.
+create table if not exists zaccounts.exch_sp_priceband (
+  opco_code varchar(30) not null,
+  prodref varchar(30) not null,
+  band varchar(1) not null,
+  currencycode varchar(10),
+  price numeric(18,4),
+  primary key (opco_code, prodref, band)
+);
+-- The CRM's copies of Exchequer's quantity breaks of stock items and special prices of customer accounts (011's
+-- StockQuantityBreakImportItem and AccountDiscountImportItem): a break from a start date and quantity, its type (a new
+-- price of a band, a band discount percentage, a mark-up or a value off) and currency.
+create table if not exists zaccounts.exch_sp_stockqtybreak (
+  opco_code varchar(30) not null,
+  stockcode varchar(30) not null,
+  startdate date not null,
+  enddate date,
+  startqty numeric(30,6) not null,
+  endqty numeric(30,6),
+  currencycode varchar(10),
+  discountpercent numeric(18,4),
+  discountvalue numeric(18,4),
+  upliftpercent numeric(18,4),
+  price numeric(18,4),
+  priceband varchar(1),
+  typecode integer,
+  useeffectivedates integer,
+  primary key (opco_code, stockcode, startdate, startqty)
+);
+create table if not exists zaccounts.exch_sp_accountdiscount (
+  opco_code varchar(30) not null,
+  sledgerid varchar(30) not null,
+  stockcode varchar(30) not null,
+  startdate date not null,
+  enddate date,
+  startqty numeric(30,6) not null,
+  endqty numeric(30,6),
+  currencycode varchar(10) not null,
+  consolidated integer not null,
+  discountpercent numeric(18,4),
+  discountvalue numeric(18,4),
+  upliftpercent numeric(18,4),
+  price numeric(18,4),
+  priceband varchar(1),
+  typecode integer,
+  useeffectivedates integer,
+  primary key (opco_code, sledgerid, stockcode, currencycode, consolidated, startdate, startqty)
+);
+-- What 011's sales order header import brings from Exchequer's sales orders besides the columns salesorder_header has.
+alter table dba.salesorder_header add column if not exists accountsid varchar(30);
+alter table dba.salesorder_header add column if not exists customerref varchar(60);
+alter table dba.salesorder_header add column if not exists currencycode varchar(10);
+alter table dba.salesorder_header add column if not exists grossvalue numeric(14,2);
+alter table dba.salesorder_header add column if not exists basenetvalue numeric(14,2);
+alter table dba.salesorder_header add column if not exists basetaxvalue numeric(14,2);
+alter table dba.salesorder_header add column if not exists basegrossvalue numeric(14,2);
+alter table dba.salesorder_header add column if not exists platform varchar(30);
+-- When an invoice imported from Exchequer is due to be paid (011's PaymentsImportItem: due date and paid flag).
+alter table dba.salestrans add column if not exists paydue date;
+-- Which Exchequer record field (acccolumnname, e.g. acUserDef1) fills which CRM column (crmtablename.crmcolumnname)
+-- in 011's user-defined field imports, per operating company and schedule (0: any schedule); lookuplist prefixes the
+-- value with a lookup list's code.
+create table if not exists dba.int_udfmapping (
+  opco varchar(30) not null,
+  scheduleid integer not null default 0,
+  crmtablename varchar(128) not null,
+  crmcolumnname varchar(128) not null,
+  acccolumnname varchar(128) not null,
+  lookuplist varchar(30),
+  primary key (opco, scheduleid, crmtablename, crmcolumnname)
+);
+-- What 011's sales invoice import brings from Exchequer's posted invoices' lines besides the columns salestrans has.
+-- inv_document holds the document's number (SIN0000001), as 011's and 002's imports write it.
+alter table dba.salestrans alter column inv_document type varchar(20);
+alter table dba.salestrans add column if not exists quoteref varchar(30);
+alter table dba.salestrans add column if not exists deliveryref varchar(20);
+alter table dba.salestrans add column if not exists glcode integer;
+alter table dba.salestrans add column if not exists departmentcode varchar(10);
+alter table dba.salestrans add column if not exists qtyfactor integer;
+alter table dba.salestrans add column if not exists costdecimals integer;
+alter table dba.salestrans add column if not exists warehousecode varchar(30);
+alter table dba.salestrans add column if not exists basecurrdecimals integer;
+alter table dba.salestrans add column if not exists inv_duedate date;
+alter table dba.salestrans add column if not exists inv_expiredate date;
+alter table dba.salestrans add column if not exists inv_contract varchar(60);
+alter table dba.salestrans add column if not exists proformaref varchar(30);
+alter table dba.salestrans add column if not exists deliverydate date;
+alter table dba.salestrans add column if not exists job_code varchar(30);
+alter table dba.salestrans add column if not exists shuser2 varchar(60);
+alter table dba.salestrans add column if not exists shuser3 varchar(60);
+alter table dba.salestrans add column if not exists shuser4 varchar(60);

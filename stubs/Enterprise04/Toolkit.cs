@@ -251,10 +251,14 @@ namespace Enterprise04
         readonly Toolkit toolkit;
         internal IFunctions(Toolkit toolkit) { this.toolkit = toolkit; }
 
-        /// <summary>Formats an Exchequer date (yyyymmdd) with a picture of yyyy/yy, mm, dd.</summary>
+        /// <summary>
+        /// Formats an Exchequer date (yyyymmdd) with a picture of yyyy/yy, mm, dd; a blank or invalid date gives ""
+        /// (the callers test the result with IsDate).
+        /// </summary>
         public string entFormatDate(string exchequerDate, string format)
         {
-            DateTime d = DateTime.ParseExact((exchequerDate ?? "").Trim(), "yyyyMMdd", CultureInfo.InvariantCulture);
+            DateTime d;
+            if (!DateTime.TryParseExact((exchequerDate ?? "").Trim(), "yyyyMMdd", CultureInfo.InvariantCulture, DateTimeStyles.None, out d)) return "";
             string f = format ?? "";
             string result = "";
             for (int i = 0; i < f.Length;)

@@ -305,6 +305,8 @@ namespace Enterprise04
         public string maPayRef { get; set; } = "";
         public string maDocYourRef { get; set; } = "";
         public TMatchingSubType maType { get; set; }
+        /// <summary>Which matching is searched (011 asks for 1, the document's own); one list a transaction here.</summary>
+        [JsonIgnore] public int maSearchType { get; set; }
         protected internal override string KeyOf(int index) { return maPayRef; }
     }
 }

@@ -31,6 +31,7 @@ namespace WeldaVan.ODataApi
             {
                 { "SystemExtensions", ("dba.system_extensions", new[] { "extensionid" }) },
                 { "SystemOptions", ("dba.options", new[] { "option" }) },
+                { "SystemOptionByOperatingCompanies", ("dba.systemoptionbyoperatingcompanies", new[] { "optionid", "operatingcompanycode" }) },
                 { "AutomationSchedules", ("dba.automationschedules", new[] { "scheduleid" }) },
                 { "AutomationScheduleRuns", ("dba.automationscheduleruns", new[] { "schedulerunid" }) },
                 { "AutomationMessages", ("dba.automationmessages", new[] { "messageid" }) },
@@ -42,6 +43,8 @@ namespace WeldaVan.ODataApi
                 { "PaymentReceipts", ("dba.paymentreceipts", new[] { "paymentid" }) },
                 { "PaymentTypeCurrencies", ("dba.paymenttypecurrencies", new[] { "typecode", "operatingcompanycode", "currencycode" }) },
                 { "ForeignCurrencies", ("dba.foreigncurrencies", new[] { "operatingcompanycode", "currencycode" }) },
+                { "HomeCurrencies", ("dba.homecurrencies", new[] { "operatingcompanycode" }) },
+                { "Countries", ("dba.countries", new[] { "countrycode" }) },
             };
 
         /// <summary>$expand: "table/Property" -> (related table, this row's columns, the related columns, a collection?).</summary>
@@ -344,8 +347,11 @@ namespace WeldaVan.ODataApi
         private static void Update(OdbcConnection conn, string table, List<KeyValuePair<string, object>> keys, JObject body)
         {
             string[] columns = Columns(conn, table);
-            // The entity's key comes from the URL: key properties in the body are left alone.
-            var props = body.Properties().Where(p => !p.Name.StartsWith("@") && !keys.Any(k => k.Key.Equals(p.Name, StringComparison.OrdinalIgnoreCase))).ToList();
+            // The entity's key comes from the URL: key properties in the body are left alone, as are its navigations and
+            // the nulls of properties this stand-in does not keep.
+            var props = body.Properties().Where(p => !p.Name.StartsWith("@") && !keys.Any(k => k.Key.Equals(p.Name, StringComparison.OrdinalIgnoreCase))
+                                                    && !Navigations.ContainsKey(table + "/" + p.Name)
+                                                    && (p.Value.Type != JTokenType.Null || columns.Contains(p.Name, StringComparer.OrdinalIgnoreCase))).ToList();
             if (props.Count == 0) return;
             string sql = "update " + table + " set " + string.Join(", ", props.Select(p => Quote(Column(columns, p.Name)) + " = ?")) +
                          " where " + string.Join(" and ", keys.Select(k => Quote(Column(columns, k.Key)) + " = ?"));

@@ -312,17 +312,28 @@ namespace Telerik.WinControls.RichTextEditor.Tests
         [Fact]
         public void InsertSymbolWindowInsertsTheChosenCharacter()
         {
+            var ctx0 = System.Threading.SynchronizationContext.Current;
+            System.Action<string> log = step => System.IO.File.AppendAllText("/tmp/rte001-sync.txt", step + ": " + System.Threading.SynchronizationContext.Current.GetType().Name + " " + ctx0.GetType().GetField("operationCount", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(ctx0) + "\n");
+            log("start");
             this.Load("Sign: ");
+            log("load");
             this.editor.Document.Selection.Clear();
             this.editor.Document.CaretPosition.MoveToLastPositionInDocument();
             this.editor.ShowInsertSymbolWindow();
+            log("shown");
             InsertSymbolDialog window = Application.OpenForms.OfType<InsertSymbolDialog>().Single();
             Find<ListView>(window).Items.Cast<ListViewItem>().First(i => i.Text == "#").Selected = true;
+            log("selected");
             Click(window, "Insert");
+            log("inserted");
             window.Close();
+            log("closed");
 
             Assert.False(window.Visible);
             Assert.Equal("Sign: #", this.Text());
+            log("end");
+            for (int i = 0; i < 10; i++) { Application.DoEvents(); System.Threading.Thread.Sleep(20); }
+            log("pumped");
         }
     }
 }

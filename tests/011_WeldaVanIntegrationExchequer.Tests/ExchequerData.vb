@@ -23,7 +23,7 @@ Public Module ExchequerData
         ' The operating company's modules; the ledger detail screens take the operating company from the first
         ' letter of a ledger's id, so they are shown for company X.
         For Each company As String In {Opco, "X"}
-            For Each moduleName As String In {"proditem", "sledger", "pledger", "sales_history", "purchase_history"}
+            For Each moduleName As String In {"proditem", "sledger", "pledger", "sales_history", "purchase_history", "quotation_sop"}
                 manager.ExecuteNonQuery("insert into dba.system_moduleconnections (module, opco, connection_name) values (?, ?, 'T11EXCH') on conflict do nothing", moduleName, company)
             Next
         Next

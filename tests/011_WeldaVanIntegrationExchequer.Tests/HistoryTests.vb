@@ -1,6 +1,9 @@
 Imports WeldaVan.Database
 
-''' <summary>011's history imports: Exchequer's transactions brought into the CRM's history tables.</summary>
+''' <summary>
+''' 011's history imports: Exchequer's sales orders, posted invoices and what is left to pay on them, brought into the CRM's
+''' history tables.
+''' </summary>
 <Collection("Exchequer company")>
 Public Class HistoryTests
     Implements IDisposable
@@ -17,6 +20,7 @@ Public Class HistoryTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         _manager.ExecuteNonQuery("delete from dba.salesorder_header where opco = ?", Opco)
+        _manager.ExecuteNonQuery("delete from dba.salestrans where opco = ?", Opco)
     End Sub
 
     Private Function Rows(sql As String) As List(Of String)
@@ -41,5 +45,37 @@ Public Class HistoryTests
         ' Orders only; net, tax and gross in the order's currency.
         Assert.Equal({"SOR0000001|ACME01|2026-03-20|PO-1|GBP|250|50|300|Exchequer"},
                      Rows("select ordernumber, sledgerid, orderdate::text, customerref, currencycode, trim_scale(netvalue), trim_scale(taxvalue), trim_scale(grossvalue), platform from dba.salesorder_header where opco = ?"))
+    End Sub
+
+    <Fact>
+    Public Sub Payments_MarkTheInvoicesExchequerHasNothingLeftToPayOnAsPaid()
+        WriteFile("transactions", "[{'thOurRef': 'SIN0000001', 'thDocType': 0, 'thAcCode': 'ACME01', 'thDueDate': '20260430', 'thAmountPaid': 120, 'Lines': [{'tlQty': 1, 'tlNetValue': 100, 'tlVATAmount': 20}]}, " &
+                  "{'thOurRef': 'SIN0000002', 'thDocType': 0, 'thAcCode': 'ACME01', 'thDueDate': '20260515', 'Lines': [{'tlQty': 1, 'tlNetValue': 50}]}]")
+        ' The invoices' lines as the invoice import brought them into the CRM.
+        _manager.ExecuteNonQuery("insert into dba.salestrans (opco, invoiceno, inv_line, inv_document, inv_paidflag) values (?, 'SIN0000001', 1, 'I', '0'), (?, 'SIN0000001', 2, 'I', '0'), (?, 'SIN0000002', 1, 'I', '0')", Opco, Opco, Opco)
+        Using item As New PaymentsImportItem(_app) With {.OperatingCompany = Opco}
+            item.GetIntegrationItemSettings().From = "SIN0000001"
+            item.GetIntegrationItemSettings().To = "SIN9999999"
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        Assert.Equal({"SIN0000001|1|2026-04-30|P", "SIN0000001|2|2026-04-30|P", "SIN0000002|1|2026-05-15|0"},
+                     Rows("select invoiceno, inv_line, paydue::text, inv_paidflag from dba.salestrans where opco = ? order by invoiceno, inv_line"))
+    End Sub
+
+    <Fact>
+    Public Sub Invoices_AreTheLinesOfExchequersPostedSalesInvoices()
+        WriteFile("system", "{'Currencies': [{}, {'scSymbol': 'GBP'}], 'VATRates': [{'svCode': 'S', 'svRate': 0.2}]}")
+        WriteFile("stock", "[{'stCode': 'T11PUMP', 'stType': 1, 'stDesc': ['', 'Circulating pump']}]")
+        WriteFile("transactions", "[{'thOurRef': 'SIN0000001', 'thDocType': 0, 'thAcCode': 'ACME01', 'thYourRef': 'PO-9', 'thRunNo': 5, 'thCurrency': 1, 'thTransDate': '20260320', " &
+                  "'Lines': [{'tlLineNo': 1, 'tlStockCode': 'T11PUMP', 'tlDescr': 'Circulating pump', 'tlQty': 2, 'tlNetValue': 99.5, 'tlVATCode': 'S', 'tlCurrency': 1, 'tlLocation': 'MAIN'}]}, " &
+                  "{'thOurRef': 'SIN0000002', 'thDocType': 0, 'thAcCode': 'ACME01', 'thRunNo': 0, 'Lines': [{'tlQty': 1, 'tlNetValue': 10}]}]")
+        Using item As New InvoicesImportItem(_app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        ' Posted invoices only (run number above 0); values in pence, VAT from the line's code.
+        Assert.Equal({"SIN0000001|1|ACME01|PO-9|T11PUMP|Circulating pump|MAIN|19900|23880|GBP|2026-03-20"},
+                     Rows("select invoiceno, inv_line, inv_account, custref, prodref, inv_productdesc, warehousecode, inv_linevalue, valuegross, currcode, inv_invoicedate::text from dba.salestrans where opco = ? order by invoiceno, inv_line"))
     End Sub
 End Class

@@ -1,7 +1,7 @@
 Imports WeldaVan.Database
 
 ''' <summary>
-''' 011's pricing imports: Exchequer's stock price bands and customers' special prices into the
+''' 011's pricing imports: Exchequer's stock price bands, stock quantity breaks and customers' special prices into the
 ''' CRM's copies in schema zaccounts.
 ''' </summary>
 <Collection("Exchequer company")>
@@ -20,6 +20,7 @@ Public Class PricingTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         _manager.ExecuteNonQuery("delete from zaccounts.exch_sp_priceband where opco_code = ?", Opco)
+        _manager.ExecuteNonQuery("delete from zaccounts.exch_sp_stockqtybreak where opco_code = ?", Opco)
         _manager.ExecuteNonQuery("delete from zaccounts.exch_sp_accountdiscount where opco_code = ?", Opco)
     End Sub
 
@@ -50,6 +51,20 @@ Public Class PricingTests
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
         Assert.Equal({"T11PUMP|A|GBP|105", "T11PUMP|C|GBP|89"}, Rows("select prodref, band, currencycode, trim_scale(price) from zaccounts.exch_sp_priceband where opco_code = ? order by band"))
+    End Sub
+
+    <Fact>
+    Public Sub QuantityBreaks_AreTheStockItemsBreaksByType()
+        WriteFile("system", "{'Currencies': [{}, {'scSymbol': 'GBP'}]}")
+        WriteFile("stock", "[{'stCode': 'T11PUMP', 'stType': 1, 'QtyBreaks': [{'qbQuantityFrom': 10, 'qbQuantityTo': 49, 'qbType': 0, 'qbCurrency': 1, 'qbPriceBand': 'A', 'qbPrice': 90}, " &
+                  "{'qbQuantityFrom': 50, 'qbQuantityTo': 99, 'qbType': 1, 'qbCurrency': 1, 'qbPriceBand': 'A', 'qbDiscPercent': 12.5, 'qbUseEffectiveDates': true, 'qbDateEffectiveFrom': '20260101', 'qbDateEffectiveTo': '20261231'}]}]")
+        Using item As New StockQuantityBreakImportItem(_app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        ' A new price of a band (type 0) or a band's discount percentage (type 1); breaks without dates run from 1901.
+        Assert.Equal({"T11PUMP|1901-01-01|10|49|GBP|0|A|90|0", "T11PUMP|2026-01-01|50|99|GBP|1|A|12.5|1"},
+                     Rows("select stockcode, startdate::text, trim_scale(startqty), trim_scale(endqty), currencycode, typecode, priceband, trim_scale(case typecode when 0 then price else discountpercent end), useeffectivedates from zaccounts.exch_sp_stockqtybreak where opco_code = ? order by startqty"))
     End Sub
 
     <Fact>

@@ -60,11 +60,11 @@ Public Class PushTests
         Using factory As ProductFactory = New AccessDimensions.IntegrationExtension(_app).GetProductFactory()
             AddHandler factory.IntegrationError, Sub(s, e) errors.Add(e.ErrorObject.ToString())
             Assert.False(factory.DoesProductExist(Opco, "T24PROD"))
-            factory.CreateProduct(Opco, "T24PROD")
+            Assert.Equal(1, factory.CreateProduct(Opco, "T24PROD"))
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
             Assert.True(factory.DoesProductExist(Opco, "T24PROD"))
 
-            factory.CreateProduct(Opco, "T24PROD")
+            Assert.Equal(0, factory.CreateProduct(Opco, "T24PROD"))
             Assert.Contains(errors, Function(e) e.Contains("Stock code T24PROD already exists"))
         End Using
         Using reader = _manager.ExecuteReader("select stk_description, stk_sort_key, stk_sort_key1, stk_sort_key2, stk_sort_key3, stk_barcode, stk_user_created from dbo.stk_stock where stkcode = 'T24PROD'")
@@ -81,7 +81,7 @@ Public Class PushTests
         Using factory As SalesLedgerFactory = New AccessDimensions.IntegrationExtension(_app).GetSalesLedgerFactory()
             AddHandler factory.IntegrationError, Sub(s, e) errors.Add(e.ErrorObject.ToString())
             Assert.False(factory.DoesSalesLedgerExist(Opco, "T24C02"))
-            factory.CreateSalesLedger(Opco, "T24C02")
+            Assert.Equal(1, factory.CreateSalesLedger(Opco, "T24C02"))
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
             Assert.True(factory.DoesSalesLedgerExist(Opco, "T24C02"))
 

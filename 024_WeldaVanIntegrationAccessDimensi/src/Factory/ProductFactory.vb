@@ -18,7 +18,7 @@ Namespace Factory
 			Try
 				OnMessage(Me, String.Format("Creating Product: {0}", prodref))
                 AppObject.GetLogger().WriteLine(String.Format("Creating Product: {0}", prodref), WeldaVan.Configuration.FileLogger.GetLogSectionClass())
-                Upsert(opco, prodref, creating:=True)
+                Return Upsert(opco, prodref, creating:=True)
 			Catch ex As Exception
 				OnError(Me, ex)
                 AppObject.GetLogger().WriteLine(ex.ToString(), WeldaVan.Configuration.FileLogger.GetLogSectionClass())
@@ -29,7 +29,7 @@ Namespace Factory
 			Try
                 AppObject.GetLogger().WriteLine(String.Format("Updating Product: {0}", prodref), WeldaVan.Configuration.FileLogger.GetLogSectionClass())
                 OnMessage(Me, String.Format("Updating Product: {0}", prodref))
-                Upsert(opco, prodref, creating:=False)
+                Return Upsert(opco, prodref, creating:=False)
 			Catch ex As Exception
 				OnError(Me, ex)
                 AppObject.GetLogger().WriteLine(ex.ToString(), WeldaVan.Configuration.FileLogger.GetLogSectionClass())

@@ -24,7 +24,7 @@ Namespace Factory
 			Try
 				OnMessage(Me, String.Format("Creating Sales Ledger: {0}", sledgerId))
                 AppObject.GetLogger().WriteLine(String.Format("Creating Sales Ledger: {0}", sledgerId), WeldaVan.Configuration.FileLogger.GetLogSectionClass())
-                Upsert(opco, sledgerId, creating:=True)
+                Return Upsert(opco, sledgerId, creating:=True)
 			Catch ex As Exception
 				OnError(Me, ex)
                 AppObject.GetLogger().WriteLine(ex.ToString(), WeldaVan.Configuration.FileLogger.GetLogSectionClass())
@@ -35,7 +35,7 @@ Namespace Factory
 			Try
 				OnMessage(Me, String.Format("Updating Sales Ledger: {0}", sledgerId))
                 AppObject.GetLogger().WriteLine(String.Format("Updating Sales Ledger: {0}", sledgerId), WeldaVan.Configuration.FileLogger.GetLogSectionClass())
-                Upsert(opco, sledgerId, creating:=False)
+                Return Upsert(opco, sledgerId, creating:=False)
 			Catch ex As Exception
 				OnError(Me, ex)
                 AppObject.GetLogger().WriteLine(ex.ToString(), WeldaVan.Configuration.FileLogger.GetLogSectionClass())
