@@ -209,8 +209,8 @@ Public MustInherit Class UserDefinedFieldsImportItem(Of TExchequerObject)
             newReport.Table.PerformMultiTableUpdates = True
             ' Updates are split per table, each keyed on its primary key and operating company
             ' column.
-            newReport.Table.MultiTableUpdateService.AddToUpdate(Me.TableName, {Me.TableName & "_" & Me.GetCrmPrimaryKeyColumn, Me.TableName & "_" & Me.OpCoColumnName})
-            newReport.Table.MultiTableUpdateService.AddToUpdate(Me.TableName & "_xtra", {Me.TableName & "_xtra_" & Me.GetCrmPrimaryKeyColumn, Me.TableName & "_xtra_" & Me.OpCoColumnName})
+            newReport.Table.MultiTableUpdateService.AddToUpdate(Me.TableName, {Me.TableName & "." & Me.GetCrmPrimaryKeyColumn, Me.TableName & "." & Me.OpCoColumnName})
+            newReport.Table.MultiTableUpdateService.AddToUpdate(Me.TableName & "_xtra", {Me.TableName & "_xtra." & Me.GetCrmPrimaryKeyColumn, Me.TableName & "_xtra." & Me.OpCoColumnName})
 
         End If
         Return newReport

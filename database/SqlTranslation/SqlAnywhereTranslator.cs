@@ -34,6 +34,7 @@ namespace WeldaVan.SqlTranslation
             s = Regex.Replace(s, @"(?<![\w.])sortkey\s*\(([^()]*?),\s*\d+\s*\)", "upper($1) collate \"C\"", Opt);
             s = RewriteIfNull(s);
             s = RewriteTrimOfNumber(s);
+            s = RewriteMd5Hex(s);
             s = RewriteIfExpression(s);
             s = RewriteAliasReferences(s);
             s = RewriteUpdate(s, literals);
@@ -141,6 +142,22 @@ namespace WeldaVan.SqlTranslation
                 int close = Arguments(s, m.Index + m.Length - 1, args);
                 if (close < 0 || args.Count != 1 || !number.IsMatch(args[0])) continue;
                 s = s.Substring(0, m.Index + m.Length) + "(" + args[0] + ")::varchar" + s.Substring(close);
+            }
+            return s;
+        }
+
+        // convert(varchar(32), hashbytes('MD5', x), 2): the MD5 of x as 32 hex digits (SQL Server syntax sent to Access).
+        private static string RewriteMd5Hex(string s)
+        {
+            var re = new Regex(@"(?<![\w.])convert\s*\(\s*varchar\s*\(\s*32\s*\)\s*,\s*hashbytes\s*\(", Opt);
+            for (Match m = re.Match(s); m.Success; m = re.Match(s, m.Index + 1))
+            {
+                var convertArgs = new List<string>();
+                int close = Arguments(s, s.IndexOf('(', m.Index), convertArgs);
+                var hashArgs = new List<string>();
+                if (close < 0 || convertArgs.Count != 3 || convertArgs[2].Trim() != "2"
+                    || Arguments(s, m.Index + m.Length - 1, hashArgs) < 0 || hashArgs.Count != 2) continue;
+                s = s.Substring(0, m.Index) + "md5(cast(" + hashArgs[1] + " as varchar))" + s.Substring(close + 1);
             }
             return s;
         }

@@ -216,3 +216,38 @@ alter table dba.salestrans add column if not exists job_code varchar(30);
 alter table dba.salestrans add column if not exists shuser2 varchar(60);
 alter table dba.salestrans add column if not exists shuser3 varchar(60);
 alter table dba.salestrans add column if not exists shuser4 varchar(60);
+-- What 011's product supplier import brings from Exchequer's alternative stock codes (a supplier's code, description,
+-- reorder price in its currency and reorder quantity) besides the columns proditemsupplier has.
+alter table dba.proditemsupplier add column if not exists supdesc varchar(60);
+alter table dba.proditemsupplier add column if not exists supfcurrcode varchar(10);
+alter table dba.proditemsupplier add column if not exists supcost bigint;
+alter table dba.proditemsupplier add column if not exists costdecimals integer;
+alter table dba.proditemsupplier add column if not exists supecqty numeric(14,4);
+-- What 011's purchase order import brings from Exchequer's outstanding purchase orders, deliveries and invoices (one row
+-- a line; values in pence) besides the columns purchaseorder has (orderno, pledgerid and description take its order
+-- number, supplier and line description).
+alter table dba.purchaseorder add column if not exists inv_document varchar(20);
+alter table dba.purchaseorder add column if not exists invoiceno varchar(20);
+alter table dba.purchaseorder add column if not exists inv_ledger varchar(30);
+alter table dba.purchaseorder add column if not exists transactiontype varchar(1);
+alter table dba.purchaseorder add column if not exists inv_price bigint;
+alter table dba.purchaseorder add column if not exists pricedecimals integer;
+alter table dba.purchaseorder add column if not exists qtytype varchar(1);
+alter table dba.purchaseorder add column if not exists qtyfactor integer;
+alter table dba.purchaseorder add column if not exists glcode integer;
+alter table dba.purchaseorder add column if not exists departmentcode varchar(10);
+alter table dba.purchaseorder add column if not exists currcode varchar(10);
+alter table dba.purchaseorder add column if not exists currdecimals integer;
+alter table dba.purchaseorder add column if not exists basecurrdecimals integer;
+alter table dba.purchaseorder add column if not exists inv_linevalue bigint;
+alter table dba.purchaseorder add column if not exists valuegross bigint;
+alter table dba.purchaseorder add column if not exists basevalue bigint;
+alter table dba.purchaseorder add column if not exists basevaluegross bigint;
+alter table dba.purchaseorder add column if not exists quoteref varchar(30);
+alter table dba.purchaseorder add column if not exists deliveryref varchar(20);
+alter table dba.purchaseorder add column if not exists analysis1 varchar(30);
+alter table dba.purchaseorder add column if not exists job_code varchar(30);
+alter table dba.purchaseorder add column if not exists phuser1 varchar(60);
+alter table dba.purchaseorder add column if not exists phuser2 varchar(60);
+alter table dba.purchaseorder add column if not exists phuser3 varchar(60);
+alter table dba.purchaseorder add column if not exists phuser4 varchar(60);

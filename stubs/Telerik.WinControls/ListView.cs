@@ -461,7 +461,19 @@ namespace Telerik.WinControls.UI
                 bindingList.ListChanged += this.OnListChanged;
             }
 
+            System.Collections.Specialized.INotifyCollectionChanged observable = source as System.Collections.Specialized.INotifyCollectionChanged;
+            if (observable != null)
+            {
+                observable.CollectionChanged -= this.OnCollectionChanged;
+                observable.CollectionChanged += this.OnCollectionChanged;
+            }
+
             this.ItemsChanged();
+        }
+
+        private void OnCollectionChanged(object sender, System.Collections.Specialized.NotifyCollectionChangedEventArgs e)
+        {
+            this.Rebind();
         }
 
         private void OnListChanged(object sender, ListChangedEventArgs e)

@@ -7,6 +7,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Drawing;
+using System.Linq;
 using System.Windows.Forms;
 using Telerik.WinControls.Enumerations;
 using Telerik.WinControls.Paint;
@@ -681,6 +682,18 @@ namespace Telerik.WinControls.UI
         public virtual void BeginInit() { }
 
         public virtual void EndInit() { }
+
+        /// <summary>Binds a list, or any other enumerable (such as the editor's registered fonts) as a list of its items.</summary>
+        public new object DataSource
+        {
+            get { return base.DataSource; }
+            set
+            {
+                IEnumerable items = value as IEnumerable;
+                base.DataSource = items == null || value is string || value is IList || value is IListSource
+                    ? value : new ArrayList(new List<object>(items.Cast<object>()));
+            }
+        }
 
         private readonly ComponentThemableElementTree tree;
         private readonly RadDropDownListElement dropDownListElement;

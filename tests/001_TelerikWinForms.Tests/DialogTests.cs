@@ -56,6 +56,9 @@ namespace Telerik.WinControls.RichTextEditor.Tests
 
         private void Load(string text)
         {
+            // The test thread is a UI thread: delayed layout work goes to its message loop, as in the program, not to
+            // xunit's context, which waits for such work before it ends a test while nothing runs that loop.
+            System.Threading.SynchronizationContext.SetSynchronizationContext(new WindowsFormsSynchronizationContext());
             this.editor.Document = new TxtFormatProvider().Import(text);
             Application.DoEvents();
             this.editor.Document.Selection.SelectAll();
@@ -312,28 +315,81 @@ namespace Telerik.WinControls.RichTextEditor.Tests
         [Fact]
         public void InsertSymbolWindowInsertsTheChosenCharacter()
         {
-            var ctx0 = System.Threading.SynchronizationContext.Current;
-            System.Action<string> log = step => System.IO.File.AppendAllText("/tmp/rte001-sync.txt", step + ": " + System.Threading.SynchronizationContext.Current.GetType().Name + " " + ctx0.GetType().GetField("operationCount", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).GetValue(ctx0) + "\n");
-            log("start");
             this.Load("Sign: ");
-            log("load");
             this.editor.Document.Selection.Clear();
             this.editor.Document.CaretPosition.MoveToLastPositionInDocument();
             this.editor.ShowInsertSymbolWindow();
-            log("shown");
             InsertSymbolDialog window = Application.OpenForms.OfType<InsertSymbolDialog>().Single();
             Find<ListView>(window).Items.Cast<ListViewItem>().First(i => i.Text == "#").Selected = true;
-            log("selected");
             Click(window, "Insert");
-            log("inserted");
             window.Close();
-            log("closed");
 
             Assert.False(window.Visible);
             Assert.Equal("Sign: #", this.Text());
-            log("end");
-            for (int i = 0; i < 10; i++) { Application.DoEvents(); System.Threading.Thread.Sleep(20); }
-            log("pumped");
+        }
+
+        [Fact]
+        public void WatermarkDialogPutsATextWatermarkOnThePages()
+        {
+            this.Load("Letter");
+            this.editor.ShowWatermarkSettingsDialog();
+            WatermarkSettingsDialog dialog = Application.OpenForms.OfType<WatermarkSettingsDialog>().Single();
+            Named<RadRadioButton>(dialog, "radRadioButtonTextWatermark").IsChecked = true;
+            Named<RadTextBox>(dialog, "radTextBoxText").Text = "DRAFT";
+            Named<RadButton>(dialog, "radButtonOK").PerformClick();
+
+            Assert.False(dialog.Visible);
+            DocumentWatermarkSettings watermark = this.editor.Document.Sections.First.Headers.Default.WatermarkSettings;
+            Assert.Equal(WatermarkType.TextWatermark, watermark.Type);
+            Assert.Equal("DRAFT", watermark.TextSettings.Text);
+        }
+
+        [Fact]
+        public void StylesDialogMakesANewStyleAndAppliesIt()
+        {
+            this.Load("Minutes of the meeting");
+            this.editor.Document.Selection.Clear();
+            this.editor.ShowManageStylesDialog();
+            ManageStylesDialog styles = Application.OpenForms.OfType<ManageStylesDialog>().Single();
+            WhenShown<StyleFormattingPropertiesDialog>(dialog =>
+            {
+                Named<RadTextBoxControl>(dialog, "radTextBoxControlStyleName").Text = "Memo";
+                Named<RadButton>(dialog, "radButtonOK").PerformClick();
+            });
+            Named<RadButton>(styles, "radButtonNew").PerformClick();
+            Assert.NotNull(this.editor.Document.StyleRepository.GetValueOrNull("Memo", false));
+
+            RadListView list = Named<RadListView>(styles, "radListViewStyleDefinitions");
+            list.SelectedItem = list.Items.Single(i => i.Text == "Memo");
+            styles.Close();
+            styles.Close(); // again, as every open form is closed on exit
+
+            Assert.False(styles.Visible);
+            Assert.Equal("Memo", this.editor.Document.EnumerateChildrenOfType<Paragraph>().Single().StyleName);
+        }
+
+        [Fact]
+        public void MultilevelListDialogsDefineAListStyleWithItsLevelTexts()
+        {
+            this.Load("Agenda");
+            WhenShown<StyleFormattingPropertiesDialog>(dialog =>
+            {
+                Named<RadTextBoxControl>(dialog, "radTextBoxControlStyleName").Text = "Outline";
+                WhenShown<ModifyMultiLevelListDialog>(levels =>
+                {
+                    Named<RadTextBoxControl>(levels, "radTextBoxControlLevel1").Text = "Part {1}.";
+                    Named<RadButton>(levels, "radButtonOK").PerformClick();
+                });
+                Named<RadButton>(dialog, "radButtonAdvanced").PerformClick();
+                Named<RadButton>(dialog, "radButtonOK").PerformClick();
+            });
+            this.editor.ShowDefineNewListStyleDialog();
+
+            Telerik.WinForms.Documents.Model.Styles.StyleDefinition outline = this.editor.Document.StyleRepository.GetValueOrNull("Outline", false);
+            Assert.Equal(Telerik.WinForms.Documents.Model.Styles.StyleType.Numbering, outline.Type);
+            ListStyle list = this.editor.Document.ListManager.GetDocumentListById(outline.ParagraphProperties.ListId).Style;
+            Assert.Equal(9, list.Levels.Count);
+            Assert.Equal("Part {0}.", list.Levels[0].LevelText);
         }
     }
 }

@@ -75,6 +75,8 @@ namespace Telerik.WinControls.RichTextEditor.Tests
 
         private static Form Show(string text, out RadRichTextEditor editor)
         {
+            // Delayed layout work goes to the UI thread's message loop, not to xunit's context (see DialogTests.Load).
+            System.Threading.SynchronizationContext.SetSynchronizationContext(new WindowsFormsSynchronizationContext());
             Form form = new Form { Size = new Size(1000, 700) };
             editor = new RadRichTextEditor { Dock = DockStyle.Fill };
             form.Controls.Add(editor);

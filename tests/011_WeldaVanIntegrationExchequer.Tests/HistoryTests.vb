@@ -1,7 +1,8 @@
 Imports WeldaVan.Database
 
 ''' <summary>
-''' 011's history imports: Exchequer's sales orders, posted invoices and what is left to pay on them, brought into the CRM's
+''' 011's history imports: Exchequer's sales orders, posted invoices and what is left to pay on them, and
+''' its outstanding purchase orders, brought into the CRM's
 ''' history tables.
 ''' </summary>
 <Collection("Exchequer company")>
@@ -21,6 +22,7 @@ Public Class HistoryTests
     Public Sub Dispose() Implements IDisposable.Dispose
         _manager.ExecuteNonQuery("delete from dba.salesorder_header where opco = ?", Opco)
         _manager.ExecuteNonQuery("delete from dba.salestrans where opco = ?", Opco)
+        _manager.ExecuteNonQuery("delete from dba.purchaseorder where opco = ?", Opco)
     End Sub
 
     Private Function Rows(sql As String) As List(Of String)
@@ -77,5 +79,23 @@ Public Class HistoryTests
         ' Posted invoices only (run number above 0); values in pence, VAT from the line's code.
         Assert.Equal({"SIN0000001|1|ACME01|PO-9|T11PUMP|Circulating pump|MAIN|19900|23880|GBP|2026-03-20"},
                      Rows("select invoiceno, inv_line, inv_account, custref, prodref, inv_productdesc, warehousecode, inv_linevalue, valuegross, currcode, inv_invoicedate::text from dba.salestrans where opco = ? order by invoiceno, inv_line"))
+    End Sub
+
+    <Fact>
+    Public Sub PurchaseOrders_AreTheLinesStillToBeDeliveredOfExchequersPurchaseOrders()
+        WriteFile("system", "{'Currencies': [{}, {'scSymbol': 'GBP'}], 'VATRates': [{'svCode': 'S', 'svRate': 0.2}]}")
+        WriteFile("stock", "[{'stCode': 'T11PUMP', 'stType': 1}]")
+        WriteFile("suppliers", "[{'acCode': 'PARTS1', 'acCompany': 'Parts Ltd'}]")
+        WriteFile("transactions", "[{'thOurRef': 'POR0000001', 'thDocType': 18, 'thAcCode': 'PARTS1', 'thRunNo': -50, 'Lines': [" &
+                  "{'tlLineNo': 1, 'tlStockCode': 'T11PUMP', 'tlDescr': 'Circulating pump', 'tlQty': 10, 'tlQtyDel': 4, 'tlNetValue': 12.5, 'tlVATCode': 'S', 'tlCurrency': 1, 'tlLineDate': '20260501'}, " &
+                  "{'tlLineNo': 2, 'tlStockCode': 'T11PUMP', 'tlQty': 2, 'tlQtyDel': 2, 'tlNetValue': 12.5, 'tlCurrency': 1, 'tlLineDate': '20260501'}]}, " &
+                  "{'thOurRef': 'PIN0000001', 'thDocType': 10, 'thAcCode': 'PARTS1', 'thRunNo': 3}]")
+        Using item As New PurchaseOrdersImportItem(_app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        ' A line delivered in full is left out; what is still to come, its value (in pence) and VAT.
+        Assert.Equal({"POR0000001|1|PARTS1|T11PUMP|Circulating pump|600|7500|9000|GBP|2026-05-01"},
+                     Rows("select orderno, inv_line, pledgerid, prodref, description, trim_scale(inv_orderqty), inv_linevalue, valuegross, currcode, inv_duedate::text from dba.purchaseorder where opco = ? order by orderno, inv_line"))
     End Sub
 End Class

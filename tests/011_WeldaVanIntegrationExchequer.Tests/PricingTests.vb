@@ -2,7 +2,7 @@ Imports WeldaVan.Database
 
 ''' <summary>
 ''' 011's pricing imports: Exchequer's stock price bands, stock quantity breaks and customers' special prices into the
-''' CRM's copies in schema zaccounts.
+''' CRM's copies in schema zaccounts, and the suppliers' codes and prices of its stock items into the CRM's products.
 ''' </summary>
 <Collection("Exchequer company")>
 Public Class PricingTests
@@ -22,6 +22,7 @@ Public Class PricingTests
         _manager.ExecuteNonQuery("delete from zaccounts.exch_sp_priceband where opco_code = ?", Opco)
         _manager.ExecuteNonQuery("delete from zaccounts.exch_sp_stockqtybreak where opco_code = ?", Opco)
         _manager.ExecuteNonQuery("delete from zaccounts.exch_sp_accountdiscount where opco_code = ?", Opco)
+        _manager.ExecuteNonQuery("delete from dba.proditemsupplier where opco = ?", Opco)
     End Sub
 
     Private Function Rows(sql As String) As List(Of String)
@@ -80,5 +81,19 @@ Public Class PricingTests
         ' An account on stop gets no special prices; a quantity-break discount is one row a break.
         Assert.Equal({"ACME01|T11PUMP|0|GBP|5|7.5", "ACME01|T11VALVE|5|GBP|0|12"},
                      Rows("select sledgerid, stockcode, trim_scale(startqty), currencycode, typecode, trim_scale(case typecode when 5 then discountvalue else price end) from zaccounts.exch_sp_accountdiscount where opco_code = ? order by stockcode"))
+    End Sub
+
+    <Fact>
+    Public Sub ProductSuppliers_AreTheStockItemsSuppliersCodesAndReorderPrices()
+        WriteFile("system", "{'Currencies': [{}, {'scSymbol': 'GBP'}, {'scSymbol': 'EUR'}], 'ssCostDecimals': 2}")
+        WriteFile("stock", "[{'stCode': 'T11PUMP', 'stType': 1, 'AltCodes': [{'ascAltCode': 'GF-100', 'ascAltDesc': 'Pump 100', 'ascAcCode': 'PARTS1', 'ascUseReorderPrice': true, 'ascReorderPrice': 42.5, 'ascReorderCurrency': 2, 'ascUseReorderQty': true, 'ascReorderQty': 6}, " &
+                  "{'ascAltCode': 'BAR-1', 'ascAcCode': ''}]}]")
+        Using item As New ProductSuppliersImportItem(_app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        ' An alternative code without a supplier account is none; the reorder price in the currency's cost decimals.
+        Assert.Equal({"T11PUMP|PARTS1|GF-100|Pump 100|EUR|4250|2|6"},
+                     Rows("select prodref, supaccount, supref, supdesc, supfcurrcode, supcost, costdecimals, trim_scale(supecqty) from dba.proditemsupplier where opco = ?"))
     End Sub
 End Class

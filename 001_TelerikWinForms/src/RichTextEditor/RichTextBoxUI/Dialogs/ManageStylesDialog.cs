@@ -209,6 +209,13 @@ this.context.Owner.Document.CaretPosition.PositionChanged += this.CaretPosition_
 
         private void CloseDialog()
         {
+            // A dialog closed before (hidden) has nothing left to detach; closing it again, as the
+            // closing of every form on exit does, only keeps it hidden.
+            if (this.context == null)
+            {
+                return;
+            }
+
             // Detaching must happen before the context is cleared, because the handlers are
             // reached through this.context and would throw on a null context if they stayed
             // attached.
