@@ -3,9 +3,10 @@
 -- numbers (Integer?), so the views give them as integers. A quote's OnHold and Repeat flags are its own columns.
 alter table dba.quotehdr add column if not exists onhold smallint not null default 0;
 alter table dba.quotehdr add column if not exists repeat smallint not null default 0;
--- The order a quote becomes: its due date, status, type, urgency and part delivery (024's confirmation), and a line's
--- back-to-back flag.
+-- The order a quote becomes: its order date (set when the CRM confirms it), due date, status, type, urgency and part
+-- delivery (011's and 024's confirmations), and a line's back-to-back flag.
 alter table dba.quotehdr add column if not exists orderduedate timestamp;
+alter table dba.quotehdr add column if not exists orderdate timestamp;
 alter table dba.quotehdr add column if not exists orderstatus varchar(30);
 alter table dba.quotehdr add column if not exists ordertype varchar(3);
 alter table dba.quotehdr add column if not exists urgent smallint not null default 0;
@@ -18,8 +19,8 @@ create view dba.quotes as
          salesledgerorderplacedonid, createdby as orderedby, deliveryname, deliveryaddress1 as deliveryaddressline1,
          deliveryaddress2 as deliveryaddressline2, deliveryaddress3 as deliveryaddressline3,
          deliveryaddress4 as deliveryaddressline4, deliveryaddress5 as deliveryaddressline5, deliverypostcode,
-         deliverycountry, deliverynotes1, deliverynotes2, quotetype, onhold, repeat, grossvalue, tax, orderduedate, urgent,
-         nopartdelivery,
+         deliverycountry, deliverynotes1, deliverynotes2, quotetype, onhold, repeat, grossvalue, tax,
+         orderdate, orderduedate, urgent, nopartdelivery,
          round(overalldiscountpercent)::integer as overalldiscountpercentage, settlementdays1,
          round(settlementdiscountpercent1)::integer as settlementdiscountpercentage1, fcurr as currencycode,
          fdecimals as foreigncurrencydecimals, frate as foreignexchangerate,
@@ -37,6 +38,7 @@ create view dba.quotelines as
          l.qty / power(10::numeric, coalesce(l.qtydecimal, 0)) as decimalquantity, l.taxcode,
          coalesce(l.vatpercent, 0) as vatpercentage, coalesce(l.taxvalue, 0) as taxvalue,
          l.fcurrprice / power(10::numeric, coalesce(l.fselldecimals, 0)) as decimalforeignprice,
+         l.costprice / power(10::numeric, coalesce(l.costdecimals, 0)) as decimalcostprice,
          round(l.fcurrprice / power(10::numeric, coalesce(l.fselldecimals, 0)) * l.qty / power(10::numeric, coalesce(l.qtydecimal, 0))
                * (1 - coalesce(l.discount, 0) / 100), coalesce(q.fdecimals, 2)) as decimalforeignnetvalue,
          l.discount as decimaldiscountpercentage, l.statusflag
