@@ -104,7 +104,8 @@ namespace Enterprise04
             if (thAcCodeI == null && thDocType != TDocTypes.dtSRF) return Fail(30002, "Invalid account code " + thAcCode);
             if (mode == 1)
             {
-                string prefix = thDocType.ToString().Substring(2);
+                // The document type's dt name (SOR of dtSOR; its i alias iSOR would name it "OR").
+                string prefix = Enum.GetNames(typeof(TDocTypes)).First(n => n.StartsWith("dt") && (TDocTypes)Enum.Parse(typeof(TDocTypes), n) == thDocType).Substring(2);
                 int next = rows.Cast<ITransaction>().Where(t => t.thOurRef.StartsWith(prefix)).Select(t => int.Parse(t.thOurRef.Substring(3))).DefaultIfEmpty(0).Max() + 1;
                 thOurRef = prefix + next.ToString("D7", CultureInfo.InvariantCulture);
                 thFolioNum = rows.Cast<ITransaction>().Select(t => t.thFolioNum).DefaultIfEmpty(0).Max() + 1;
