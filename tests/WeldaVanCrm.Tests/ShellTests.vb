@@ -209,6 +209,15 @@ Public Class ShellTests
         Loop
     End Function
 
+    ''' <summary>Waits until a dialog is gone: a button that sets its DialogResult ends its modal loop, which then hides it.</summary>
+    Private Function WaitClosed(dialog As Form) As Boolean
+        Dim deadline = Now.AddSeconds(30)
+        While Ui(Function() Not dialog.IsDisposed AndAlso dialog.Visible) AndAlso Now < deadline
+            Thread.Sleep(100)
+        End While
+        Return Ui(Function() dialog.IsDisposed OrElse Not dialog.Visible)
+    End Function
+
     <Fact>
     Public Sub NewRecord_OpensTheForm_WithTheUnlicensedRecordKindsClosed_ARequiredFieldLeftEmptyGivesTheScreensMessage()
         Assert.True(ClickRibbonButton("NEWRECORD"))
@@ -442,13 +451,10 @@ Public Class ShellTests
                DirectCast(dialog.Controls.Find("btnAdd", True).Single(), Button).PerformClick()
                DirectCast(dialog.Controls.Find("btnSave", True).Single(), Button).PerformClick()
            End Sub)
-        deadline = Now.AddSeconds(30)
-        While Ui(Function() Not dialog.IsDisposed AndAlso dialog.Visible) AndAlso Now < deadline
-            Thread.Sleep(100)
-        End While
+        Dim closed = WaitClosed(dialog)
         Settle()
         Try
-            Assert.True(Ui(Function() dialog.IsDisposed OrElse Not dialog.Visible), "the manager stayed open")
+            Assert.True(closed, "the manager stayed open")
             Assert.True(Ui(Function() FindControls(Of TreeView)(_host).Any(Function(t) t.Nodes.Cast(Of TreeNode)().Any(Function(n) n.Text = "Division list"))), "not in the favourites panel")
             Assert.True(Ui(Function() _host.Ribbon.CommandTabs.Cast(Of RibbonTab)().SelectMany(Function(t) t.Items.OfType(Of RadRibbonBarGroup)()).SelectMany(Function(g) g.Items.OfType(Of RadButtonElement)()).Any(Function(b) b.Name = "Favourites_DivisionList")), "not on the ribbon")
         Finally
@@ -582,9 +588,23 @@ Public Class ShellTests
         _host.BeginInvoke(New Action(Sub() CType(backstage.Controls.Find("btnAboutCRM", True).Single(), Button).PerformClick()))
         Dim about = WaitFor(Function() System.Windows.Forms.Application.OpenForms.OfType(Of AboutDialog)().FirstOrDefault(Function(f) f.Visible), 30)
         Assert.NotNull(about)
-        Assert.Equal("Prospect CRM © (" & WeldaVan.Utilities.FormatVersionNumber(App.SharedInstance.GetVersionFromApp()) & ")", Ui(Function() about.Controls.Find("lblVersion", True).Single().Text))
-        Ui(Sub() CType(about.Controls.Find("btnOK", True).Single(), Button).PerformClick())
-        Assert.True(Ui(Function() about.IsDisposed OrElse Not about.Visible))
+        Try
+            Assert.Equal("Prospect CRM © (" & WeldaVan.Utilities.FormatVersionNumber(App.SharedInstance.GetVersionFromApp()) & ")", Ui(Function() about.Controls.Find("lblVersion", True).Single().Text))
+            Ui(Sub() CType(about.Controls.Find("btnOK", True).Single(), Button).PerformClick())
+            Assert.True(WaitClosed(about))
+        Finally
+            Ui(Sub() If Not about.IsDisposed AndAlso about.Visible Then about.Close())
+        End Try
+    End Sub
+
+    ''' <summary>Waits until the search control's search (on a thread of its own) has ended: its results are in.</summary>
+    Private Sub WaitForSearch(control As Control)
+        Dim searching = control.GetType().GetField("_searching", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim deadline = Now.AddSeconds(30)
+        Settle()
+        While Ui(Function() CBool(searching.GetValue(control))) AndAlso Now < deadline
+            Thread.Sleep(200)
+        End While
     End Sub
 
     <Fact>
@@ -598,7 +618,11 @@ Public Class ShellTests
         ' The installation's quote product search: a custom product search over the quote product report.
         Dim searchId = CInt(Scalar("select coalesce(max(searchid), 0) + 1 from dba.system_customsearch"))
         Execute("insert into dba.system_customsearch (searchid, objecttype, displayname, reportid, argumentsform, querymode, sequence) values (?, 'proditem', 'Quote products', 'd_list_proditem_forquote', '', '0', 1)", searchId)
+        ' The process keeps the cache's section hashes from its start (its refresh thread reloads them once a minute):
+        ' reloaded as the program does, the custom searches are read anew instead of from a copy an earlier test cached.
+        App.SharedInstance.GetCacheManager().ReloadCache()
         Dim result As Integer = -2
+        Dim dialog As WeldaVan.UI.CRM.Search.ReportDialog = Nothing
         Try
             ' The quote window's product search (as the frame program opened it): the product search dialog with the
             ' quote's multi-line order entry service (a modal dialog on the shell's thread).
@@ -609,24 +633,25 @@ Public Class ShellTests
                                              search.SetService(service)
                                              result = search.ShowDialog()
                                          End Sub))
-            Dim dialog = WaitFor(Function() System.Windows.Forms.Application.OpenForms.OfType(Of WeldaVan.UI.CRM.Search.ReportDialog)().FirstOrDefault(Function(f) f.Visible), 30)
+            dialog = WaitFor(Function() System.Windows.Forms.Application.OpenForms.OfType(Of WeldaVan.UI.CRM.Search.ReportDialog)().FirstOrDefault(Function(f) f.Visible), 30)
             Assert.NotNull(dialog)
             Dim control = Ui(Function() dialog.GetSearchControl())
+            Dim multiLine = Ui(Function()
+                                   Dim searches = CType(control.Controls.Find("cmbSearches", True).Single(), ComboBox)
+                                   searches.SelectedIndex = searches.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString() = "Quote products")
+                                   ' Multi-line entry is offered for a report with a quantity column.
+                                   Return FindControls(Of CheckBox)(dialog).Single(Function(c) c.Text = "Enable Multi-Line Entry")
+                               End Function)
+            Assert.True(Ui(Function() multiLine.Enabled))
+            ' The search picked runs at once with the box's text; a search started while one runs stops it instead.
+            WaitForSearch(control)
             Ui(Sub()
-                   Dim searches = CType(control.Controls.Find("cmbSearches", True).Single(), ComboBox)
-                   searches.SelectedIndex = searches.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString() = "Quote products")
-                   ' Multi-line entry is offered for a report with a quantity column.
-                   Dim multiLine = FindControls(Of CheckBox)(dialog).Single(Function(c) c.Text = "Enable Multi-Line Entry")
-                   Assert.True(multiLine.Enabled)
                    multiLine.Checked = True
                    control.Controls.Find("txtSearch", True).Single().Text = prefix
                    control.PerformSearch()
                End Sub)
+            WaitForSearch(control)
             Dim viewer = Ui(Function() FindControls(Of WeldaVan.UI.DataWindow.ReportViewer)(dialog).First(Function(v) v.Visible AndAlso v.DataWindowControl.GetControls().Contains("quotelne_qty")))
-            Dim deadline = Now.AddSeconds(30)
-            While Ui(Function() viewer.RowCount) < 3 AndAlso Now < deadline
-                Thread.Sleep(200)
-            End While
             Assert.Equal(3, Ui(Function() viewer.RowCount))
             ' The quantity column is shown for entry; the user gives two of the three products a quantity.
             Assert.Equal("1", Ui(Function() viewer.Describe("quotelne_qty.Visible")))
@@ -635,7 +660,7 @@ Public Class ShellTests
                    viewer.SetItem(3, "quotelne_qty", 2)
                    dialog.ButtonOK.PerformClick()
                End Sub)
-            deadline = Now.AddSeconds(30)
+            Dim deadline = Now.AddSeconds(30)
             While result = -2 AndAlso Now < deadline
                 Thread.Sleep(200)
             End While
@@ -656,6 +681,7 @@ Public Class ShellTests
             End Using
             Assert.Equal({prefix & "A|Mloe A|3|1250", prefix & "C|Mloe C|2|1250"}, lines)
         Finally
+            If dialog IsNot Nothing Then Ui(Sub() If Not dialog.IsDisposed AndAlso dialog.Visible Then dialog.Close())
             Execute("delete from dba.quotelne where quoteno = ?", quote)
             Execute("delete from dba.quotehdr where quoteno = ?", quote)
             Execute("delete from dba.proditem where prodref like ?", prefix & "%")
@@ -680,7 +706,7 @@ Public Class ShellTests
         Finally
             Ui(Sub() CType(dialog.Controls.Find("cbClose", True).Single(), Button).PerformClick())
         End Try
-        Assert.True(Ui(Function() dialog.IsDisposed OrElse Not dialog.Visible))
+        Assert.True(WaitClosed(dialog))
     End Sub
 
     <Fact>
