@@ -41,6 +41,8 @@ Public Class MasterDataTests
         _manager.ExecuteNonQuery("delete from dba.warehouse where opco = ?", Opco)
         _manager.ExecuteNonQuery("delete from dba.proditem where opco_code = ?", Opco)
         _manager.ExecuteNonQuery("delete from dba.proditem_xtra where opco_code = ?", Opco)
+        _manager.ExecuteNonQuery("delete from sage.tax_code where code = 91")
+        _manager.ExecuteNonQuery("delete from dba.vatrate where opco_code = ?", Opco)
     End Sub
 
     Private Function Rows(sql As String) As List(Of String)
@@ -78,6 +80,18 @@ Public Class MasterDataTests
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
         Assert.Equal({"T1 Homeland 1 1 0", "T2 Neighbour 0 1 0", "T3 Faraway 0 0 0"}, Rows("select countrycode, country, vathome, ecmember, vatregistered from dba.vatcountry where opco = ? order by countrycode"))
+    End Sub
+
+    <Fact>
+    Public Sub VatRates_GiveEachSageTaxCodeARowForEveryCountryTypeAndTransactionType()
+        _manager.ExecuteNonQuery("insert into sage.tax_code (code, description, rate1, rate1_date) values (91, 'Standard', 20, '2026-01-04')")
+        _manager.ExecuteNonQuery("insert into dba.vatrate (opco_code, countrytype, transactiontype, taxcode, description, rate) values (?, 'H', 'S', 'T91', 'Old', 17.5)", Opco)
+        Using item As New Sage50.VatRatesImportItem(ConnectionModule.SalesLedger, _app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunScheduled(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        Assert.Equal({"HP HS HU NP NS NU RP RS RU UP US UU Standard 20 2026-01-04"},
+                     Rows("select string_agg(countrytype || transactiontype, ' ' order by countrytype, transactiontype), min(description), max(rate), min(rate1date::date)::text from dba.vatrate where opco_code = ? and taxcode = 'T91' and description = 'Standard'"))
     End Sub
 
     <Fact>
