@@ -31,6 +31,18 @@ Public Class ImportTests
         _manager.ExecuteNonQuery("delete from dba.fcurrency where opco_code = ?", Opco)
     End Sub
 
+    ''' <summary>The rows of a query on an operating company (its one parameter), each row's values joined by a space
+    ''' and decimals without trailing zeros.</summary>
+    Friend Shared Function Rows(manager As ConnectionManager, opco As String, sql As String) As List(Of String)
+        Dim result As New List(Of String)
+        Using reader = manager.ExecuteReader(sql, opco)
+            While reader.Read()
+                result.Add(String.Join(" ", Enumerable.Range(0, reader.FieldCount).Select(Function(i) If(TypeOf reader.GetValue(i) Is Decimal, CDec(reader.GetValue(i)).ToString("0.##"), reader.GetValue(i).ToString()))))
+            End While
+        End Using
+        Return result
+    End Function
+
     ''' <summary>
     ''' The tests' Sage connection and the modules mapped to it, made once and kept: 006 caches the connection rows for
     ''' the process (PsSystem.GetConnectionName), so rows made after the first lookup are not seen.

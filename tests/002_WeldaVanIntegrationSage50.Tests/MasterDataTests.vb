@@ -45,15 +45,6 @@ Public Class MasterDataTests
         _manager.ExecuteNonQuery("delete from dba.vatrate where opco_code = ?", Opco)
     End Sub
 
-    Private Function Rows(sql As String) As List(Of String)
-        Dim result As New List(Of String)
-        Using reader = _manager.ExecuteReader(sql, Opco)
-            While reader.Read()
-                result.Add(String.Join(" ", Enumerable.Range(0, reader.FieldCount).Select(Function(i) If(TypeOf reader.GetValue(i) Is Decimal, CDec(reader.GetValue(i)).ToString("0.##"), reader.GetValue(i).ToString()))))
-            End While
-        End Using
-        Return result
-    End Function
 
     <Fact>
     Public Sub StockLevels_TakesSagesLevelsIntoTheMainWarehouseOnly()
@@ -61,7 +52,7 @@ Public Class MasterDataTests
             Dim errors As List(Of String) = RunScheduled(item)
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
-        Assert.Equal({"T2AS1 MAIN 12 2", "T2AS2 MAIN 5 0", "T2AS9 OTHER 7 0"}, Rows("select stockref, warehousecode, physicalstock, salesorders from dba.stockbywarehouse where opco = ? order by stockref, warehousecode"))
+        Assert.Equal({"T2AS1 MAIN 12 2", "T2AS2 MAIN 5 0", "T2AS9 OTHER 7 0"}, ImportTests.Rows(_manager, Opco, "select stockref, warehousecode, physicalstock, salesorders from dba.stockbywarehouse where opco = ? order by stockref, warehousecode"))
     End Sub
 
     <Fact>
@@ -70,7 +61,7 @@ Public Class MasterDataTests
             Dim errors As List(Of String) = RunScheduled(item)
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
-        Assert.Equal({"9201 Sales", "9202 Service"}, Rows("select department, description from dba.department where opco = ? order by department"))
+        Assert.Equal({"9201 Sales", "9202 Service"}, ImportTests.Rows(_manager, Opco, "select department, description from dba.department where opco = ? order by department"))
     End Sub
 
     <Fact>
@@ -79,7 +70,7 @@ Public Class MasterDataTests
             Dim errors As List(Of String) = RunScheduled(item)
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
-        Assert.Equal({"T1 Homeland 1 1 0", "T2 Neighbour 0 1 0", "T3 Faraway 0 0 0"}, Rows("select countrycode, country, vathome, ecmember, vatregistered from dba.vatcountry where opco = ? order by countrycode"))
+        Assert.Equal({"T1 Homeland 1 1 0", "T2 Neighbour 0 1 0", "T3 Faraway 0 0 0"}, ImportTests.Rows(_manager, Opco, "select countrycode, country, vathome, ecmember, vatregistered from dba.vatcountry where opco = ? order by countrycode"))
     End Sub
 
     <Fact>
@@ -91,7 +82,7 @@ Public Class MasterDataTests
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
         Assert.Equal({"HP HS HU NP NS NU RP RS RU UP US UU Standard 20 2026-01-04"},
-                     Rows("select string_agg(countrytype || transactiontype, ' ' order by countrytype, transactiontype), min(description), max(rate), min(rate1date::date)::text from dba.vatrate where opco_code = ? and taxcode = 'T91' and description = 'Standard'"))
+                     ImportTests.Rows(_manager, Opco, "select string_agg(countrytype || transactiontype, ' ' order by countrytype, transactiontype), min(description), max(rate), min(rate1date::date)::text from dba.vatrate where opco_code = ? and taxcode = 'T91' and description = 'Standard'"))
     End Sub
 
     <Fact>
@@ -100,7 +91,7 @@ Public Class MasterDataTests
         item.Start()
         _manager.ExecuteNonQuery("update dba.warehouse set warehousename = 'Renamed' where opco = ?", Opco)
         item.Start()
-        Assert.Equal({"MAIN Main Warehouse SYSTEM"}, Rows("select warehousecode, warehousename, cataloguecode from dba.warehouse where opco = ?"))
+        Assert.Equal({"MAIN Main Warehouse SYSTEM"}, ImportTests.Rows(_manager, Opco, "select warehousecode, warehousename, cataloguecode from dba.warehouse where opco = ?"))
     End Sub
 
     <Fact>
@@ -116,7 +107,7 @@ Public Class MasterDataTests
         ' A product without a description is described by its code; M, S1-S3 are Sage's fixed codes.
         Assert.Equal({"M Description Only 0 0 0", "S1 Non-Stocked (Taxable) 0 0 0", "S2 Non-Stocked (Zero Rated) 0 0 0", "S3 Service Item 0 0 1",
                       "T2AS1 One 1250 800 0", "T2AS2 T2AS2 0 0 0", "T2AS9 Gone   1"},
-                     Rows("select p.prodref, p.proddesc, coalesce(p.prodsell::text, ''), coalesce(p.prodcost::text, ''), p.obsolete from dba.proditem p where p.opco_code = ? order by p.prodref"))
-        Assert.Equal(7, Rows("select prodref from dba.proditem_xtra where opco_code = ?").Count)
+                     ImportTests.Rows(_manager, Opco, "select p.prodref, p.proddesc, coalesce(p.prodsell::text, ''), coalesce(p.prodcost::text, ''), p.obsolete from dba.proditem p where p.opco_code = ? order by p.prodref"))
+        Assert.Equal(7, ImportTests.Rows(_manager, Opco, "select prodref from dba.proditem_xtra where opco_code = ?").Count)
     End Sub
 End Class

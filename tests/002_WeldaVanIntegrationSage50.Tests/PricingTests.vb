@@ -41,15 +41,6 @@ Public Class PricingTests
         _manager.ExecuteNonQuery("delete from zaccounts.sage50_price where opco_code = ?", Opco)
     End Sub
 
-    Private Function Rows(sql As String) As List(Of String)
-        Dim result As New List(Of String)
-        Using reader = _manager.ExecuteReader(sql, Opco)
-            While reader.Read()
-                result.Add(String.Join(" ", Enumerable.Range(0, reader.FieldCount).Select(Function(i) If(TypeOf reader.GetValue(i) Is Decimal, CDec(reader.GetValue(i)).ToString("0.##"), reader.GetValue(i).ToString()))))
-            End While
-        End Using
-        Return result
-    End Function
 
     <Fact>
     Public Sub PriceLists_TakeEachListsProductPricesAndEachCustomersPricesFromItsList()
@@ -61,7 +52,7 @@ Public Class PricingTests
             End Using
         Next
         Assert.Equal({"G * T2ARETAIL T2AP1 T2Z Retail 1200", "G * T2ATRADE T2AP1 T2Z Trade 1000", "G * T2ATRADE T2AP2 T2Z Trade 400", "S T2AL1 T2ATRADE T2AP1 T2Z Trade 1000", "S T2AL1 T2ATRADE T2AP2 T2Z Trade 400"},
-                     Rows("select pricelisttype, sledgerid, pricelistcode, prodref, currencycode, pricelistdesc, sellingprice from dba.pricelist where opco_code = ? order by pricelisttype, sledgerid, pricelistcode, prodref"))
+                     ImportTests.Rows(_manager, Opco, "select pricelisttype, sledgerid, pricelistcode, prodref, currencycode, pricelistdesc, sellingprice from dba.pricelist where opco_code = ? order by pricelisttype, sledgerid, pricelistcode, prodref"))
     End Sub
 
     <Fact>
@@ -75,7 +66,7 @@ Public Class PricingTests
         ' Set B's first level has no quantity, so it is not in use; the product without a description names its set;
         ' the levels past the last one used come as Sage keeps them (0).
         Assert.Equal({"DISCA T2AP1 G Pump 10 5 50 7.5 0", "DISCC T2AP2 G DISCC 5 2 0 0 0"},
-                     Rows("select discountgroup, discountmatrix, discounttype, discountdesc, quantity1, qtydiscount1, quantity2, qtydiscount2, quantity3 from dba.discmatrix where opco = ? order by discountmatrix, discountgroup"))
+                     ImportTests.Rows(_manager, Opco, "select discountgroup, discountmatrix, discounttype, discountdesc, quantity1, qtydiscount1, quantity2, qtydiscount2, quantity3 from dba.discmatrix where opco = ? order by discountmatrix, discountgroup"))
     End Sub
 
     <Fact>
@@ -90,8 +81,8 @@ Public Class PricingTests
             End Using
         Next
         Assert.Equal({"C T2ARETAIL Retail 92", "C T2ATRADE Trade 92"},
-                     Rows("select type, pricing_ref, name, currency from zaccounts.sage50_price_list where opco_code = ? order by pricing_ref"))
+                     ImportTests.Rows(_manager, Opco, "select type, pricing_ref, name, currency from zaccounts.sage50_price_list where opco_code = ? order by pricing_ref"))
         Assert.Equal({"92001 T2ATRADE T2AP1 10", "92002 T2ATRADE T2AP2 4", "92003 T2ARETAIL T2AP1 12"},
-                     Rows("select price_id, pricing_ref, stock_code, stored_price from zaccounts.sage50_price where opco_code = ? and price_id between 92001 and 92009 order by price_id"))
+                     ImportTests.Rows(_manager, Opco, "select price_id, pricing_ref, stock_code, stored_price from zaccounts.sage50_price where opco_code = ? and price_id between 92001 and 92009 order by price_id"))
     End Sub
 End Class

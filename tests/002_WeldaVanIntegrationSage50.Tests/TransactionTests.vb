@@ -37,15 +37,6 @@ Public Class TransactionTests
         Next
     End Sub
 
-    Private Function Rows(sql As String) As List(Of String)
-        Dim result As New List(Of String)
-        Using reader = _manager.ExecuteReader(sql, Opco)
-            While reader.Read()
-                result.Add(String.Join(" ", Enumerable.Range(0, reader.FieldCount).Select(Function(i) If(TypeOf reader.GetValue(i) Is Decimal, CDec(reader.GetValue(i)).ToString("0.##"), reader.GetValue(i).ToString()))))
-            End While
-        End Using
-        Return result
-    End Function
 
     Private Sub Run(item As Sage50.SageImportItem)
         Using item
@@ -69,9 +60,9 @@ Public Class TransactionTests
         Run(New Sage50.AuditHeaderImportItem(ConnectionModule.SalesOrders, _app))
         Run(New Sage50.AuditSplitImportItem(ConnectionModule.SalesOrders, _app))
         Run(New Sage50.AuditUsageImportItem(ConnectionModule.SalesOrders, _app))
-        Assert.Equal({"93001 SI T2AC01 2026-12-01 93001 Goods 15 3 18"}, Rows("select tran_number, type, account_ref, to_char(tran_date, 'YYYY-MM-DD'), inv_ref, details, net_amount, tax_amount, outstanding from dba.audit_header where opco = ?"))
-        Assert.Equal({"93001 93001 SI 4000 Goods 15 3 T1"}, Rows("select split_number, header_number, type, nominal_code, details, net_amount, tax_amount, tax_code from dba.audit_split where opco = ?"))
-        Assert.Equal({"93001 93001 PAY1 2026-12-10 18"}, Rows("select usage_number, split_number, reference, to_char(usage_date, 'YYYY-MM-DD'), amount from dba.audit_usage where opco = ?"))
+        Assert.Equal({"93001 SI T2AC01 2026-12-01 93001 Goods 15 3 18"}, ImportTests.Rows(_manager, Opco, "select tran_number, type, account_ref, to_char(tran_date, 'YYYY-MM-DD'), inv_ref, details, net_amount, tax_amount, outstanding from dba.audit_header where opco = ?"))
+        Assert.Equal({"93001 93001 SI 4000 Goods 15 3 T1"}, ImportTests.Rows(_manager, Opco, "select split_number, header_number, type, nominal_code, details, net_amount, tax_amount, tax_code from dba.audit_split where opco = ?"))
+        Assert.Equal({"93001 93001 PAY1 2026-12-10 18"}, ImportTests.Rows(_manager, Opco, "select usage_number, split_number, reference, to_char(usage_date, 'YYYY-MM-DD'), amount from dba.audit_usage where opco = ?"))
     End Sub
 
     <Fact>
@@ -81,7 +72,7 @@ Public Class TransactionTests
         Run(New Sage50.SalesUnpostedInvoicesImportItem(ConnectionModule.SalesOrders, _app))
         ' 3.335 a unit is 333.5 hundredths, which rounds away from zero; costs are not taken.
         Assert.Equal({"00093001 0 I 1 T2AC01 T2AS1 334 1001 1201 1001 1201 ", "00093001 1 I 1 T2AC01 S1 500 500 600 500 600 ", "00093002 0 I 0 T2AC02 T2AS2 700 700 840 700 840 "},
-                     Rows("select invoiceno, inv_line, inv_document, posted, inv_account, prodref, inv_price, inv_linevalue, valuegross, basevalue, basevaluegross, costprice from dba.salestrans where opco = ? order by invoiceno, inv_line"))
+                     ImportTests.Rows(_manager, Opco, "select invoiceno, inv_line, inv_document, posted, inv_account, prodref, inv_price, inv_linevalue, valuegross, basevalue, basevaluegross, costprice from dba.salestrans where opco = ? order by invoiceno, inv_line"))
     End Sub
 
     <Fact>
@@ -91,7 +82,7 @@ Public Class TransactionTests
         _manager.ExecuteNonQuery("insert into dba.salestrans (opco, invoiceno, inv_line, inv_document, inv_account, inv_linevalue) values (?, '00093004', 0, 'C', 'T2AC02', 1), (?, '00093008', 0, 'C', 'T2AC08', 8)", Opco, Opco)
         Run(New Sage50.OldSalesCreditsImportItem(ConnectionModule.SalesOrders, _app))
         Assert.Equal({"00093003 0 T2AC01 334 ", "00093004 0 T2AC02 1 ", "00093008 0 T2AC08 8 "},
-                     Rows("select invoiceno, inv_line, inv_account, inv_linevalue, costprice from dba.salestrans where opco = ? and inv_document = 'C' order by invoiceno"))
+                     ImportTests.Rows(_manager, Opco, "select invoiceno, inv_line, inv_account, inv_linevalue, costprice from dba.salestrans where opco = ? and inv_document = 'C' order by invoiceno"))
     End Sub
 
     <Fact>
@@ -99,14 +90,14 @@ Public Class TransactionTests
         _manager.ExecuteNonQuery("insert into dba.salestrans (opco, invoiceno, inv_line, inv_document, inv_paidflag) values (?, '00093001', 0, 'I', 'U'), (?, '00093001', 1, 'I', 'U'), (?, '00093002', 0, 'I', 'P')", Opco, Opco, Opco)
         Run(New Sage50.OldSalesPaymentsImportItem(ConnectionModule.SalesOrders, _app))
         Assert.Equal({"00093001 0 P 2026-12-10", "00093001 1 P 2026-12-10", "00093002 0 U "},
-                     Rows("select invoiceno, inv_line, inv_paidflag, to_char(inv_paiddate, 'YYYY-MM-DD') from dba.salestrans where opco = ? order by invoiceno, inv_line"))
+                     ImportTests.Rows(_manager, Opco, "select invoiceno, inv_line, inv_paidflag, to_char(inv_paiddate, 'YYYY-MM-DD') from dba.salestrans where opco = ? order by invoiceno, inv_line"))
     End Sub
 
     <Fact>
     Public Sub SalesPaymentsHistory_KeepsOneRowPerPaidInvoiceAndDropsOnesNoLongerPaid()
         _manager.ExecuteNonQuery("insert into dba.salespayment (opco, invoiceno, sledgerid, amount) values (?, '00093001', 'T2AC01', 1), (?, '00093002', 'T2AC02', 8.4)", Opco, Opco)
         Run(New Sage50.SalesPaymentsHistoryImportItem(ConnectionModule.SalesOrders, _app))
-        Assert.Equal({"00093001 T2AC01 2026-12-10 18.01"}, Rows("select invoiceno, sledgerid, to_char(paiddate, 'YYYY-MM-DD'), amount from dba.salespayment where opco = ?"))
+        Assert.Equal({"00093001 T2AC01 2026-12-10 18.01"}, ImportTests.Rows(_manager, Opco, "select invoiceno, sledgerid, to_char(paiddate, 'YYYY-MM-DD'), amount from dba.salespayment where opco = ?"))
     End Sub
 
     <Fact>
@@ -116,7 +107,7 @@ Public Class TransactionTests
         _manager.ExecuteNonQuery("insert into dba.purchaseorder (opco, orderno, inv_line, pledgerid) values (?, '00093009', 0, 'T2AP09')", Opco)
         Run(New Sage50.PurchaseOrdersImportItem(ConnectionModule.VisualCRMERP, _app))
         Assert.Equal({"00093001 0 T2AP01 2026-12-20 T2AS1 2 8", "00093002 0 T2AP02 2026-12-31 T2AS2 1 5"},
-                     Rows("select orderno, inv_line, pledgerid, to_char(inv_duedate, 'YYYY-MM-DD'), prodref, qty, netvalue from dba.purchaseorder where opco = ? order by orderno"))
+                     ImportTests.Rows(_manager, Opco, "select orderno, inv_line, pledgerid, to_char(inv_duedate, 'YYYY-MM-DD'), prodref, qty, netvalue from dba.purchaseorder where opco = ? order by orderno"))
     End Sub
 
     <Fact>
@@ -127,6 +118,6 @@ Public Class TransactionTests
         Run(New Sage50.PurchaseOrdersPostedImportItem(ConnectionModule.VisualCRMERP, _app))
         Run(New Sage50.PurchaseOrdersUnpostedImportItem(ConnectionModule.VisualCRMERP, _app))
         Assert.Equal({"00093004 0 1 T2AP01 4", "00093005 0 0 T2AP02 15"},
-                     Rows("select orderno, inv_line, posted, pledgerid, netvalue from dba.purchaseinvoice where opco = ? order by orderno"))
+                     ImportTests.Rows(_manager, Opco, "select orderno, inv_line, posted, pledgerid, netvalue from dba.purchaseinvoice where opco = ? order by orderno"))
     End Sub
 End Class

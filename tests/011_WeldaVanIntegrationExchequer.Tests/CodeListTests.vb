@@ -27,15 +27,6 @@ Public Class CodeListTests
         _manager.ExecuteNonQuery("delete from zaccounts.exch_jc_analysis where opco_code = ?", Opco)
     End Sub
 
-    Private Function Rows(sql As String) As List(Of String)
-        Dim result As New List(Of String)
-        Using reader = _manager.ExecuteReader(sql, Opco)
-            While reader.Read()
-                result.Add(String.Join("|", Enumerable.Range(0, reader.FieldCount).Select(Function(i) reader.GetValue(i).ToString())))
-            End While
-        End Using
-        Return result
-    End Function
 
     <Fact>
     Public Sub CostCentres_ComeFromTheToolkitAndALaterRunUpdatesThem()
@@ -44,14 +35,14 @@ Public Class CodeListTests
             Dim errors As List(Of String) = RunImport(item)
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
-        Assert.Equal({"NTH|North|0", "STH|STH|0"}, Rows("select code, description, obsolete from zaccounts.exch_cost_centre where opco_code = ? order by code"))
+        Assert.Equal({"NTH|North|0", "STH|STH|0"}, Rows(_manager, "select code, description, obsolete from zaccounts.exch_cost_centre where opco_code = ? order by code"))
 
         WriteFile("costcentres", "[{'cdCode': 'NTH', 'cdName': 'North East', 'cdInactive': true}, {'cdCode': 'STH', 'cdName': ''}]")
         Using item As New CostCentreImportItem(_app) With {.OperatingCompany = Opco}
             Dim errors As List(Of String) = RunImport(item)
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
-        Assert.Equal({"NTH|North East|1", "STH|STH|0"}, Rows("select code, description, obsolete from zaccounts.exch_cost_centre where opco_code = ? order by code"))
+        Assert.Equal({"NTH|North East|1", "STH|STH|0"}, Rows(_manager, "select code, description, obsolete from zaccounts.exch_cost_centre where opco_code = ? order by code"))
     End Sub
 
     <Fact>
@@ -61,7 +52,7 @@ Public Class CodeListTests
             Dim errors As List(Of String) = RunImport(item)
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
-        Assert.Equal({"SVC|Service|0"}, Rows("select code, description, obsolete from zaccounts.exch_department where opco_code = ? order by code"))
+        Assert.Equal({"SVC|Service|0"}, Rows(_manager, "select code, description, obsolete from zaccounts.exch_department where opco_code = ? order by code"))
     End Sub
 
     <Fact>
@@ -71,7 +62,7 @@ Public Class CodeListTests
             Dim errors As List(Of String) = RunImport(item)
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
-        Assert.Equal({"40|40|Heading|0|0", "4000|Sales|ProfitLoss|40|0"}, Rows("select glcode, description, gltype, glparent, obsolete from zaccounts.exch_general_ledger where opco = ? order by glcode"))
+        Assert.Equal({"40|40|Heading|0|0", "4000|Sales|ProfitLoss|40|0"}, Rows(_manager, "select glcode, description, gltype, glparent, obsolete from zaccounts.exch_general_ledger where opco = ? order by glcode"))
     End Sub
 
     <Fact>
@@ -84,7 +75,7 @@ Public Class CodeListTests
         Assert.Equal(200, CInt(_manager.ExecuteScalar("select count(*) from dba.vatrate where opco_code = ?", Opco)))
         ' Standard transactions carry the rate at home and in the rest of the EU; type U also to U countries.
         Assert.Equal({"H|S|Standard|17.5", "H|U|Standard|17.5", "N|S|Standard|0", "N|U|Standard|0", "R|S|Standard|17.5", "R|U|Standard|17.5", "U|S|Standard|0", "U|U|Standard|17.5"},
-                     Rows("select countrytype, transactiontype, description, trim_scale(rate) from dba.vatrate where opco_code = ? and taxcode = 'S' order by 1, 2"))
+                     Rows(_manager, "select countrytype, transactiontype, description, trim_scale(rate) from dba.vatrate where opco_code = ? and taxcode = 'S' order by 1, 2"))
     End Sub
 
     <Fact>
@@ -94,7 +85,7 @@ Public Class CodeListTests
             Dim errors As List(Of String) = RunImport(item)
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
-        Assert.Equal({"INST|Installation", "SVC|SVC"}, Rows("select code, description from zaccounts.exch_jc_job_type where opco_code = ? order by code"))
+        Assert.Equal({"INST|Installation", "SVC|SVC"}, Rows(_manager, "select code, description from zaccounts.exch_jc_job_type where opco_code = ? order by code"))
     End Sub
 
     <Fact>
@@ -104,6 +95,6 @@ Public Class CodeListTests
             Dim errors As List(Of String) = RunImport(item)
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
-        Assert.Equal({"LAB|Labour|2|1|5000"}, Rows("select code, description, type, line_type, pnl_ledger_code from zaccounts.exch_jc_analysis where opco_code = ? order by code"))
+        Assert.Equal({"LAB|Labour|2|1|5000"}, Rows(_manager, "select code, description, type, line_type, pnl_ledger_code from zaccounts.exch_jc_analysis where opco_code = ? order by code"))
     End Sub
 End Class

@@ -37,6 +37,17 @@ Public Module ExchequerData
         IO.File.Copy(assembly.Location, IO.Path.Combine(folder, assembly.GetName().Name & ".dll"), True)
     End Sub
 
+    ''' <summary>The rows of a query on the company (its one parameter), each row's values joined by "|".</summary>
+    Public Function Rows(manager As ConnectionManager, sql As String) As List(Of String)
+        Dim result As New List(Of String)
+        Using reader = manager.ExecuteReader(sql, Opco)
+            While reader.Read()
+                result.Add(String.Join("|", Enumerable.Range(0, reader.FieldCount).Select(Function(i) reader.GetValue(i).ToString())))
+            End While
+        End Using
+        Return result
+    End Function
+
     ''' <summary>Writes one of the company's Exchequer files (JSON, as the toolkit stand-in keeps them).</summary>
     Public Sub WriteFile(name As String, json As String)
         IO.File.WriteAllText(IO.Path.Combine(DataDirectory, name & ".json"), json.Replace("'", """"))

@@ -25,15 +25,6 @@ Public Class HistoryTests
         _manager.ExecuteNonQuery("delete from dba.purchaseorder where opco = ?", Opco)
     End Sub
 
-    Private Function Rows(sql As String) As List(Of String)
-        Dim result As New List(Of String)
-        Using reader = _manager.ExecuteReader(sql, Opco)
-            While reader.Read()
-                result.Add(String.Join("|", Enumerable.Range(0, reader.FieldCount).Select(Function(i) reader.GetValue(i).ToString())))
-            End While
-        End Using
-        Return result
-    End Function
 
     <Fact>
     Public Sub SalesOrderHeaders_AreExchequersSalesOrdersWithTheirTotals()
@@ -46,7 +37,7 @@ Public Class HistoryTests
         End Using
         ' Orders only; net, tax and gross in the order's currency.
         Assert.Equal({"SOR0000001|ACME01|2026-03-20|PO-1|GBP|250|50|300|Exchequer"},
-                     Rows("select ordernumber, sledgerid, orderdate::text, customerref, currencycode, trim_scale(netvalue), trim_scale(taxvalue), trim_scale(grossvalue), platform from dba.salesorder_header where opco = ?"))
+                     Rows(_manager, "select ordernumber, sledgerid, orderdate::text, customerref, currencycode, trim_scale(netvalue), trim_scale(taxvalue), trim_scale(grossvalue), platform from dba.salesorder_header where opco = ?"))
     End Sub
 
     <Fact>
@@ -62,7 +53,7 @@ Public Class HistoryTests
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
         Assert.Equal({"SIN0000001|1|2026-04-30|P", "SIN0000001|2|2026-04-30|P", "SIN0000002|1|2026-05-15|0"},
-                     Rows("select invoiceno, inv_line, paydue::text, inv_paidflag from dba.salestrans where opco = ? order by invoiceno, inv_line"))
+                     Rows(_manager, "select invoiceno, inv_line, paydue::text, inv_paidflag from dba.salestrans where opco = ? order by invoiceno, inv_line"))
     End Sub
 
     <Fact>
@@ -78,7 +69,7 @@ Public Class HistoryTests
         End Using
         ' Posted invoices only (run number above 0); values in pence, VAT from the line's code.
         Assert.Equal({"SIN0000001|1|ACME01|PO-9|T11PUMP|Circulating pump|MAIN|19900|23880|GBP|2026-03-20"},
-                     Rows("select invoiceno, inv_line, inv_account, custref, prodref, inv_productdesc, warehousecode, inv_linevalue, valuegross, currcode, inv_invoicedate::text from dba.salestrans where opco = ? order by invoiceno, inv_line"))
+                     Rows(_manager, "select invoiceno, inv_line, inv_account, custref, prodref, inv_productdesc, warehousecode, inv_linevalue, valuegross, currcode, inv_invoicedate::text from dba.salestrans where opco = ? order by invoiceno, inv_line"))
     End Sub
 
     <Fact>
@@ -96,6 +87,6 @@ Public Class HistoryTests
         End Using
         ' A line delivered in full is left out; what is still to come, its value (in pence) and VAT.
         Assert.Equal({"POR0000001|1|PARTS1|T11PUMP|Circulating pump|600|7500|9000|GBP|2026-05-01"},
-                     Rows("select orderno, inv_line, pledgerid, prodref, description, trim_scale(inv_orderqty), inv_linevalue, valuegross, currcode, inv_duedate::text from dba.purchaseorder where opco = ? order by orderno, inv_line"))
+                     Rows(_manager, "select orderno, inv_line, pledgerid, prodref, description, trim_scale(inv_orderqty), inv_linevalue, valuegross, currcode, inv_duedate::text from dba.purchaseorder where opco = ? order by orderno, inv_line"))
     End Sub
 End Class

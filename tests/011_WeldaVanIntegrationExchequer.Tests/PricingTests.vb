@@ -25,15 +25,6 @@ Public Class PricingTests
         _manager.ExecuteNonQuery("delete from dba.proditemsupplier where opco = ?", Opco)
     End Sub
 
-    Private Function Rows(sql As String) As List(Of String)
-        Dim result As New List(Of String)
-        Using reader = _manager.ExecuteReader(sql, Opco)
-            While reader.Read()
-                result.Add(String.Join("|", Enumerable.Range(0, reader.FieldCount).Select(Function(i) reader.GetValue(i).ToString())))
-            End While
-        End Using
-        Return result
-    End Function
 
     <Fact>
     Public Sub PriceBands_AreTheStockItemsPricedBandsAndALaterRunUpdatesThem()
@@ -44,14 +35,14 @@ Public Class PricingTests
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
         ' A band without a price is none.
-        Assert.Equal({"T11PUMP|A|GBP|99.5", "T11PUMP|C|GBP|89"}, Rows("select prodref, band, currencycode, trim_scale(price) from zaccounts.exch_sp_priceband where opco_code = ? order by band"))
+        Assert.Equal({"T11PUMP|A|GBP|99.5", "T11PUMP|C|GBP|89"}, Rows(_manager, "select prodref, band, currencycode, trim_scale(price) from zaccounts.exch_sp_priceband where opco_code = ? order by band"))
 
         WriteFile("stock", "[{'stCode': 'T11PUMP', 'stType': 1, 'SalesBands': {'A': {'stPrice': 105, 'stCurrency': 1}, 'C': {'stPrice': 89, 'stCurrency': 1}}}]")
         Using item As New StockPriceBandsImportItem(_app) With {.OperatingCompany = Opco}
             Dim errors As List(Of String) = RunImport(item)
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
-        Assert.Equal({"T11PUMP|A|GBP|105", "T11PUMP|C|GBP|89"}, Rows("select prodref, band, currencycode, trim_scale(price) from zaccounts.exch_sp_priceband where opco_code = ? order by band"))
+        Assert.Equal({"T11PUMP|A|GBP|105", "T11PUMP|C|GBP|89"}, Rows(_manager, "select prodref, band, currencycode, trim_scale(price) from zaccounts.exch_sp_priceband where opco_code = ? order by band"))
     End Sub
 
     <Fact>
@@ -65,7 +56,7 @@ Public Class PricingTests
         End Using
         ' A new price of a band (type 0) or a band's discount percentage (type 1); breaks without dates run from 1901.
         Assert.Equal({"T11PUMP|1901-01-01|10|49|GBP|0|A|90|0", "T11PUMP|2026-01-01|50|99|GBP|1|A|12.5|1"},
-                     Rows("select stockcode, startdate::text, trim_scale(startqty), trim_scale(endqty), currencycode, typecode, priceband, trim_scale(case typecode when 0 then price else discountpercent end), useeffectivedates from zaccounts.exch_sp_stockqtybreak where opco_code = ? order by startqty"))
+                     Rows(_manager, "select stockcode, startdate::text, trim_scale(startqty), trim_scale(endqty), currencycode, typecode, priceband, trim_scale(case typecode when 0 then price else discountpercent end), useeffectivedates from zaccounts.exch_sp_stockqtybreak where opco_code = ? order by startqty"))
     End Sub
 
     <Fact>
@@ -80,7 +71,7 @@ Public Class PricingTests
         End Using
         ' An account on stop gets no special prices; a quantity-break discount is one row a break.
         Assert.Equal({"ACME01|T11PUMP|0|GBP|5|7.5", "ACME01|T11VALVE|5|GBP|0|12"},
-                     Rows("select sledgerid, stockcode, trim_scale(startqty), currencycode, typecode, trim_scale(case typecode when 5 then discountvalue else price end) from zaccounts.exch_sp_accountdiscount where opco_code = ? order by stockcode"))
+                     Rows(_manager, "select sledgerid, stockcode, trim_scale(startqty), currencycode, typecode, trim_scale(case typecode when 5 then discountvalue else price end) from zaccounts.exch_sp_accountdiscount where opco_code = ? order by stockcode"))
     End Sub
 
     <Fact>
@@ -94,6 +85,6 @@ Public Class PricingTests
         End Using
         ' An alternative code without a supplier account is none; the reorder price in the currency's cost decimals.
         Assert.Equal({"T11PUMP|PARTS1|GF-100|Pump 100|EUR|4250|2|6"},
-                     Rows("select prodref, supaccount, supref, supdesc, supfcurrcode, supcost, costdecimals, trim_scale(supecqty) from dba.proditemsupplier where opco = ?"))
+                     Rows(_manager, "select prodref, supaccount, supref, supdesc, supfcurrcode, supcost, costdecimals, trim_scale(supecqty) from dba.proditemsupplier where opco = ?"))
     End Sub
 End Class
