@@ -208,16 +208,16 @@ namespace Enterprise04
         public int Count { get { return rows == null ? 0 : rows.Count; } }
     }
 
-    /// <summary>One Exchequer file kept as <c>&lt;data directory&gt;/&lt;name&gt;.json</c>.</summary>
     /// <summary>
     /// One Exchequer file kept as <c>&lt;data directory&gt;/&lt;name&gt;.json</c>, read again when another toolkit (another
-    /// process or connection on the same company) has written it since.
+    /// process or connection on the same company) has written it since. Its text is compared, not its time: two writes
+    /// within one tick of the file system's clock share a time.
     /// </summary>
     internal class DataFile<T> where T : Record
     {
         readonly string path;
         public readonly List<T> Rows = new List<T>();
-        DateTime loaded;
+        string loaded;
 
         public DataFile(string directory, string name)
         {
@@ -227,17 +227,17 @@ namespace Enterprise04
 
         public void Refresh()
         {
-            DateTime stamp = File.Exists(path) ? File.GetLastWriteTimeUtc(path) : DateTime.MinValue;
-            if (stamp == loaded) return;
+            string text = File.Exists(path) ? File.ReadAllText(path) : null;
+            if (text == loaded) return;
             Rows.Clear();
-            if (stamp != DateTime.MinValue) Rows.AddRange(JsonConvert.DeserializeObject<List<T>>(File.ReadAllText(path)) ?? new List<T>());
-            loaded = stamp;
+            if (text != null) Rows.AddRange(JsonConvert.DeserializeObject<List<T>>(text) ?? new List<T>());
+            loaded = text;
         }
 
         public void Write()
         {
-            File.WriteAllText(path, JsonConvert.SerializeObject(Rows, Formatting.Indented, new JsonSerializerSettings { NullValueHandling = NullValueHandling.Ignore }));
-            loaded = File.GetLastWriteTimeUtc(path);
+            loaded = JsonConvert.SerializeObject(Rows, Formatting.Indented, new JsonSerializerSettings { NullValueHandling = NullValueHandling.Ignore });
+            File.WriteAllText(path, loaded);
         }
     }
 }

@@ -22,6 +22,9 @@ Public Class ProfileService
             For attempt As Integer = 1 To 20
                 _host = New ServiceHost(New ProfileService())
                 _host.AddServiceEndpoint(GetType(IProfileHandler), WeldaVan.Database.Utility.CreateProfileHandlerBinding(), WeldaVan.Database.Utility.ProfileHandlerAddress)
+                ' Each App's client keeps its session open until it is collected, and Mono's WCF accepts no more
+                ' than 10 open sessions by default: beyond that a test's login would wait for ever.
+                _host.Description.Behaviors.Add(New Description.ServiceThrottlingBehavior With {.MaxConcurrentSessions = Integer.MaxValue, .MaxConcurrentCalls = Integer.MaxValue})
                 Try
                     _host.Open()
                     AddHandler AppDomain.CurrentDomain.DomainUnload, Sub() _host.Abort()

@@ -12,8 +12,8 @@ Public Module ExchequerData
     Public ReadOnly DataDirectory As String = IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Exchequer T11")
 
     ''' <summary>
-    ''' Made once and kept: 006 caches the connection rows for the process (PsSystem.GetConnectionName), so rows made
-    ''' after the first lookup are not seen.
+    ''' 006 keeps the connection rows in its cache (PsSystem.GetConnectionName) until the cache's hashes are read
+    ''' again, so the shared App reloads them once the rows are written, as its cache manager does when they change.
     ''' </summary>
     Public Sub EnsureCompany(manager As ConnectionManager)
         If IO.Directory.Exists(DataDirectory) Then IO.Directory.Delete(DataDirectory, True)
@@ -35,6 +35,7 @@ Public Module ExchequerData
         Dim folder As String = Extensibility.StandardRetrievalEngine.GetExtensionsFolderLocation()
         IO.Directory.CreateDirectory(folder)
         IO.File.Copy(assembly.Location, IO.Path.Combine(folder, assembly.GetName().Name & ".dll"), True)
+        App.SharedInstance.GetCacheManager().ReloadCache()
     End Sub
 
     ''' <summary>The rows of a query on the company (its one parameter), each row's values joined by "|".</summary>

@@ -24,6 +24,9 @@ namespace WeldaVan.VersionSpecific.Tests
                 {
                     host = new ServiceHost(new ProfileService());
                     host.AddServiceEndpoint(typeof(IProfileHandler), WeldaVan.Database.Utility.CreateProfileHandlerBinding(), WeldaVan.Database.Utility.ProfileHandlerAddress);
+                    // Each App's client keeps its session open until it is collected, and Mono's WCF accepts no more
+                    // than 10 open sessions by default: beyond that a test's login would wait for ever.
+                    host.Description.Behaviors.Add(new System.ServiceModel.Description.ServiceThrottlingBehavior { MaxConcurrentSessions = int.MaxValue, MaxConcurrentCalls = int.MaxValue });
                     host.Open();
                     AppDomain.CurrentDomain.DomainUnload += (s, e) => host.Abort();
                 }
