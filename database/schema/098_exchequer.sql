@@ -251,3 +251,37 @@ alter table dba.purchaseorder add column if not exists phuser1 varchar(60);
 alter table dba.purchaseorder add column if not exists phuser2 varchar(60);
 alter table dba.purchaseorder add column if not exists phuser3 varchar(60);
 alter table dba.purchaseorder add column if not exists phuser4 varchar(60);
+-- 011's sales order import updates the CRM's sales transaction lines by their document (SOR/SDN/SIN) and line, with
+-- what kind of document the line is now (D delivered, U invoiced).
+alter table dba.salestrans add column if not exists transactiontype varchar(1);
+-- What 011's purchase credit import updates on the CRM's purchase invoice lines, keyed by the credit's number
+-- (orderno holds PCR0000001-), besides the columns purchaseinvoice has (pledgerid and description take its supplier
+-- and line description); values in pence.
+alter table dba.purchaseinvoice add column if not exists inv_document varchar(20);
+alter table dba.purchaseinvoice add column if not exists inv_orderno varchar(60);
+alter table dba.purchaseinvoice add column if not exists inv_ledger varchar(30);
+alter table dba.purchaseinvoice add column if not exists inv_extendeddesc text;
+alter table dba.purchaseinvoice add column if not exists warehousecode varchar(30);
+alter table dba.purchaseinvoice add column if not exists inv_orderqty numeric(14,4);
+alter table dba.purchaseinvoice add column if not exists inv_invoiceqty numeric(14,4);
+alter table dba.purchaseinvoice add column if not exists qtydelivered numeric(14,4);
+alter table dba.purchaseinvoice add column if not exists qtytype varchar(1);
+alter table dba.purchaseinvoice add column if not exists qtydecimals integer;
+alter table dba.purchaseinvoice add column if not exists qtyfactor integer;
+alter table dba.purchaseinvoice add column if not exists inv_price bigint;
+alter table dba.purchaseinvoice add column if not exists pricedecimals integer;
+alter table dba.purchaseinvoice add column if not exists glcode integer;
+alter table dba.purchaseinvoice add column if not exists departmentcode varchar(10);
+alter table dba.purchaseinvoice add column if not exists currcode varchar(10);
+alter table dba.purchaseinvoice add column if not exists currdecimals integer;
+alter table dba.purchaseinvoice add column if not exists basecurrdecimals integer;
+alter table dba.purchaseinvoice add column if not exists inv_linevalue bigint;
+alter table dba.purchaseinvoice add column if not exists valuegross bigint;
+alter table dba.purchaseinvoice add column if not exists basevalue bigint;
+alter table dba.purchaseinvoice add column if not exists basevaluegross bigint;
+alter table dba.purchaseinvoice add column if not exists inv_invoicedate date;
+alter table dba.purchaseinvoice add column if not exists inv_duedate date;
+alter table dba.purchaseinvoice add column if not exists quoteref varchar(30);
+alter table dba.purchaseinvoice add column if not exists deliveryref varchar(20);
+alter table dba.purchaseinvoice add column if not exists analysis1 varchar(30);
+alter table dba.purchaseinvoice add column if not exists job_code varchar(30);

@@ -75,7 +75,8 @@ namespace Enterprise04
 
         int Show(Record r, int notFound)
         {
-            if (r == null) return Fail(notFound, notFound == 9 ? "End of file reached" : "Key value not found");
+            // Lower case: several of 011's items look for "end of file reached" without lower-casing the text first.
+            if (r == null) return Fail(notFound, notFound == 9 ? "end of file reached" : "Key value not found");
             current = r;
             CopyFrom(r);
             return 0;

@@ -227,7 +227,12 @@ namespace Enterprise04
             }
         }
 
-        public double entLineTotal(bool withVAT = false, double settleDisc = 0) { return withVAT ? LineNet + tlVATAmount : LineNet; }
+        /// <summary>The line's value before VAT (its callers add the VAT): with or without its discount, less a settlement discount (a fraction).</summary>
+        public double entLineTotal(bool applyDiscounts = false, double settleDisc = 0)
+        {
+            double total = applyDiscounts ? LineNet : Math.Round(tlQty * tlQtyMul * tlNetValue, 2, MidpointRounding.AwayFromZero);
+            return Math.Round(total * (1 - settleDisc), 2, MidpointRounding.AwayFromZero);
+        }
 
         [JsonIgnore] public IStock7 tlStockCodeI { get { return toolkit.FindStock(tlStockCode); } }
 

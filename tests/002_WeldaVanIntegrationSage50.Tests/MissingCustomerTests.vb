@@ -1,40 +1,6 @@
 Imports WeldaVan.Database
 
 ''' <summary>
-''' 002's missing customer import as a schedule runs it, restricted to the tests' operating company.
-''' </summary>
-Public Class TestMissingCustomerImportItem
-    Inherits Sage50.MissingCustomerImportItem
-
-    Public Sub New(app As App)
-        MyBase.New(app)
-    End Sub
-
-    Public Overrides Function GetNewSourceReport() As DataWindow.DataStore
-        Dim report As DataWindow.DataStore = MyBase.GetNewSourceReport()
-        report.AddSelectCriteria("sledger.opco = 'T2M'")
-        Return report
-    End Function
-End Class
-
-''' <summary>
-''' 002's missing supplier import as a schedule runs it, restricted to the tests' operating company.
-''' </summary>
-Public Class TestMissingSupplierImportItem
-    Inherits Sage50.MissingSupplierImportItem
-
-    Public Sub New(app As App)
-        MyBase.New(app)
-    End Sub
-
-    Public Overrides Function GetNewSourceReport() As DataWindow.DataStore
-        Dim report As DataWindow.DataStore = MyBase.GetNewSourceReport()
-        report.AddSelectCriteria("pledger.opco = 'T2M'")
-        Return report
-    End Function
-End Class
-
-''' <summary>
 ''' A CRM sales ledger without a division gets a company, address and division, and the Sage contacts of its account
 ''' (sage.customer_contact, read through the operating company's Sage connection) become its contacts.
 ''' </summary>
@@ -70,7 +36,7 @@ Public Class MissingCustomerTests
     <Fact>
     Public Sub MissingCustomer_GetsACompanyDivisionAndTheSageContactsOfItsAccount()
         Dim errors As New List(Of String)
-        Using item As New TestMissingCustomerImportItem(_app) With {.OperatingCompany = "T2M"}
+        Using item As New Sage50.MissingCustomerImportItem(_app) With {.OperatingCompany = "T2M"}
             item.Initialise()
             Dim settings = item.GetIntegrationItemSettings()
             settings.CompanyType = settings.CompanyTypeList.Single(Function(k) k.Key = "T02C")
@@ -94,7 +60,7 @@ Public Class MissingCustomerTests
     Public Sub MissingSupplier_GetsACompanyAddressAndDivisionForItsLedgerWithoutContacts()
         _manager.ExecuteNonQuery("insert into dba.pledger (opco, pledgerid, name, address1, postcode, closed) values ('T2M', 'T02SUP', 'Supplyco Ltd', '3 Mill Rd', 'HX1 1AA', '0')")
         Dim errors As New List(Of String)
-        Using item As New TestMissingSupplierImportItem(_app) With {.OperatingCompany = "T2M"}
+        Using item As New Sage50.MissingSupplierImportItem(_app) With {.OperatingCompany = "T2M"}
             item.Initialise()
             Dim settings = item.GetIntegrationItemSettings()
             settings.CompanyType = settings.CompanyTypeList.Single(Function(k) k.Key = "T02C")

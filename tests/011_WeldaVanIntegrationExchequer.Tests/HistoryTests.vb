@@ -1,9 +1,8 @@
 Imports WeldaVan.Database
 
 ''' <summary>
-''' 011's history imports: Exchequer's sales orders, posted invoices and what is left to pay on them, and
-''' its outstanding purchase orders, brought into the CRM's
-''' history tables.
+''' 011's history imports: Exchequer's sales orders, posted invoices and what is left to pay on them, its
+''' outstanding purchase orders and its purchase credits, brought into the CRM's history tables.
 ''' </summary>
 <Collection("Exchequer company")>
 Public Class HistoryTests
@@ -23,6 +22,7 @@ Public Class HistoryTests
         _manager.ExecuteNonQuery("delete from dba.salesorder_header where opco = ?", Opco)
         _manager.ExecuteNonQuery("delete from dba.salestrans where opco = ?", Opco)
         _manager.ExecuteNonQuery("delete from dba.purchaseorder where opco = ?", Opco)
+        _manager.ExecuteNonQuery("delete from dba.purchaseinvoice where opco = ?", Opco)
     End Sub
 
 
@@ -88,5 +88,46 @@ Public Class HistoryTests
         ' A line delivered in full is left out; what is still to come, its value (in pence) and VAT.
         Assert.Equal({"POR0000001|1|PARTS1|T11PUMP|Circulating pump|600|7500|9000|GBP|2026-05-01"},
                      Rows(_manager, "select orderno, inv_line, pledgerid, prodref, description, trim_scale(inv_orderqty), inv_linevalue, valuegross, currcode, inv_duedate::text from dba.purchaseorder where opco = ? order by orderno, inv_line"))
+    End Sub
+
+    <Fact>
+    Public Sub SalesOrders_UpdateTheCrmsOrderLinesWithWhatIsStillOutstanding()
+        WriteFile("system", "{'Currencies': [{}, {'scSymbol': 'GBP'}], 'VATRates': [{'svCode': 'S', 'svRate': 0.2}]}")
+        WriteFile("stock", "[{'stCode': 'T11PUMP', 'stType': 1}]")
+        WriteFile("customers", "[{'acCode': 'ACME01'}, {'acCode': 'ACME02', 'acInvoiceTo': 'ACME01'}]")
+        ' Orders are on run number -40; the posted invoice (run 5) ends the scan of the unposted ones (run 0).
+        WriteFile("transactions", "[{'thOurRef': 'SOR0000001', 'thDocType': 8, 'thAcCode': 'ACME02', 'thYourRef': 'PO-5', 'thRunNo': -40, 'thTransDate': '20260320', 'thDueDate': '20260410', " &
+                  "'Lines': [{'tlLineNo': 1, 'tlStockCode': 'T11PUMP', 'tlDescr': 'Circulating pump', 'tlQty': 10, 'tlQtyDel': 4, 'tlNetValue': 12.5, 'tlVATCode': 'S', 'tlCurrency': 1, 'tlLocation': 'MAIN'}]}, " &
+                  "{'thOurRef': 'SOR0000002', 'thDocType': 8, 'thAcCode': 'ACME01', 'thRunNo': -40, 'thTransDate': '20260320', 'thDueDate': '20260410', 'Lines': [{'tlLineNo': 1, 'tlQty': 1, 'tlNetValue': 5, 'tlCurrency': 1}]}, " &
+                  "{'thOurRef': 'SIN0000001', 'thDocType': 0, 'thAcCode': 'ACME01', 'thRunNo': 5}]")
+        ' The CRM's line of the first order as it was first taken.
+        _manager.ExecuteNonQuery("insert into dba.salestrans (opco, inv_document, inv_line, inv_orderqty, inv_linevalue) values (?, 'SOR0000001', 1, 10, 12500)", Opco)
+        Using item As New SalesOrdersImportItem(_app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        ' Update only: the order the CRM lacks stays out. What is still to come (6 of 10, with 2 quantity decimals), its
+        ' value and VAT in pence; the line's ledger is the account's invoice-to account.
+        Assert.Equal({"SOR0000001|1|SOR0000001|ACME02|ACME01|PO-5|T11PUMP|MAIN|600|7500|9000|GBP|2026-04-10"},
+                     Rows(_manager, "select inv_document, inv_line, inv_orderno, inv_account, inv_ledger, custref, prodref, warehousecode, trim_scale(inv_orderqty), inv_linevalue, valuegross, currcode, inv_duedate::text from dba.salestrans where opco = ?"))
+    End Sub
+
+    <Fact>
+    Public Sub PurchaseCredits_UpdateTheCrmsCreditLinesFromExchequersPostedCredits()
+        WriteFile("system", "{'Currencies': [{}, {'scSymbol': 'GBP'}], 'VATRates': [{'svCode': 'S', 'svRate': 0.2}]}")
+        WriteFile("stock", "[{'stCode': 'T11PUMP', 'stType': 1}]")
+        WriteFile("suppliers", "[{'acCode': 'PARTS1'}]")
+        WriteFile("transactions", "[{'thOurRef': 'PCR0000001', 'thDocType': 12, 'thAcCode': 'PARTS1', 'thYourRef': 'RET-1', 'thRunNo': 3, 'thTransDate': '20260310', 'thDueDate': '20260410', " &
+                  "'Lines': [{'tlLineNo': 1, 'tlStockCode': 'T11PUMP', 'tlDescr': 'Circulating pump', 'tlQty': 2, 'tlNetValue': 12.5, 'tlVATCode': 'S', 'tlCurrency': 1, 'tlLineDate': '20260312'}]}, " &
+                  "{'thOurRef': 'PCR0000002', 'thDocType': 12, 'thAcCode': 'PARTS1', 'thRunNo': 4, 'thTransDate': '20260310', 'Lines': [{'tlLineNo': 1, 'tlQty': 1, 'tlNetValue': 5, 'tlCurrency': 1, 'tlLineDate': '20260312'}]}]")
+        ' The CRM's line of the first credit, keyed by its number as the item writes it.
+        _manager.ExecuteNonQuery("insert into dba.purchaseinvoice (opco, orderno, inv_line) values (?, 'PCR0000001-', 1)", Opco)
+        Using item As New PurchaseCreditImportItem(_app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        ' Update only; a credit's values are negative.
+        Assert.Equal({"PCR0000001-|1|PCR0000001|RET-1|PARTS1|T11PUMP|Circulating pump|-2500|-3000|GBP|2026-03-10|2026-03-12"},
+                     Rows(_manager, "select orderno, inv_line, inv_document, inv_orderno, pledgerid, prodref, description, inv_linevalue, valuegross, currcode, inv_invoicedate::text, inv_duedate::text from dba.purchaseinvoice where opco = ?"))
     End Sub
 End Class

@@ -3,7 +3,7 @@ Imports WeldaVan.Database
 ''' <summary>
 ''' A missing-customer or missing-supplier import as the integrations write one on 015's DivisionImportItem (cf. 002's
 ''' and 024's): each CRM sales (purchase) ledger account without a division gets a company, an address and a division
-''' linked to the ledger. The test's item reads only its own operating company's ledgers.
+''' linked to the ledger. The item reads only its operating company's ledgers.
 ''' </summary>
 Public Class TestDivisionImportItem
     Inherits Common.DivisionImportItem
@@ -21,12 +21,6 @@ Public Class TestDivisionImportItem
 
     Public Overrides Function ImportContacts(ai_row As Integer) As Long
         Return 1
-    End Function
-
-    Public Overrides Function GetNewSourceReport() As DataWindow.DataStore
-        Dim report As DataWindow.DataStore = MyBase.GetNewSourceReport()
-        report.AddSelectCriteria(If(_ledger = Common.DivisionImportLedger.Customer, "sledger", "pledger") & ".opco = 'T15'")
-        Return report
     End Function
 End Class
 
@@ -56,7 +50,7 @@ Public Class DivisionImportTests
 
     Private Function Import(ledger As Common.DivisionImportLedger) As List(Of String)
         Dim errors As New List(Of String)
-        Using item As New TestDivisionImportItem(_app, ledger)
+        Using item As New TestDivisionImportItem(_app, ledger) With {.OperatingCompany = "T15"}
             item.Initialise()
             Dim settings = item.GetIntegrationItemSettings()
             settings.CompanyType = settings.CompanyTypeList.Single(Function(k) k.Key = "T15C")

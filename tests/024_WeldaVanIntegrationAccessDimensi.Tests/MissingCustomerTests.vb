@@ -1,40 +1,6 @@
 Imports WeldaVan.Database
 
 ''' <summary>
-''' 024's missing customer import as a schedule runs it, restricted to the tests' operating company.
-''' </summary>
-Public Class TestMissingCustomerImportItem
-    Inherits AccessDimensions.MissingCustomerImportItem
-
-    Public Sub New(app As App)
-        MyBase.New(app)
-    End Sub
-
-    Public Overrides Function GetNewSourceReport() As DataWindow.DataStore
-        Dim report As DataWindow.DataStore = MyBase.GetNewSourceReport()
-        report.AddSelectCriteria("sledger.opco = 'T24M'")
-        Return report
-    End Function
-End Class
-
-''' <summary>
-''' 024's missing supplier import as a schedule runs it, restricted to the tests' operating company.
-''' </summary>
-Public Class TestMissingSupplierImportItem
-    Inherits AccessDimensions.MissingSupplierImportItem
-
-    Public Sub New(app As App)
-        MyBase.New(app)
-    End Sub
-
-    Public Overrides Function GetNewSourceReport() As DataWindow.DataStore
-        Dim report As DataWindow.DataStore = MyBase.GetNewSourceReport()
-        report.AddSelectCriteria("pledger.opco = 'T24M'")
-        Return report
-    End Function
-End Class
-
-''' <summary>
 ''' A CRM sales ledger without a division gets a company, address and division, and the contacts of its Access
 ''' account (dbo.sl_contacts) become its contacts, with the settings screen's role; one who asked for no e-mail is
 ''' flagged so.
@@ -73,7 +39,7 @@ Public Class MissingCustomerTests
     <Fact>
     Public Sub MissingCustomer_GetsACompanyDivisionAndTheAccessContactsOfItsAccount()
         Dim errors As New List(Of String)
-        Using item As New TestMissingCustomerImportItem(_app) With {.OperatingCompany = "T24M"}
+        Using item As New AccessDimensions.MissingCustomerImportItem(_app) With {.OperatingCompany = "T24M"}
             item.Initialise()
             Dim settings = item.GetIntegrationItemSettings()
             settings.CompanyType = settings.CompanyTypeList.Single(Function(k) k.Key = "T24C")
@@ -99,7 +65,7 @@ Public Class MissingCustomerTests
         _manager.ExecuteNonQuery("insert into dba.pledger (opco, pledgerid, name, address1, postcode, closed) values ('T24M', 'T24SUP', 'Supplyco Ltd', '3 Mill Rd', 'HX1 1AA', '0')")
         _manager.ExecuteNonQuery("insert into dbo.pl_contacts (sucode, contact_id, title, forename, surname, email) values ('T24SUP', 1, 'Mr', 'Ivo', 'Jones', 't24.ivo@example.com')")
         Dim errors As New List(Of String)
-        Using item As New TestMissingSupplierImportItem(_app) With {.OperatingCompany = "T24M"}
+        Using item As New AccessDimensions.MissingSupplierImportItem(_app) With {.OperatingCompany = "T24M"}
             item.Initialise()
             Dim settings = item.GetIntegrationItemSettings()
             settings.CompanyType = settings.CompanyTypeList.Single(Function(k) k.Key = "T24C")

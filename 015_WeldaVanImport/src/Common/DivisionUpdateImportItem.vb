@@ -15,11 +15,11 @@ Public Class DivisionUpdateImportItem
     End Sub
 
     Public Overrides Function GetNewSourceReport() As Global.WeldaVan.DataWindow.DataStore
-        Return New DataStore(GetLibraryLocation, "d_accimp_divupdate_source")
+        Return New DataStore("d_accimp_divupdate_source", GetLibraryLocation)
     End Function
 
     Public Overrides Function GetNewTargetReport() As Global.WeldaVan.DataWindow.DataStore
-        Dim loDS As New DataStore(GetLibraryLocation, "d_accimp_divupdate_target")
+        Dim loDS As New DataStore("d_accimp_divupdate_target", GetLibraryLocation)
         ' Turns on multi-table updates so one save writes both division and address rows, each
         ' matched by its own key column.
         loDS.Table.PerformMultiTableUpdates = True
