@@ -51,28 +51,20 @@ Public Class AccountSyncTests
     <Fact>
     Public Sub DeliveryAddressSync_MakesTheAccountsDeliveryAddressItsDefaultLocationAndALaterRunUpdatesIt()
         WriteFile("customers", "[{'acCode': 'ACME01', 'acDelAddress': {'Lines': ['', 'Unit 4', 'Dock Rd', 'Hull', '']}, 'acDeliveryPostCode': 'HU1 1AA'}, {'acCode': 'NODEL1'}]")
-        Dim locations = Function() As List(Of String)
-                            Dim result As New List(Of String)
-                            Using reader = _manager.ExecuteReader("select sledgerid, locationname, locaddress1, locaddress2, locaddress3, postcode from dba.deliverylocations where opco = ? order by locationid", Opco)
-                                While reader.Read()
-                                    result.Add(String.Join("|", Enumerable.Range(0, 6).Select(Function(i) reader.GetValue(i).ToString())))
-                                End While
-                            End Using
-                            Return result
-                        End Function
+        Const Locations As String = "select sledgerid, locationname, locaddress1, locaddress2, locaddress3, postcode from dba.deliverylocations where opco = ? order by locationid"
         Using item As New DeliveryAddressUpdateImportItem(_app) With {.OperatingCompany = Opco}
             Dim errors As List(Of String) = RunImport(item)
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
         ' An account without a delivery address gets none.
-        Assert.Equal({"ACME01|Default Delivery|Unit 4|Dock Rd|Hull|HU1 1AA"}, locations())
+        Assert.Equal({"ACME01|Default Delivery|Unit 4|Dock Rd|Hull|HU1 1AA"}, Rows(_manager, Locations))
 
         WriteFile("customers", "[{'acCode': 'ACME01', 'acDelAddress': {'Lines': ['', 'Unit 9', 'Dock Rd', 'Hull', '']}, 'acDeliveryPostCode': 'HU1 1AA'}]")
         Using item As New DeliveryAddressUpdateImportItem(_app) With {.OperatingCompany = Opco}
             Dim errors As List(Of String) = RunImport(item)
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
-        Assert.Equal({"ACME01|Default Delivery|Unit 9|Dock Rd|Hull|HU1 1AA"}, locations())
+        Assert.Equal({"ACME01|Default Delivery|Unit 9|Dock Rd|Hull|HU1 1AA"}, Rows(_manager, Locations))
     End Sub
 
     <Fact>

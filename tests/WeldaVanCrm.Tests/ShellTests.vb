@@ -25,14 +25,7 @@ Public Class ShellTests
 
     Public Sub New(fx As ServiceFixture)
         _fx = fx
-        Using c As New OdbcConnection("DSN=WeldaVanCRM;UID=dba;PWD=sql")
-            c.Open()
-            Using cmd = c.CreateCommand()
-                cmd.CommandText = "insert into dba.contact (contno, divno, forename, surname) values (?, 0, 'Start', 'Shelltest') on conflict do nothing"
-                cmd.Parameters.Add(New OdbcParameter With {.Value = ContactNumber})
-                cmd.ExecuteNonQuery()
-            End Using
-        End Using
+        Execute("insert into dba.contact (contno, divno, forename, surname) values (?, 0, 'Start', 'Shelltest') on conflict do nothing", ContactNumber)
         _ui = New Thread(AddressOf RunShell)
         _ui.SetApartmentState(ApartmentState.STA)
         _ui.IsBackground = True
