@@ -43,7 +43,7 @@ Public Class EventSpyHandler
 
     Public Shared ReadOnly Property LogFileName As String
         Get
-            Return Path.Combine(Path.GetTempPath(), "Prospect 365 CRM Event Spy.0")
+            Return Path.Combine(Path.GetTempPath(), "WeldaVan CRM Event Spy.0")
         End Get
     End Property
 

@@ -62,6 +62,8 @@ Public Class EventSpyTests
         Assert.Equal("test.spy.event", node.Text)
         Assert.Equal("contno", node.Nodes(0).Text)
         Assert.Equal("42", node.Nodes(0).Tag)
+        ' The log is the suite's own file in the temp folder.
+        Assert.Contains("E|test.spy.event", IO.File.ReadAllText(IO.Path.Combine(IO.Path.GetTempPath(), "WeldaVan CRM Event Spy.0")))
 
         ' A spy window opened later reads the same events back from the log.
         spy.Close()
