@@ -42,6 +42,10 @@ Public Class ProfileServiceWorker
         ' The one address and binding of IProfileHandler that every client uses (006 Database.Utility).
         _host.AddServiceEndpoint(GetType(IProfileHandler), WeldaVan.Database.Utility.CreateProfileHandlerBinding(), WeldaVan.Database.Utility.ProfileHandlerAddress)
         _host.Description.Behaviors.OfType(Of ServiceDebugBehavior).First.IncludeExceptionDetailInFaults = True
+        ' .NET Framework's default throttles (Mono's allow only 10 sessions, and each client keeps its session open).
+        _host.Description.Behaviors.Add(New ServiceThrottlingBehavior With {.MaxConcurrentCalls = 16 * Environment.ProcessorCount,
+                                                                             .MaxConcurrentSessions = 100 * Environment.ProcessorCount,
+                                                                             .MaxConcurrentInstances = 116 * Environment.ProcessorCount})
         _host.Open()
 
         _profileHandler.ReloadProfilesFromWeb()

@@ -30,6 +30,25 @@ Public Class ProfileServiceTests
     End Sub
 
     <Fact>
+    Public Sub Host_AnswersMoreClientsThanMonosDefaultTenSessions()
+        ' Each client keeps its session open, as each App's profile client does.
+        Dim clients As New List(Of BraberexClientService.IProfileHandler)
+        Dim calls = Task.Run(Sub()
+                                 For i = 1 To 15
+                                     clients.Add(_fx.Client())
+                                     clients.Last().GetInsiderFeatures()
+                                 Next
+                             End Sub)
+        Try
+            Assert.True(calls.Wait(TimeSpan.FromSeconds(40)), "the service stopped answering after " & clients.Count - 1 & " open sessions")
+        Finally
+            For Each client In clients
+                CType(client, ICommunicationObject).Abort()
+            Next
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub GetContactProfiles_WrongKeyIsRefused()
         File.Delete(_fx.ProfilesXml)
         Assert.ThrowsAny(Of FaultException)(Sub() _fx.Client().GetContactProfiles(1, "not-the-key", Nothing))
