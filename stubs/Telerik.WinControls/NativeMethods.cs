@@ -1,7 +1,7 @@
 // Stands in for Telerik.WinControls.NativeMethods, the core's Win32 GDI/user32 wrappers. There are no Windows DLLs
 // here: device contexts, bitmaps and brushes are handles in a small table; InvertRect fills the rectangle on the
 // Graphics behind the DC; PatBlt with PATINVERT XORs the rectangle on screen through ControlPaint; glyph lookups
-// report the glyph as missing (0xFFFF), as GDI does for a font without it. Internal: only 001 (a friend assembly) calls
+// give each character's own code as its glyph index (no font tables here). Internal: only 001 (a friend assembly) calls
 // it, and a public one would make the parts' own NativeMethods ambiguous where they import Telerik.WinControls.
 using System;
 using System.Collections.Generic;
@@ -158,12 +158,14 @@ namespace Telerik.WinControls
             }
         }
 
-        /// <summary>No GDI font tables here: every glyph is reported missing (0xFFFF).</summary>
+        /// <summary>No GDI font tables here, and the font selected into the DC can't be read back from its handle:
+        /// each character's glyph index is its own UTF-16 code, one index per character, as a font that holds every
+        /// character would give; 0xFFFF (GDI's missing-glyph mark) stays missing.</summary>
         public static int GetGlyphIndices(IntPtr hdc, string text, int count, short[] glyphIndices, int flags)
         {
             for (int i = 0; i < count && i < glyphIndices.Length; i++)
             {
-                glyphIndices[i] = unchecked((short)0xFFFF);
+                glyphIndices[i] = unchecked((short)text[i]);
             }
 
             return count;

@@ -108,7 +108,9 @@ namespace Telerik.WinControls.Zip
         }
     }
 
-    /// <summary>Deflate with a zlib header and Adler-32 trailer (write), or without them (read).</summary>
+    /// <summary>Deflate with a zlib header and Adler-32 trailer (write), or without them (read). Its callers
+    /// end a written stream with Flush and never dispose it, so Flush in write mode finishes the zlib stream
+    /// (final deflate block and trailer).</summary>
     public class CompressedStream : Stream
     {
         private readonly Stream baseStream;
@@ -147,7 +149,10 @@ namespace Telerik.WinControls.Zip
 
         public override void Flush()
         {
-            this.deflate.Flush();
+            if (this.mode == StreamOperationMode.Write)
+            {
+                this.Finish();
+            }
         }
 
         public override int Read(byte[] buffer, int offset, int count)
@@ -171,21 +176,31 @@ namespace Telerik.WinControls.Zip
 
         protected override void Dispose(bool disposing)
         {
-            if (disposing && !this.finished)
+            if (disposing)
             {
-                this.finished = true;
-                this.deflate.Dispose();
-                if (this.mode == StreamOperationMode.Write)
-                {
-                    uint adler = (this.adlerB << 16) | this.adlerA;
-                    this.baseStream.WriteByte((byte)(adler >> 24));
-                    this.baseStream.WriteByte((byte)(adler >> 16));
-                    this.baseStream.WriteByte((byte)(adler >> 8));
-                    this.baseStream.WriteByte((byte)adler);
-                }
+                this.Finish();
             }
 
             base.Dispose(disposing);
+        }
+
+        private void Finish()
+        {
+            if (this.finished)
+            {
+                return;
+            }
+
+            this.finished = true;
+            this.deflate.Dispose();
+            if (this.mode == StreamOperationMode.Write)
+            {
+                uint adler = (this.adlerB << 16) | this.adlerA;
+                this.baseStream.WriteByte((byte)(adler >> 24));
+                this.baseStream.WriteByte((byte)(adler >> 16));
+                this.baseStream.WriteByte((byte)(adler >> 8));
+                this.baseStream.WriteByte((byte)adler);
+            }
         }
     }
 }

@@ -102,18 +102,85 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             Assert.Equal(new[] { "Hello XAML", "Closing words" }, Paragraphs(imported).Where(p => p.Length > 0).ToArray());
         }
 
+        private const string SmallHtml = "<html><body><h1>Quarterly report</h1><p>Plain <b>bold</b> and <i>italic</i> words</p>"
+            + "<table><tr><td>alpha</td><td>beta</td></tr><tr><td>gamma</td><td>delta</td></tr></table>"
+            + "<ul><li>first item</li><li>second item</li></ul></body></html>";
+
+        /// <summary>The PDF is read back by poppler's pdftotext, as a reader of the exported file would.</summary>
         [Fact]
-        public void PdfExportWritesAPdfFile()
+        public void PdfExportIsReadBackByPdftotext()
         {
-            byte[] pdf;
+            string file = Path.Combine(Path.GetTempPath(), "weldavan-001-" + System.Guid.NewGuid().ToString("N") + ".pdf");
+            try
+            {
+                using (FileStream output = File.Create(file))
+                {
+                    new PdfFormatProvider().Export(new HtmlFormatProvider().Import(SmallHtml), output);
+                }
+
+                System.Diagnostics.ProcessStartInfo start = new System.Diagnostics.ProcessStartInfo("pdftotext", "\"" + file + "\" -")
+                {
+                    UseShellExecute = false,
+                    RedirectStandardOutput = true,
+                    RedirectStandardError = true
+                };
+                using (System.Diagnostics.Process process = System.Diagnostics.Process.Start(start))
+                {
+                    string text = process.StandardOutput.ReadToEnd();
+                    string errors = process.StandardError.ReadToEnd();
+                    process.WaitForExit();
+                    Assert.Equal(0, process.ExitCode);
+                    Assert.Equal("", errors);
+                    foreach (string word in new[] { "Quarterly report", "Plain", "bold", "italic", "alpha", "beta", "gamma", "delta", "first item", "second item" })
+                    {
+                        Assert.Contains(word, text);
+                    }
+                }
+            }
+            finally
+            {
+                File.Delete(file);
+            }
+        }
+
+        /// <summary>The DOCX package is walked as an OPC reader walks it: package relations to the main
+        /// document, its relations part beside it, each internal target an entry with a content type.</summary>
+        [Fact]
+        public void DocxExportPartsSitWhereAPackageReaderFindsThem()
+        {
             using (MemoryStream output = new MemoryStream())
             {
-                new PdfFormatProvider().Export(CreateDocument("Hello PDF"), output);
-                pdf = output.ToArray();
-            }
+                new DocxFormatProvider().Export(new HtmlFormatProvider().Import(SmallHtml), output);
+                using (System.IO.Compression.ZipArchive zip = new System.IO.Compression.ZipArchive(new MemoryStream(output.ToArray())))
+                {
+                    System.Func<string, System.Xml.Linq.XDocument> part = name =>
+                    {
+                        System.IO.Compression.ZipArchiveEntry entry = zip.GetEntry(name);
+                        Assert.True(entry != null, "missing part " + name + " in " + string.Join(", ", zip.Entries.Select(e => e.FullName)));
+                        using (Stream s = entry.Open())
+                        {
+                            return System.Xml.Linq.XDocument.Load(s);
+                        }
+                    };
+                    System.Xml.Linq.XDocument types = part("[Content_Types].xml");
+                    string main = part("_rels/.rels").Root.Elements().Single(r => ((string)r.Attribute("Type")).EndsWith("/officeDocument")).Attribute("Target").Value.TrimStart('/');
+                    Assert.Equal("word/document.xml", main);
+                    Assert.Contains("alpha", part(main).ToString());
 
-            Assert.True(pdf.Length > 100);
-            Assert.Equal("%PDF", System.Text.Encoding.ASCII.GetString(pdf, 0, 4));
+                    string[] targets = part("word/_rels/document.xml.rels").Root.Elements()
+                        .Where(r => (string)r.Attribute("TargetMode") != "External")
+                        .Select(r => r.Attribute("Target").Value).ToArray();
+                    Assert.Contains("styles.xml", targets.Select(t => t.Substring(t.LastIndexOf('/') + 1)));
+                    Assert.Contains("numbering.xml", targets.Select(t => t.Substring(t.LastIndexOf('/') + 1)));
+                    foreach (string target in targets)
+                    {
+                        string name = new System.Uri(new System.Uri("pack://docx/word/document.xml"), target).AbsolutePath.Substring(1);
+                        part(name);
+                        Assert.Contains(types.Root.Elements(), t => (string)t.Attribute("PartName") == "/" + name
+                            || (string)t.Attribute("Extension") == Path.GetExtension(name).TrimStart('.'));
+                    }
+                }
+            }
         }
 
         private static RadDocument CreateTableDocument()

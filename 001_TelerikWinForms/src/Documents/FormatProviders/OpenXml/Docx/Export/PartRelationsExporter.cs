@@ -23,7 +23,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
         {
             get
             {
-                string partName = Path.GetFileName(this.part.PartPath);
+                string partName = Path.GetFileName(this.part.PartPath.Replace('\\', '/'));
                 // The relations part sits in word\_rels and takes the owning part's file name plus
                 // ".rels", so "word\document.xml" gives "word\_rels\document.xml.rels"; only the
                 // file name is kept, never the owner's folder.
