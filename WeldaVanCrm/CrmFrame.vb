@@ -125,6 +125,7 @@ Public Class CrmFrame
                 Case "sendmessage"
                     Dim sheet = Me.ActiveSheet
                     If sheet IsNot Nothing AndAlso action = "pfc_print" Then sheet.Print()
+                    If sheet IsNot Nothing AndAlso action = "pfc_save" Then sheet.Save()
                 Case "duplicatetab"
                     Dim sheet = Me.Sheets.FirstOrDefault(Function(s) s.Handle.ToString() = action)
                     If sheet IsNot Nothing Then sheet.Duplicate()
@@ -156,8 +157,8 @@ Public Class CrmFrame
     End Function
 
     ''' <summary>
-    ''' Opens the detail screen of a record: the 019 detail of the object type (contact gives
-    ''' ContactDetail ...) loaded through ComDetail and handed to the shell; a type without one opens
+    ''' Opens the detail screen of a record: the 019 detail whose DetailName is the object type (contact gives
+    ''' ContactDetail, proditem ProductDetail ...) loaded through ComDetail and handed to the shell; a type without one opens
     ''' the web detail (028 SheetFactory.GetHtmlDetail).
     ''' </summary>
     Public Function OpenDetail(objectType As String, objectId As String) As Sheet
@@ -173,11 +174,22 @@ Public Class CrmFrame
         Return sheet
     End Function
 
+    ''' <summary>019's detail screens by the record type each names as its DetailName (contact, proditem, prodcatg, sledger ...).</summary>
+    Private Shared _detailTypes As Dictionary(Of String, Type)
+
     Private Shared Function GetDetailType(objectType As String) As Type
-        Dim name = "WeldaVan.UI.CRM.Detail." & Char.ToUpperInvariant(objectType(0)) & objectType.Substring(1).ToLowerInvariant() & "Detail"
-        Dim t = GetType(BaseDetail).Assembly.GetType(name, False, True)
-        If t Is Nothing OrElse t.IsAbstract OrElse t.GetConstructor(Type.EmptyTypes) Is Nothing Then Return Nothing
-        Return t
+        If _detailTypes Is Nothing Then
+            _detailTypes = New Dictionary(Of String, Type)(StringComparer.OrdinalIgnoreCase)
+            For Each t In GetType(BaseDetail).Assembly.GetTypes()
+                If t.IsAbstract OrElse Not GetType(BaseDetail).IsAssignableFrom(t) OrElse t.GetConstructor(Type.EmptyTypes) Is Nothing Then Continue For
+                Using detail = CType(Activator.CreateInstance(t), BaseDetail)
+                    _detailTypes(detail.DetailName) = t
+                End Using
+            Next
+        End If
+        Dim found As Type = Nothing
+        _detailTypes.TryGetValue(objectType, found)
+        Return found
     End Function
 
     ''' <summary>
@@ -266,6 +278,7 @@ Public Class Sheet
     Private ReadOnly _body As New Panel With {.Dock = DockStyle.Fill}
     Private _titleBar As WeldaVan.CrmCore.UI.TitleBarControl
     Private _viewer As ReportViewer
+    Private _viewer2 As ReportViewer
     Private _dataWindow As String
     Private _arguments As Object()
     Private _comDetail As ComDetail
@@ -307,6 +320,9 @@ Public Class Sheet
         Dim report As New WeldaVan.DataWindow.DataStore(dataWindow)
         report.Retrieve(arguments)
         _viewer.SetDataStore(report, True)
+        ' A list is a report to open records from: its rows drill down (019's DrillDownService, WindowAction "openwindow").
+        _viewer.SetReadOnly(True)
+        _viewer.DrillDownEnabled = True
         _frame.Client.Activate(Me)
         ' A list can be opened again (the title bar's Duplicate).
         _frame.Host?.SetAllowDuplicateTab(Me.Handle.ToInt32(), True)
@@ -317,10 +333,21 @@ Public Class Sheet
         _comDetail.SetInternalDetail(detail)
         ShowWithTitleBar()
         _comDetail.SetPbHandle(Me.Handle.ToInt32())
-        _comDetail.LoadObjectId(objectId)
+        If _comDetail.LoadObjectId(objectId) < 1 OrElse detail.GetDetailReport() Is Nothing Then
+            ' Not found, not allowed, or a detail without a report of its own (dashboard): the window closes.
+            Close()
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(New KeyNotFoundException(Me.Text & " could not be opened."))
+            Return
+        End If
         _viewer = New ReportViewer With {.Dock = DockStyle.Fill}
         _body.Controls.Add(_viewer)
         _viewer.SetDataStore(detail.GetDetailReport(), True)
+        ' A contact's or division's address part: the detail's second report, under the first.
+        If detail.GetDetail2Report() IsNot Nothing Then
+            _viewer2 = New ReportViewer With {.Dock = DockStyle.Bottom, .Height = 120}
+            _body.Controls.Add(_viewer2)
+            _viewer2.SetDataStore(detail.GetDetail2Report(), True)
+        End If
         ' The sheet is activated first (the CRM learns of the window), then the detail is handed to the shell.
         _frame.Client.Activate(Me)
         _frame.Host?.SetDetail(Me.Handle.ToInt32(), _comDetail)
@@ -340,6 +367,25 @@ Public Class Sheet
 
     Public Function SaveAs(fileName As String, type As DwSaveAsType) As Integer
         Return _viewer.DataWindowControl.SaveAs(fileName, CType(CInt(type), Sybase.DataWindow.FileSaveAsType))
+    End Function
+
+    ''' <summary>
+    ''' The frame program's pfc_save: a detail's edits, once its required fields are filled in, saved through ComDetail.
+    ''' </summary>
+    Public Function Save() As Integer
+        If _comDetail Is Nothing Then Return 0
+        Dim control = _viewer.DataWindowControl
+        control.AcceptText()
+        Dim missing = control.GetMissingRequiredFields()
+        If _viewer2 IsNot Nothing Then
+            _viewer2.AcceptText()
+            missing.AddRange(_viewer2.DataWindowControl.GetMissingRequiredFields())
+        End If
+        If missing.Count > 0 Then
+            control.ShowMissingRequiredFieldsMessage(missing)
+            Return -1
+        End If
+        Return _comDetail.Save(control.GetFullState().ToByteArray(), If(_viewer2 Is Nothing, Nothing, _viewer2.DataWindowControl.GetFullState().ToByteArray()))
     End Function
 
     Public Sub Print()

@@ -192,7 +192,7 @@ Namespace DataWindow
                         }
             ElseIf dataWindowFieldList.Contains("prodcateg") Then
                 Return New DrillDownFieldDefinition() With {
-                            .ObjectType = "prodcateg",
+                            .ObjectType = "prodcatg",
                             .ObjectIdField = {opcoField, "prodcateg"},
                             .UseOpco = True,
                             .ValueFormatString = "{" & opcoField & "}{prodcateg}"
