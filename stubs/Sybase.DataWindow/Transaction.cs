@@ -1,5 +1,6 @@
 // Stands in for DataWindow .NET (Sybase.DataWindow.Transaction): a database connection for DataStores,
 // opened over ODBC (System.Data.Odbc) from DbParameter, with manual commit like the original (AutoCommit off).
+// An OLE DB transaction (Dbms OleDb) reaches, through ODBC, the data source its connect string's Data Source names.
 using System;
 using System.Data;
 using System.Data.Odbc;
@@ -24,9 +25,7 @@ namespace Sybase.DataWindow
         public void Connect()
         {
             if (IsConnected) throw new InvalidOperationException("Transaction is already connected.");
-            if (Dbms == DbmsType.OleDb)
-                throw new TransactionException("OLE DB is not available; connect through ODBC.", -1, "OLE DB is not available");
-            var connection = new OdbcConnection(PlainConnectString(DbParameter));
+            var connection = new OdbcConnection(Dbms == DbmsType.OleDb ? OdbcFromOleDb(DbParameter) : PlainConnectString(DbParameter));
             try
             {
                 connection.Open();
@@ -112,6 +111,18 @@ namespace Sybase.DataWindow
                 if (end >= 0) text = text.Substring(0, end);
             }
             return text;
+        }
+
+        /// <summary>The ODBC connect string of an OLE DB one: its Data Source (or DataSource) names the ODBC data source.</summary>
+        internal static string OdbcFromOleDb(string dbParameter)
+        {
+            foreach (string part in (dbParameter ?? "").Split(';'))
+            {
+                int equals = part.IndexOf('=');
+                if (equals > 0 && part.Substring(0, equals).Replace(" ", "").Equals("DataSource", StringComparison.OrdinalIgnoreCase))
+                    return "DSN=" + part.Substring(equals + 1).Trim().Trim('\'', '"');
+            }
+            throw new TransactionException("The OLE DB connect string names no data source.", -1, "No data source");
         }
 
         public void Dispose()
