@@ -233,6 +233,13 @@ Module HelperFunctions
     End Sub
 
     ''' <summary>
+    ''' The CRM under its product name, as the new record prompt calls it.
+    ''' </summary>
+    Public Sub showMIBELOR()
+        showPSCRM()
+    End Sub
+
+    ''' <summary>
     ''' opens a contact, lead or problem in PS CRM
     ''' </summary>
     ''' <param name="record">drilldown record</param>

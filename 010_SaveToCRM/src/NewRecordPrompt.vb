@@ -28,7 +28,7 @@ Public Class NewRecordPrompt
 
     Private Sub btnCRM_Click(sender As Object, e As EventArgs) Handles btnCRM.Click
 
-        showPSCRM()
+        showMIBELOR()
 
     End Sub
 

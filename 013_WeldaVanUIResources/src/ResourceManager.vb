@@ -147,17 +147,17 @@ Public Class ResourceManager
         path = Regex.Replace(path, "[^A-Za-z0-9]+", "_").ToLower
         Select Case size
             Case ImageSize.ImageSize10
-                Return PSCRM10.ResourceManager.GetObject(path)
+                Return MIBELOR10.ResourceManager.GetObject(path)
             Case ImageSize.ImageSize16
-                Return PSCRM16.ResourceManager.GetObject(path)
+                Return MIBELOR16.ResourceManager.GetObject(path)
             Case ImageSize.ImageSize24
-                Return PSCRM24.ResourceManager.GetObject(path)
+                Return MIBELOR24.ResourceManager.GetObject(path)
             Case ImageSize.ImageSize32
                 Return MIBELOR32.ResourceManager.GetObject(path)
             Case ImageSize.ImageSize48
-                Return PSCRM48.ResourceManager.GetObject(path)
+                Return MIBELOR48.ResourceManager.GetObject(path)
             Case ImageSize.ImageSize64
-                Return PSCRM64.ResourceManager.GetObject(path)
+                Return MIBELOR64.ResourceManager.GetObject(path)
             Case Else
                 Throw New NotImplementedException("Image size " & size.ToString & " not implemented")
         End Select

@@ -88,14 +88,14 @@ Public Class DataStoreDataTableService
 
                 ' A non-default key wraps the column with the key's integer value, for example
                 ' SORTKEY(name, 2).
-                If lo_sortitem.SortKey <> Database.SortKey.NoSortKey Then
+                If lo_sortitem.SortKey <> Database.SortKey.DEFAULT Then
                     ls_sqlSortCommand = "SORTKEY(" + ls_sqlSortCommand + ", " & CInt(lo_sortitem.SortKey) & ")"
                 End If
                 ' Every entry starts with ", " so that the two leading characters can be cut off
                 ' after the loop. For example, ", a ASC, b DESC" becomes "a ASC, b DESC".
                 ls_sort = ls_sort + ", " + ls_sqlSortCommand + " "
 
-                If lo_sortitem.Direction = Database.SortDirection.Ascending Then
+                If lo_sortitem.Direction = Database.SortDirection.ASC Then
                     ls_sort = ls_sort + "ASC"
                 Else
                     ls_sort = ls_sort + "DESC"

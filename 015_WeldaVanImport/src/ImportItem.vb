@@ -51,7 +51,7 @@ Public MustInherit Class ImportItem
 
 #Region "Connection"
 
-    Private io_sourceConnectionModule As Database.ConnectionModule = ConnectionModule.WeldaVanCrm
+    Private io_sourceConnectionModule As Database.ConnectionModule = ConnectionModule.System
     Private io_sourceConnection As ConnectionManager
     Private io_targetConnection As ConnectionManager
 
@@ -518,6 +518,8 @@ Public MustInherit Class ImportItem
 
     Public Property ImportProperties() As ImportProperties
         Get
+            ' Mends "Return io_importFlags": the older engine's items (024) set only its options (UseNotes, WhereClauses,
+            ' DELETE_DISABLED ...) or an ImportType, and with the flags as set they inserted, updated and deleted nothing.
             Dim lo_flags As ImportProperties = io_importFlags
             ' Flags of the older engine only (no Insert/Update/Delete): all three unless disabled.
             If lo_flags <> 0 AndAlso (lo_flags And ImportProperties.StandardAll) = 0 Then
@@ -563,7 +565,7 @@ Public MustInherit Class ImportItem
         ' connection named SYSTEM; other modules look the name up for OperatingCompany.
         If ab_initialise And io_sourceConnection Is Nothing Then
 
-            If Me.SourceConnectionModule = Database.ConnectionModule.WeldaVanCrm Then
+            If Me.SourceConnectionModule = Database.ConnectionModule.System Then
                 Me.io_sourceConnection = io_sourceApp.GetConnectionFactory.GetNewConnectionManager("SYSTEM")
             Else
                 Using loSystem As New PsSystem

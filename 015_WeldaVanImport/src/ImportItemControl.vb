@@ -47,7 +47,7 @@ Public Class ImportItemControl
 
         ' The viewers are only bound in verbose mode, so only that mode has views to clear. The
         ' data stores are detached before both controls are reset and cleared.
-        If li_verbosity = Integration.OutputVerbosity.Full Then
+        If li_verbosity = Integration.OutputVerbosity.Verbose Then
             rvSource.SetDataStore(Nothing, False)
             rvTarget.SetDataStore(Nothing, False)
             rvSource.DataWindowControl.Reset()
@@ -67,7 +67,7 @@ Public Class ImportItemControl
 
 			Else
 				' In other verbosity modes the viewer stays unbound and only the counters change.
-				If GetOutputVerbosity() = Integration.OutputVerbosity.Full Then
+				If GetOutputVerbosity() = Integration.OutputVerbosity.Verbose Then
 					rvSource.SetDataStore(io_importItem.SourceReport, True)
 				End If
 
@@ -111,7 +111,7 @@ Public Class ImportItemControl
                 ' Rows start at 1, so a zero row or an empty report leaves the counter unchanged;
                 ' And evaluates both sides. Row 5 of 120 shows "5/120".
                 If e.RowNumber > 0 And io_importItem.SourceReport.RowCount > 0 Then
-                    If GetOutputVerbosity() = Integration.OutputVerbosity.Full Then
+                    If GetOutputVerbosity() = Integration.OutputVerbosity.Verbose Then
                         ' Scrolling only applies when the viewer is bound, which happens only in
                         ' verbose mode.
                         Me.rvSource.DataWindowControl.ScrollToRow(e.RowNumber)
@@ -133,7 +133,7 @@ Public Class ImportItemControl
 
             Else
                 ' Same pattern as the source handlers, applied to the target viewer.
-                If GetOutputVerbosity() = Integration.OutputVerbosity.Full Then
+                If GetOutputVerbosity() = Integration.OutputVerbosity.Verbose Then
                     rvTarget.SetDataStore(io_importItem.TargetReport, True)
                 End If
             End If
@@ -168,7 +168,7 @@ Public Class ImportItemControl
                 Me.Invoke(d, New Object() {sender, e})
             Else
                 If e.RowNumber > 0 And io_importItem.TargetReport.RowCount > 0 Then
-                    If GetOutputVerbosity() = Integration.OutputVerbosity.Full Then
+                    If GetOutputVerbosity() = Integration.OutputVerbosity.Verbose Then
                         Me.rvTarget.DataWindowControl.ScrollToRow(e.RowNumber)
                     End If
                     Me.lblTargetRows.Text = e.RowNumber & "/" & rvTarget.RowCount

@@ -38,7 +38,7 @@ Public Class ProcessListItemControl : Inherits WeldaVan.Integration.IntegrationI
     ''' </summary>
     Private Sub io_processListItem_CleanupStarting(ByVal sender As Object, ByVal e As System.EventArgs) Handles io_processListItem.CleanupStarting
         Try
-            If GetOutputVerbosity() = OutputVerbosity.Full Then
+            If GetOutputVerbosity() = OutputVerbosity.MaximumOutput Then
                 rvSource.SetDataStore(Nothing, True)
                 rvSource.DataWindowControl.Reset()
                 rvSource.DataWindowControl.Clear()
@@ -73,7 +73,7 @@ Public Class ProcessListItemControl : Inherits WeldaVan.Integration.IntegrationI
 
             ' At lower verbosity the store is never bound, which keeps the grid from redrawing for
             ' every processed row.
-            If GetOutputVerbosity() = Integration.OutputVerbosity.Full Then
+            If GetOutputVerbosity() = Integration.OutputVerbosity.MaximumOutput Then
                 rvSource.SetDataStore(io_processListItem.SourceReport, True)
             End If
         Catch ex As Exception

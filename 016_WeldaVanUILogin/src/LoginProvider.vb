@@ -573,7 +573,7 @@ Public Class LoginProvider
                 Return Item(key, Nothing)
             End Get
             Set(ByVal value As String)
-                Registry.SetValue(_installation.GetInstallationString(InstallationString.LoginSettingsKey), key, value)
+                Registry.SetValue(_installation.GetInstallationString(InstallationString.Settings), key, value)
             End Set
         End Property
 
@@ -581,7 +581,7 @@ Public Class LoginProvider
             Get
                 ' Registry.GetValue returns Nothing when the settings key itself is missing. It
                 ' returns defaultValue only when the key exists but the value does not.
-                Return CStr(Registry.GetValue(_installation.GetInstallationString(InstallationString.LoginSettingsKey), key, defaultValue))
+                Return CStr(Registry.GetValue(_installation.GetInstallationString(InstallationString.Settings), key, defaultValue))
             End Get
             Set(ByVal value As String)
                 Item(key) = value

@@ -87,7 +87,7 @@ Module modFunctions
         Dim lo_windowAction As New WeldaVan.UI.Notifications.WindowActionNotifyAction
 
         lo_windowAction.Action = as_notifyAction
-        lo_windowAction.Type = WeldaVan.UI.Notifications.WindowActionNotifyAction.ActionType.DoAction
+        lo_windowAction.Type = WeldaVan.UI.Notifications.WindowActionNotifyAction.ActionType.WA_ONCLICK
 
         ' Clicking the notification runs the window action named by as_notifyAction. Title and
         ' text are passed as given.

@@ -130,7 +130,7 @@ Public MustInherit Class OperaUDFImportItem
 	Protected Overridable Function GetNewReport(ab_includeOpco As Boolean, ab_updateable As Boolean) As DataWindow.DataStore
 		Dim re_and_xtra As DataWindow.DataStore
 
-		Dim sql As WhereClause = New Database.WhereClause(OpCoColumnName, CriteriaMatchType.Equal, "'" & OperatingCompany & "'")
+		Dim sql As WhereClause = New Database.WhereClause(OpCoColumnName, CriteriaMatchType.IsEqualTo, "'" & OperatingCompany & "'")
 		Dim baseSql As String = "SELECT "
 		If (ab_includeOpco) Then
 			' Both tables' operating company columns are selected so the multi-table update

@@ -879,7 +879,7 @@ Public Class ConfirmOfflineOrdersItem
                     Dim ls_orderMethodDesc, ls_accountHold1, ls_accountHold3, ls_advertiseDetails1,
                         ls_advertiseDetails2, li_line_hours, ls_line_details As String
 
-                    Dim orderHeaderInfo As IDataReader = MyBase.AppObject.GetConnectionFactory.GetConnectionManager().ExecuteReader(My.Resources.SQL_AdlibGetQuoteHdrDetails, ls_quoteno)
+                    Dim orderHeaderInfo As IDataReader = MyBase.AppObject.GetConnectionFactory.GetConnectionManager().ExecuteReader(My.Resources.SQL_PelnemexGetQuoteHdrDetails, ls_quoteno)
                     Using (orderHeaderInfo)
                         While orderHeaderInfo.Read
                             ls_orderMethodDesc = GetString(orderHeaderInfo.GetValue(0))
@@ -897,7 +897,7 @@ Public Class ConfirmOfflineOrdersItem
                         End While
                     End Using
 
-                    Dim orderLineInfo As IDataReader = MyBase.AppObject.GetConnectionFactory.GetConnectionManager.ExecuteReader(My.Resources.SQL_AdlibGetQuoteLineDetails, ls_quoteno, dr.LineId)
+                    Dim orderLineInfo As IDataReader = MyBase.AppObject.GetConnectionFactory.GetConnectionManager.ExecuteReader(My.Resources.SQL_PelnemexGetQuoteLineDetails, ls_quoteno, dr.LineId)
 
                     Using (orderLineInfo)
                         While orderLineInfo.Read
@@ -1244,8 +1244,8 @@ Public Class ConfirmOfflineOrdersItem
                     _appObject.ODataHelper.PatchRequest(Of WeldaVan.XmlApi.Quote)("Quotes", Integer.Parse(CStr(ls_quoteno)), q)
 
                     Using qlList As WeldaVan.XmlApi.QuoteLineList = New WeldaVan.XmlApi.QuoteLineList(MyBase.AppObject)
-                        qlList.AddSelectCriteria("quotelne.quoteno", CStr(ls_quoteno), WeldaVan.Database.CriteriaMatchType.Equal)
-                        qlList.AddSelectCriteria("quotelne.statusflag", "A", WeldaVan.Database.CriteriaMatchType.Equal)
+                        qlList.AddSelectCriteria("quotelne.quoteno", CStr(ls_quoteno), WeldaVan.Criteria.ComparisonOperator.Equal)
+                        qlList.AddSelectCriteria("quotelne.statusflag", "A", WeldaVan.Criteria.ComparisonOperator.Equal)
 
                         qlList.Retrieve()
                         ' lineCount comes from the loaded quote lines and is used to index qlList.

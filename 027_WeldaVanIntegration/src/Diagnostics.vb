@@ -24,16 +24,16 @@ Public Class Diagnostics
 
     Public Shared Sub DevTrackTrace(ByVal message As String, Optional properties As IDictionary(Of String, String) = Nothing)
         Select Case Configuration.InstallationShared.Get365DomainEnvironment
-            Case Configuration.BraberexDomain.Development
+            Case Configuration.BraberexDomain.Dev
         End Select
     End Sub
 
     Private Shared Function GetDefaultInstrumentKey() As String
         ' Any environment other than Dev or Pilot uses the live key.
         Select Case Configuration.InstallationShared.Get365DomainEnvironment
-            Case Configuration.BraberexDomain.Development
+            Case Configuration.BraberexDomain.Dev
                 Return "DEV_INSTRUMENTATION_KEY"
-            Case Configuration.BraberexDomain.QA
+            Case Configuration.BraberexDomain.Pilot
                 Return "PILOT_INSTRUMENTATION_KEY"
             Case Else
                 Return "LIVE_INSTRUMENTATION_KEY"

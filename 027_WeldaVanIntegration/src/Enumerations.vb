@@ -41,6 +41,9 @@ Public Enum OutputVerbosity
     None = 0
     Full = 1
     Simple = 2
+    ' 015's names for the full output, where the viewers show the rows.
+    Verbose = Full
+    MaximumOutput = Full
 End Enum
 
 ''' <summary>

@@ -101,6 +101,18 @@ Public Class SettingsProfile
         End Set
     End Property
 
+    ''' <summary>
+    ''' The default property under the name its IndexerName gives it, which Visual Basic callers (015's FileTransfer) use.
+    ''' </summary>
+    Public Property Setting(as_name As String) As String
+        Get
+            Return GetIniString(as_name)
+        End Get
+        Set(value As String)
+            GetIniString(as_name) = value
+        End Set
+    End Property
+
     Private disposedValue As Boolean ' To detect redundant calls
 
     Private _settings As List(Of Models.AutomationScheduleSetting)

@@ -713,15 +713,14 @@ Namespace Configuration
             AutoRetrieve = 1
             LoadDropDowns = 2
             RetrieveData = AutoRetrieve
-            ' Standard behaviours the callers' own code reads; they switch them off with RemoveFlag.
+            ' The flags the callers switch off with RemoveFlag; none of them is in StandardAll, and the load reads none.
             UpdateToolbar = 4
             CreateRuntimeLibrary = 8
             MarkAsTopLevel = 16
             ForceReload = 32
             SuppressExtendedTransForUser = 128
-            ' The report is saved to the local cache after it is loaded.
             CacheReport = 64
-            StandardAll = AutoRetrieve Or LoadDropDowns Or UpdateToolbar Or CreateRuntimeLibrary Or MarkAsTopLevel Or ForceReload Or CacheReport Or SuppressExtendedTransForUser
+            StandardAll = AutoRetrieve Or LoadDropDowns
         End Enum
 
         Public Class LoadCachedReportParameters
@@ -864,12 +863,10 @@ Namespace Configuration
                 Next
 
 
-                If parameters.IsFlagSet(LoadCachedReportFlags.CacheReport) Then
-                    _appObject.GetLogger.WriteLine("About to save cached report", LOG_SECTION)
-                    SaveCachedReport(parameters.ReportName, parameters.LibraryList, referenceReport)
-                    _appObject.GetLogger.WriteLine("About to store report hash", LOG_SECTION)
-                    SetStoredReportHash(parameters.ReportName, parameters.LibraryList, parameters.Context, md5)
-                End If
+                _appObject.GetLogger.WriteLine("About to save cached report", LOG_SECTION)
+                SaveCachedReport(parameters.ReportName, parameters.LibraryList, referenceReport)
+                _appObject.GetLogger.WriteLine("About to store report hash", LOG_SECTION)
+                SetStoredReportHash(parameters.ReportName, parameters.LibraryList, parameters.Context, md5)
 
             End If
 

@@ -60,6 +60,10 @@ Public Enum InstallationString
 	AppSystemDataPath = 31
 	XMLAPIExtensionCommonFilesPath = 32
 	CRMCore = 33
+	''' <summary>
+	''' 016's name for the login settings key. A value of its own: the lookup by name takes each value's one name.
+	''' </summary>
+	Settings = 34
 End Enum
 
 Public Enum BraberexDomain
@@ -71,5 +75,7 @@ Public Enum BraberexDomain
 	QualityAssurance = QA
 	DevelopmentEnvironment = QA
 	LiveStaging = Development
+	Dev = Development
+	Pilot = QA
 End Enum
 End Namespace

@@ -282,7 +282,7 @@ Namespace Configuration
                     Return IO.Path.Combine(GetInstallationString(InstallationString.MachineCompanyKey), _ProductName)
                 Case InstallationString.DSNOverrideKey
                     Return IO.Path.Combine(GetInstallationString(InstallationString.MachineAppKey), "DSNOverride")
-                Case InstallationString.LoginSettingsKey
+                Case InstallationString.LoginSettingsKey, InstallationString.Settings
                     Return IO.Path.Combine(GetInstallationString(InstallationString.UserCompanyKey), "Login")
                 Case InstallationString.AppSystemDataPath
                     Return IO.Path.Combine(GetInstallationString(InstallationString.AppDataPath), "System Data")

@@ -3,6 +3,8 @@ Namespace Database
 Public Enum ConnectionModule As Short
 	WeldaVanCrm = &H0
 	CRM = WeldaVanCrm
+	' 015's name: the CRM's own connection, named SYSTEM.
+	[System] = WeldaVanCrm
 	ProductsAndPricing = &H1
 	PurchaseLedger = &H2
 	PurchaseHistory = &H4

@@ -3,6 +3,7 @@ Public Enum CriteriaMatchType
 	Exact = 1
 	Equal = Exact
 	EqualTo = Exact
+	IsEqualTo = Exact
 	Pattern = 2
 	SoundsLike = 3
 	GreaterThan = 4

@@ -7,5 +7,6 @@ Public Enum SortDirection
 	Accending = 1
 	Descending
 	Ascending = Accending
+	ASC = Accending
 End Enum
 End Namespace

@@ -1,6 +1,8 @@
 Namespace Database
 Public Enum SortKey
 	NoSortKey = -1
+	''' <summary>015's name: the column keeps the default order, not wrapped in SORTKEY.</summary>
+	[Default] = NoSortKey
 	DefaultUnicodeMultilingual = &H0
 	''' <summary>The key the import engine gives string key columns; SORTKEY(name, 2) orders them without case.</summary>
 	Numeric = 2

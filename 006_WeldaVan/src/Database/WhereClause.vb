@@ -86,7 +86,8 @@ Public Class WhereClause
             Else
                 ls_rightSide = Me.is_rightSide
             End If
-            ' StartsWith matches the right side followed by anything.
+            ' StartsWith (019's quick search by company) matches the right side followed by anything: without this
+            ' and its LIKE below, the clause held " UNKNOWN-MATCH-TYPE " and the search's SQL failed.
             If Me.io_matchType = CriteriaMatchType.StartsWith Then ls_rightSide &= " || '%'"
             Debug.WriteLine("Left side" & ls_leftSide)
             Debug.WriteLine("Match Type" & Me.GetMatchOperator(Me.io_matchType))

@@ -1,6 +1,6 @@
 using System;
 using System.Text.RegularExpressions;
-using System.Data.Entity.Infrastructure.Pluralization;
+using System.Data.Entity.Design.PluralizationServices;
 using System.Globalization;
 using WeldaVan.BusinessObjects.Data;
 
@@ -14,7 +14,7 @@ namespace WeldaVan.BusinessObjects.Data
         /// <summary>
         /// The pluralizer and title-casing use the culture current when this class is first used.
         /// </summary>
-        static IPluralizationService pluralizer = new EnglishPluralizationService();
+        static PluralizationService pluralizer = PluralizationService.CreateService(CultureInfo.CurrentCulture);
         /// <summary>
         /// Anything other than ASCII letters and digits is stripped, including spaces, underscores
         /// and accented letters.

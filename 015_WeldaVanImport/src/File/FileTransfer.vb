@@ -130,7 +130,7 @@ Public Class FileTransfer
         If Me.SaveDetails AndAlso Me.io_integrationItem IsNot Nothing Then
             ' The key is per transfer, so UniqueNumber 3 with "LastRun" stores under
             ' "FileTransfer:3:LastRun". Transfers sharing one item need distinct numbers.
-            Me.GetIntegrationItem.GetIntegrationItemSettings().GetSettingsProfile("FileTransfer:" & Me.UniqueNumber & ":" & as_settingName) = as_value
+            Me.GetIntegrationItem.GetIntegrationItemSettings().GetSettingsProfile.Setting("FileTransfer:" & Me.UniqueNumber & ":" & as_settingName) = as_value
         End If
     End Sub
 
@@ -140,7 +140,7 @@ Public Class FileTransfer
     ''' </summary>
     Public Overridable Function LoadSetting(ByVal as_settingName As String, ByVal as_default As String) As String
         If Me.SaveDetails AndAlso Me.io_integrationItem IsNot Nothing Then
-            Dim ls_value As String = Me.GetIntegrationItem.GetIntegrationItemSettings().GetSettingsProfile("FileTransfer:" & Me.UniqueNumber & ":" & as_settingName)
+            Dim ls_value As String = Me.GetIntegrationItem.GetIntegrationItemSettings().GetSettingsProfile.Setting("FileTransfer:" & Me.UniqueNumber & ":" & as_settingName)
             If ls_value <> "" Then
                 Return ls_value
             Else

@@ -11,6 +11,8 @@ Namespace Notifications
         Public Enum ActionType
             PostAction
             DoAction
+            ' 017's name: the action runs when the notification is clicked.
+            WA_ONCLICK = DoAction
         End Enum
 
         <DataMember>

@@ -70,6 +70,18 @@ Namespace My.Resources
             End Get
         End Property
         
+        Friend ReadOnly Property SQL_PelnemexGetQuoteHdrDetails() As String
+            Get
+                Return ResourceManager.GetString("SQL_PelnemexGetQuoteHdrDetails", resourceCulture)
+            End Get
+        End Property
+        
+        Friend ReadOnly Property SQL_PelnemexGetQuoteLineDetails() As String
+            Get
+                Return ResourceManager.GetString("SQL_PelnemexGetQuoteLineDetails", resourceCulture)
+            End Get
+        End Property
+        
         Friend ReadOnly Property SQL_DELIVERYCHARGEHEADERINFOEXISTS() As String
             Get
                 Return ResourceManager.GetString("SQL_DELIVERYCHARGEHEADERINFOEXISTS", resourceCulture)
