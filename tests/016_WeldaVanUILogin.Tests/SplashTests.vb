@@ -78,11 +78,29 @@ Public Class SplashTests
     End Sub
 
     <Fact>
+    Public Sub SignInPageThatNeverLoads_TimesOutToThePageError()
+        Dim driver As New SplashDriver()
+        Try
+            ' Mono's WebBrowser has no engine, so the sign-in page never answers.
+            Assert.Equal("Contacting authentication server...", StatusText(driver))
+            Dim until = Date.Now.AddSeconds(20)
+            While StatusText(driver) = "Contacting authentication server..." AndAlso Date.Now < until
+                Thread.Sleep(500)
+            End While
+            Assert.Contains(StatusText(driver), {"Error loading page - 408 Request Timeout", "An internet connection is required in order to log in"})
+        Finally
+            driver.Close()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub GetProfiles_ListsTheDatabasesWithTheirPingState()
         Dim driver As New SplashDriver()
         Try
             driver.OnUi(Function()
                             SplashDriver.SetField(driver.Splash, "_authenticatedContact", Contact(Date.UtcNow.AddDays(30)))
+                            ' As after an answered sign-in page.
+                            SplashDriver.SetField(SplashDriver.Member(driver.Splash, "loginBrowser"), "_loginPageLoaded", True)
                             Return SplashDriver.Invoke(driver.Splash, "GetProfiles")
                         End Function)
 

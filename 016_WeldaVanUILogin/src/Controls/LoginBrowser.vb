@@ -24,6 +24,7 @@ Partial Class LoginBrowser
   Private _anyPageLoaded As Boolean
   Private _365domain As String
   Private _cancelNavigation As Boolean
+  Private _navigationTimeout As System.Threading.Timer
 
   Private WithEvents _webDocument As System.Windows.Forms.HtmlDocument
 
@@ -354,6 +355,7 @@ Public ReadOnly Property ClientXml As String
     Try
       _loginPageLoaded = False
       wbLogin.Url = New Uri(CRM_CLIENT_INFO_PAGE)
+      StartNavigationTimeout(CRM_CLIENT_INFO_PAGE)
     Catch ex As Exception
     End Try
   End Sub
@@ -367,6 +369,21 @@ Public ReadOnly Property ClientXml As String
     _loginPageLoaded = False
 
     wbLogin.Url = New Uri(CRM_CLIENT_INFO_LOGOUT_PAGE)
+    StartNavigationTimeout(CRM_CLIENT_INFO_LOGOUT_PAGE)
+  End Sub
+
+  ''' <summary>
+  ''' axBrowser_NavigateError handles the browser's NavigateError (DWebBrowserEvents2), which a browser without an
+  ''' engine (Mono's WebBrowser) never raises: it never starts loading the page. A page that has not begun to load
+  ''' 10 seconds after it was asked for is reported there as a time-out (408), as a server that does not answer is.
+  ''' </summary>
+  Private Sub StartNavigationTimeout(url As String)
+    If _navigationTimeout IsNot Nothing Then _navigationTimeout.Dispose()
+    _navigationTimeout = New System.Threading.Timer(
+      Sub()
+        If _loginPageLoaded OrElse wbLogin.ReadyState <> WebBrowserReadyState.Uninitialized Then Return
+        axBrowser_NavigateError(Nothing, CObj(url), Nothing, CObj(HttpStatusCode.RequestTimeout), False)
+      End Sub, Nothing, 10000, System.Threading.Timeout.Infinite)
   End Sub
   Private Sub wbLogin_Navigating(sender As System.Object, e As System.Windows.Forms.WebBrowserNavigatingEventArgs) Handles wbLogin.Navigating
     ' After a Backspace press the next navigation is cancelled. A click, any other key, or a
