@@ -25,6 +25,8 @@ Partial Class LoginBrowser
   Private _365domain As String
   Private _cancelNavigation As Boolean
   Private _navigationTimeout As System.Threading.Timer
+  ''' <summary>A window of the browser's (the splash's) thread that outlives a closed splash: the time-out is raised there.</summary>
+  Private ReadOnly _browserThread As New Control()
 
   Private WithEvents _webDocument As System.Windows.Forms.HtmlDocument
 
@@ -46,6 +48,7 @@ Partial Class LoginBrowser
   ''' </summary>
   Public Sub New()
     InitializeComponent()
+    Dim browserThreadWindow = _browserThread.Handle ' made now, on the browser's thread
 
     Using install As New Global.WeldaVan.Configuration.Installation(Global.WeldaVan.App.SharedInstance)
       _365domain = install.Get365Domain()
@@ -379,11 +382,14 @@ Public ReadOnly Property ClientXml As String
   ''' </summary>
   Private Sub StartNavigationTimeout(url As String)
     If _navigationTimeout IsNot Nothing Then _navigationTimeout.Dispose()
-    _navigationTimeout = New System.Threading.Timer(
-      Sub()
+    Dim timedOut As System.Threading.SendOrPostCallback =
+      Sub(state)
         If _loginPageLoaded OrElse wbLogin.ReadyState <> WebBrowserReadyState.Uninitialized Then Return
         axBrowser_NavigateError(Nothing, CObj(url), Nothing, CObj(HttpStatusCode.RequestTimeout), False)
-      End Sub, Nothing, 10000, System.Threading.Timeout.Infinite)
+      End Sub
+    ' Raised on the browser's own thread, as its events are.
+    _navigationTimeout = New System.Threading.Timer(Sub(state) _browserThread.BeginInvoke(timedOut, state),
+                                                    Nothing, 10000, System.Threading.Timeout.Infinite)
   End Sub
   Private Sub wbLogin_Navigating(sender As System.Object, e As System.Windows.Forms.WebBrowserNavigatingEventArgs) Handles wbLogin.Navigating
     ' After a Backspace press the next navigation is cancelled. A click, any other key, or a
