@@ -24,6 +24,9 @@ Partial Class LoginBrowser
   Private _anyPageLoaded As Boolean
   Private _365domain As String
   Private _cancelNavigation As Boolean
+  Private _navigationTimeout As System.Threading.Timer
+  ''' <summary>A window of the browser's (the splash's) thread that outlives a closed splash: the time-out is raised there.</summary>
+  Private ReadOnly _browserThread As New Control()
 
   Private WithEvents _webDocument As System.Windows.Forms.HtmlDocument
 
@@ -45,6 +48,7 @@ Partial Class LoginBrowser
   ''' </summary>
   Public Sub New()
     InitializeComponent()
+    Dim browserThreadWindow = _browserThread.Handle ' made now, on the browser's thread
 
     Using install As New Global.WeldaVan.Configuration.Installation(Global.WeldaVan.App.SharedInstance)
       _365domain = install.Get365Domain()
@@ -354,6 +358,7 @@ Public ReadOnly Property ClientXml As String
     Try
       _loginPageLoaded = False
       wbLogin.Url = New Uri(CRM_CLIENT_INFO_PAGE)
+      StartNavigationTimeout(CRM_CLIENT_INFO_PAGE)
     Catch ex As Exception
     End Try
   End Sub
@@ -367,6 +372,24 @@ Public ReadOnly Property ClientXml As String
     _loginPageLoaded = False
 
     wbLogin.Url = New Uri(CRM_CLIENT_INFO_LOGOUT_PAGE)
+    StartNavigationTimeout(CRM_CLIENT_INFO_LOGOUT_PAGE)
+  End Sub
+
+  ''' <summary>
+  ''' axBrowser_NavigateError handles the browser's NavigateError (DWebBrowserEvents2), which a browser without an
+  ''' engine (Mono's WebBrowser) never raises: it never starts loading the page. A page that has not begun to load
+  ''' 10 seconds after it was asked for is reported there as a time-out (408), as a server that does not answer is.
+  ''' </summary>
+  Private Sub StartNavigationTimeout(url As String)
+    If _navigationTimeout IsNot Nothing Then _navigationTimeout.Dispose()
+    Dim timedOut As System.Threading.SendOrPostCallback =
+      Sub(state)
+        If _loginPageLoaded OrElse wbLogin.ReadyState <> WebBrowserReadyState.Uninitialized Then Return
+        axBrowser_NavigateError(Nothing, CObj(url), Nothing, CObj(HttpStatusCode.RequestTimeout), False)
+      End Sub
+    ' Raised on the browser's own thread, as its events are.
+    _navigationTimeout = New System.Threading.Timer(Sub(state) _browserThread.BeginInvoke(timedOut, state),
+                                                    Nothing, 10000, System.Threading.Timeout.Infinite)
   End Sub
   Private Sub wbLogin_Navigating(sender As System.Object, e As System.Windows.Forms.WebBrowserNavigatingEventArgs) Handles wbLogin.Navigating
     ' After a Backspace press the next navigation is cancelled. A click, any other key, or a
