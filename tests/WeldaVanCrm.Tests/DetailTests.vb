@@ -78,6 +78,17 @@ Partial Public Class ShellTests
     End Sub
 
     <Fact>
+    Public Sub TypesWithoutADetailScreenOfTheirOwn_EndInNoCastError()
+        ' The dashboard's detail has no report of its own: its window closes. ComDocumentDetail is no detail screen: the web detail opens.
+        Dim sheets = Ui(Function() _frame.Sheets.Count(Function(s) Not s.IsDisposed))
+        Ui(Sub() _frame.OpenDetail("dashboard", "1"))
+        Settle()
+        Assert.Equal(sheets, Ui(Function() _frame.Sheets.Count(Function(s) Not s.IsDisposed)))
+        Dim web = Ui(Function() _frame.OpenDetail("comdocument", "7001"))
+        Assert.Single(Ui(Function() FindControls(Of HtmlDetailControl)(web)))
+    End Sub
+
+    <Fact>
     Public Sub ListRow_DrillsDownToItsRecord_TheListIsNotEdited()
         InsertDetailRows()
         Assert.True(ClickRibbonButton("CONTACTS"))
