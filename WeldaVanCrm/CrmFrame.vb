@@ -128,6 +128,19 @@ Public Class CrmFrame
                 Case "duplicatetab"
                     Dim sheet = Me.Sheets.FirstOrDefault(Function(s) s.Handle.ToString() = action)
                     If sheet IsNot Nothing Then sheet.Duplicate()
+                Case "pfc_open"
+                    ' The frame program's own windows, as the suite's objects hold them; the quarantine and offline-order
+                    ' wizards and the accounts import hold what nothing in the suite names (README).
+                    Select Case LCase(action)
+                        Case "w_response_list_connectioninfo"
+                            ' Connected users, as 026's dbuserinfo counts them.
+                            OpenList("d_distinct_pscrm_connections", "Connected Users")
+                        Case "w_sheet_list_recentrecords"
+                            ' The user's history of 006's RecentObjectsList.
+                            Dim sheet = OpenList("d_list_recentobjects", "Recent Records")
+                            sheet.Viewer.AddSelectCriteria("recentobjects_usercode", WeldaVan.App.SharedInstance.GetUserID(), WeldaVan.Database.CriteriaMatchType.Equal)
+                            sheet.Viewer.Retrieve()
+                    End Select
                 Case "logout"
                     Close()
             End Select

@@ -30,9 +30,9 @@ Public Class AssembliesForm
             Dim la_splitName() As String
 
 
-            ' GetDirectories throws if the folder is missing. The catch below then reports the
-            ' error and closes the form.
-            For Each assembly As String In Directory.GetDirectories(ls_gac32)
+            ' A machine without this folder (Mono keeps its GAC elsewhere) lists nothing; a
+            ' library is then chosen with Browse.
+            For Each assembly As String In If(Directory.Exists(ls_gac32), Directory.GetDirectories(ls_gac32), New String() {})
                 'Get package name
                 la_splitName = assembly.Split("\"c)
                 ' The last path segment is the assembly's folder name.
@@ -131,9 +131,9 @@ Public Class AssembliesForm
 
             ls_assemblyPath = Me.txtAssembly.Text
 
-            ' A browsed file always has a drive-letter path and is loaded from disk. A name built
-            ' by SelectRow has no ":\" and is resolved through the GAC.
-            If ls_assemblyPath.Contains(":\") = True Then
+            ' A browsed file has a rooted path (a drive letter on Windows) and is loaded from
+            ' disk. A name built by SelectRow is resolved through the GAC.
+            If ls_assemblyPath.Contains(":\") = True OrElse Path.IsPathRooted(ls_assemblyPath) Then
                 'Full path
                 ls_location = "FILE"
                 lo_assembly = System.Reflection.Assembly.LoadFrom(ls_assemblyPath)
@@ -278,7 +278,7 @@ Public Class AssembliesForm
 
                     Dim lo_file As New FileInfo(ls_assemblyPath)
 
-                    Dim ls_newDir As String = WeldaVan.Extensibility.StandardRetrievalEngine.GetExtensionsFolderLocation & "\" & ls_developerName & "\" + lo_assembly.GetName.Name
+                    Dim ls_newDir As String = Path.Combine(WeldaVan.Extensibility.StandardRetrievalEngine.GetExtensionsFolderLocation, ls_developerName, lo_assembly.GetName.Name)
                     Dim lo_dir As New FileInfo(ls_assemblyPath)
 
                     If System.IO.Directory.Exists(ls_newDir) = False Then
@@ -293,7 +293,7 @@ Public Class AssembliesForm
                         ' Copies every file in the source folder, not just the selected DLL, and
                         ' overwrites existing copies.
                         For Each dfile As System.IO.FileInfo In di.GetFiles
-                            dfile.CopyTo(ls_newDir + "\" & dfile.Name, True)
+                            dfile.CopyTo(Path.Combine(ls_newDir, dfile.Name), True)
                         Next
                     End If
 

@@ -133,6 +133,45 @@ Public Class ManagerTests
     End Sub
 
     <Fact>
+    Public Sub RegisterExtension_RegistersTheBrowsedPluginListsItAndMakesASchedule()
+        ' Admin > Register Extension with 020's library browsed from a folder of its own (this machine has no GAC_32 folder).
+        Const id As String = "WeldaVan.Integration.OdbcCompat.ScheduleExtension"
+        Dim source = Path.Combine(Path.GetTempPath(), "t09register")
+        Directory.CreateDirectory(source)
+        File.Copy(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "WeldaVan.Integration.OdbcCompat.dll"), Path.Combine(source, "WeldaVan.Integration.OdbcCompat.dll"), True)
+        Execute("delete from dba.system_extensions where extensionid like 'WeldaVan.Integration.OdbcCompat.%'")
+        Try
+            Using form = LoadedMainForm()
+                Dim listed = 0
+                WhenShown(Of AssembliesForm)(Sub(dialog)
+                                                 listed = DirectCast(dialog.Controls.Find("dgvMain", True).Single(), DataGridView).Rows.Count
+                                                 dialog.Controls.Find("txtAssembly", True).Single().Text = Path.Combine(source, "WeldaVan.Integration.OdbcCompat.dll")
+                                                 ' After registering, the manager opens its validation wizard: cancelled here.
+                                                 WhenShown(Of ValidationWizard)(Sub(wizard) wizard.Close())
+                                                 DirectCast(dialog.Controls.Find("cbOK", True).Single(), Button).PerformClick()
+                                             End Sub)
+                MenuItem(form, "RegisterDLLToolStripMenuItem").PerformClick()
+
+                Assert.True(_errors.Count = 0, String.Join(vbLf, _errors))
+                Assert.Equal(0, listed)
+                Assert.Equal("WeldaVan\WeldaVan.Integration.OdbcCompat\WeldaVan.Integration.OdbcCompat.ScheduleExtension", CStr(Scalar("select initialisationobject from dba.system_extensions where extensionid = '" & id & "' and applicationname = 'Integration:ScheduleExtension'")))
+                Dim extensions = DirectCast(form.Controls.Find("lstExtensions", True).Single(), ListBox)
+                extensions.SelectedItem = extensions.Items.Cast(Of ScheduleExtension).Single(Function(e) e.GetAssemblyName() = id)
+                WhenShown(Of NewScheduleForm)(Sub(dialog)
+                                                  dialog.Controls.Find("txtDisplayName", True).Single().Text = "Registered schedule"
+                                                  dialog.Controls.Find("txtOperatingCompany", True).Single().Text = "UK"
+                                                  DirectCast(dialog.Controls.Find("cbOK", True).Single(), Button).PerformClick()
+                                              End Sub)
+                Click(form, "cbAddSchedule")
+                Assert.Equal("UK", CStr(Scalar("select opco_code from dba.int_schedule where displayname = 'Registered schedule' and extensionid = '" & id & "'")))
+            End Using
+        Finally
+            Execute("delete from dba.int_schedule where extensionid = '" & id & "'")
+            Execute("delete from dba.system_extensions where extensionid like 'WeldaVan.Integration.OdbcCompat.%'")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub OpenSchedule_RunOnce_RunsTheScheduleAndLogsTheRun()
         Dim handler As New LoginHandler()
         Dim cacheFile = handler.GetCacheFileName()

@@ -123,4 +123,28 @@ Public Class NotifyDialogTests
         Assert.Equal("clark." & _prefix & "@example.org", _manager.ExecuteScalar("select email from dba.contact where surname = ?", _prefix & "Clark"))
         Assert.Equal(3, Queued().Count)
     End Sub
+    <Fact>
+    Public Sub MergeFields_ListTheRecordsFieldsAndTheFieldsOfTheDocumentTypesReport()
+        _manager.ExecuteNonQuery("insert into dba.doctypereports (doctypecd, reportid, replacetype, obsolete) values ('T27DOC', 'd_list_contacts_bysurname', 1, 0) on conflict do nothing")
+        Try
+            Using dialog As New MergeFieldsDialog(_app)
+                Dim fields As String() = {}
+                Dim user As New Timer() With {.Interval = 200}
+                AddHandler user.Tick, Sub()
+                                          If Not dialog.Visible Then Return
+                                          user.Stop()
+                                          Dim list = TestApp.Find(Of WeldaVan.UI.DataWindow.ReportViewer)(dialog, "rvMergeFields")
+                                          fields = Enumerable.Range(1, list.RowCount).Select(Function(r) list.GetItem(r, "table") & "." & list.GetItem(r, "field")).ToArray()
+                                          TestApp.Find(Of System.Windows.Forms.Button)(dialog, "btnCancel").PerformClick()
+                                      End Sub
+                user.Start()
+                dialog.ShowDialog(Nothing, "T27DOC")
+                user.Dispose()
+                Assert.Contains("contact.contact_forename", fields)
+                Assert.Contains("d_list_contacts_bysurname.surname", fields)
+            End Using
+        Finally
+            _manager.ExecuteNonQuery("delete from dba.doctypereports where doctypecd = 'T27DOC'")
+        End Try
+    End Sub
 End Class

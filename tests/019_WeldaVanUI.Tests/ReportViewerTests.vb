@@ -112,4 +112,54 @@ Public Class ReportViewerTests
         Assert.Equal("2", received.GetParameterValue("currentrow"))
         Assert.NotNull(received.FullState)
     End Sub
+    <Fact>
+    Public Sub AddToCampaignActivity_AddsTheListsContactsToTheActivityPickedInTheSearch()
+        Dim manager = _app.GetConnectionFactory().GetConnectionManager()
+        manager.ExecuteNonQuery("insert into dba.campaignactivity (campaignactivityid, description) values (8102, 'T27 add contacts') on conflict do nothing")
+        TestApp.ExpectedDialogs("Action Completed") = True
+        Dim stage = 0
+        Dim deadline = Stopwatch.StartNew()
+        Dim user As New Timer() With {.Interval = 200}
+        AddHandler user.Tick, Sub()
+                                  If deadline.Elapsed > TimeSpan.FromSeconds(60) Then
+                                      user.Stop()
+                                      For Each open In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot _form).Reverse().ToList()
+                                          open.Close()
+                                      Next
+                                      Return
+                                  End If
+                                  ' The end: "open the activity now?" is answered No.
+                                  Dim done = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.Text = "Action Completed")
+                                  If done IsNot Nothing Then
+                                      user.Stop()
+                                      Dim no = done.Controls.OfType(Of System.Windows.Forms.Button).First(Function(b) b.Text.Replace("&", "") = "No")
+                                      done.BeginInvoke(New Action(AddressOf no.PerformClick))
+                                      Return
+                                  End If
+                                  ' The activity is picked in the search dialog.
+                                  Dim form = Application.OpenForms.OfType(Of CRM.Search.SearchForm).FirstOrDefault()
+                                  If form Is Nothing OrElse Not form.Visible Then Return
+                                  Dim search = TestApp.Find(Of CRM.Search.Controls.SearchControl)(form, "MainSearchControl")
+                                  If stage = 0 Then
+                                      stage = 1
+                                      search.SetSearchText("T27 add")
+                                      search.PerformSearch()
+                                  ElseIf stage = 1 AndAlso search.Text.EndsWith(" (1)") Then
+                                      stage = 2
+                                      Dim results = search.GetSelectedSearchType().GetSearchTypeControl(False).Controls.Find("rvMain", True).OfType(Of ReportViewer).First(Function(v) v.RowCount = 1)
+                                      results.DataWindowControl.SetRow(1)
+                                      TestApp.Find(Of System.Windows.Forms.Button)(form, "btnOK").PerformClick()
+                                  End If
+                              End Sub
+        Try
+            user.Start()
+            Actions.AddContactsToActivityAction.SelectActivityAddContacts(_viewer.DataWindowControl)
+            Assert.Equal(3, CInt(manager.ExecuteScalar("select count(*) from dba.campaignactivitycontact a join dba.contact c on c.contno = a.contno where a.campaignactivityid = 8102 and c.surname like ?", _prefix & "%")))
+        Finally
+            user.Dispose()
+            manager.ExecuteNonQuery("delete from dba.campaignactivitycontact where campaignactivityid = 8102")
+            manager.ExecuteNonQuery("delete from dba.campaignactivity where campaignactivityid = 8102")
+            TestApp.ExpectedDialogs.TryRemove("Action Completed", Nothing)
+        End Try
+    End Sub
 End Class

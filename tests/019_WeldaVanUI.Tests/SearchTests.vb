@@ -75,4 +75,52 @@ Public Class SearchTests
             driver.Dispose()
         End Try
     End Sub
+    ''' <summary>The search dialog's quick search of each record type finds that type's row of the tests (ids 8101).</summary>
+    <Fact>
+    Public Sub QuickSearch_OfEachRecordType_FindsItsRecord()
+        Dim manager = _app.GetConnectionFactory().GetConnectionManager()
+        Dim rows = {"insert into dba.lead (leadno, description) values (8101, 'T27 lead')", "insert into dba.problem (probno, description, infobase) values (8101, 'T27 problem', 0)",
+                    "insert into dba.quotehdr (quoteno, opco_code, customerorderref) values (8101, 'UK', 'T27 quote')", "insert into dba.campaign (campaignid, description) values (8101, 'T27 campaign')",
+                    "insert into dba.contract (contractid, description) values (8101, 'T27 contract')", "insert into dba.document (documentno, description) values (8101, 'T27 document')",
+                    "insert into dba.job (jobid, description) values (8101, 'T27 job')", "insert into dba.mailmerge (mailmergeid, description) values (8101, 'T27 mail merge')",
+                    "insert into dba.prodcatg (opco_code, prodcateg, categdesc, obsolete) values ('UK', 'T27CAT', 'T27 category', 0)", "insert into dba.sledger (opco, sledgerid, name) values ('UK', 'T27SL', 'T27 ledger')",
+                    "insert into dba.pledger (opco, pledgerid, name) values ('UK', 'T27PL', 'T27 supplier')", "insert into dba.campaignactivity (campaignactivityid, description) values (8101, 'T27 activity')"}
+        Dim found As New Dictionary(Of String, Integer)
+        Try
+            For Each statement In rows
+                manager.ExecuteNonQuery(statement & " on conflict do nothing")
+            Next
+            For Each type In {"lead", "problem", "quote", "campaign", "contract", "document", "job", "mailmerge", "prodcatg", "sledger", "pledger", "campaignactivity"}
+                Dim deadline = Stopwatch.StartNew()
+                Dim searched = False
+                Using driver As New Timer() With {.Interval = 200}
+                    AddHandler driver.Tick, Sub()
+                                                Dim form = Application.OpenForms.OfType(Of SearchForm).FirstOrDefault()
+                                                If form Is Nothing OrElse Not form.Visible Then Return
+                                                Dim search = TestApp.Find(Of SearchControl)(form, "MainSearchControl")
+                                                If Not searched Then
+                                                    searched = True
+                                                    search.SetSearchText("t27 ")
+                                                    search.PerformSearch()
+                                                ElseIf search.Text.EndsWith(")") OrElse deadline.Elapsed > TimeSpan.FromSeconds(30) Then
+                                                    driver.Stop()
+                                                    found(type) = search.GetRowCount()
+                                                    form.Close()
+                                                End If
+                                            End Sub
+                    driver.Start()
+                    SearchFactory.LoadSearchDialog(type, Nothing)
+                End Using
+            Next
+        Finally
+            For Each statement In {"delete from dba.lead where leadno = 8101", "delete from dba.problem where probno = 8101", "delete from dba.quotehdr where quoteno = 8101",
+                                   "delete from dba.campaign where campaignid = 8101", "delete from dba.contract where contractid = 8101", "delete from dba.document where documentno = 8101",
+                                   "delete from dba.job where jobid = 8101", "delete from dba.mailmerge where mailmergeid = 8101", "delete from dba.prodcatg where prodcateg = 'T27CAT'",
+                                   "delete from dba.sledger where sledgerid = 'T27SL'", "delete from dba.pledger where pledgerid = 'T27PL'", "delete from dba.campaignactivity where campaignactivityid = 8101"}
+                manager.ExecuteNonQuery(statement)
+            Next
+        End Try
+        Assert.Equal({"lead=1", "problem=1", "quote=1", "campaign=1", "contract=1", "document=1", "job=1", "mailmerge=1", "prodcatg=1", "sledger=1", "pledger=1", "campaignactivity=1"},
+                     found.Select(Function(f) f.Key & "=" & f.Value).ToArray())
+    End Sub
 End Class

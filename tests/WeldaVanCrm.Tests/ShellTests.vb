@@ -703,6 +703,56 @@ Public Class ShellTests
     End Sub
 
     <Fact>
+    Public Sub Backstage_LicensedModulesAndConnectedUsersOpenTheirLists_PluginEventsListsTheRegistrations()
+        Ui(Sub() _host.Ribbon.RibbonBarElement.ApplicationButtonElement.PerformClick())
+        Dim backstage = Ui(Function() FindControls(Of UserControl)(_host).Single(Function(c) c.GetType().Name = "BackstageViewMenu"))
+        ' View licensed modules: a list of dba.modules' licensed rows (none shipped).
+        Ui(Sub() ClickLink(backstage, "llblLicensedModules"))
+        Settle()
+        Dim modules = Ui(Function() _frame.ActiveSheet)
+        Assert.Equal("Licensed System Modules", Ui(Function() modules.Text))
+        Assert.Equal(0, Ui(Function() modules.Viewer.RowCount))
+        ' Connected users: this test's own connection is among them.
+        Ui(Sub() ClickLink(backstage, "llblConnectedUsers"))
+        Settle()
+        Dim users = Ui(Function() _frame.ActiveSheet)
+        Assert.Equal("Connected Users", Ui(Function() users.Text))
+        Assert.Contains("dba", Ui(Function() Enumerable.Range(1, users.Viewer.RowCount).Select(Function(r) CStr(users.Viewer.GetItem(r, "userid"))).ToList()))
+        ' Recent records (Ctrl+Shift+R's action): the user's history only.
+        Execute("insert into dba.recentobjects (usercode, objecttype, objectid, lastaccessed) values ('dba', 'contact', '8101', now()), ('t27other', 'contact', '8102', now()) on conflict do nothing")
+        Try
+            Ui(Sub() GetType(WeldaVan.CrmCore.Application.CRM).GetMethod("ProcessAction", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).Invoke(Nothing, {"pfc_open:w_sheet_list_recentrecords"}))
+            Settle()
+            Dim recent = Ui(Function() _frame.ActiveSheet)
+            Assert.Equal("Recent Records", Ui(Function() recent.Text))
+            Dim ids = Ui(Function() Enumerable.Range(1, recent.Viewer.RowCount).Select(Function(r) CStr(recent.Viewer.GetItem(r, "recentobjects_objectid"))).ToList())
+            Assert.Contains("8101", ids)
+            Assert.DoesNotContain("8102", ids)
+        Finally
+            Execute("delete from dba.recentobjects where objectid in ('8101', '8102')")
+        End Try
+
+        ' Loaded plug-ins > View plug-in events (modal dialogs on the shell's thread).
+        _host.BeginInvoke(New Action(Sub() ClickLink(backstage, "llblLoadedPlugins")))
+        Dim plugins = WaitFor(Function() System.Windows.Forms.Application.OpenForms.OfType(Of WeldaVan.CrmCore.Integration.LoadedPluginsForm)().FirstOrDefault(Function(f) f.Visible), 30)
+        Assert.NotNull(plugins)
+        _host.BeginInvoke(New Action(Sub() ClickLink(plugins, "llViewPluginEvents")))
+        Dim events = WaitFor(Function() System.Windows.Forms.Application.OpenForms.OfType(Of WeldaVan.CrmCore.Integration.PluginEventsForm)().FirstOrDefault(Function(f) f.Visible), 30)
+        Try
+            Assert.NotNull(events)
+            Dim list = Ui(Function() CType(events.Controls.Find("rvMain", True).Single(), WeldaVan.UI.DataWindow.ReportViewer))
+            Assert.Equal({"pluginname", "eventid", "pluginnumber"}, Ui(Function() list.DataWindowControl.GetControls().Where(Function(c) Not c.EndsWith("_t")).ToArray()))
+            ' Behind the xml_api licence no plug-in registered an event.
+            Assert.Equal(0, Ui(Function() list.RowCount))
+        Finally
+            Ui(Sub()
+                   events?.Close()
+                   plugins.Close()
+               End Sub)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ClosingTheFrame_ClosesTheShell()
         Ui(Sub() _frame.Close())
         Assert.True(_ui.Join(TimeSpan.FromSeconds(30)) OrElse _host.IsDisposed, "the shell stayed open")

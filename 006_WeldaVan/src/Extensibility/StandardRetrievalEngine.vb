@@ -185,7 +185,11 @@ Namespace Extensibility
                         fullPath = fullPath & "\"
                     End If
                     fullPath = fullPath & assemblyName & ".DLL"
-                    object_assembly = Assembly.LoadFrom(fullPath.Replace("\"c, IO.Path.DirectorySeparatorChar))
+                    ' The name was lower-cased above: on a case-sensitive file system the library is the
+                    ' folder's file of that name in any case.
+                    Dim lo_file As New FileInfo(fullPath.Replace("\"c, IO.Path.DirectorySeparatorChar))
+                    If Not lo_file.Exists AndAlso lo_file.Directory.Exists Then lo_file = If(lo_file.Directory.GetFiles().FirstOrDefault(Function(f) String.Equals(f.Name, lo_file.Name, StringComparison.OrdinalIgnoreCase)), lo_file)
+                    object_assembly = Assembly.LoadFrom(lo_file.FullName)
                     ' The class is qualified with the assembly name, e.g. assembly "x.ext" and
                     ' class "loader" give the type "x.ext.loader".
                     className = assemblyName & "." & className
