@@ -42,6 +42,7 @@ namespace Enterprise04
         public string thUserField9 { get; set; } = "";
         public string thUserField10 { get; set; } = "";
         public double thAmountPaid { get; set; }
+        public double thSettleDiscTaken { get; set; }
         public List<ITransactionLine9> Lines { get; set; } = new List<ITransactionLine9>();
         public List<INotes> Notes { get; set; } = new List<INotes>();
         public List<IMatching> Matching { get; set; } = new List<IMatching>();
@@ -122,7 +123,7 @@ namespace Enterprise04
 
         /// <summary>
         /// Net, the VAT-inclusive total (ttTotalVAT, as 011's order import reads it: tax = it less net) and their
-        /// base-currency values; what is left to pay; settlement discount taken (none here).
+        /// base-currency values; what is left to pay; the settlement discount taken.
         /// </summary>
         public double thTotals(TTransTotalsType type)
         {
@@ -134,7 +135,7 @@ namespace Enterprise04
                 case TTransTotalsType.ttBaseCoTotalNet: return Math.Round(NetTotal / rate, 2);
                 case TTransTotalsType.ttBaseCoTotalVAT: return Math.Round((NetTotal + VatTotal) / rate, 2);
                 case TTransTotalsType.thTotLeft: return Math.Round(NetTotal + VatTotal - Own.thAmountPaid, 2);
-                case TTransTotalsType.thSettleDiscTaken: return 0;
+                case TTransTotalsType.thSettleDiscTaken: return Own.thSettleDiscTaken;
                 default: return Math.Round(NetTotal, 2);
             }
         }

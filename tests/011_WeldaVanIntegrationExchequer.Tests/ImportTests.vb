@@ -65,7 +65,9 @@ Public Class ImportTests
     Public Sub StockLevels_ComeFromTheToolkitsStockItemsPerLocationAndALaterRunUpdatesThem()
         WriteFile("system", "{'ssUseLocations': true, 'ssQtyDecimals': 2}")
         WriteFile("stock", "[{'stCode': 'BOILERS', 'stType': 0}, " &
-                  "{'stCode': 'T11PUMP', 'stType': 1, 'Locations': [{'slLocationCode': 'MAIN', 'slQtyInStock': 12.5, 'slQtyAllocated': 2}, {'slLocationCode': 'VAN1', 'slQtyInStock': 1}]}]")
+                  "{'stCode': 'T11PUMP', 'stType': 1, 'Locations': [{'slLocationCode': 'MAIN', 'slQtyInStock': 12.5, 'slQtyAllocated': 2}, {'slLocationCode': 'VAN1', 'slQtyInStock': 1}, {'slLocationCode': 'VAN2', 'slQtyInStock': 7}]}]")
+        ' The company's warehouses whose stock levels are imported (d_admin_warehouse); VAN2's are not.
+        _manager.ExecuteNonQuery("insert into dba.warehouse (opco, warehousecode, warehousename, importstocklevels) values (?, 'MAIN', 'Main', 1), (?, 'VAN1', 'Van 1', 1), (?, 'VAN2', 'Van 2', 0)", Opco, Opco, Opco)
         Dim levels = Function() As List(Of String)
                          Dim result As New List(Of String)
                          Using reader = _manager.ExecuteReader("select stockref, warehousecode, physicalstock, salesorders from dba.stockbywarehouse where opco = ? order by stockref, warehousecode", Opco)
