@@ -43,4 +43,27 @@ Public Class MasterDataTests
         Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         Assert.Equal({"O9E Euro zone 12000 2 0", "O9Y Yen 1500000 0 0"}, Rows(_manager, "select fcurrcode, fcurrdesc, fcurrrate, fcurrdec, obsolete from dba.fcurrency where opco_code = ? order by fcurrcode"))
     End Sub
+
+    <Fact>
+    Public Sub Warehouses_InsertThenUpdateFromOpera()
+        _manager.ExecuteNonQuery("insert into opera.cwhse (cw_code, cw_desc) values ('O9W1', 'Main'), ('O9W2', 'Van')")
+        Dim errors As List(Of String) = RunItem(New Opera.OperaWarehouse(_app), ConnectionModule.Products)
+        Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        _manager.ExecuteNonQuery("update opera.cwhse set cw_desc = 'Main store' where cw_code = 'O9W1'")
+        errors = RunItem(New Opera.OperaWarehouse(_app), ConnectionModule.Products)
+        Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        Assert.Equal({"O9W1 Main store 0 SYSTEM", "O9W2 Van 0 SYSTEM"}, Rows(_manager, "select warehousecode, warehousename, obsolete, cataloguecode from dba.warehouse where opco = ? order by warehousecode"))
+    End Sub
+
+    <Fact>
+    Public Sub ProductCategories_MatchedOnTheirCodesHashInsertThenUpdateAndGetXtraRows()
+        _manager.ExecuteNonQuery("insert into opera.cprof (cp_catag, cp_desc) values ('O9A', 'Alpha'), ('O9B', 'Beta')")
+        Dim errors As List(Of String) = RunItem(New Opera.OperaProductCategories(_app), ConnectionModule.Products)
+        Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        _manager.ExecuteNonQuery("update opera.cprof set cp_desc = 'Beta two' where cp_catag = 'O9B'")
+        errors = RunItem(New Opera.OperaProductCategories(_app), ConnectionModule.Products)
+        Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        Assert.Equal({"O9A Alpha", "O9B Beta two"}, Rows(_manager, "select prodcateg, categdesc from dba.prodcatg where opco_code = ? order by prodcateg"))
+        Assert.Equal(2, Rows(_manager, "select prodcateg from dba.prodcatg_xtra where opco_code = ?").Count)
+    End Sub
 End Class

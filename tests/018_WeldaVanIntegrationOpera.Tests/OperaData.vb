@@ -12,6 +12,9 @@ Public Module OperaData
     Public Sub EnsureOperaConnection(manager As ConnectionManager)
         manager.ExecuteNonQuery("insert into dba.system_dbconnections (connection_name, parameters, dbsystem) values ('O95OPERA', 'sourcedb=WeldaVanCRM;', 'OPERA') on conflict do nothing")
         manager.ExecuteNonQuery("insert into dba.system_moduleconnections (module, opco, connection_name) values ('proditem', 'O95', 'O95OPERA'), ('sledger', 'O95', 'O95OPERA'), ('pledger', 'O95', 'O95OPERA'), ('sales_history', 'O95', 'O95OPERA'), ('purchase_history', 'O95', 'O95OPERA') on conflict do nothing")
+        ' A second connection of the company (its order processing) whose data path names no data source.
+        manager.ExecuteNonQuery("insert into dba.system_dbconnections (connection_name, parameters, dbsystem) values ('O95NODATA', 'sourcedb=NoSuchOperaData;', 'OPERA') on conflict do nothing")
+        manager.ExecuteNonQuery("insert into dba.system_moduleconnections (module, opco, connection_name) values ('quotation_sop', 'O95', 'O95NODATA') on conflict do nothing")
         Dim folder As String = Extensibility.StandardRetrievalEngine.GetExtensionsFolderLocation()
         IO.Directory.CreateDirectory(folder)
         Dim plugin As Reflection.Assembly = GetType(Opera.OperaIntegrationExtension).Assembly
