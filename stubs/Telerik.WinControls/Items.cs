@@ -57,11 +57,11 @@ namespace Telerik.WinControls
     /// <summary>An element with text that raises Click; base of buttons, menu items and labels.</summary>
     public class RadItem : VisualElement
     {
-        public static readonly RadProperty TextProperty = RadProperty.Register("Text", typeof(string), typeof(RadItem), new RadElementPropertyMetadata(string.Empty, ElementPropertyOptions.AffectsMeasure | ElementPropertyOptions.AffectsDisplay));
+        public static new readonly RadProperty TextProperty = RadProperty.Register("Text", typeof(string), typeof(RadItem), new RadElementPropertyMetadata(string.Empty, ElementPropertyOptions.AffectsMeasure | ElementPropertyOptions.AffectsDisplay));
 
         public event EventHandler TextChanged;
 
-        public virtual string Text
+        public override string Text
         {
             get { return (string)this.GetValue(TextProperty) ?? string.Empty; }
             set { this.SetValue(TextProperty, value); }

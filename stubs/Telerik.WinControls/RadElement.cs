@@ -96,6 +96,13 @@ namespace Telerik.WinControls
         public static readonly RadProperty StyleProperty = RadProperty.Register("Style", typeof(object), typeof(RadElement), new RadElementPropertyMetadata(null, ElementPropertyOptions.AffectsDisplay));
         public static readonly RadProperty CanFocusProperty = RadProperty.Register("CanFocus", typeof(bool), typeof(RadElement), new RadElementPropertyMetadata(false));
 
+        /// <summary>The element's style; null when none is set (a pooled element is reset to none).</summary>
+        public object Style
+        {
+            get { return this.GetValue(StyleProperty); }
+            set { this.SetValue(StyleProperty, value); }
+        }
+
         public static readonly RoutedEvent MouseDownEvent = new RoutedEvent("MouseDown", typeof(RadElement));
         public static readonly RoutedEvent MouseUpEvent = new RoutedEvent("MouseUp", typeof(RadElement));
         public static readonly RoutedEvent MouseClickedEvent = new RoutedEvent("MouseClicked", typeof(RadElement));
@@ -1432,6 +1439,14 @@ namespace Telerik.WinControls
         public static readonly RadProperty FontProperty = RadProperty.Register("Font", typeof(Font), typeof(VisualElement), new RadElementPropertyMetadata(null, ElementPropertyOptions.AffectsLayout | ElementPropertyOptions.AffectsDisplay));
         public static readonly RadProperty OpacityProperty = RadProperty.Register("Opacity", typeof(double), typeof(VisualElement), new RadElementPropertyMetadata(1.0, ElementPropertyOptions.AffectsDisplay));
         public static readonly RadProperty SmoothingModeProperty = RadProperty.Register("SmoothingMode", typeof(SmoothingMode), typeof(VisualElement), new RadElementPropertyMetadata(SmoothingMode.Default, ElementPropertyOptions.AffectsDisplay));
+        public static readonly RadProperty TextProperty = RadProperty.Register("Text", typeof(string), typeof(VisualElement), new RadElementPropertyMetadata(string.Empty, ElementPropertyOptions.AffectsMeasure | ElementPropertyOptions.AffectsDisplay));
+
+        /// <summary>The element's text (elements that draw text override it).</summary>
+        public virtual string Text
+        {
+            get { return (string)this.GetValue(TextProperty); }
+            set { this.SetValue(TextProperty, value); }
+        }
 
         public virtual Color BackColor
         {

@@ -200,6 +200,22 @@ namespace Telerik.WinControls.RichTextEditor.Tests
         }
 
         [Fact]
+        public void SymbolWindowPutsTheSymbolInPlaceOfTheSelection()
+        {
+            this.Load("old");
+            string font = this.editor.Document.EnumerateChildrenOfType<Span>().First().FontFamily.Source;
+            this.editor.ShowInsertSymbolWindow();
+            InsertSymbolDialog dialog = Application.OpenForms.OfType<InsertSymbolDialog>().Single();
+            ListView symbols = Find<ListView>(dialog);
+            symbols.Items[0].Selected = true;
+            Click(dialog, Telerik.WinForms.RichTextEditor.LocalizationManager.GetString("Documents_InsertSymbolDialog_Insert"));
+
+            // The symbol takes the font of the text it replaces, not the font the window lists it in.
+            Assert.Equal(symbols.Items[0].Text, this.Text());
+            Assert.Equal(font, this.editor.Document.EnumerateChildrenOfType<Span>().Single(s => s.Text.Length > 0).FontFamily.Source);
+        }
+
+        [Fact]
         public void SpellingDialogChangesAMisspeltWordToASuggestion()
         {
             DoubleMetaphone metaphone = new DoubleMetaphone();

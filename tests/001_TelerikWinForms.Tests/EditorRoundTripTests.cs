@@ -129,6 +129,32 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             public string City { get; set; }
         }
 
+        /// <summary>The document's own field calls (insert, switch display mode, update) put the field's content between its markers.</summary>
+        [Fact]
+        public void DocumentFieldCallsShowTheFieldInEachDisplayMode()
+        {
+            RadDocument document;
+            CreateEditor("Dear ", out document);
+            document.CaretPosition.MoveToLastPositionInDocument();
+#pragma warning disable 618
+            Assert.True(document.InsertField(new MergeField { PropertyPath = "Name" }, FieldDisplayMode.Code));
+            FieldRangeStart start = document.EnumerateChildrenOfType<FieldRangeStart>().Single();
+            Assert.Equal("Dear {MERGEFIELD Name}", Text(document).Trim());
+
+            document.ChangeFieldDisplayMode(start, FieldDisplayMode.DisplayName);
+            Assert.Equal("Dear \u00abName\u00bb", Text(document).Trim());
+
+            document.UpdateField(start);
+            Assert.Equal("Dear \u00abName\u00bb", Text(document).Trim());
+            document.ChangeAllFieldsDisplayMode(FieldDisplayMode.Code);
+            Assert.Equal("Dear {MERGEFIELD Name}", Text(document).Trim());
+            document.UpdateAllFields(FieldDisplayMode.DisplayName);
+            Assert.Equal("Dear \u00abName\u00bb", Text(document).Trim());
+            Assert.Same(start, document.EnumerateChildrenOfType<Inline>().ElementAt(1));
+            Assert.Throws<System.ArgumentNullException>(() => document.UpdateField(null));
+#pragma warning restore 618
+        }
+
         [Fact]
         public void MergeFieldsAreFilledPerRecordAndKeptInRtfAndDocx()
         {

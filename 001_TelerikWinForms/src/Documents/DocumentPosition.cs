@@ -1582,6 +1582,22 @@ namespace Telerik.WinForms.Documents
             this.CallOnPositionChanged(true);
         }
 
+        /// <summary>
+        /// Moves one position forward and selects, in the document, what it moved over; false (and
+        /// nothing selected) at the end of the document.
+        /// </summary>
+        public bool MoveToCharacterForwardExtending()
+        {
+            DocumentPosition start = new DocumentPosition(this);
+            if (!this.MoveToNext())
+            {
+                return false;
+            }
+
+            this.documentBox.AssociatedDocument.Selection.SetSelection(start, this);
+            return true;
+        }
+
         public bool MoveToNext()
         {
             this.CallOnPositionChanging();

@@ -362,13 +362,13 @@ namespace Telerik.WinForms.RichTextEditor
 
                                 // If the extending move fails, for example at a boundary, the
                                 // caret steps back one more word and the selection is tried again.
-                                if (this.SelectNextCharacter() == false && Document.CaretPosition.MoveToPreviousWordStart())
+                                if (this.document.CaretPosition.MoveToCharacterForwardExtending() == false && Document.CaretPosition.MoveToPreviousWordStart())
                                 {
                                     while (this.document.CaretPosition.GetCurrentInlineBox() is SpanLayoutBox == false && this.document.CaretPosition.MoveToPreviousWordStart())
                                     {
                                     }
 
-                                    this.SelectNextCharacter();
+                                    this.document.CaretPosition.MoveToCharacterForwardExtending();
                                 }
                             }
                         }

@@ -261,8 +261,18 @@ namespace Telerik.WinForms.RichTextEditor
                 (char symbol, FontFamily fontFamily) =>
                 {
                     // The symbol is inserted in the current span's font family, not the font
-                    // family the window passes back; a selection is replaced by it.
-                    this.InsertSymbolWithFont(symbol, this.CurrentSpanStyle.FontFamily);
+                    // family the window passes back.
+                    DocumentSpan newSpan = DocumentSpan.Create(symbol.ToString(), document, this.CurrentSpanStyle.FontFamily);
+                    // A non-empty selection is replaced by the symbol. Otherwise the symbol is
+                    // inserted at the caret.
+                    if (!this.Document.Selection.IsEmpty)
+                    {
+                        CommandProcessor.ExecuteCommand(new ReplaceSelectionContentCommand(this.Document, newSpan));
+                    }
+                    else
+                    {
+                        CommandProcessor.ExecuteCommand(new InsertInlineCommand(this.Document, newSpan));
+                    }
                 },
                 this.CurrentSpanStyle.FontFamily,
                 this);
@@ -338,7 +348,7 @@ namespace Telerik.WinForms.RichTextEditor
                 return;
             }
 
-            Telerik.WinForms.Documents.Selection.SelectionRange range = document.Selection.Ranges.Last;
+            DocumentSelectionRange range = document.Selection.ActiveRange;
             Action<string> selectBookmarkCallBack =
                 (string bookmarkName) =>
                 {

@@ -46,19 +46,6 @@ namespace Telerik.WinForms.RichTextEditor
             this.InsertHyperlink(hyperlinkInfo, displayText);
         }
 
-        /// <summary>Selects the character after the caret (the caret moves past it); false at the end of the document.</summary>
-        private bool SelectNextCharacter()
-        {
-            DocumentPosition start = new DocumentPosition(this.Document.CaretPosition);
-            if (!this.Document.CaretPosition.MoveToNext())
-            {
-                return false;
-            }
-
-            this.Document.Selection.SetSelection(start, this.Document.CaretPosition);
-            return true;
-        }
-
         /// <summary>
         /// Lays the active presenter out again (now, or later through the dispatcher when async)
         /// and repaints; with ensureCaretVisible the view then scrolls to the caret.

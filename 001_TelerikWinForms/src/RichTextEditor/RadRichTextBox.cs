@@ -17,7 +17,7 @@ using Telerik.WinForms.Documents.RichTextBoxCommands;
 using Telerik.WinForms.Documents.TextSearch;
 using Telerik.WinForms.Documents.UI;
 using Telerik.WinForms.Documents.UI.Extensibility;
-using Color = Telerik.WinControls.RichTextEditor.UI.Color;
+using Color = System.Drawing.Color;
 using Telerik.WinForms.Documents.UI.Layers;
 using Telerik.WinForms.Documents.Utils;
 using Telerik.WinControls;
@@ -308,11 +308,14 @@ namespace Telerik.WinForms.RichTextEditor
         /// <value></value>
         /// <returns></returns>
         [VsbBrowsable(true)]
-        public System.Drawing.Color BorderColor
+        public Color BorderColor
         {
             get
             {
-                return (System.Drawing.Color)this.GetValue(BorderColorProperty);
+                // BorderColorProperty is registered with typeof(Color) and a Color default. The
+                // unboxing cast therefore succeeds unless a value of another type is stored under
+                // the same key.
+                return (Color)this.GetValue(BorderColorProperty);
             }
             set
             {
@@ -328,14 +331,15 @@ namespace Telerik.WinForms.RichTextEditor
         [EditorBrowsable(EditorBrowsableState.Never)]
         [VsbBrowsable(true)]
         [Browsable(false)]
-        public System.Drawing.Color SelectionFillColor
+        public Color SelectionFillColor
         {
             get
             {
                 // SelectionFillColorProperty is declared further down, which is fine here. Static
                 // readonly fields are initialized before any instance exists, so this getter never
-                // sees a null key.
-                return (System.Drawing.Color)this.GetValue(RadRichTextBox.SelectionFillColorProperty);
+                // sees a null key. The value registered for that property is typed Color, so the
+                // unboxing cast holds.
+                return (Color)this.GetValue(RadRichTextBox.SelectionFillColorProperty);
             }
             set
             {
@@ -359,12 +363,14 @@ namespace Telerik.WinForms.RichTextEditor
         [Browsable(false)]
         [VsbBrowsable(true)]
         [EditorBrowsable(EditorBrowsableState.Never)]
-        public System.Drawing.Color SelectionStrokeColor
+        public Color SelectionStrokeColor
         {
             get
             {
                 // As with SelectionFillColor, the property key is declared below this accessor.
-                return (System.Drawing.Color)this.GetValue(RadRichTextBox.SelectionStrokeColorProperty);
+                // The registered type is Color, so the cast cannot fail for values set through
+                // this setter.
+                return (Color)this.GetValue(RadRichTextBox.SelectionStrokeColorProperty);
             }
             set
             {

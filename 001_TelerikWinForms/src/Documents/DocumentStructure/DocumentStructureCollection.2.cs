@@ -9,7 +9,7 @@ using System.Collections;
 
 namespace Telerik.WinForms.Documents.DocumentStructure
 {
-    public class DocumentStructureCollection
+    public partial class DocumentStructureCollection
     {
         private RadLinkedList<LayoutBox> boxCollection;
         private LeafLayoutBoxEmptyLayoutElementCollection leafLayoutBoxEmptyChildrenCollection;

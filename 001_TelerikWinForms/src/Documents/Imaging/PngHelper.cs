@@ -1,4 +1,3 @@
-using System.Drawing.Imaging;
 using System.IO;
 using Telerik.Windows;
 using Telerik.Windows.Media.Imaging;
@@ -14,7 +13,9 @@ namespace Telerik.WinForms.Documents.Imaging
         /// </summary>
         public static void Encode( WriteableBitmap bitmap, Stream targetStream )
         {
-            bitmap.Bitmap.Save( targetStream, ImageFormat.Png );
+            var encoder = new PngBitmapEncoder();
+            encoder.Frames.Add( BitmapFrame.Create( bitmap ) );
+            encoder.Save( targetStream );
         }
 
         /// <summary>
@@ -22,7 +23,9 @@ namespace Telerik.WinForms.Documents.Imaging
         /// </summary>
         public static void Encode( RadBitmap bitmap, Stream targetStream )
         {
-            Encode( bitmap.Bitmap, targetStream );
+            var encoder = new PngBitmapEncoder();
+            encoder.Frames.Add( BitmapFrame.Create( bitmap.Bitmap ) );
+            encoder.Save( targetStream );
         }
     }
 }

@@ -24,18 +24,18 @@ namespace Telerik.WinForms.Documents.Layout
         }
 
         /// <summary>The header and the footer shown on the section box's page.</summary>
-        public static System.Collections.Generic.IEnumerable<Model.HeaderFooterBase> GetAllHeaderFooters(this SectionLayoutBox box)
+        public static System.Collections.Generic.IEnumerable<SectionHeaderFooter> GetAllHeaderFooters(this SectionLayoutBox box)
         {
             Model.HeaderFooterBase header = box.GetHeader();
             if (header != null && header.Body != null)
             {
-                yield return header;
+                yield return new SectionHeaderFooter(header);
             }
 
             Model.HeaderFooterBase footer = box.GetFooter();
             if (footer != null && footer.Body != null)
             {
-                yield return footer;
+                yield return new SectionHeaderFooter(footer);
             }
         }
 
@@ -80,5 +80,16 @@ namespace Telerik.WinForms.Documents.Layout
         {
             return Selection.DocumentSelection.GetSelectedBoxesInRange<T>(range);
         }
+    }
+
+    /// <summary>A header or footer as a section box shows it on its page.</summary>
+    public class SectionHeaderFooter
+    {
+        internal SectionHeaderFooter(Model.HeaderFooterBase headerFooter)
+        {
+            this.HeaderFooter = headerFooter;
+        }
+
+        public Model.HeaderFooterBase HeaderFooter { get; private set; }
     }
 }

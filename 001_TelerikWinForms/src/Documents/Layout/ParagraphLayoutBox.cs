@@ -1171,7 +1171,8 @@ namespace Telerik.WinForms.Documents.Layout
                 return false;
             }
 
-            // Only the first span box in the group counts; a span with empty text would fail here.
+            // Only the first span box with text in the group counts: an empty span box (merging
+            // table cells leaves one) has no first character, and reading it threw.
             char first = spanLayoutBox.Text[0];
             return rule.CharacterSatisfiesRule(first);
         }
@@ -1190,6 +1191,7 @@ namespace Telerik.WinForms.Documents.Layout
                 return false;
             }
 
+            // As above, the last span box with text counts.
             SpanLayoutBox spanLayoutBox = currentGroupInlines.LastOrDefault(box => box is SpanLayoutBox && ((SpanLayoutBox)box).Text.Length > 0) as SpanLayoutBox;
             if (spanLayoutBox == null)
             {

@@ -21,9 +21,12 @@ namespace Telerik.WinForms.Documents.Model
         public Comment Comment { get; set; }
 
         /// <summary>
-        /// The comment this one answers, for replies.
+        /// The comment this range end holds, with its content document.
         /// </summary>
-        public Comment RelatedComment { get; set; }
+        public RelatedComment RelatedComment
+        {
+            get { return this.Comment == null ? null : new RelatedComment(this.Comment); }
+        }
 
         public override bool SkipPositionBefore
         {

@@ -104,6 +104,29 @@ namespace Telerik.WinForms.Documents.Model
             }
         }
 
+        /// <summary>What stands between the field's markers, as the layout collection removes it.</summary>
+        internal FieldRange Range
+        {
+            get { return new FieldRange(this.FieldStart); }
+        }
+
+        /// <summary>The containers of the content the field shows now.</summary>
+        internal IEnumerable<FieldRangeStart> RangeContainers
+        {
+            get { return this.Range.DocumentElementContainers; }
+        }
+
+        /// <summary>The containers of the field's result, once updated, as the layout collection inserts them.</summary>
+        internal IEnumerable<FieldRangeStart> ResultContainers
+        {
+            get { return this.Range.DocumentElementContainers; }
+        }
+
+        internal void ChangeDisplayMode(FieldDisplayMode displayMode)
+        {
+            this.DisplayMode = displayMode;
+        }
+
         public FieldRangeStart FieldStart
         {
             get;
@@ -624,6 +647,22 @@ namespace Telerik.WinForms.Documents.Model
                 return this.resultFragment.IsEmpty;
             }
             return true;
+        }
+    }
+
+    /// <summary>A field's range: its start marker stands for what lies between the markers.</summary>
+    internal class FieldRange
+    {
+        private readonly FieldRangeStart start;
+
+        public FieldRange(FieldRangeStart start)
+        {
+            this.start = start;
+        }
+
+        public IEnumerable<FieldRangeStart> DocumentElementContainers
+        {
+            get { return this.start == null ? new FieldRangeStart[0] : new[] { this.start }; }
         }
     }
 }

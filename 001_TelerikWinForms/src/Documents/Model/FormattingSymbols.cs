@@ -13,4 +13,13 @@ namespace Telerik.WinForms.Documents.Model
         Space,
         SpaceCharacter,
     }
+
+    /// <summary>
+    /// Formatting symbols grouped by how the exporters treat them. Flowin is the symbol that flows in
+    /// the text as a character does (a typed space), so it is highlighted with the words around it.
+    /// </summary>
+    public static class FormattingSymbolType
+    {
+        public const FormattingSymbols Flowin = FormattingSymbols.Space;
+    }
 }

@@ -56,6 +56,12 @@ namespace Telerik.WinForms.Documents.Model
 
         #region Properties
 
+        /// <summary>The document the header or footer shows: its body.</summary>
+        internal RadDocument Document
+        {
+            get { return this.Body; }
+        }
+
         [XamlCompositePropertySerializable]
         public RadDocument Body
         {

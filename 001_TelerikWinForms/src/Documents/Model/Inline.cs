@@ -23,6 +23,12 @@ namespace Telerik.WinForms.Documents.Model
             get { return InlinePosition.GetPath(this); }
         }
 
+        /// <summary>Whether the inline stands in a table of contents (inclusive: its own markers count too).</summary>
+        internal bool IsInsideToc(bool inclusive)
+        {
+            return TableOfContentsField.IsInsideToc(this, inclusive);
+        }
+
         private HyperlinkTargets? targetInternal;
         private string urlInternal;
 

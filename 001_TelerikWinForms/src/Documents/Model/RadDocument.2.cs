@@ -85,6 +85,11 @@ namespace Telerik.WinForms.Documents.Model
         [Obsolete("Use RadDocumentEditor.InsertField method instead.")]
         public bool InsertField(Field field, FieldDisplayMode displayMode)
         {
+            if (field == null)
+            {
+                throw new ArgumentNullException("field");
+            }
+
             return this.InsertFieldPublicSubstitute(field, displayMode);
         }
 
@@ -98,6 +103,11 @@ namespace Telerik.WinForms.Documents.Model
         [EditorBrowsable(EditorBrowsableState.Never)]
         public void UpdateField(FieldRangeStart fieldStart)
         {
+            if (fieldStart == null)
+            {
+                throw new ArgumentNullException("fieldStart");
+            }
+
             this.UpdateFieldPublicSubstitute(fieldStart);
         }
 
@@ -135,6 +145,11 @@ namespace Telerik.WinForms.Documents.Model
         [EditorBrowsable(EditorBrowsableState.Never)]
         public void ChangeFieldDisplayMode(FieldRangeStart fieldStart, FieldDisplayMode displayMode)
         {
+            if (fieldStart == null)
+            {
+                throw new ArgumentNullException("fieldStart");
+            }
+
             this.ChangeFieldDisplayModePublicSubstitute(fieldStart, displayMode);
         }
 
@@ -157,6 +172,11 @@ namespace Telerik.WinForms.Documents.Model
         [EditorBrowsable(EditorBrowsableState.Never)]
         public void ChangeBibliographicStyle(BibliographicReferenceStyleBase newBibliographicStyle)
         {
+            if (newBibliographicStyle == null)
+            {
+                throw new ArgumentNullException("newBibliographicStyle");
+            }
+
             // Runs as a direct change through ExecuteDirectChange, unlike the other obsolete
             // wrappers here, which call their substitutes directly.
             this.ExecuteDirectChange(() =>

@@ -315,7 +315,7 @@ namespace Telerik.WinForms.Documents.Model
 
         public BibliographicSource GetBibliographicSource(string tagName)
         {
-            return this.BibliographicSources.Where(source => source.TagName == tagName).FirstOrDefault();
+            return this.BibliographicSources.Where(source => source.Tag == tagName).FirstOrDefault();
         }
 
         public DocumentStatisticsInfo GetStatisticsInfo()

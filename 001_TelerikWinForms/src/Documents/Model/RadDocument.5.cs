@@ -81,7 +81,7 @@ namespace Telerik.WinForms.Documents.Model
                 field.DisplayMode = displayMode;
                 // The display mode is set before insertion, so the field is laid out in that mode
                 // from the start.
-                return this.InsertFieldRange(field);
+                return this.DocumentLayoutBox.DocumentCollection.InsertField(field);
             });
         }
 
@@ -90,25 +90,28 @@ namespace Telerik.WinForms.Documents.Model
             Guard.ThrowExceptionIfNull(fieldStart, "fieldStart");
             ExecuteDirectChange(() =>
             {
-                // The field is updated and its new content replaces the old one between its markers.
-                this.ReplaceFieldContent(fieldStart, true);
+                // After the update, the layout containers of the old range are removed and the
+                // ones for the new result are inserted, so the layout matches the new content.
+                fieldStart.Field.Update();
+                this.DocumentLayoutBox.DocumentCollection.RemoveContainers(fieldStart.Field.RangeContainers);
+                this.DocumentLayoutBox.DocumentCollection.Insert(fieldStart.Field.ResultContainers);
                 return true;
             });
         }
 
         internal void UpdateAllFieldsPublicSubstitute()
         {
-            this.ExecuteDirectChange(() => this.UpdateAllFieldsInternal(null));
+            this.ExecuteDirectChange(() => this.DocumentLayoutBox.DocumentCollection.UpdateAllFields());
         }
         
         internal void UpdateAllFieldsPublicSubstitute(FieldDisplayMode displayMode)
         {
-            this.ExecuteDirectChange(() => this.UpdateAllFieldsInternal(displayMode));
+            this.ExecuteDirectChange(() => this.DocumentLayoutBox.DocumentCollection.UpdateAllFields(displayMode));
         }
 
         internal void UpdateAllFieldsOnHeaderFooterShowing()
         {
-            this.ExecuteDirectChange(() => this.UpdateAllFieldsInternal(null));
+            this.ExecuteDirectChange(() => this.DocumentLayoutBox.DocumentCollection.UpdateAllFieldsOnHeaderFooterShowing());
         }
 
         internal void ChangeFieldDisplayModePublicSubstitute(FieldRangeStart fieldStart, FieldDisplayMode displayMode)
@@ -117,9 +120,11 @@ namespace Telerik.WinForms.Documents.Model
 
             this.ExecuteDirectChange(() =>
             {
-                // The content between the field's markers is replaced by the one of the new mode.
-                fieldStart.Field.DisplayMode = displayMode;
-                this.ReplaceFieldContent(fieldStart, false);
+                // The range's containers are removed and inserted again, so the layout shows the
+                // content for the new display mode.
+                fieldStart.Field.ChangeDisplayMode(displayMode);
+                this.DocumentLayoutBox.DocumentCollection.Remove(fieldStart.Field.Range.DocumentElementContainers);
+                this.DocumentLayoutBox.DocumentCollection.Insert(fieldStart.Field.Range.DocumentElementContainers);
                 return true;
             });
         }
@@ -128,7 +133,7 @@ namespace Telerik.WinForms.Documents.Model
         {
             this.ExecuteDirectChange(() =>
             {
-                this.ChangeAllFieldsDisplayModeInternal(displayMode);
+                this.DocumentLayoutBox.DocumentCollection.UpdateAllFieldsDisplayMode(displayMode);
                 return true;
             });
         }
@@ -1020,7 +1025,7 @@ namespace Telerik.WinForms.Documents.Model
             // A header or footer shared by several section boxes is returned only once.
             return this.documentLayoutBox.EnumerateChildrenOfType<SectionLayoutBox>()
                                     .SelectMany(sb => sb.GetAllHeaderFooters())
-                                    .Select(hf => hf.Body)
+                                    .Select(hf => hf.HeaderFooter.Document)
                                     .Distinct();
         }
 
@@ -1035,7 +1040,7 @@ namespace Telerik.WinForms.Documents.Model
             // before layout boxes exist.
             return this.documentLayoutBox.EnumerateChildrenOfType<SectionLayoutBox>()
                                     .SelectMany(sb => sb.GetAllHeaderFooters())
-                                    .Select(hf => hf.Body)
+                                    .Select(hf => hf.HeaderFooter.Document)
                                     .Distinct();
         }
 

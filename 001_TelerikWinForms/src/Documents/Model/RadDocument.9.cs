@@ -24,19 +24,19 @@ namespace Telerik.WinForms.Documents.Model
         /// </summary>
         private IEnumerable<RadDocument> GetAllDocumentElements(RadDocument document)
         {
-            foreach (CommentRangeEnd item in document.GetAnnotationMarkersOfType<CommentRangeEnd>())
+            foreach (CommentRangeEnd item in document.CommentRanges.EnumerateRangeEnds())
             {
-                yield return item.Comment.Body;
+                yield return item.RelatedComment.Content;
             }
 
-            foreach (NoteRangeEndBase item in document.GetAnnotationMarkersOfType<FootnoteRangeEnd>())
+            foreach (NoteRangeEndBase item in document.FootnoteRanges.EnumerateRangeEnds())
             {
-                yield return item.Note.Body;
+                yield return item.RelatedNote.Content;
             }
 
-            foreach (NoteRangeEndBase item in document.GetAnnotationMarkersOfType<EndnoteRangeEnd>())
+            foreach (NoteRangeEndBase item in document.EndnoteRanges.EnumerateRangeEnds())
             {
-                yield return item.Note.Body;
+                yield return item.RelatedNote.Content;
             }
         }
 

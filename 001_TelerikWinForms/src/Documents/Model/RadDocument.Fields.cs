@@ -38,6 +38,24 @@ namespace Telerik.WinForms.Documents.Model
                 return;
             }
 
+            this.RemoveFieldContent(fieldStart);
+            if (update)
+            {
+                fieldStart.Field.Document = this.MainDocument ?? this;
+                fieldStart.Field.Update();
+            }
+
+            this.InsertFieldContent(fieldStart);
+        }
+
+        /// <summary>Deletes what stands between a field's markers.</summary>
+        internal void RemoveFieldContent(FieldRangeStart fieldStart)
+        {
+            if (fieldStart.End == null)
+            {
+                return;
+            }
+
             this.BeginStructureChange();
             DocumentPosition from = new DocumentPosition(this);
             from.MoveToStartOfNextDocumentElement(fieldStart);
@@ -45,17 +63,39 @@ namespace Telerik.WinForms.Documents.Model
             to.MoveToStartOfDocumentElement(fieldStart.End);
             if (from < to)
             {
-                this.DeleteRangePublicSubstitute(from, to);
+                this.Selection.Clear();
+                this.Selection.AddSelectionStart(from);
+                this.Selection.AddSelectionEnd(to);
+                this.DeletePublicSubstitute(false);
             }
 
-            if (update)
+            this.EndStructureChange(true);
+        }
+
+        /// <summary>Puts the fragment of the field's display mode between its markers.</summary>
+        internal void InsertFieldContent(FieldRangeStart fieldStart)
+        {
+            if (fieldStart.End == null)
             {
-                fieldStart.Field.Document = this.MainDocument ?? this;
-                fieldStart.Field.Update();
+                return;
             }
 
             DocumentFragment content = fieldStart.Field.GetFragmentByDisplayMode(fieldStart.Field.DisplayMode);
-            if (content != null && !content.IsEmpty)
+            this.BeginStructureChange();
+            Paragraph paragraph = fieldStart.Parent as Paragraph;
+            if (content != null && paragraph != null && content.EnumerateChildrenOfType<Paragraph>().Count() <= 1)
+            {
+                // Content of one paragraph goes in right after the start marker; at the caret it
+                // would join the span beside a marker.
+                Inline previous = fieldStart;
+                foreach (Inline inline in content.GetInlines().ToList())
+                {
+                    Inline copy = (Inline)inline.CreateDeepCopy();
+                    paragraph.Inlines.AddAfter(previous, copy);
+                    previous = copy;
+                }
+            }
+            else if (content != null && !content.IsEmpty)
             {
                 this.CaretPosition.MoveToStartOfNextDocumentElement(fieldStart);
                 this.InsertFragmentPublicSubstitute(content.CreateDeepCopy());

@@ -583,6 +583,23 @@ namespace Telerik.WinForms.Documents.Model
         [EditorBrowsable(EditorBrowsableState.Never)]
         public void InsertFootnote(Note footnote)
         {
+            if (footnote == null)
+            {
+                throw new ArgumentNullException("footnote");
+            }
+
+            if (!footnote.IsFootnote)
+            {
+                throw new ArgumentException("Cannot insert str footnote with str FootnoteType different from Footnote.");
+            }
+
+            // Reference comparison: a note that stands in another RadDocument instance is rejected
+            // even if its content is identical; a note not yet inserted stands in none.
+            if (footnote.Document != null && footnote.Document != this)
+            {
+                throw new ArgumentException("Cannot insert the specified footnote because the document of the footnote is different from this document.");
+            }
+
             this.InsertFootnotePublicSubstitute(footnote);
         }
 
@@ -604,6 +621,21 @@ namespace Telerik.WinForms.Documents.Model
         [Obsolete("Use RadDocumentEditor.InsertEndnote method instead.")]
         public void InsertEndnote(Note endnote)
         {
+            if (endnote == null)
+            {
+                throw new ArgumentNullException("endnote");
+            }
+
+            if (endnote.IsFootnote)
+            {
+                throw new ArgumentException("Cannot insert str footnote with str FootnoteType different from Endnote.");
+            }
+
+            if (endnote.Document != null && endnote.Document != this)
+            {
+                throw new ArgumentException("Cannot insert the specified footnote because the document of the footnote is different from this document.");
+            }
+
             this.InsertEndnotePublicSubstitute(endnote);
         }
 
@@ -666,11 +698,19 @@ namespace Telerik.WinForms.Documents.Model
         [Obsolete("Use RadDocumentEditor.UpdatePermissionRanges method instead.")]
         public void UpdatePermissionRanges(IEnumerable<PermissionRangeInfo> permissionsToAdd, IEnumerable<PermissionRangeInfo> permissionsToRemove)
         {
-            // The permission change runs through the document editor inside ExecuteDirectChange;
-            // the lambda returns true so the change is treated as done.
+            if (permissionsToAdd == null)
+            {
+                throw new ArgumentNullException("permissionsToAdd");
+            }
+            if (permissionsToRemove == null)
+            {
+                throw new ArgumentNullException("permissionsToRemove");
+            }
+            // The permission change runs as a command through ExecuteChange inside
+            // ExecuteDirectChange; the lambda returns true so the change is treated as done.
             this.ExecuteDirectChange(() =>
             {
-                new RadDocumentEditor(this).UpdatePermissionRanges(permissionsToAdd, permissionsToRemove);
+                this.ExecuteChange(new PermissionsCommand(this, permissionsToAdd, permissionsToRemove));
                 return true;
             });
         }

@@ -70,11 +70,10 @@ namespace Telerik.WinForms.Documents.Model
             // Rows are collected from every table that owns a selected range with a deepest range.
             // The query is lazy, so it is evaluated when enumerated, against the document as it is
             // at that time.
-            var tableRows = from paragraph in selection.GetSelectedParagraphs()
-                            let cell = paragraph.Parent as TableCell
-                            where cell != null
-                            from row in cell.Row.Table.Rows
-                            where row == cell.Row
+            var tableRows = from range in selection.Ranges from r in range
+                            where r.DeepestRange != null && r.RangeOwner is Table
+                            select r.RangeOwner as Table into owner
+                            from row in owner.Rows
                             select row;
             return tableRows;
         }

@@ -48,10 +48,10 @@ namespace Telerik.WinForms.Documents.Model
                 foreach (var paragraph in paragraphs)
                 {
                     TabStopCollection tabStops = paragraph.GetActualTabStops();
-                    // Positions are doubles, so they are compared through HasSameValue rather than
-                    // ==. Type and leader must also match exactly.
-                    if (tabStops.Any(curr => curr.TabStopType == oldTabStop.TabStopType && DoubleUtil.AreClose(curr.Position, oldTabStop.Position) &&
-                                        curr.TabStopLeader == oldTabStop.TabStopLeader))
+                    // Positions and dash offsets are doubles, so they are compared through
+                    // HasSameValue rather than ==. Alignment and leader must also match exactly.
+                    if (tabStops.Any(curr => curr.Alignment == oldTabStop.Alignment && OpenXmlNumberHelper.HasSameValue(curr.Position, oldTabStop.Position) &&
+                                        OpenXmlNumberHelper.HasSameValue(curr.DashOffset, oldTabStop.DashOffset) && curr.Leader == oldTabStop.Leader))
                     {
                         // If the old stop comes from the paragraph style, removing the explicit
                         // copy is not enough. A matching entry is first added to the paragraph for

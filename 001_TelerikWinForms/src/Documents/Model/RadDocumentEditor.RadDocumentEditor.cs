@@ -325,7 +325,7 @@ namespace Telerik.WinForms.Documents.Model
                 {
                     // The extra start-up commands run only on the first event of an IME
                     // composition. Later events of the same composition only insert text.
-                    if (context.CurrentInputEvent == Telerik.WinForms.Documents.Commands.InputEvents.OnPreviewTextInput)
+                    if (context.CurrentInputEvent == Telerik.WinForms.Documents.UI.IMECompositionInputEvent.CompositionStart)
                     {
                         this.ExecuteCommandsOnIMEInputStart();
                     }

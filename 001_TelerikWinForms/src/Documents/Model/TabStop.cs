@@ -56,6 +56,21 @@ namespace Telerik.WinForms.Documents.Model
             }
         }
 
+        /// <summary>How text aligns on the stop (its type).</summary>
+        internal TabStopType Alignment
+        {
+            get { return this.TabStopType; }
+        }
+
+        /// <summary>The character that fills the space before the stop (its leader).</summary>
+        internal TabStopLeader Leader
+        {
+            get { return this.TabStopLeader; }
+        }
+
+        /// <summary>The offset of a dashed leader's pattern; the editor draws leaders from their start, so it stays 0 unless set.</summary>
+        internal double DashOffset { get; set; }
+
         [XamlSerializable()]
         public double Position
         {

@@ -43,6 +43,12 @@ namespace Telerik.WinForms.Documents.Selection
 
 		#region Properties
 
+		/// <summary>The range the user works in now (the last one added); null when there is none.</summary>
+		public DocumentSelectionRange ActiveRange
+		{
+			get { return this.Ranges.Last == null ? null : new DocumentSelectionRange(this.Ranges.Last); }
+		}
+
 		public SelectionRangeCollection Ranges
 		{
 			get { return this.ranges; }

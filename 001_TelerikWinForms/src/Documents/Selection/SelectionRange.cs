@@ -12,7 +12,7 @@ namespace Telerik.WinForms.Documents.Selection
 	/// paragraph-symbol and fragment cases. Cached derived data is cleared whenever either position
 	/// changes.
 	/// </summary>
-	public class SelectionRange
+	public class SelectionRange : IEnumerable<SelectionRange>
 	{
 		#region Static fields
 
@@ -140,6 +140,29 @@ namespace Telerik.WinForms.Documents.Selection
 
 
 		internal DocumentElement SelectedElement { get; set; }
+
+		/// <summary>The paragraph or table this range covers once split (a table when the whole table is in the range).</summary>
+		internal DocumentElement RangeOwner
+		{
+			get { return this.SelectedElement; }
+		}
+
+		/// <summary>The innermost range that covers a document element: this part, or null when it covers none.</summary>
+		internal SelectionRange DeepestRange
+		{
+			get { return this.SelectedElement != null ? this : null; }
+		}
+
+		/// <summary>The parts of the range: its paragraphs and the tables it holds whole.</summary>
+		public IEnumerator<SelectionRange> GetEnumerator()
+		{
+			return SelectionRangeCollection.SplitRangeToParagraphsAndTables(this).GetEnumerator();
+		}
+
+		System.Collections.IEnumerator System.Collections.IEnumerable.GetEnumerator()
+		{
+			return this.GetEnumerator();
+		}
 
 
 		internal bool IsFragment

@@ -16,6 +16,9 @@ namespace Telerik.WinForms.Documents.UI
     {
         RadDocument Document { get; set; }
 
+        /// <summary>The part of the document the editor shows, in document units; empty for the whole document.</summary>
+        RectangleF ViewBox { get; set; }
+
         IDocumentEditor DocumentEditor { get; }
 
         HeaderFooterUIContext HeaderFooterUIContext { get; }

@@ -122,6 +122,13 @@ namespace Telerik.WinForms.Documents.UI
                     Type type = typeof(T);
                     T retVal = (T)Activator.CreateInstance(type);
 
+                    TextBlock tb = retVal as TextBlock;
+                    if (tb != null)
+                    {
+                        // Newly created TextBlocks start with no style.
+                        tb.Style = null;
+                    }
+
                     return retVal;
                 }
             }

@@ -238,8 +238,16 @@ namespace Telerik.WinForms.Documents.FormatProviders.Pdf
                 {
                     continue;
                 }
-                // Formatting symbols get no highlight.
-                bool processLayoutBox = !(spanBox is FormattingSymbolLayoutBox);
+                // Formatting symbols get no highlight, except the Flowin symbol.
+                bool processLayoutBox = true;
+                if (spanBox is FormattingSymbolLayoutBox formattingSymbolLayoutBox)
+                {
+                    processLayoutBox = false;
+                    if (formattingSymbolLayoutBox.FormattingSymbol == FormattingSymbolType.Flowin)
+                    {
+                        processLayoutBox = true;
+                    }
+                }
                 if (!processLayoutBox)
                 {
                     continue;

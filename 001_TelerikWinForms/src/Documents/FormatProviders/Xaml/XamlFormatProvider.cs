@@ -1159,7 +1159,9 @@ namespace Telerik.WinForms.Documents.FormatProviders.Xaml
                     span.FontFamily = new FontFamily(attr);
                 }
 
-                // The exporter writes FontWeight as Bold/Normal and FontStyle as Italic/Normal.
+                // The exporter writes FontWeight as Bold/Normal and FontStyle as Italic/Normal. Each is
+                // read into its own property; Enum.Parse of FontWeight into FontStyle threw, since
+                // FontStyle is a struct, so no bold span could be read back.
                 attr = reader.GetAttribute("FontWeight");
                 if (attr != null)
                 {

@@ -164,6 +164,12 @@ namespace Telerik.WinForms.Documents.Model.BibliographicReferences
 
         public string TagName { get; set; }
 
+        /// <summary>The tag the source is cited by (its tag name).</summary>
+        internal string Tag
+        {
+            get { return this.TagName; }
+        }
+
         public BibliographicSourceType SourceType { get; set; }
 
         public string Author

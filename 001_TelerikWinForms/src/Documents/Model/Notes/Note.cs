@@ -10,6 +10,7 @@ namespace Telerik.WinForms.Documents.Model.Notes
     public class Note
     {
         private RadDocument body;
+        private bool isFootnote = true;
 
         public event EventHandler BodyChanged;
 
@@ -60,6 +61,22 @@ namespace Telerik.WinForms.Documents.Model.Notes
         /// </summary>
         public string CustomMark { get; set; }
 
+        /// <summary>
+        /// Whether this is a footnote (else an endnote): the kind of the range end that holds it, or, before it
+        /// stands in a document, the kind it was created as.
+        /// </summary>
+        public bool IsFootnote
+        {
+            get { return this.AssociatedRangeEnd != null ? this.AssociatedRangeEnd is FootnoteRangeEnd : this.isFootnote; }
+            internal set { this.isFootnote = value; }
+        }
+
+        /// <summary>The document the note stands in (that of its range end); null before it is inserted.</summary>
+        public RadDocument Document
+        {
+            get { return this.AssociatedRangeEnd == null ? null : this.AssociatedRangeEnd.GetRootDocument(); }
+        }
+
         public bool HasCustomMark
         {
             get { return !string.IsNullOrEmpty(this.CustomMark); }
@@ -92,6 +109,7 @@ namespace Telerik.WinForms.Documents.Model.Notes
         {
             Note copy = new Note();
             copy.CustomMark = this.CustomMark;
+            copy.IsFootnote = this.IsFootnote;
             if (this.body != null)
             {
                 copy.Body = (RadDocument)this.body.CreateDeepCopy();
@@ -108,6 +126,7 @@ namespace Telerik.WinForms.Documents.Model.Notes
         {
             Note note = new Note();
             note.CustomMark = customMark;
+            note.IsFootnote = textStyleName == RadDocumentDefaultStyles.FootnoteTextStyleName;
 
             Span markSpan = new Span(string.IsNullOrEmpty(customMark) ? MarkRangeStartBase.DEFAULT_TEXT : customMark);
             markSpan.StyleName = referenceStyleName;

@@ -12,6 +12,12 @@ namespace Telerik.WinForms.Documents.Model.Notes
         Note note;
 
         [XamlSerializable]
+        /// <summary>The note this range end holds, with its content document.</summary>
+        public RelatedNote RelatedNote
+        {
+            get { return this.Note == null ? null : new RelatedNote(this.Note); }
+        }
+
         public Note Note
         {
             get

@@ -315,7 +315,7 @@ namespace Telerik.WinForms.Documents.UI.UIProviders
 		private void ParagraphPropertyValueChanged(object sender, StylePropertyChangeEventArgs args)
 		{
 			// Only paragraph properties that declare an effect invalidate the line.
-			if (args.PropertyDefinition != null && args.PropertyDefinition.PropertyOptions != StylePropertyOptions.None)
+			if (args.PropertyDefinition != null && args.PropertyDefinition.PropertyOptions != AffectsOptions.None)
 				this.IsInvalidated = true;
 		}
 

@@ -169,7 +169,7 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Menus
 
 			// A table of contents is checked before the general field lookup so its commands show
 			// even where no field range surrounds the caret.
-			if (TableOfContentsField.IsInsideToc(currentInline, false))
+			if (currentInline.IsInsideToc(false))
 			{
 				return true;
 			}

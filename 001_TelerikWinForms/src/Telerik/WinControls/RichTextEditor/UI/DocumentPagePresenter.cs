@@ -88,6 +88,12 @@ namespace Telerik.WinControls.RichTextEditor.UI
             }
         }
 
+        /// <summary>The registry of UI providers of the editor that shows this page.</summary>
+        internal UIProviderRegistry GetUIProviderRegistry()
+        {
+            return this.Owner.GetUIProviderRegistry();
+        }
+
         public IDocumentEditorPresenterContainer Owner
         {
             get
@@ -479,7 +485,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
         private void InitImageAdorner()
         {
             this.ClearImageAdorner();
-            this.imageAdornerUI = this.Owner.GetUIProviderRegistry().ObjectPool.CreateObject<ImageAdornerUI>(ObjectPool.PoolId.GeneralPool);
+            this.imageAdornerUI = this.GetUIProviderRegistry().ObjectPool.CreateObject<ImageAdornerUI>(ObjectPool.PoolId.GeneralPool);
             this.imageAdornerUI.ImageSelectionAdornerSettings = this.owner.ImageSelectionAdornerSettings;
             this.imageAdornerUI.ImageResized += this.adornerUI_ImageResized;
             this.imageAdornerUI.ImageRotated += this.adornerUI_ImageRotated;
@@ -495,7 +501,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
                 this.imageAdornerUI.ImageResized -= this.adornerUI_ImageResized;
                 this.imageAdornerUI.ImageRotated -= this.adornerUI_ImageRotated;
                 this.imageAdornerUI.BlockMoved -= this.adornerUI_BlockMoved;
-                this.Owner.GetUIProviderRegistry().ObjectPool.ReleaseObject(this.imageAdornerUI, ObjectPool.PoolId.GeneralPool);
+                this.GetUIProviderRegistry().ObjectPool.ReleaseObject(this.imageAdornerUI, ObjectPool.PoolId.GeneralPool);
                 this.imageAdornerUI = null;
             }
         }

@@ -452,6 +452,11 @@ namespace Telerik.WinControls.RichTextEditor.UI
 
         #region Helpers/Internal methods/Properties
 
+        public static void UpdateViewBoxValue(Telerik.WinForms.Documents.UI.IDocumentEditorPresenterContainer container)
+        {
+            container.ViewBox = container.Document.ViewBox;
+        }
+
         public static bool IsCtrlOrMacPressed
         {
             get

@@ -1927,6 +1927,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
             SetLeft(marker, 0);
             SetTop(marker, 0);
 
+            marker.Style=null;
             marker.FontFamily = new FontFamily("Arial");
             marker.Foreground = this.MarkersBrush;
             marker.FontSize = 9;
@@ -1952,6 +1953,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
         private FrameworkElement CreateTabStopMarker()
         {
             Rectangle marker = this.elementPool.CreateObject<Rectangle>(ObjectPool.PoolId.GeneralPool);
+            marker.Style = null;
             marker.Fill = this.MarkersBrush;
             marker.Width = 1;
             marker.Height = 3;
@@ -1964,6 +1966,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
         private FrameworkElement CreateBigMarker(Orientation orientation)
         {
             Rectangle marker = this.elementPool.CreateObject<Rectangle>(ObjectPool.PoolId.GeneralPool);
+            marker.Style = null;
             marker.Fill = this.MarkersBrush;
 
             if (orientation == Orientation.Horizontal)
@@ -1987,6 +1990,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
         private FrameworkElement CreateSmallMarker(Orientation orientation)
         {
             Rectangle marker = this.elementPool.CreateObject<Rectangle>(ObjectPool.PoolId.GeneralPool);
+            marker.Style = null;
             marker.Fill = this.MarkersBrush;
             if (orientation == Orientation.Horizontal)
             {

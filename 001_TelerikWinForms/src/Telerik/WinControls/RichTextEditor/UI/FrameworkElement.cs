@@ -17,6 +17,8 @@ namespace Telerik.WinControls.RichTextEditor.UI
         public static readonly RadProperty ForegroundProperty = RadProperty.Register("Foreground", typeof(Color), typeof(FrameworkElement), new RadPropertyMetadata(SystemColors.ControlText));
         public static readonly RadProperty HeightProperty = RadProperty.Register("Height", typeof(double), typeof(FrameworkElement), new RadPropertyMetadata(0));
         public static readonly RadProperty WidthProperty = RadProperty.Register("Width", typeof(double), typeof(FrameworkElement), new RadPropertyMetadata(0));
+        /// <summary>The direction text flows in; it follows RightToLeft.</summary>
+        public static readonly RadProperty FlowDirectionProperty = RadProperty.Register("FlowDirection", typeof(FlowDirection), typeof(FrameworkElement), new RadPropertyMetadata(FlowDirection.LeftToRight));
 
         private bool isTemplateApplied;
         private Cursor cursor;
@@ -39,6 +41,15 @@ namespace Telerik.WinControls.RichTextEditor.UI
             base.InitializeFields();
             this.UseCenteredAngleTransform = true;
             this.BackColor = Colors.Transparent;
+        }
+
+        protected override void OnPropertyChanged(RadPropertyChangedEventArgs e)
+        {
+            base.OnPropertyChanged(e);
+            if (e.Property == RightToLeftProperty)
+            {
+                this.SetValue(FlowDirectionProperty, (bool)e.NewValue ? FlowDirection.RightToLeft : FlowDirection.LeftToRight);
+            }
         }
 
         public virtual FlowDirection FlowDirection

@@ -66,7 +66,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
         private void InitializeComponent()
         {
             this.components = new System.ComponentModel.Container();
-            this.roundRectShape1 = new RoundRectShape();
+            this.roundRectShape1 = new RoundRectShape(this.components);
             this.SuspendLayout();
             this.AutoScaleDimensions = new System.Drawing.SizeF(6F, 13F);
             this.AutoScaleMode = AutoScaleMode.Font;

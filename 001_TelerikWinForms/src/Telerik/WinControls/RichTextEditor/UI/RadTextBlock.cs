@@ -302,9 +302,9 @@ namespace Telerik.WinControls.RichTextEditor.UI
         protected override void OnPropertyChanged(RadPropertyChangedEventArgs e)
         {
             base.OnPropertyChanged(e);
-            if (e.Property == RightToLeftProperty)
+            if (e.Property == FlowDirectionProperty)
             {
-                this.flowDirection = (bool)e.NewValue ? FlowDirection.RightToLeft : FlowDirection.LeftToRight;
+                this.flowDirection = (FlowDirection)e.NewValue;
                 return;
             }
             if (e.Property == WidthProperty)

@@ -15,7 +15,6 @@ namespace Telerik.WinControls.RichTextEditor.UI
 {
     public class TextBlock : FrameworkElement
     {
-        public static readonly RadProperty TextProperty = RadProperty.Register("Text", typeof(string), typeof(TextBlock), new RadPropertyMetadata(string.Empty));
         public static readonly RadProperty FontSizeProperty = RadProperty.Register("FontSize", typeof(float), typeof(TextBlock), new RadPropertyMetadata((object)9));
         public static readonly RadProperty FontFamilyProperty = RadProperty.Register("FontFamily", typeof(FontFamily), typeof(TextBlock), new RadPropertyMetadata(null));
         public static readonly RadProperty FontWeightProperty = RadProperty.Register("FontWeight", typeof(float), typeof(TextBlock), new RadPropertyMetadata((object)0));
@@ -76,18 +75,18 @@ namespace Telerik.WinControls.RichTextEditor.UI
             }
         }
 
-        public string Text
+        public override string Text
         {
             get
             {
-                return (string)this.GetValue(TextProperty);
+                return base.Text;
             }
             set
             {
                 if (this.Text != value)
                 {
                     cachedPropertiesChanged = true;
-                    this.SetValue(TextProperty, value);
+                    base.Text = value;
                 }
             }
         }

@@ -530,7 +530,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
                 Writer.WriteWmlAttribute("val", "clear");
                 Writer.WriteWmlAttribute("color", "auto");
                 Writer.WriteWmlAttribute("fill", OpenXmlHelper.ConvertColorToString(paragraphProperties.Background));
-                if (paragraphProperties.ThemeBackground != Telerik.WinForms.Documents.Model.Themes.ThemeColorsEnum.none)
+                if (paragraphProperties.ThemeBackground != ThemeColorType.None)
                 {
                     Writer.WriteWmlAttribute("themeFill", paragraphProperties.ThemeBackground.ToString());
                     // Shade and tint are alternatives, so when both are set only the shade is

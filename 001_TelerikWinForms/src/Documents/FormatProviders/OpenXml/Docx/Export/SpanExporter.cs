@@ -184,7 +184,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
                     Writer.WriteWmlAttribute(OpenXmlConstants.Ascii, spanProperties.FontFamily.Source);
                     Writer.WriteWmlAttribute(OpenXmlConstants.HAnsi, spanProperties.FontFamily.Source);
                     Writer.WriteWmlAttribute(OpenXmlConstants.FontFamilyComplexScript, spanProperties.FontFamily.Source);
-                    if (spanProperties.ThemeFontFamily != Telerik.WinForms.Documents.Model.Themes.ThemeFontsEnum.none)
+                    if (spanProperties.ThemeFontFamily != ThemeFontFamily.Undefined)
                     {
                         // The theme attributes take the theme font value with "HAnsi" appended; an
                         // Undefined theme font writes only the explicit names.
@@ -232,7 +232,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
                 try
                 {
                     Writer.WriteWmlAttribute(OpenXmlConstants.Value, OpenXmlHelper.ConvertColorToString(spanProperties.ForeColor));
-                    if (spanProperties.ThemeForeColor != Telerik.WinForms.Documents.Model.Themes.ThemeColorsEnum.none)
+                    if (spanProperties.ThemeForeColor != ThemeColorType.None)
                     {
                         Writer.WriteWmlAttribute(OpenXmlConstants.ThemeForeColor, spanProperties.ThemeForeColor.ToString());
                         // When both are set, shade wins and tint is not written.
@@ -278,7 +278,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
                     if (shouldSerializeUnderlineColor)
                     {
                         Writer.WriteWmlAttribute(OpenXmlConstants.UnderlineColor, OpenXmlHelper.ConvertColorToString(spanProperties.UnderlineColor));
-                        if (spanProperties.ThemeUnderlineColor != Telerik.WinForms.Documents.Model.Themes.ThemeColorsEnum.none)
+                        if (spanProperties.ThemeUnderlineColor != ThemeColorType.None)
                         {
                             Writer.WriteWmlAttribute(OpenXmlConstants.ThemeUnderlineColor, spanProperties.ThemeUnderlineColor.ToString());
                             // When both are set, shade wins and tint is not written, the same rule

@@ -300,7 +300,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
                 this.writer.WriteWmlAttribute("val", "clear");
                 this.writer.WriteWmlAttribute("color", "auto");
                 this.writer.WriteWmlAttribute("fill", OpenXmlHelper.ConvertColorToString(tableProperties.Background));
-                if (tableProperties.ThemeBackground != ThemeColorsEnum.none)
+                if (tableProperties.ThemeBackground != ThemeColorType.None)
                 {
                     this.writer.WriteWmlAttribute("themeFill", tableProperties.ThemeBackground.ToString());
 
@@ -436,7 +436,8 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
         /// </summary>
         void ExportBorder(string borderName, Border border)
         {
-            // An inherited border takes the table's, so the cell writes none of its own.
+            // Inherit has no OpenXML border name (the lookup below throws for it): an inherited
+            // border takes the table's, so the cell writes none of its own.
             if (border == null || border.Style == BorderStyle.None || border.Style == BorderStyle.Inherit)
                 return;
 
@@ -456,7 +457,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
             this.writer.WriteWmlAttribute("sz", (int)(Unit.DipToPoint(border.Thickness) * 8));
             this.writer.WriteWmlAttribute("space", "0");
             this.writer.WriteWmlAttribute("color", color);
-            if (border.ThemeColor != ThemeColorsEnum.none)
+            if (border.ThemeColor != ThemeColorType.None)
             {
                 // The theme colour name is lower-cased here. Shade wins over tint when both are
                 // set.
@@ -900,7 +901,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
                 this.writer.WriteWmlAttribute("val", "clear");
                 this.writer.WriteWmlAttribute("color", "auto");
                 this.writer.WriteWmlAttribute("fill", OpenXmlHelper.ConvertColorToString(tableCellProperties.Background));
-                if (tableCellProperties.ThemeBackground != ThemeColorsEnum.none)
+                if (tableCellProperties.ThemeBackground != ThemeColorType.None)
                 {
                     this.writer.WriteWmlAttribute("themeFill", tableCellProperties.ThemeBackground.ToString());
                     if (!string.IsNullOrEmpty(tableCellProperties.ThemeFillShade))

@@ -63,6 +63,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Import
             noteId = this.Reader.GetStringAttribute("w:id");
 
             Note note = new Note();
+            note.IsFootnote = this.singleNoteTag == "w:footnote";
 
             MainDocumentImporter importer = new MainDocumentImporter(this.Reader);
             importer.BuildDocumentFromBlocks(this.singleNoteTag);
