@@ -39,6 +39,14 @@ namespace WeldaVan.SqlTranslation
             s = RewriteAliasReferences(s);
             s = RewriteUpdate(s, literals);
             s = RewriteTop(s);
+            // SQL Anywhere's LIKE reads [_], [%] and [[] as that character; PostgreSQL's escapes it with a backslash.
+            s = Regex.Replace(s, @"\blike\s+\?", @"like regexp_replace(?, '\[([_%[])\]', '\\\1', 'g')", Opt);
+            s = Regex.Replace(s, @"\blike\s+" + Mark + @"(\d+)" + Mark, m =>
+            {
+                int n = int.Parse(m.Groups[1].Value);
+                literals[n] = Regex.Replace(literals[n], @"\[([_%[])\]", @"\$1");
+                return m.Value;
+            }, Opt);
             // A compound statement sent as one batch (BEGIN ... END) runs as its statements, one by one.
             var compound = Regex.Match(s, @"^\s*begin\s+(.*?);?\s*end\s*;?\s*$", Opt | RegexOptions.Singleline);
             if (compound.Success)
