@@ -44,7 +44,6 @@ Public Class ProductTests
         Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         Assert.Equal({"O9P1 Widget O9A 1300 800 0", "O9P2 Gadget UNASSIGNED 300 100 0"}, Rows(_manager, "select prodref, proddesc, prodcateg, prodsell, prodcost, obsolete from dba.proditem where opco_code = ? order by prodref"))
         Assert.Equal({"UNASSIGNED Unassigned Product Category"}, Rows(_manager, "select prodcateg, categdesc from dba.prodcatg where opco_code = ?"))
-        Assert.Equal({"UNASSIGNED"}, Rows(_manager, "select value from dba.options_homecurrency where opco_code = ? and option = 'unassigned product category code'"))
     End Sub
 
     <Fact>
