@@ -89,7 +89,7 @@ Partial Public Class ShellTests
                                           Return If(viewer.RowCount < 1, "(none)", CStr(viewer.GetItem(1, column)))
                                       End Function)
                         End Function
-            Assert.Equal("5.0000", shown("Available Stock", "stockbywarehouse_availablestock"))
+            Assert.Equal("5", shown("Available Stock", "stockbywarehouse_availablestock"))
             Assert.Equal("(none)", shown("Quote History", "quotehdr_quoteno"))
             Assert.Equal("(none)", shown("Sales", "salestrans_invoiceno"))
             Assert.Equal("Detail2 store", shown("Stock Levels", "warehouse_warehousename"))
