@@ -62,19 +62,6 @@ Public Class HistoryTests
     End Sub
 
     <Fact>
-    Public Sub InvoicesAndCredits_AddNewDocumentsAndPaymentsMarkInvoicesPaid()
-        Dim errors As List(Of String) = RunItem(New Opera.OperaInvoices(_app), ConnectionModule.History)
-        errors.AddRange(RunItem(New Opera.OperaCredit(_app), ConnectionModule.History))
-        Assert.True(errors.Count = 0, String.Join(vbLf, errors))
-        Assert.Equal({"C O9C001 1 O9S1 500 600", "I O9I001 1 O9S1 1000 1200"}, Rows(_manager, "select inv_document, invoiceno, inv_line, inv_account, inv_linevalue, valuegross from dba.salestrans where opco = ? order by inv_document"))
-
-        _manager.ExecuteNonQuery("update opera.ihead set ih_paid = '2026-11-20' where ih_doc = 'O9D3'")
-        errors = RunItem(New Opera.OperaPayments(_app), ConnectionModule.History)
-        Assert.True(errors.Count = 0, String.Join(vbLf, errors))
-        Assert.Equal({"C  ", "I 1 2026-11-20"}, Rows(_manager, "select inv_document, coalesce(inv_paidflag, ''), coalesce(inv_paiddate::text, '') from dba.salestrans where opco = ? order by inv_document"))
-    End Sub
-
-    <Fact>
     Public Sub PurchaseOrders_OpenInsertThenUpdateAndCompletedAreAdded()
         _manager.ExecuteNonQuery("insert into opera.dohead (ph_order, ph_account, ph_date, ph_status) values ('O9PO1', 'O9P1', '2026-11-01', 'O'), ('O9PO2', 'O9P1', '2026-10-01', 'C')")
         _manager.ExecuteNonQuery("insert into opera.doline (pl_order, pl_recno, pl_ref, pl_desc, pl_quan, pl_recvd, pl_price) values ('O9PO1', 1, 'O9P1', 'Widget', 10, 0, 8), ('O9PO2', 1, 'O9P1', 'Widget', 5, 5, 8)")

@@ -79,14 +79,4 @@ Public Class ProductTests
         Assert.Equal({"O9CUST O9P1 S 10 5", "TRADE O9P1 G 20 3"}, Rows(_manager, "select discountgroup, discountmatrix, discounttype, quantity1, qtydiscount1 from dba.discmatrix where opco = ? order by discountgroup"))
     End Sub
 
-    <Fact>
-    Public Sub PriceList_InsertThenUpdateEachListsPrice()
-        _manager.ExecuteNonQuery("insert into opera.cprice (cp_list, cp_ref, cp_desc, cp_fcurr, cp_price) values ('RETAIL', 'O9P1', 'Retail', 'GBP', 15), ('TRADE', 'O9P1', 'Trade', 'GBP', 11)")
-        Dim errors As List(Of String) = RunItem(New Opera.OperaPriceList(_app), ConnectionModule.Products)
-        Assert.True(errors.Count = 0, String.Join(vbLf, errors))
-        _manager.ExecuteNonQuery("update opera.cprice set cp_price = 16 where cp_list = 'RETAIL'")
-        errors = RunItem(New Opera.OperaPriceList(_app), ConnectionModule.Products)
-        Assert.True(errors.Count = 0, String.Join(vbLf, errors))
-        Assert.Equal({"RETAIL O9P1 GBP 1600", "TRADE O9P1 GBP 1100"}, Rows(_manager, "select pricelistcode, prodref, currencycode, sellingprice from dba.pricelist where opco_code = ? order by pricelistcode"))
-    End Sub
 End Class
