@@ -37,6 +37,8 @@ Partial Public Class ShellTests
 
     ''' <summary>What the sheet's body shows: the viewer's visible columns with the text of the record's row.</summary>
     Private Function ShownFields(sheet As WeldaVanCrm.Sheet) As Dictionary(Of String, String)
+        ' The viewer fills its rows once the retrieve has run: wait for them.
+        WaitFor(Function() If(FindControls(Of DataGridView)(sheet).First().RowCount > 0, "", Nothing), 20)
         Return Ui(Function()
                       Dim grid = FindControls(Of DataGridView)(sheet).First()
                       Assert.Equal(1, grid.RowCount)
