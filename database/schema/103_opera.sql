@@ -44,6 +44,9 @@ create table if not exists opera.cdisc (
   cd_qty1 numeric(14,4), cd_disc1 numeric(6,2), cd_qty2 numeric(14,4), cd_disc2 numeric(6,2),
   cd_qty3 numeric(14,4), cd_disc3 numeric(6,2), primary key (cd_group, cd_ref)
 );
+-- The CRM's price lists carry the catalogue code of the import that wrote them (018's price list item performs
+-- catalogue priority checks on its target's cataloguecode column).
+alter table dba.pricelist add column if not exists cataloguecode varchar(30);
 create table if not exists opera.cprice (
   cp_list varchar(8), cp_ref varchar(20), cp_desc varchar(40), cp_fcurr varchar(3), cp_price numeric(14,4),
   primary key (cp_list, cp_ref)

@@ -26,7 +26,7 @@ Public Class ProductTests
         _manager.ExecuteNonQuery("delete from opera.cname where upper(cn_ref) like 'O9%'")
         _manager.ExecuteNonQuery("delete from opera.cstwh where cs_ref like 'O9%'")
         _manager.ExecuteNonQuery("delete from opera.cdisc where cd_ref like 'O9%'")
-        _manager.ExecuteNonQuery("delete from opera.cprice where cp_ref like 'O9%'")
+        _manager.ExecuteNonQuery("delete from opera.cprice where cp_ref like 'P95%'")
         For Each table As String In {"proditem", "proditem_xtra", "prodcatg", "prodcatg_xtra", "pricelist", "options_homecurrency"}
             _manager.ExecuteNonQuery("delete from dba." & table & " where opco_code = ?", Opco)
         Next
@@ -79,4 +79,14 @@ Public Class ProductTests
         Assert.Equal({"O9CUST O9P1 S 10 5", "TRADE O9P1 G 20 3"}, Rows(_manager, "select discountgroup, discountmatrix, discounttype, quantity1, qtydiscount1 from dba.discmatrix where opco = ? order by discountgroup"))
     End Sub
 
+    <Fact>
+    Public Sub PriceList_InsertThenUpdateEachListsPriceStampedWithTheImportsCatalogue()
+        _manager.ExecuteNonQuery("insert into opera.cprice (cp_list, cp_ref, cp_desc, cp_fcurr, cp_price) values ('RETAIL', 'P95P1', 'Retail', 'GBP', 15), ('TRADE', 'P95P1', 'Trade', 'GBP', 11)")
+        Dim errors As List(Of String) = RunItem(New Opera.OperaPriceList(_app), ConnectionModule.Products)
+        Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        _manager.ExecuteNonQuery("update opera.cprice set cp_price = 16 where cp_list = 'RETAIL' and cp_ref = 'P95P1'")
+        errors = RunItem(New Opera.OperaPriceList(_app), ConnectionModule.Products)
+        Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        Assert.Equal({"RETAIL P95P1 GBP 1600 SYSTEM", "TRADE P95P1 GBP 1100 SYSTEM"}, Rows(_manager, "select pricelistcode, prodref, currencycode, sellingprice, cataloguecode from dba.pricelist where opco_code = ? order by pricelistcode"))
+    End Sub
 End Class
