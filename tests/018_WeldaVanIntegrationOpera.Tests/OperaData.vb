@@ -1,7 +1,7 @@
 Imports WeldaVan.Database
 
 ''' <summary>
-''' The tests' Opera company O95: its connection (data system OPERA, rows/103_opera.sql) names the ODBC data source of
+''' The tests' Opera company O95: its connection (data system operaii, rows/103_opera.sql) names the ODBC data source of
 ''' the stand-in's schema opera as its data path, and the company's modules are mapped to it. Made once and kept: 006
 ''' caches the connection rows for the process. The connection's extension is loaded by name from the extensions
 ''' folder, as the CRM loads it.
@@ -10,10 +10,10 @@ Public Module OperaData
     Public Const Opco As String = "O95"
 
     Public Sub EnsureOperaConnection(manager As ConnectionManager)
-        manager.ExecuteNonQuery("insert into dba.system_dbconnections (connection_name, parameters, dbsystem) values ('O95OPERA', 'sourcedb=WeldaVanCRM;', 'OPERA') on conflict do nothing")
+        manager.ExecuteNonQuery("insert into dba.system_dbconnections (connection_name, parameters, dbsystem) values ('O95OPERA', 'sourcedb=WeldaVanCRM;', 'operaii') on conflict do nothing")
         manager.ExecuteNonQuery("insert into dba.system_moduleconnections (module, opco, connection_name) values ('proditem', 'O95', 'O95OPERA'), ('sledger', 'O95', 'O95OPERA'), ('pledger', 'O95', 'O95OPERA'), ('sales_history', 'O95', 'O95OPERA'), ('purchase_history', 'O95', 'O95OPERA') on conflict do nothing")
         ' A second connection of the company (its order processing) whose data path names no data source.
-        manager.ExecuteNonQuery("insert into dba.system_dbconnections (connection_name, parameters, dbsystem) values ('O95NODATA', 'sourcedb=NoSuchOperaData;', 'OPERA') on conflict do nothing")
+        manager.ExecuteNonQuery("insert into dba.system_dbconnections (connection_name, parameters, dbsystem) values ('O95NODATA', 'sourcedb=NoSuchOperaData;', 'operaii') on conflict do nothing")
         manager.ExecuteNonQuery("insert into dba.system_moduleconnections (module, opco, connection_name) values ('quotation_sop', 'O95', 'O95NODATA') on conflict do nothing")
         Dim folder As String = Extensibility.StandardRetrievalEngine.GetExtensionsFolderLocation()
         IO.Directory.CreateDirectory(folder)
