@@ -89,3 +89,16 @@ create table if not exists opera.iparm (
   ip_key varchar(4) primary key, ip_docno varchar(10), ip_orderno varchar(10), ip_invno varchar(10),
   ip_credno varchar(10), ip_delivry varchar(10), ip_forceal boolean default false, ip_forward boolean default false
 );
+-- The CRM's copy of Opera's nominal transactions (ntran), per operating company: the Nominal item's reports are built
+-- on it (opco and the columns OperaNominal lists; id is Opera's row id).
+create schema if not exists zaccounts;
+create table if not exists zaccounts.opera_ntran (
+  opco varchar(30), nt_acnt varchar(8), nt_cntr varchar(4), nt_type varchar(2), nt_subt varchar(2), nt_jrnl integer,
+  nt_ref varchar(20), nt_inp varchar(20), nt_trtype varchar(1), nt_cmnt varchar(60), nt_trnref varchar(60),
+  nt_entr date, nt_value numeric(17,2), nt_year integer, nt_period integer, nt_rvrse integer, nt_prevyr integer,
+  nt_consol integer, nt_fcurr varchar(3), nt_fvalue numeric(17,2), nt_fcrate numeric(14,6), nt_fcmult integer,
+  nt_fcdec integer, nt_srcco varchar(1), nt_cdesc varchar(60), id integer, nt_project varchar(20), nt_job varchar(20),
+  nt_posttyp varchar(1), nt_pstgrp integer, nt_pstid varchar(40), nt_srcnlid integer, nt_recurr integer,
+  nt_perpost integer, nt_rectify integer, nt_recjrnl integer, nt_vatanal integer, nt_distrib integer,
+  primary key (opco, id)
+);
