@@ -346,6 +346,10 @@ Public Class Sheet
         _comDetail.SetInternalDetail(detail)
         ShowWithTitleBar()
         _comDetail.SetPbHandle(Me.Handle.ToInt32())
+        ' The sheet is activated first (the CRM learns of the window), then the detail is handed to the shell, then it
+        ' loads the record: the shell hears of the record (the detail's ObjectIdChanged) and fills its ribbon for it.
+        _frame.Client.Activate(Me)
+        _frame.Host?.SetDetail(Me.Handle.ToInt32(), _comDetail)
         If _comDetail.LoadObjectId(objectId) < 1 OrElse detail.GetDetailReport() Is Nothing Then
             ' Not found, not allowed, or a detail without a report of its own (dashboard): the window closes.
             Close()
@@ -361,9 +365,6 @@ Public Class Sheet
             _body.Controls.Add(_viewer2)
             _viewer2.SetDataStore(detail.GetDetail2Report(), True)
         End If
-        ' The sheet is activated first (the CRM learns of the window), then the detail is handed to the shell.
-        _frame.Client.Activate(Me)
-        _frame.Host?.SetDetail(Me.Handle.ToInt32(), _comDetail)
     End Sub
 
     ''' <summary>The web detail (028's HtmlDetailControl) placed in the sheet's body.</summary>

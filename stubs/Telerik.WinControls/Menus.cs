@@ -239,12 +239,13 @@ namespace Telerik.WinControls.UI
         }
     }
 
-    /// <summary>A button element that opens a menu of its Items.</summary>
-    public class RadDropDownButtonElement : RadButtonElement
+    /// <summary>A button item (not a RadButtonElement: the shell's code tells the two apart) that opens a menu of its Items.</summary>
+    public class RadDropDownButtonElement : RadButtonItem
     {
         private RadDropDownMenu dropDownMenu;
         private RadButtonElement actionButton;
         private RadButtonElement arrowButton;
+        private Telerik.WinControls.Primitives.BorderPrimitive borderPrimitive;
 
         public event CancelEventHandler DropDownOpening;
         public event EventHandler DropDownOpened;
@@ -267,9 +268,14 @@ namespace Telerik.WinControls.UI
             this.arrowButton.StretchHorizontally = false;
             this.arrowButton.Alignment = ContentAlignment.MiddleRight;
             this.arrowButton.ShouldHandleMouseInput = false;
+            this.borderPrimitive = new Telerik.WinControls.Primitives.BorderPrimitive();
+            this.borderPrimitive.ForeColor = Color.Transparent;
+            this.Children.Add(this.borderPrimitive);
             this.Children.Add(this.actionButton);
             this.Children.Add(this.arrowButton);
         }
+
+        public Telerik.WinControls.Primitives.BorderPrimitive BorderElement { get { return this.borderPrimitive; } }
 
         public RadDropDownMenu DropDownMenu { get { return this.dropDownMenu; } }
 

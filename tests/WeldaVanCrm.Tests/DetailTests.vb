@@ -137,4 +137,24 @@ Partial Public Class ShellTests
         Assert.Equal("Please fill in the required fields:" & vbCrLf & "contact_surname", text)
         Assert.Equal("Hollis", CStr(Scalar("select surname from dba.contact where contno = 7001")))
     End Sub
+    ''' <summary>The contact's screen fills the Record tab's Call and E-mail drop-downs (and the Home tab's Call, after its dialler) with the contact's numbers and addresses (database/rows/106_shell2.sql).</summary>
+    <Fact>
+    Public Sub ContactScreen_CallAndEmailDropDownsListTheContactsNumbersAndAddresses()
+        For Each statement In {
+            "insert into dba.division (divno, divname, phone) values (9400, 'Pryce Glazing Bristol', '0117 496 0500')",
+            "insert into dba.contact (contno, divno, forename, surname, primephone, email) values (9400, 9400, 'Owen', 'Pryce', '0117 496 0501', 'owen@pryce.example')",
+            "insert into dba.contact (contno, divno, forename, surname, email) values (9401, 9400, 'Ann', 'Pryce', 'ann@pryce.example')",
+            "insert into dba.addphone (addphoneid, contno, typecd, description, phone) values (9400, 9400, 'MOB', 'Mobile', '07700 900500')"}
+            Execute(statement & " on conflict do nothing")
+        Next
+        OpenRecord("contact", "9400")
+        Dim entries = Function(code As String) WaitFor(Function()
+                                                           Dim texts = _host.Ribbon.CommandTabs.Cast(Of Telerik.WinControls.UI.RibbonTab)().SelectMany(Function(t) t.Items.Cast(Of Telerik.WinControls.UI.RadRibbonBarGroup)()).SelectMany(Function(g) g.Items.OfType(Of Telerik.WinControls.UI.RadDropDownButtonElement)()).Single(Function(b) b.Name = code).Items.Select(Function(i) i.Text.Replace(vbCr, "")).ToList()
+                                                           Return If(texts.Count > 1, texts, Nothing)
+                                                       End Function, 30)
+        Dim numbers = {"Owen Pryce" & vbLf & "0117 496 0501", "Owen Pryce (Mobile)" & vbLf & "07700 900500", "Pryce Glazing Bristol" & vbLf & "Main number" & vbLf & "0117 496 0500"}
+        Assert.Equal({"Open Dialler"}.Concat(numbers), entries("RECORD TELEPHONY PHONE NUMBERS"))
+        Assert.Equal({"Open Dialler"}.Concat(numbers), entries("TELEPHONY PHONE NUMBERS"))
+        Assert.Equal({"New Blank Email", "Pryce Glazing Bristol" & vbLf & "Ann Pryce" & vbLf & "ann@pryce.example", "Pryce Glazing Bristol" & vbLf & "Owen Pryce" & vbLf & "owen@pryce.example"}, entries("QUICK EMAIL LIST"))
+    End Sub
 End Class
