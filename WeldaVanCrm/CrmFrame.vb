@@ -107,7 +107,12 @@ Public Class CrmFrame
             Select Case actionType
                 Case "menuitem"
                     Dim report = _crm.GetSelectedReportStructure()
-                    If report IsNot Nothing AndAlso Not String.IsNullOrEmpty(report.DataWindow) AndAlso LCase(report.MenuType) <> "exe" Then
+                    If report IsNot Nothing AndAlso LCase(report.MenuType) = "report" AndAlso Not String.IsNullOrEmpty(report.DataWindow) AndAlso If(report.ArgumentList, {}).Length = 0 Then
+                        ' A report of the reports menu: the report window (w_sheet_dotnetreport) holding 028's report search (its
+                        ' search item from the menu); a report given its arguments (a breadcrumb's) opens as their list.
+                        Dim sheet As New Sheet(Me, "w_sheet_dotnetreport", If(String.IsNullOrEmpty(report.Title), report.DataWindow, report.Title))
+                        sheet.ShowReport(New WeldaVan.CrmCore.Search.ComSearchFactory().GetReport(report.DataWindow))
+                    ElseIf report IsNot Nothing AndAlso Not String.IsNullOrEmpty(report.DataWindow) AndAlso LCase(report.MenuType) <> "exe" Then
                         OpenList(report.DataWindow, If(String.IsNullOrEmpty(report.Title), report.DataWindow, report.Title), If(report.ArgumentList, {}))
                     End If
                 Case "newrecord"
@@ -365,6 +370,21 @@ Public Class Sheet
             _body.Controls.Add(_viewer2)
             _viewer2.SetDataStore(detail.GetDetail2Report(), True)
         End If
+    End Sub
+
+    ''' <summary>A report's search control (028's ComSearch) placed in the sheet's body, its search run.</summary>
+    Public Sub ShowReport(report As WeldaVan.CrmCore.Search.ComSearch)
+        ShowWithTitleBar()
+        ' The control is placed in its holder before the holder joins the sheet: as in the frame program's window, which is
+        ' no .NET form, the control finds no form above it when it is placed (a report dialog is the only form it takes).
+        Dim holder As New Panel With {.Dock = DockStyle.Fill}
+        report.Initialise(holder.Handle.ToInt32())
+        report.SearchControl.Dock = DockStyle.Fill
+        _body.Controls.Add(holder)
+        ' Now in the shell's window: the control tells the shell of itself (the window's report control).
+        report.SearchControl.NotifyCrmHost(IntPtr.Zero)
+        _frame.Client.Activate(Me)
+        report.Search()
     End Sub
 
     ''' <summary>The web detail (028's HtmlDetailControl) placed in the sheet's body.</summary>
