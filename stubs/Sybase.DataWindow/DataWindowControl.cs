@@ -126,6 +126,9 @@ namespace Sybase.DataWindow
             try
             {
                 if (_grid.RowCount != count) _grid.RowCount = count;
+                // Rows retrieved anew (also through a DataStore sharing the data): their current row is a new one.
+                if (Store.Data != _shownData || Store.Data.Clears != _shownClears) _reportedRow = 0;
+                _shownClears = Store.Data.Clears;
                 _shownData = Store.Data;
                 _shownVersion = Store.Data.Version;
                 int current = Store.GetRow();
@@ -143,7 +146,7 @@ namespace Sybase.DataWindow
             }
         }
 
-        private int _reportedRow;
+        private int _reportedRow, _shownClears;
 
         private void BuildColumns()
         {

@@ -81,6 +81,8 @@ namespace Sybase.DataWindow
         public int CurrentRow;
         /// <summary>Raised by every change of rows or values, so a view knows when to repaint.</summary>
         public int Version;
+        /// <summary>How often the rows were cleared (a retrieve, a reset).</summary>
+        public int Clears;
         /// <summary>Query mode: the rows kept aside while the primary buffer holds the criteria rows (null: not in query mode).</summary>
         public List<DwRow> QueryStash;
         /// <summary>The criteria entered in query mode: per row, the column names and the texts typed; the next retrieves use them.</summary>
@@ -101,6 +103,7 @@ namespace Sybase.DataWindow
             Primary.Clear(); Filter.Clear(); Delete.Clear();
             CurrentRow = 0;
             Version++;
+            Clears++;
         }
     }
 

@@ -42,4 +42,62 @@ Partial Public Class ShellTests
         Assert.DoesNotContain("Detail2 Old=d_list_quotelne", tabs)
     End Sub
 
+    <Fact>
+    Public Sub QuoteProductSearch_ASelectedProductShowsItsTabs_StockCatalogueAndPricing()
+        For Each statement In {
+            "insert into dba.quotehdr (quoteno, opco_code, customerorderref) values (7503, 'H', 'D2-7503')",
+            "insert into dba.proditem (opco_code, prodref, proddesc, prodsell, selldecimals, manufacturer) values ('H', 'D2STAIR', 'Detail2 stair string', 4000, 2, 'Hollis Mouldings')",
+            "insert into dba.warehouse (opco, warehousecode, warehousename) values ('H', 'D2MAIN', 'Detail2 store')",
+            "insert into dba.stockbywarehouse (opco, stockref, warehousecode, physicalstock, availablestock) values ('H', 'D2STAIR', 'D2MAIN', 7, 5)"}
+            Execute(statement & " on conflict do nothing")
+        Next
+        Dim searchId = CInt(Scalar("select coalesce(max(searchid), 0) + 1 from dba.system_customsearch"))
+        Execute("insert into dba.system_customsearch (searchid, objecttype, displayname, reportid, argumentsform, querymode, sequence) values (?, 'proditem', 'Detail2 products', 'd_list_proditem_forquote', '', '0', 1)", searchId)
+        App.SharedInstance.GetCacheManager().ReloadCache()
+        Dim dialog As WeldaVan.UI.CRM.Search.ReportDialog = Nothing
+        Try
+            ' The quote's product search, as its order entry opens it.
+            _host.BeginInvoke(New Action(Sub()
+                                             Dim search = New WeldaVan.CrmCore.Search.ComSearchFactory().GetSearchDialog("proditem")
+                                             Dim service As New WeldaVan.CrmCore.Search.MultiLineOrderEntrySearchService()
+                                             service.SetQuoteNo(7503)
+                                             search.SetService(service)
+                                             search.ShowDialog()
+                                         End Sub))
+            dialog = WaitFor(Function() System.Windows.Forms.Application.OpenForms.OfType(Of WeldaVan.UI.CRM.Search.ReportDialog)().FirstOrDefault(Function(f) f.Visible), 30)
+            Assert.NotNull(dialog)
+            Dim control = Ui(Function() dialog.GetSearchControl())
+            Ui(Sub()
+                   Dim searches = CType(control.Controls.Find("cmbSearches", True).Single(), ComboBox)
+                   searches.SelectedIndex = searches.Items.Cast(Of Object)().ToList().FindIndex(Function(i) i.ToString() = "Detail2 products")
+               End Sub)
+            WaitForSearch(control)
+            Ui(Sub()
+                   control.Controls.Find("txtSearch", True).Single().Text = "D2STAIR"
+                   control.PerformSearch()
+               End Sub)
+            WaitForSearch(control)
+            Settle()
+            ' The product's tabs, each showing its report for the selected product.
+            Dim tabs = Ui(Function() FindControls(Of WeldaVan.UI.CRM.Detail.DetailTabControl)(dialog).Single())
+            Dim shown = Function(name As String, column As String) As String
+                            Return Ui(Function()
+                                          Dim page = tabs.TabPages.Cast(Of TabPage)().Single(Function(t) t.Text = name)
+                                          tabs.SelectedTab = page
+                                          System.Windows.Forms.Application.DoEvents()
+                                          Dim viewer = FindControls(Of WeldaVan.UI.DataWindow.ReportViewer)(page).First()
+                                          Return If(viewer.RowCount < 1, "(none)", CStr(viewer.GetItem(1, column)))
+                                      End Function)
+                        End Function
+            Assert.Equal("5", shown("Available Stock", "stockbywarehouse_availablestock"))
+            Assert.Equal("(none)", shown("Quote History", "quotehdr_quoteno"))
+            Assert.Equal("(none)", shown("Sales", "salestrans_invoiceno"))
+            Assert.Equal("Detail2 store", shown("Stock Levels", "warehouse_warehousename"))
+            Assert.Equal("Hollis Mouldings", shown("Product Catalog", "proditem_manufacturer"))
+            Assert.Equal("Detail2 stair string", shown("Special Pricing", "proditem_proddesc"))
+        Finally
+            If dialog IsNot Nothing Then Ui(Sub() If Not dialog.IsDisposed AndAlso dialog.Visible Then dialog.Close())
+            Execute("delete from dba.system_customsearch where searchid = ?", searchId)
+        End Try
+    End Sub
 End Class
