@@ -32,6 +32,33 @@ Partial Public Class ShellTests
     End Sub
 
     <Fact>
+    Public Sub ContactRibbon_ChangeParent_MovesTheContactToTheDivisionPickedInTheSearch()
+        For Each statement In {
+            "insert into dba.division (divno, compno, divname, opcompany) values (9310, 9300, 'D93 Ashby Wakefield', 'UK')",
+            "insert into dba.division (divno, compno, divname, opcompany) values (9311, 9301, 'D93 Brook Selby', 'UK')",
+            "insert into dba.contact (contno, divno, forename, surname) values (9310, 9310, 'Ruth', 'D93Parent')"}
+            Execute(statement & " on conflict do nothing")
+        Next
+        Execute("update dba.contact set divno = 9310 where contno = 9310")
+        OpenRecord("contact", "9310")
+        Dim click = Tasks.Task.Run(Function() ClickRibbonButton("CONTACTCHANGEPARENT"))
+        ' A contact's only parent type is the division: its search opens at once.
+        Dim search = WaitFor(Function() System.Windows.Forms.Application.OpenForms.OfType(Of WeldaVan.UI.CRM.Search.SearchForm)().FirstOrDefault(Function(f) f.Visible), 30)
+        Assert.NotNull(search)
+        Dim control = Ui(Function() search.GetSearchControl())
+        WaitForSearch(control)
+        Ui(Sub()
+               control.Controls.Find("txtSearch", True).Single().Text = "D93 Brook Selby"
+               control.PerformSearch()
+           End Sub)
+        WaitForSearch(control)
+        Settle()
+        Ui(Sub() search.ButtonOK.PerformClick())
+        Assert.True(click.Wait(TimeSpan.FromSeconds(30)))
+        Assert.Equal(9311, CInt(Scalar("select divno from dba.contact where contno = 9310")))
+    End Sub
+
+    <Fact>
     Public Sub DetailTabItems_AreTheUsersTabsOfTheWindow()
         Execute("insert into dba.system_usertabs (windowname, tabname, tabposition, reportid, obsolete, dictionary) values ('quote_xtra', 'Detail2 Lines', 1, 'd_list_quotelne', 0, 'default') on conflict do nothing")
         Execute("insert into dba.system_usertabs (windowname, tabname, tabposition, reportid, obsolete, dictionary) values ('quote_xtra', 'Detail2 Old', 2, 'd_list_quotelne', 1, 'default') on conflict do nothing")
