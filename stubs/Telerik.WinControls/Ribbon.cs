@@ -382,8 +382,10 @@ namespace Telerik.WinControls.UI
             }
             else if (e.Property == VisibilityProperty)
             {
+                // Showing or hiding the group shows or hides its tabs.
                 foreach (RadItem tab in this.tabItems)
                 {
+                    tab.Visibility = this.Visibility;
                     tab.InvalidateMeasure();
                 }
 
