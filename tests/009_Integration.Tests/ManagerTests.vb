@@ -190,11 +190,20 @@ Public Class ManagerTests
             ' The user picks the schedule's row and opens it: the schedule's screen (modal); run it once, close it when
             ' the run is logged and the screen has taken the run's end (Run Once enabled again).
             DirectCast(form.Controls.Find("rvSchedules", True).Single(), WeldaVan.UI.DataWindow.ReportViewer).DataWindowControl.SetRow(1)
-            WhenShown(Of ScheduleForm)(Sub(screen) DirectCast(screen.Controls.Find("cbRunOnce", True).Single(), Button).PerformClick())
+            Dim itemControlOfUiThread As Boolean
+            WhenShown(Of ScheduleForm)(Sub(screen)
+                                           ' The first item's panel, made as the screen loads, belongs to the UI thread (a run's Invoke on it
+                                           ' waits for the thread that made it).
+                                           Dim all As Func(Of Control, IEnumerable(Of Control)) = Nothing
+                                           all = Function(c) c.Controls.Cast(Of Control).SelectMany(Function(child) {child}.Concat(all(child)))
+                                           itemControlOfUiThread = Not all(screen).OfType(Of IntegrationItemControl)().Single().InvokeRequired
+                                           DirectCast(screen.Controls.Find("cbRunOnce", True).Single(), Button).PerformClick()
+                                       End Sub)
             WhenShown(Of ScheduleForm)(Sub(screen) screen.Close(), ready:=Function(screen) _errors.Count > 0 OrElse ("C".Equals(Scalar("select status from dba.int_schedulerun where scheduleid = " & id)) AndAlso screen.Controls.Find("cbRunOnce", True).Single().Enabled))
             Click(form, "cbOpen")
             form.Hide()
 
+            Assert.True(itemControlOfUiThread, "The item's control was made on another thread than the screen's")
             Assert.True(_errors.Count = 0, String.Join(vbLf, _errors))
             Assert.Equal("C", CStr(Scalar("select status from dba.int_schedulerun where scheduleid = " & id)))
             Assert.Equal(1, CInt(Scalar("select count(*) from dba.int_message where scheduleid = " & id & " and messagetext = 'Service batch item ran'")))
