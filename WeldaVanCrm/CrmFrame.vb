@@ -112,6 +112,10 @@ Public Class CrmFrame
                         ' search item from the menu); a report given its arguments (a breadcrumb's) opens as their list.
                         Dim sheet As New Sheet(Me, "w_sheet_dotnetreport", If(String.IsNullOrEmpty(report.Title), report.DataWindow, report.Title))
                         sheet.ShowReport(New WeldaVan.CrmCore.Search.ComSearchFactory().GetReport(report.DataWindow))
+                    ElseIf report IsNot Nothing AndAlso LCase(report.PbWindowName).StartsWith("w_popup_") Then
+                        ' A popup window (the backstage's licensed modules: w_popup_dwinfo) opens above the shell, its
+                        ' definition text over its list.
+                        ShowPopup(report)
                     ElseIf report IsNot Nothing AndAlso Not String.IsNullOrEmpty(report.DataWindow) AndAlso LCase(report.MenuType) <> "exe" Then
                         OpenList(report.DataWindow, If(String.IsNullOrEmpty(report.Title), report.DataWindow, report.Title), If(report.ArgumentList, {}))
                     End If
@@ -167,6 +171,18 @@ Public Class CrmFrame
                 Return WindowAction.RESULT_NOT_SUPPORTED
         End Select
     End Function
+
+    Private Sub ShowPopup(report As WeldaVan.CrmCore.ReportStructure)
+        Dim popup As New Form With {.Name = report.PbWindowName, .Text = report.Title, .Size = New Size(600, 400), .StartPosition = FormStartPosition.CenterParent}
+        Dim viewer As New ReportViewer With {.Dock = DockStyle.Fill}
+        popup.Controls.Add(viewer)
+        popup.Controls.Add(New Label With {.Text = report.Definition, .Dock = DockStyle.Top, .Height = 32})
+        Dim list As New WeldaVan.DataWindow.DataStore(report.DataWindow)
+        list.Retrieve(If(report.ArgumentList, {}))
+        viewer.SetDataStore(list, True)
+        viewer.SetReadOnly(True)
+        popup.Show(Host)
+    End Sub
 
     Public Function OpenList(dataWindow As String, title As String, ParamArray arguments As Object()) As Sheet
         Dim sheet As New Sheet(Me, "w_sheet_list", title)

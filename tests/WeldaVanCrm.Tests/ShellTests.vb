@@ -716,12 +716,14 @@ Public Class ShellTests
     Public Sub Backstage_LicensedModulesAndConnectedUsersOpenTheirLists_PluginEventsListsTheRegistrations()
         Ui(Sub() _host.Ribbon.RibbonBarElement.ApplicationButtonElement.PerformClick())
         Dim backstage = Ui(Function() FindControls(Of UserControl)(_host).Single(Function(c) c.GetType().Name = "BackstageViewMenu"))
-        ' View licensed modules: a list of dba.modules' licensed rows (none shipped).
+        ' View licensed modules: a popup above the backstage listing dba.modules' licensed rows (none shipped).
         Ui(Sub() ClickLink(backstage, "llblLicensedModules"))
         Settle()
-        Dim modules = Ui(Function() _frame.ActiveSheet)
+        Dim modules = Ui(Function() System.Windows.Forms.Application.OpenForms.Cast(Of Form)().Single(Function(f) f.Name = "w_popup_dwinfo"))
         Assert.Equal("Licensed System Modules", Ui(Function() modules.Text))
-        Assert.Equal(0, Ui(Function() modules.Viewer.RowCount))
+        Assert.True(Ui(Function() modules.Visible AndAlso modules.Owner Is _host))
+        Assert.Equal(0, Ui(Function() FindControls(Of WeldaVan.UI.DataWindow.ReportViewer)(modules).Single().RowCount))
+        Ui(Sub() modules.Close())
         ' Connected users: this test's own connection is among them.
         Ui(Sub() ClickLink(backstage, "llblConnectedUsers"))
         Settle()
