@@ -34,12 +34,23 @@ Partial Public Class ShellTests
     <Fact>
     Public Sub ContactRibbon_ChangeParent_MovesTheContactToTheDivisionPickedInTheSearch()
         For Each statement In {
-            "insert into dba.division (divno, compno, divname, opcompany) values (9310, 9300, 'D93 Ashby Wakefield', 'UK')",
-            "insert into dba.division (divno, compno, divname, opcompany) values (9311, 9301, 'D93 Brook Selby', 'UK')",
+            "insert into dba.company (compno, compname) values (9310, 'D93 Ashby Stairs Ltd'), (9311, 'D93 Brook Timber Ltd')",
+            "insert into dba.division (divno, compno, divname, opcompany) values (9310, 9310, 'D93 Ashby Wakefield', 'UK')",
+            "insert into dba.division (divno, compno, divname, opcompany) values (9311, 9311, 'D93 Brook Selby', 'UK')",
             "insert into dba.contact (contno, divno, forename, surname) values (9310, 9310, 'Ruth', 'D93Parent')"}
             Execute(statement & " on conflict do nothing")
         Next
         Execute("update dba.contact set divno = 9310 where contno = 9310")
+        Try
+            ChangeParentOfContact9310()
+        Finally
+            Execute("delete from dba.contact where contno = 9310")
+            Execute("delete from dba.division where divno in (9310, 9311)")
+            Execute("delete from dba.company where compno in (9310, 9311)")
+        End Try
+    End Sub
+
+    Private Sub ChangeParentOfContact9310()
         OpenRecord("contact", "9310")
         Dim click = Tasks.Task.Run(Function() ClickRibbonButton("CONTACTCHANGEPARENT"))
         ' A contact's only parent type is the division: its search opens at once.
