@@ -247,8 +247,12 @@ namespace Sybase.PowerBuilder.DB
                 sb.Append(Parts[i]);
                 if (i < Parts.Length - 1)
                 {
-                    sb.Append('?');
                     var v = i < vars.Length ? vars[i] : null;
+                    // "? IS NULL" gives the parameter no type the server could infer: take the host variable's.
+                    if (Regex.IsMatch(Parts[i + 1], @"^\s*is\s+(not\s+)?null\b", RegexOptions.IgnoreCase))
+                        sb.Append("CAST(? AS ").Append(v is PBString ? "VARCHAR" : v is PBDate ? "DATE" : v is PBDateTime ? "TIMESTAMP" : v is PBTime ? "TIME" : "NUMERIC").Append(')');
+                    else
+                        sb.Append('?');
                     list.Add(v == null || v.IsNullValue ? null : ToDb(v.ObjectValue));
                 }
             }
