@@ -385,7 +385,15 @@ Public Class Sheet
             _viewer2 = New ReportViewer With {.Dock = DockStyle.Bottom, .Height = 120}
             _body.Controls.Add(_viewer2)
             _viewer2.SetDataStore(detail.GetDetail2Report(), True)
+            AddHandler _viewer2.DataWindowControl.EditChanged, AddressOf BeginEdit
         End If
+        ' As the frame program's sheet does, the detail hears when the user begins to edit (the shell then enables the
+        ' buttons of the record's selected ribbon tab) and, once the edit is saved, that it is over.
+        AddHandler _viewer.DataWindowControl.EditChanged, AddressOf BeginEdit
+    End Sub
+
+    Private Sub BeginEdit(sender As Object, e As EventArgs)
+        _comDetail.SetEditMode(True)
     End Sub
 
     ''' <summary>A report's search control (028's ComSearch) placed in the sheet's body, its search run.</summary>
@@ -435,7 +443,9 @@ Public Class Sheet
             control.ShowMissingRequiredFieldsMessage(missing)
             Return -1
         End If
-        Return _comDetail.Save(control.GetFullState().ToByteArray(), If(_viewer2 Is Nothing, Nothing, _viewer2.DataWindowControl.GetFullState().ToByteArray()))
+        Dim saved = _comDetail.Save(control.GetFullState().ToByteArray(), If(_viewer2 Is Nothing, Nothing, _viewer2.DataWindowControl.GetFullState().ToByteArray()))
+        If saved = 1 Then _comDetail.SetEditMode(False)
+        Return saved
     End Function
 
     Public Sub Print()

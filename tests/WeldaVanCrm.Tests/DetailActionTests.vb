@@ -51,7 +51,19 @@ Partial Public Class ShellTests
     End Sub
 
     Private Sub ChangeParentOfContact9310()
-        OpenRecord("contact", "9310")
+        Dim sheet = OpenRecord("contact", "9310")
+        ' The user picks the Contact tab and begins to edit a field: the shell enables that tab's buttons.
+        Dim button = Ui(Function() _host.Ribbon.CommandTabs.Cast(Of RibbonTab)().SelectMany(Function(t) t.Items.OfType(Of RadRibbonBarGroup)()).SelectMany(Function(g) g.Items.OfType(Of RadButtonElement)()).Single(Function(b) b.Name = "CONTACTCHANGEPARENT"))
+        Assert.False(Ui(Function() button.Enabled))
+        Dim grid = Ui(Function() FindControls(Of DataGridView)(sheet).First())
+        Ui(Sub()
+               CType(_host.Ribbon.CommandTabs.Cast(Of RibbonTab)().Single(Function(t) t.Text = "Contact"), RibbonTab).IsSelected = True
+               grid.CurrentCell = grid.Rows(0).Cells("contact_jobtitle")
+               grid.BeginEdit(True)
+               grid.EditingControl.Text = "Buyer"
+               grid.CancelEdit()
+           End Sub)
+        Assert.NotNull(WaitFor(Function() If(Ui(Function() button.Enabled), "", Nothing), 20))
         Dim click = Tasks.Task.Run(Function() ClickRibbonButton("CONTACTCHANGEPARENT"))
         ' A contact's only parent type is the division: its search opens at once.
         Dim search = WaitFor(Function() System.Windows.Forms.Application.OpenForms.OfType(Of WeldaVan.UI.CRM.Search.SearchForm)().FirstOrDefault(Function(f) f.Visible), 30)
