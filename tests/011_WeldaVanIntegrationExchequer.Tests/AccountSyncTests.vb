@@ -9,7 +9,9 @@ Imports WeldaVan.Database
 Public Class AccountSyncTests
     Implements IDisposable
 
-    Private Const DivNo As Integer = 911101
+    ' The contact sync matches contact numbers as text against contacts sorted by number: no smaller number sorts after
+    ' this one as text, so other contacts in the database cannot come between.
+    Private Const DivNo As Integer = 99999999
     Private ReadOnly _app As App = TestApp.Create()
     Private ReadOnly _manager As ConnectionManager
 

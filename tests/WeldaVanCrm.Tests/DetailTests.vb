@@ -147,6 +147,16 @@ Partial Public Class ShellTests
             "insert into dba.addphone (addphoneid, contno, typecd, description, phone) values (9400, 9400, 'MOB', 'Mobile', '07700 900500')"}
             Execute(statement & " on conflict do nothing")
         Next
+        Try
+            ContactScreenDropDowns()
+        Finally
+            Execute("delete from dba.addphone where addphoneid = 9400")
+            Execute("delete from dba.contact where contno in (9400, 9401)")
+            Execute("delete from dba.division where divno = 9400")
+        End Try
+    End Sub
+
+    Private Sub ContactScreenDropDowns()
         OpenRecord("contact", "9400")
         Dim entries = Function(code As String) WaitFor(Function()
                                                            Dim texts = _host.Ribbon.CommandTabs.Cast(Of Telerik.WinControls.UI.RibbonTab)().SelectMany(Function(t) t.Items.Cast(Of Telerik.WinControls.UI.RadRibbonBarGroup)()).SelectMany(Function(g) g.Items.OfType(Of Telerik.WinControls.UI.RadDropDownButtonElement)()).Single(Function(b) b.Name = code).Items.Select(Function(i) i.Text.Replace(vbCr, "")).ToList()

@@ -459,10 +459,14 @@ Public Class ShellTests
     <Fact>
     Public Sub ReportsMenuItem_OpensTheReportWindow_WithItsSearchItemFromTheMenu()
         Execute("insert into dba.contact (contno, forename, surname) values (9410, 'Iris', 'Quayle') on conflict do nothing")
-        Assert.True(ClickRibbonButton("Favourites_ContactList"))
-        Dim search = WaitFor(Function() If(_frame.ActiveSheet?.Name = "w_sheet_dotnetreport", FindControls(Of WeldaVan.UI.CRM.Search.Controls.SearchControl)(_frame.ActiveSheet).SingleOrDefault(), Nothing), 30)
-        Assert.Equal("Contact list", Ui(Function() search.GetSelectedSearchType().GetCustomSearch().DisplayName))
-        Assert.NotNull(WaitFor(Function() FindControls(Of DataGridView)(search).SelectMany(Function(g) g.Rows.Cast(Of DataGridViewRow)()).FirstOrDefault(Function(r) CStr(r.Cells("contact_contno").FormattedValue) = "9410"), 30))
+        Try
+            Assert.True(ClickRibbonButton("Favourites_ContactList"))
+            Dim search = WaitFor(Function() If(_frame.ActiveSheet?.Name = "w_sheet_dotnetreport", FindControls(Of WeldaVan.UI.CRM.Search.Controls.SearchControl)(_frame.ActiveSheet).SingleOrDefault(), Nothing), 30)
+            Assert.Equal("Contact list", Ui(Function() search.GetSelectedSearchType().GetCustomSearch().DisplayName))
+            Assert.NotNull(WaitFor(Function() FindControls(Of DataGridView)(search).SelectMany(Function(g) g.Rows.Cast(Of DataGridViewRow)()).FirstOrDefault(Function(r) CStr(r.Cells("contact_contno").FormattedValue) = "9410"), 30))
+        Finally
+            Execute("delete from dba.contact where contno = 9410")
+        End Try
     End Sub
 
     ''' <summary>The browser stand-ins that have a window (Mono keeps every window of the process in its Hwnd table, by handle).</summary>
