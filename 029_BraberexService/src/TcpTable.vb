@@ -1,5 +1,6 @@
 Imports System.Runtime.InteropServices
 Imports System.Net
+Imports System.IO
 
 ''' <summary>
 ''' Static helper only; the private constructor prevents instances.
@@ -10,6 +11,10 @@ Public NotInheritable Class TcpTable
 
     <DllImport("iphlpapi.dll", EntryPoint:="GetExtendedTcpTable", SetLastError:=True)>
     Private Shared Function GetExtendedTcpTable(ByVal pTcpTable As IntPtr, ByRef dwOutBufLen As Integer, ByVal sort As Boolean, ByVal ipVersion As Integer, ByVal tblClass As TCP_TABLE_CLASS, Optional ByVal reserved As UInteger = 0) As UInteger
+    End Function
+
+    <DllImport("libc", EntryPoint:="readlink", SetLastError:=True)>
+    Private Shared Function ReadLink(ByVal path As String, ByVal buffer As Byte(), ByVal size As IntPtr) As IntPtr
     End Function
 
     ''' <summary>
@@ -45,6 +50,8 @@ Public NotInheritable Class TcpTable
         End Property
         Public ReadOnly Property LocalPortNumber As UShort
             Get
+                ' The empty row that FirstOrDefault gives when no row was found has no port.
+                If localPort Is Nothing Then Return 0
                 Return BitConverter.ToUInt16(New Byte() {localPort(1), localPort(0)}, 0)
             End Get
         End Property
@@ -82,6 +89,8 @@ Public NotInheritable Class TcpTable
 #End Region
 
     Public Shared Function GetTcpConnections() As MIB_TCPROW_OWNER_PID()
+        ' There is no IP helper library on Linux: the kernel's own table stands in.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then Return GetProcTcpConnections()
         Dim tTable As MIB_TCPROW_OWNER_PID()
         ' IPv4 connections only.
         Dim AF_INET As Integer = 2
@@ -114,6 +123,39 @@ Public NotInheritable Class TcpTable
         End Try
 
         Return tTable
+    End Function
+
+    ''' <summary>
+    ''' The IPv4 sockets of /proc/net/tcp, each with the process that holds it open (found by the socket's inode among
+    ''' the processes' open files). A socket that no process holds, such as one in TIME_WAIT, has no owner and is left out.
+    ''' </summary>
+    Private Shared Function GetProcTcpConnections() As MIB_TCPROW_OWNER_PID()
+        Dim owners As New Dictionary(Of String, UInteger)
+        Dim buffer(255) As Byte
+        For Each processDir In Directory.GetDirectories("/proc")
+            Dim pid As UInteger
+            If Not UInteger.TryParse(Path.GetFileName(processDir), pid) Then Continue For
+            Try
+                For Each fd In Directory.GetFiles(Path.Combine(processDir, "fd"))
+                    Dim length = ReadLink(fd, buffer, New IntPtr(buffer.Length)).ToInt32()
+                    If length > 0 Then owners(Text.Encoding.ASCII.GetString(buffer, 0, length)) = pid
+                Next
+            Catch ex As Exception
+                ' A process that has ended, or whose files may not be read, holds none of the sockets listed.
+            End Try
+        Next
+
+        Dim rows As New List(Of MIB_TCPROW_OWNER_PID)
+        For Each line In File.ReadAllLines("/proc/net/tcp").Skip(1)
+            ' sl local_address rem_address st ... inode: addresses as hex address:port, the address in network byte order.
+            Dim fields = line.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
+            Dim owner As UInteger
+            If Not owners.TryGetValue("socket:[" & fields(9) & "]", owner) Then Continue For
+            Dim local = fields(1).Split(":"c)
+            Dim port = Convert.ToUInt16(local(1), 16)
+            rows.Add(New MIB_TCPROW_OWNER_PID With {.localAddr = Convert.ToUInt32(local(0), 16), .localPort = {CByte(port >> 8), CByte(port And &HFF), 0, 0}, .owningPid = owner})
+        Next
+        Return rows.ToArray()
     End Function
 
 End Class

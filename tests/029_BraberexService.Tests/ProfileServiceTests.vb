@@ -86,6 +86,51 @@ Public Class ProfileServiceTests
     End Sub
 
     <Fact>
+    Public Sub UpdateStunnelConfig_PassesOverPortsThatOtherSocketsHold()
+        ' The first free port of stunnel's range held by a listener of this process, the next by a closed connection
+        ' (TIME_WAIT, which no process holds) of a client that does not reuse addresses, as a database client's are.
+        Dim free = Enumerable.Range(41999, 1000).Where(Function(p) PortIsFree(p)).Take(2).ToArray()
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, free(0))
+        listener.Start()
+        Try
+            Dim server As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+            server.Start()
+            Using client As New Net.Sockets.Socket(Net.Sockets.AddressFamily.InterNetwork, Net.Sockets.SocketType.Stream, Net.Sockets.ProtocolType.Tcp)
+                client.SetSocketOption(Net.Sockets.SocketOptionLevel.Socket, Net.Sockets.SocketOptionName.ReuseAddress, False)
+                client.Bind(New Net.IPEndPoint(Net.IPAddress.Loopback, free(1)))
+                client.Connect(server.LocalEndpoint)
+                Using accepted = server.AcceptSocket()
+                    client.Close()
+                End Using
+            End Using
+            server.Stop()
+            Threading.Thread.Sleep(200)
+
+            _fx.Client().UpdateStunnelConfig()
+
+            Dim conf = File.ReadAllText(_fx.StunnelConf)
+            Assert.Contains("[testsvc1]", conf)
+            Assert.Contains("[testsvc2]", conf)
+            Assert.DoesNotContain("accept = 127.0.0.1:" & free(0) & vbCrLf, conf)
+            Assert.DoesNotContain("accept = 127.0.0.1:" & free(1) & vbCrLf, conf)
+        Finally
+            listener.Stop()
+        End Try
+    End Sub
+
+    Private Shared Function PortIsFree(port As Integer) As Boolean
+        Try
+            Using probe As New Net.Sockets.Socket(Net.Sockets.AddressFamily.InterNetwork, Net.Sockets.SocketType.Stream, Net.Sockets.ProtocolType.Tcp)
+                probe.SetSocketOption(Net.Sockets.SocketOptionLevel.Socket, Net.Sockets.SocketOptionName.ReuseAddress, False)
+                probe.Bind(New Net.IPEndPoint(Net.IPAddress.Loopback, port))
+            End Using
+            Return True
+        Catch ex As Net.Sockets.SocketException
+            Return False
+        End Try
+    End Function
+
+    <Fact>
     Public Sub ReloadProfilesFromWeb_ReplacesTheCachedContacts()
         _fx.Client().GetContactProfiles(1, ServiceFixture.CwsKey, Nothing)
         File.WriteAllText(_fx.ProfilesXml, File.ReadAllText(_fx.ProfilesXml).Replace("Test Profile", "Stale Profile"))
