@@ -4,9 +4,11 @@ Imports WeldaVan.ErrorHandler
 Imports Xunit
 
 ''' <summary>
-''' Logging (FileLogger with LogSection) and error formatting (ErrorObject).
+''' Logging (FileLogger with LogSection) and error formatting (ErrorObject). Runs alone: the logger's sections and
+''' expiry are process-wide, and a logger made in another test rebuilds the sections.
 ''' </summary>
 <LogSection("weldavantests")>
+<Collection("Runs alone")>
 Public Class DiagnosticsTests
 
     <Fact>
