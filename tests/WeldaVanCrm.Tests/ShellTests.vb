@@ -463,6 +463,7 @@ Public Class ShellTests
             Assert.True(ClickRibbonButton("Favourites_ContactList"))
             Dim search = WaitFor(Function() If(_frame.ActiveSheet?.Name = "w_sheet_dotnetreport", FindControls(Of WeldaVan.UI.CRM.Search.Controls.SearchControl)(_frame.ActiveSheet).SingleOrDefault(), Nothing), 30)
             Assert.Equal("Contact list", Ui(Function() search.GetSelectedSearchType().GetCustomSearch().DisplayName))
+            WaitForSearch(search)
             Assert.NotNull(WaitFor(Function() FindControls(Of DataGridView)(search).SelectMany(Function(g) g.Rows.Cast(Of DataGridViewRow)()).FirstOrDefault(Function(r) CStr(r.Cells("contact_contno").FormattedValue) = "9410"), 30))
         Finally
             Execute("delete from dba.contact where contno = 9410")
