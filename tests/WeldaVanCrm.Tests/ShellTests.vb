@@ -103,12 +103,26 @@ Public Class ShellTests
     End Sub
 
     Private Function Ui(Of T)(work As Func(Of T)) As T
-        Return CType(_host.Invoke(work), T)
+        Return CType(Invoke(work), T)
     End Function
 
     Private Sub Ui(work As Action)
-        _host.Invoke(work)
+        Invoke(work)
     End Sub
+
+    ''' <summary>
+    ''' Runs the work on the UI thread. Mono's X11 loop has once left a posted call waiting while it waited for X events
+    ''' (a CI run hung there); a later post wakes it, so one is sent every five seconds until the call has run.
+    ''' </summary>
+    Private Function Invoke(work As [Delegate]) As Object
+        If Not _host.InvokeRequired Then Return _host.Invoke(work)
+        Dim result = _host.BeginInvoke(work)
+        While Not result.AsyncWaitHandle.WaitOne(5000)
+            _host.BeginInvoke(New Action(Sub()
+                                         End Sub))
+        End While
+        Return _host.EndInvoke(result)
+    End Function
 
     ''' <summary>Lets the UI thread handle what was posted to it.</summary>
     Private Sub Settle()
