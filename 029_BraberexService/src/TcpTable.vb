@@ -1,6 +1,5 @@
 Imports System.Runtime.InteropServices
 Imports System.Net
-Imports System.IO
 
 ''' <summary>
 ''' Static helper only; the private constructor prevents instances.
@@ -132,11 +131,11 @@ Public NotInheritable Class TcpTable
     Private Shared Function GetProcTcpConnections() As MIB_TCPROW_OWNER_PID()
         Dim owners As New Dictionary(Of String, UInteger)
         Dim buffer(255) As Byte
-        For Each processDir In Directory.GetDirectories("/proc")
+        For Each processDir In IO.Directory.GetDirectories("/proc")
             Dim pid As UInteger
-            If Not UInteger.TryParse(Path.GetFileName(processDir), pid) Then Continue For
+            If Not UInteger.TryParse(IO.Path.GetFileName(processDir), pid) Then Continue For
             Try
-                For Each fd In Directory.GetFiles(Path.Combine(processDir, "fd"))
+                For Each fd In IO.Directory.GetFiles(IO.Path.Combine(processDir, "fd"))
                     Dim length = ReadLink(fd, buffer, New IntPtr(buffer.Length)).ToInt32()
                     If length > 0 Then owners(Text.Encoding.ASCII.GetString(buffer, 0, length)) = pid
                 Next
@@ -146,7 +145,7 @@ Public NotInheritable Class TcpTable
         Next
 
         Dim rows As New List(Of MIB_TCPROW_OWNER_PID)
-        For Each line In File.ReadAllLines("/proc/net/tcp").Skip(1)
+        For Each line In IO.File.ReadAllLines("/proc/net/tcp").Skip(1)
             ' sl local_address rem_address st ... inode: addresses as hex address:port, the address in network byte order.
             Dim fields = line.Split({" "c}, StringSplitOptions.RemoveEmptyEntries)
             Dim owner As UInteger
