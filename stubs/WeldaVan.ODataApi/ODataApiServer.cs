@@ -276,7 +276,11 @@ namespace WeldaVan.ODataApi
                     string op = t.Groups[2].Value.ToLowerInvariant();
                     if (value == DBNull.Value) return col + (op == "ne" ? " is not null" : " is null");
                     args.Add(value);
-                    return col + " " + new Dictionary<string, string> { { "eq", "=" }, { "ne", "<>" }, { "gt", ">" }, { "ge", ">=" }, { "lt", "<" }, { "le", "<=" } }[op] + " ?";
+                    string sign = new Dictionary<string, string> { { "eq", "=" }, { "ne", "<>" }, { "gt", ">" }, { "ge", ">=" }, { "lt", "<" }, { "le", "<=" } }[op];
+                    // A text compared for (in)equality matches ignoring case, as the API's SQL Anywhere database compares:
+                    // 006's extension lookup asks for the upper-cased id of an extension registered in its class's case.
+                    if (t.Groups[3].Value.StartsWith("'") && (op == "eq" || op == "ne")) return "upper(" + col + "::text) " + sign + " upper(?)";
+                    return col + " " + sign + " ?";
                 }, RegexOptions.IgnoreCase);
                 where.Add("(" + condition + ")");
             }

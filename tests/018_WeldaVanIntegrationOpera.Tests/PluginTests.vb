@@ -49,4 +49,27 @@ Public Class OperaPluginTests
         validation.Run()
         Assert.Equal({"Unable to connect to Pegasus Opera"}, validation.ErrorList.Select(Function(e) e.ErrorTitle))
     End Sub
+
+    <Fact>
+    Public Sub ConnectionFactory_GivesAnOperaConnectionTheLibraryTheAutomationManagerRegistered()
+        ' As 009's Register Extension leaves it: the library under <extensions>\WeldaVan\<assembly>\ (none in the folder
+        ' itself, where the shipped row looks) and a row of its own, id in the class's case; the validation item casts
+        ' the connection factory's manager to its OperaDBConnection.
+        Const id As String = "WeldaVan.Integration.Opera.OperaIntegrationExtension"
+        Dim plugin As Reflection.Assembly = GetType(Opera.OperaIntegrationExtension).Assembly
+        Dim folder As String = StandardRetrievalEngine.GetExtensionsFolderLocation()
+        Dim registered As String = IO.Path.Combine(folder, "WeldaVan", plugin.GetName().Name)
+        IO.File.Delete(IO.Path.Combine(folder, plugin.GetName().Name & ".dll"))
+        IO.Directory.CreateDirectory(registered)
+        IO.File.Copy(plugin.Location, IO.Path.Combine(registered, plugin.GetName().Name & ".dll"), True)
+        Dim added As Integer = _manager.ExecuteNonQuery("insert into dba.system_extensions (extensionid, applicationname, initialisationobject, obsolete) values (?, 'Integration:IntegrationExtension', ?, 0) on conflict do nothing", id, "WeldaVan\WeldaVan.Integration.Opera\" & id)
+        Try
+            Using factory As New ConnectionFactory(_app)
+                Assert.IsType(Of Opera.OperaDBConnection)(factory.GetConnectionManager("O95OPERA"))
+            End Using
+        Finally
+            If added = 1 Then _manager.ExecuteNonQuery("delete from dba.system_extensions where extensionid = ?", id)
+            IO.Directory.Delete(registered, True)
+        End Try
+    End Sub
 End Class
