@@ -45,6 +45,8 @@ Public Class IECommands
     ''' </summary>
     Private Shared Function GetHTMLDocument(ByVal hWnd As IntPtr) As IHTMLDocument2
         Dim pDoc As IHTMLDocument2 = Nothing
+        ' There is no Internet Explorer on Linux (nor user32 and OLEACC): no window holds its document.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then Return pDoc
 
         ' Only call if handle is found, viz, do not serach for a handle that doesn't exist
         If Not hWnd.Equals(IntPtr.Zero) Then
@@ -68,6 +70,8 @@ Public Class IECommands
 
     'Determines if the Window handle class name matches the Internet Explorer server
     Public Shared Function IsIEServer(ByVal handle As IntPtr) As Boolean
+        ' Linux has no user32: the suite's stand-in names the window's class.
+        If Environment.OSVersion.Platform = PlatformID.Unix Then Return WeldaVan.UI.Native.NativeMethods.GetClassName(handle) = "Internet Explorer_Server"
         ' Get the class name via the API call
         Dim sb As New StringBuilder(255)  ' 255 is the max length + 1 (null term)
         ' The buffer holds at most 254 characters plus the terminator. The comparison below is

@@ -70,7 +70,7 @@ namespace Sybase.DataWindow
         public DataWindowControl()
         {
             Store = new ControlStore(this);
-            _grid = new DataGridView
+            _grid = new ItemGrid(this)
             {
                 Dock = DockStyle.Fill,
                 VirtualMode = true,
@@ -100,6 +100,46 @@ namespace Sybase.DataWindow
             _grid.KeyPress += (s, e) => OnKeyPress(e);
             _grid.DataError += (s, e) => e.ThrowException = false;
             Controls.Add(_grid);
+        }
+
+        /// <summary>
+        /// The grid's window answers the edit messages sent to the focused window as a DataWindow's edit control does:
+        /// cut, paste and select in the current item's edit (begun with its text selected), undo there, copy of the
+        /// edit's selection or else of the current item's text; where the item can't be edited (a list), select all
+        /// selects every row.
+        /// </summary>
+        private sealed class ItemGrid : DataGridView
+        {
+            private const int WM_CUT = 0x300, WM_COPY = 0x301, WM_PASTE = 0x302, EM_SETSEL = 0xB1, EM_UNDO = 0xC7;
+            private readonly DataWindowControl _owner;
+            public ItemGrid(DataWindowControl owner) { _owner = owner; }
+
+            protected override void WndProc(ref Message m)
+            {
+                if ((m.Msg != WM_CUT && m.Msg != WM_COPY && m.Msg != WM_PASTE && m.Msg != EM_SETSEL && m.Msg != EM_UNDO) || CurrentCell == null)
+                {
+                    base.WndProc(ref m);
+                    return;
+                }
+                if (m.Msg != WM_COPY && m.Msg != EM_UNDO && !IsCurrentCellInEditMode) BeginEdit(true);
+                var edit = IsCurrentCellInEditMode ? EditingControl as TextBoxBase : null;
+                switch (m.Msg)
+                {
+                    case WM_COPY:
+                        if (edit != null && edit.SelectionLength > 0) edit.Copy();
+                        else if (_owner.GetText() != "") Clipboard.SetText(_owner.GetText());
+                        break;
+                    case WM_CUT: edit?.Cut(); break;
+                    case WM_PASTE: edit?.Paste(); break;
+                    case EM_UNDO: edit?.Undo(); break;
+                    case EM_SETSEL:
+                        int start = m.WParam.ToInt32(), end = m.LParam.ToInt32();
+                        if (edit == null) _owner.SelectRow(0, start >= 0);
+                        else if (start < 0) edit.SelectionLength = 0;
+                        else edit.Select(start, (end < 0 ? edit.TextLength : end) - start);
+                        break;
+                }
+            }
         }
 
         protected virtual void OnBeginRetrieve(BeginRetrieveEventArgs e) => BeginRetrieve?.Invoke(this, e);

@@ -12,6 +12,12 @@ Namespace Native
         Public Const WM_SETTEXT As UInteger = &HC
         Public Const WM_SETREDRAW As UInteger = &HB
         Public Const WM_SETICON As UInteger = &H80
+        Public Const WM_CUT As UInteger = &H300
+        Public Const WM_COPY As UInteger = &H301
+        Public Const WM_PASTE As UInteger = &H302
+        Public Const EM_SETSEL As UInteger = &HB1
+        Public Const EM_UNDO As UInteger = &HC7
+        Public Const EM_REDO As UInteger = &H454
         Public Const WM_DESTROY As Integer = &H2
         Public Const WM_MDICREATE As Integer = &H220
         Public Const WM_MDIDESTROY As Integer = &H221
@@ -124,7 +130,9 @@ Namespace Native
 
         ''' <summary>
         ''' Delivers a message to one of this process's windows and returns its result. WM_SETREDRAW,
-        ''' WM_SETTEXT and WM_SETICON are carried out directly; others go to the window's WndProc.
+        ''' WM_SETTEXT and WM_SETICON are carried out directly, and so are the edit messages (cut, copy,
+        ''' paste, select, undo, redo) to a text box, which Windows' edit controls answer; others go to
+        ''' the window's WndProc.
         ''' </summary>
         Public Shared Function SendMessage(hWnd As IntPtr, msg As UInteger, wParam As IntPtr, lParam As IntPtr) As IntPtr
             Dim target = Find(hWnd)
@@ -148,6 +156,28 @@ Namespace Native
                     If form IsNot Nothing AndAlso lParam <> IntPtr.Zero Then form.Icon = Icon.FromHandle(lParam)
                     Return IntPtr.Zero
             End Select
+            Dim edit = TryCast(target, TextBoxBase)
+            If edit IsNot Nothing Then
+                Select Case msg
+                    Case WM_CUT : edit.Cut() : Return IntPtr.Zero
+                    Case WM_COPY : edit.Copy() : Return IntPtr.Zero
+                    Case WM_PASTE : edit.Paste() : Return IntPtr.Zero
+                    Case EM_UNDO : edit.Undo() : Return New IntPtr(1)
+                    Case EM_REDO
+                        Dim rich = TryCast(edit, RichTextBox)
+                        If rich IsNot Nothing Then rich.Redo()
+                        Return New IntPtr(If(rich Is Nothing, 0, 1))
+                    Case EM_SETSEL
+                        ' Start -1 removes the selection; end -1 selects to the end of the text.
+                        Dim start = wParam.ToInt32(), [end] = lParam.ToInt32()
+                        If start < 0 Then
+                            edit.SelectionLength = 0
+                        Else
+                            edit.Select(start, If([end] < 0, edit.TextLength, [end]) - start)
+                        End If
+                        Return IntPtr.Zero
+                End Select
+            End If
 
             Dim m = Message.Create(hWnd, CInt(msg), wParam, lParam)
             Dim args As Object() = {m}
@@ -371,9 +401,10 @@ Namespace Native
             Return True
         End Function
 
+        ''' <summary>The window's text; Nothing when it has none (the copy falls back on it only when there is text).</summary>
         Public Shared Function GetWindowText(hWnd As IntPtr) As String
             Dim target = Find(hWnd)
-            Return If(target Is Nothing, "", target.Text)
+            Return If(target Is Nothing OrElse target.Text = "", Nothing, target.Text)
         End Function
 
         Public Shared Function GetWindowIcon(hWnd As IntPtr) As Image
@@ -398,14 +429,16 @@ Namespace Native
             Return IntPtr.Zero
         End Function
 
-        ''' <summary>The control that has the keyboard focus in the active form.</summary>
+        ''' <summary>The control that has the keyboard focus in the active window (as GetActiveWindow finds it), down to
+        ''' the innermost one, such as a grid's edit box.</summary>
         Public Shared Function GetFocus() As IntPtr
-            Dim container As ContainerControl = Form.ActiveForm
-            If container Is Nothing Then Return IntPtr.Zero
-            Dim focused As Control = container
-            While TypeOf focused Is ContainerControl AndAlso DirectCast(focused, ContainerControl).ActiveControl IsNot Nothing
-                focused = DirectCast(focused, ContainerControl).ActiveControl
-            End While
+            Dim focused = Find(GetActiveWindow())
+            If focused Is Nothing Then Return IntPtr.Zero
+            Do
+                Dim inner = focused.Controls.Cast(Of Control)().FirstOrDefault(Function(c) c.ContainsFocus)
+                If inner Is Nothing Then Exit Do
+                focused = inner
+            Loop
             Return focused.Handle
         End Function
 
