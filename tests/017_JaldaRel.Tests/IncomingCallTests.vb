@@ -52,8 +52,12 @@ Public Class IncomingCallTests
         Return target.GetType().GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(target)
     End Function
 
-    Private Shared Function LastLoggedCall() As String
-        Return GetSetting("JaldaRel_" & LCase(App.SharedInstance.GetProfile()), "CallHistory", "Call1", "")
+    ''' <summary>The newest call of the number in the CRM's Telephony History report, searched by its arguments (number, user): "type;number;user".</summary>
+    Private Shared Function LastLoggedCall(ByVal as_number As String) As String
+        Using lo_report As New WeldaVan.DataWindow.DataStore("d_list_telephony_history")
+            If lo_report.Retrieve(as_number, App.SharedInstance.GetUserID()) = 0 Then Return ""
+            Return lo_report.GetItem(1, "calltype") & ";" & lo_report.GetItem(1, "telephonenumber") & ";" & lo_report.GetItem(1, "userid")
+        End Using
     End Function
 
     <Fact>
@@ -71,7 +75,7 @@ Public Class IncomingCallTests
 
             etLine.Devices(0).RemoteHangup()
             Assert.Equal(1, PrivateField(PrivateField(_plugin, "_missedCallHelper"), "ml_missedCallCount"))
-            Assert.StartsWith(CInt(JaldaRel.Plugin.CallHistoryType.Missed) & ";" & ls_number & ";", LastLoggedCall())
+            Assert.Equal("Missed;" & ls_number & ";" & App.SharedInstance.GetUserID(), LastLoggedCall(ls_number))
 
             _plugin.processevent("application.login.after")
             Assert.Null(GetType(JaldaRel.Plugin).GetProperty("_tapiListener", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(_plugin))
@@ -92,7 +96,7 @@ Public Class IncomingCallTests
 
         etLine.Devices(0).RemoteAnswer()
         etLine.Devices(0).RemoteHangup()
-        Assert.StartsWith(CInt(JaldaRel.Plugin.CallHistoryType.Outgoing) & ";015557777;", LastLoggedCall())
+        Assert.Equal("Outgoing;015557777;" & App.SharedInstance.GetUserID(), LastLoggedCall("015557777"))
     End Sub
 
     <Fact>

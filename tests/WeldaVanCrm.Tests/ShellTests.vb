@@ -712,7 +712,9 @@ Public Class ShellTests
     End Sub
 
     <Fact>
-    Public Sub Backstage_LoadedPlugins_ListsThePluginsTheShellKnows()
+    Public Sub Backstage_LoadedPlugins_ListsThePluginsTheShellKnows_AndTheCustomEbfsApplied()
+        ' A custom EBF's script has added its row.
+        Execute("insert into dba.system_customebf (ebfname, ebfversion, ebfdesc) values ('t35 ebf', '7.2.0 EBF 1', 'Quote totals') on conflict do nothing")
         Ui(Sub() _host.Ribbon.RibbonBarElement.ApplicationButtonElement.PerformClick())
         Dim backstage = Ui(Function() FindControls(Of UserControl)(_host).Single(Function(c) c.GetType().Name = "BackstageViewMenu"))
         ' The link opens the list (a modal dialog on the shell's thread).
@@ -725,8 +727,13 @@ Public Class ShellTests
             ' Behind the xml_api licence no plug-in is loaded (the host's plug-in details are empty): the list is empty.
             Assert.Equal("", _host.GetEventManager().GetPluginDetails())
             Assert.Equal(0, Ui(Function() plugins.RowCount))
+            Dim ebfs = Ui(Function() CType(dialog.Controls.Find("rvEbfs", True).Single(), WeldaVan.UI.DataWindow.ReportViewer))
+            Dim row = Ui(Function() ebfs.DataWindowControl.FindRow("ebfname = 't35 ebf'", 1, ebfs.RowCount))
+            Assert.True(row > 0)
+            Assert.Equal("7.2.0 EBF 1|Quote totals", Ui(Function() ebfs.GetItem(row, "ebfversion") & "|" & ebfs.GetItem(row, "ebfdesc")))
         Finally
             Ui(Sub() CType(dialog.Controls.Find("cbClose", True).Single(), Button).PerformClick())
+            Execute("delete from dba.system_customebf where ebfname = 't35 ebf'")
         End Try
         Assert.True(WaitClosed(dialog))
     End Sub
