@@ -71,14 +71,18 @@ Partial Public Class ShellTests
             Dim search = Ui(Function() dialog.GetSearchControl())
             Dim arguments = WaitFor(Function() search.Controls.Find("rvArguments", True).OfType(Of WeldaVan.UI.DataWindow.ReportViewer)().FirstOrDefault(Function(v) v.RowCount = 1), 30)
             Dim results = Ui(Function() search.Controls.Find("rvResults", True).OfType(Of WeldaVan.UI.DataWindow.ReportViewer)().Single())
-            ' The user's own calls: the form offers the signed-in user.
+            Dim rows = Function() Enumerable.Range(1, results.RowCount).Select(Function(r) results.GetItem(r, "calltype") & "|" & results.GetItem(r, "telephonenumber") & "|" & results.GetItem(r, "userid")).ToList()
+            ' Opened, it searches with the arguments offered: any number, the signed-in user's calls.
             Assert.Equal("dba", Ui(Function() CStr(arguments.GetItem(1, "as_userid"))))
+            Dim found = WaitFor(Function() If(results.RowCount > 0, rows(), Nothing), 30)
+            Assert.Contains("Missed|" & number & "|dba", found)
+            Assert.DoesNotContain("Outgoing|" & number & "|t35other", found)
+            ' Searched by the number.
             Ui(Sub()
                    arguments.SetItem(1, "as_number", number)
                    search.PerformSearch()
                End Sub)
-            Dim found = WaitFor(Function() If(results.RowCount > 0, Enumerable.Range(1, results.RowCount).Select(Function(r) results.GetItem(r, "calltype") & "|" & results.GetItem(r, "telephonenumber") & "|" & results.GetItem(r, "userid")).ToList(), Nothing), 30)
-            Assert.Equal({"Missed|" & number & "|dba"}, found)
+            Assert.Equal({"Missed|" & number & "|dba"}, WaitFor(Function() If(results.RowCount = 1, rows(), Nothing), 30))
         Finally
             If dialog IsNot Nothing Then Ui(Sub() dialog.Close())
             Execute("delete from dba.telephony_history where telephonenumber = ?", number)

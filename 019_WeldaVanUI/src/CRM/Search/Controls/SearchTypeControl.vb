@@ -161,7 +161,16 @@ Partial Public Class SearchTypeControl
 
     End Sub
 
+    ''' <summary>
+    ''' Mono raises a control's Load, which retrieves the arguments, while its form is being made and before the
+    ''' form's own Load (.NET after it): the event is posted, so it reaches the handlers that the form's Load adds
+    ''' (SearchFactory.GetReportDialog searches when the arguments have loaded).
+    ''' </summary>
     Protected Overridable Sub OnArgumentsLoaded()
+        If IsHandleCreated Then
+            BeginInvoke(New Action(Sub() RaiseEvent ArgumentsLoaded(Me, EventArgs.Empty)))
+            Return
+        End If
         RaiseEvent ArgumentsLoaded(Me, EventArgs.Empty)
     End Sub
 
