@@ -42,21 +42,18 @@ internal partial class c__n_internaladmin_options
     protected PBString is_user = new PBString("");
 
     [PBFunction("setopco", new string[] { "string" }, PBModifier.Public, PBFunctionType.Function)]
-    public virtual PBInt setopco(PBString opco)
-    {
-        is_opco = PBSystemFunctions.IsNull(opco) ? new PBString("") : PBSystemFunctions.Trim(opco);
-        is_user = new PBString("");
-        ids_data.DataObject = is_opco == new PBString("") ? new PBString("d_admin_options") : new PBString("d_admin_options_opco");
-        ids_data.of_settransobject(io_transactionobject);
-        return new PBInt(1);
-    }
+    public virtual PBInt setopco(PBString opco) { return setscope(opco, new PBString("")); }
 
     [PBFunction("setuser", new string[] { "string" }, PBModifier.Public, PBFunctionType.Function)]
-    public virtual PBInt setuser(PBString usercode)
+    public virtual PBInt setuser(PBString usercode) { return setscope(new PBString(""), usercode); }
+
+    // The values the object works on: a user's own, else an operating company's, else the general options.
+    private PBInt setscope(PBString opco, PBString usercode)
     {
+        is_opco = PBSystemFunctions.IsNull(opco) ? new PBString("") : PBSystemFunctions.Trim(opco);
         is_user = PBSystemFunctions.IsNull(usercode) ? new PBString("") : PBSystemFunctions.Trim(usercode);
-        is_opco = new PBString("");
-        ids_data.DataObject = is_user == new PBString("") ? new PBString("d_admin_options") : new PBString("d_admin_options_user");
+        ids_data.DataObject = is_user != new PBString("") ? new PBString("d_admin_options_user")
+            : is_opco != new PBString("") ? new PBString("d_admin_options_opco") : new PBString("d_admin_options");
         ids_data.of_settransobject(io_transactionobject);
         return new PBInt(1);
     }
