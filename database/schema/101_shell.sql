@@ -1,4 +1,4 @@
--- The shell's backstage, searches and dialogs (issue 27).
+-- The shell's backstage, searches and dialogs.
 -- Connected users (026's dbuserinfo, the backstage's connected users): SQL Anywhere's sa_conn_info(), one row a
 -- connection to this database, from PostgreSQL's own list of them.
 create or replace function dba.sa_conn_info()
@@ -18,7 +18,7 @@ create table if not exists dba.doctypereports (
 );
 -- The date each operating company was first seen (026's licensing stamps it; its key hash reads it).
 alter table dba.homecurrency add column if not exists created timestamp;
--- Campaign activities (issue 25 names the table; made here too, with the same columns, for the add-contacts job).
+-- Campaign activities (100_detail.sql makes the table too, with the same columns; made here for the add-contacts job).
 create table if not exists dba.campaignactivity (
   campaignactivityid integer primary key,
   campaignid integer,

@@ -1,4 +1,4 @@
--- The tables and columns the accounting plug-ins' remaining definitions read (reportdefs named in issue 29).
+-- The tables and columns the accounting plug-ins' remaining definitions read.
 -- Access Dimensions' stock sub-analyses, the warehouses when the company's option "use sub-analysis as warehouse in
 -- access" is 1 or 2 (024's Warehouses and Stock Levels), and the stock held under each.
 create table if not exists dbo.stk_sub_analysis (
