@@ -1,4 +1,4 @@
-// Gap: the recent-objects history list that 006's XmlApi.RecentObjectsList asks the object factory for
+// The recent-objects history list that 006's XmlApi.RecentObjectsList asks the object factory for
 // (getrecentobjectslist) and that exists nowhere in 026: the user's recently used objects (type and id), newest
 // first, kept in dba.recentobjects.
 using Sybase.PowerBuilder;

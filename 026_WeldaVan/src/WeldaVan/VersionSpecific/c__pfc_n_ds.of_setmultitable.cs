@@ -1,4 +1,4 @@
-// Gap (PFC pfc_n_ds, compfc.pbl): the multi-table update service switch that n_intdata_contactb2c calls.
+// PFC pfc_n_ds (compfc.pbl): the multi-table update service switch that n_intdata_contactb2c calls.
 using Sybase.PowerBuilder;
 
 internal partial class c__pfc_n_ds

@@ -1,4 +1,4 @@
-// Gap: 006's SystemOptionsAdmin.SetOpCo(opco) and SetUser(userCode) call setopco and setuser on the system options
+// 006's SystemOptionsAdmin.SetOpCo(opco) and SetUser(userCode) call setopco and setuser on the system options
 // admin object, which 026 does not hold in any form. With an operating company set, the object works on that
 // company's own options (dba.options_homecurrency, d_admin_options_opco); with a user set, on that user's own
 // values, kept as 006's AppProfile keeps a user's settings (dba.system_usersettings, for every publisher, section
