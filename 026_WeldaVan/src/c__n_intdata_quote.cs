@@ -1042,8 +1042,8 @@ internal class c__n_intdata_quote : c__n_internaldataobj_detail
             // reuse them. The totals and save that follow make the qualifying lists see the quote
             // without promotions.
             PBSQL.Update(((PBSessionBase)PBSession.CurrentSession).RTThis, new DBStatement(new string[] { "update dba.quotelne set statusflag ='D' where quoteno = ", " and promotionid is not null    " }, new IPBValue[] { pbstr_quoteno }), new IPBValue[] { pbstr_quoteno }, ids_data.itr_object);
-            // Mend: the marking is committed here; the totals' line list retrieve that follows rolls the connection
-            // back (of_saferetrieve), which undid it, so each run added its line promotions again beside the old ones.
+            // The marking is committed here: the totals' line list retrieve that follows rolls the connection back
+            // (of_saferetrieve), and each run would otherwise add its line promotions again beside the old ones.
             PBSQL.Commit(((PBSessionBase)PBSession.CurrentSession).RTThis, ids_data.itr_object);
         } while (!(bool)(c__f_validateconnection.f_validateconnection(ids_data.itr_object)));
         this.calculatetotals(row);
@@ -1066,8 +1066,8 @@ internal class c__n_intdata_quote : c__n_internaldataobj_detail
         }
         ln_validdates = (c__n_ds)this.CreateInstance(typeof(c__n_ds), new object[0]);
         ln_validdates.DataObject = new PBString("d_list_quotehdr_promos");
-        // Mend: the lists are bound with of_settransobject, which keeps the transaction as itr_object for
-        // of_saferetrieve (after SetTrans it found none and answered -3, so no promotion was ever applied).
+        // The lists are bound with of_settransobject, which keeps the transaction as itr_object for
+        // of_saferetrieve (with SetTrans alone it finds none and answers -3).
         ln_validdates.of_settransobject(ids_data.itr_object);
         ln_validdates.of_setbase(new PBBoolean(true));
         pbl_loopcount = (PBLong)of_saferetrieve_1_1875022546_1583897533(ln_validdates, (PBUnboundedAnyArray)(object)new PBBoundedStringArray(new PBArray.ArrayBounds(new int[] { 1, 3 }, false), new PBString[] { pbstr_quoteno, pbstr_opco, pbstr_discount }).ToUnbounded(typeof(PBAny)));
