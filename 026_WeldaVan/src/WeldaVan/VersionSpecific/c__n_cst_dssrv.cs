@@ -246,16 +246,16 @@ using Sybase.PowerBuilder;
 				ls_ret = PBSystemFunctions.String(ldt_datetime);
 			}
 			
-			else if (ls_coltype == new PBString("decim"))
+			else if (ls_coltype == new PBString("decim") || ls_coltype == new PBString("real") || ls_coltype == new PBString("numbe"))
 			{
 				lc_decimal.AssignFrom(this.ids_requestor.GetItemDecimal(al_row, as_column, adw_buffer, ab_orig_value));
 				ls_ret = PBSystemFunctions.String(lc_decimal);
 			}
 			
-			else if (ls_coltype == new PBString("numbe") || ls_coltype == new PBString("long") || ls_coltype == new PBString("ulong") || ls_coltype == new PBString("real"))
+			else if (ls_coltype == new PBString("long") || ls_coltype == new PBString("ulong"))
 			{
-				// Unlike of_getitem, number and real columns go through GetItemNumber here, not
-				// GetItemDecimal.
+				// As in of_getitem, number and real columns go through GetItemDecimal above, not
+				// GetItemNumber.
 				ll_long = (PBLong)this.ids_requestor.GetItemNumber(al_row, as_column, adw_buffer, ab_orig_value);
 				ls_ret = PBSystemFunctions.String(ll_long);
 			}
