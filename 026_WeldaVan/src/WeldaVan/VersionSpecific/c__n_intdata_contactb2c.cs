@@ -347,7 +347,7 @@ using pbdwe165_tlb;
                     1);
                 // Notes are saved only when the contact save succeeded. With no queued notes,
                 // UpperBound is 0 and the loop body never runs.
-                for (;ll_count_2 <= (PBSystemFunctions.UpperBound(is_notes));ll_count_2 = ll_count_2 + (short)1)
+                for (;ll_count_2 <= (PBSystemFunctions.UpperBound(is_notes)) && l_rc_2 >= new PBInt(0);ll_count_2 = ll_count_2 + (short)1)
                 {
                     // A fresh notepad object is created for each note, and each note gets its own
                     // new row.
@@ -395,15 +395,14 @@ using pbdwe165_tlb;
                         PBSystemFunctions.DateTime(
                             PBSystemFunctions.Today(),
                             PBSystemFunctions.Now()));
-                    // Each note's save overwrites l_rc_2, so only the last note's result decides
-                    // between commit and rollback. An earlier failure is hidden if a later note
-                    // saves.
+                    // Each note's save sets l_rc_2, and the loop stops at the first failed note so
+                    // that failure decides between commit and rollback.
                     l_rc_2 = lnvo_notepad_1.save(
                         new PBBoolean(
                             true));
                 }
             }
-            // A negative result from the contact save, the row-count check or the last note save
+            // A negative result from the contact save, the row-count check or any note save
             // rolls back the whole transaction.
             if (l_rc_2 >= new PBInt(
                 0))
@@ -412,6 +411,8 @@ using pbdwe165_tlb;
                 {
                     ids_data.itr_object.of_commit();
                 }
+                is_notes.AssignFrom(new PBUnboundedStringArray());
+                ii_notecount = new PBInt(0);
             }
             else
             {
