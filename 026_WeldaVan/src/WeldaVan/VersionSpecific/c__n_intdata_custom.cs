@@ -95,7 +95,7 @@ using Sybase.PowerBuilder;
             // A field qualified with the main table, such as "orders.id", is stored without the
             // prefix and dot, so Mid starts at the table name length plus 2; any other name is
             // stored as given.
-            if (PBSystemFunctions.Left(dbfieldname, PBSystemFunctions.Len(this.is_maintablename)) == this.is_maintablename)
+            if (PBSystemFunctions.Left(dbfieldname, PBSystemFunctions.Len(this.is_maintablename) + 1) == this.is_maintablename + new PBString("."))
             {
                 this.is_primarykeyfield = PBSystemFunctions.Mid(dbfieldname, PBSystemFunctions.Len(this.is_maintablename) + 2);
             }
