@@ -134,6 +134,10 @@ using Sybase.PowerBuilder.WinWebDataWindowCommon;
 					lnv_notepad.setitemdatetime((Sybase.PowerBuilder.PBLong)ll_newrow, "notepad_notedatetime", Sybase.PowerBuilder.PBSystemFunctions.DateTime((Sybase.PowerBuilder.PBAny)Sybase.PowerBuilder.PBSystemFunctions.Today()));
 					// update the database
 					l_ret = lnv_notepad.save(true);
+					if (l_ret < (Sybase.PowerBuilder.PBLong)0)
+					{
+						break;
+					}
 				}
 			}
 			
@@ -146,6 +150,9 @@ using Sybase.PowerBuilder.WinWebDataWindowCommon;
 				{
 					ids_data.itr_object.of_commit();
 				}
+				// the pending notes are now saved
+				is_notes.AssignFrom(new PBUnboundedStringArray());
+				ii_notecount = 0;
 			}
 			else if ((bool)autocommit)
 			{
