@@ -632,7 +632,8 @@ internal partial class c__n_internal_application : PBNonVisualObject {
 
 		PBString sectionplusname = section + new PBString("\\") + name;
 
-		if(sectionplusname != new PBString("")) {
+		if(sectionplusname != new PBString("") &
+			sectionplusname != c__n_enum_applicationsettings.section_preferences + new PBString("\\") + c__n_enum_applicationsettings.preferences_autoopenrecentrecords) {
 			errString = section + new PBString("\\") + name;
 			geterror().throwerror(new PBString("savesetting (double)"), new PBString("The setting \"") + errString + new PBString("\" cannot be called using savesetting(double)"));
 		}
