@@ -346,6 +346,8 @@ using WinFunctions = Sybase.PowerBuilder.PBSystemFunctions;
 				if (li_rtn != 0)
 				{
 					this.throwerror(new PBString("Exception Manager"), new PBString("Failed to load Com Diagnostics"));
+					io_comdiagnostics = null;
+					return -1;
 				}
 			}
 			io_comdiagnostics.__invoke_method(new PBString("pbtraceexception"), new PBUInt((ushort)7), new PBUnboundedAnyArray(new PBAny[] { (PBAny)errornumber, (PBAny)errortext, (PBAny)errorobject, (PBAny)errorfunction, (PBAny)errorline, (PBAny)errordetails, (PBAny)PBSystemFunctions.DateTime(PBSystemFunctions.Today(), PBSystemFunctions.Now()) }), PBBoolean.True);
