@@ -87,7 +87,7 @@ using PBWinFunctions = Sybase.PowerBuilder.PBSystemFunctions;
 			{
 				return new PBInt(-1);
 			}
-			as_filename = pathname;
+			as_filename = fullname;
 			return new PBInt(1);
 		}
 
@@ -280,6 +280,11 @@ using PBWinFunctions = Sybase.PowerBuilder.PBSystemFunctions;
 				ll_rt = PBWinFunctions.FileWrite(ll_hd, PBSystemFunctions.BlobMid(abl_data.ToPBBlob(), new PBULong(ll_offset + new PBInt(1))).ToPBBlob());
 				// A zero-byte write stops the loop so a stalled write cannot loop forever; the
 				// returned offset then falls short of the blob length.
+				if (ll_rt < new PBInt(0))
+				{
+					PBWinFunctions.FileClose(ll_hd);
+					return new PBInt(-1);
+				}
 				if (ll_rt == new PBInt(0))
 				{
 					break;
