@@ -162,7 +162,7 @@ internal class c__n_intdata_contact: c__n_internaldataobj_detail {
 			li_add.AssignFrom(((PBInt)1));
 			// Each queued note is saved through its own notepad object and linked to the
 			// call-history id reserved above.
-			for (;(PBBoolean)(li_add <= (PBInt)PBSystemFunctions.UpperBound(is_notes.ToAny()));li_add = (PBInt)(li_add.AsNumber() + 1)) {
+			for (;(PBBoolean)(li_add <= (PBInt)PBSystemFunctions.UpperBound(is_notes.ToAny())) && (PBBoolean)((PBLong)li_rc >= (PBLong)(PBInt)0);li_add = (PBInt)(li_add.AsNumber() + 1)) {
 				ln_notepad = (c__n_intdata_notepad)this.CreateInstance(typeof(c__n_intdata_notepad));
 				ln_notepad.setapplication(this.getappobj());
 				li_cnt.AssignFrom(ln_notepad.@new());
