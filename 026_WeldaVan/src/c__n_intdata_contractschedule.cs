@@ -78,8 +78,8 @@ partial class c__n_intdata_contractschedule : c__n_internaldataobj_detail
         }while(!c__f_validateconnection.f_validateconnection(this.ids_data.itr_object));
         
 
-		//If given no statuscode, error	
-        if(PBSystemFunctions.IsNull(statuscode) || PBSystemFunctions.Trim(statuscode) == "")
+		//If the statuscode was not found in the status table, error
+        if(PBSystemFunctions.IsNull(ls_statuscode) || PBSystemFunctions.Trim(ls_statuscode) == "")
         	return -4;
 
         
