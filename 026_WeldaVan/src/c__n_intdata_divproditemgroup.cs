@@ -70,10 +70,12 @@ internal class c__n_intdata_divproditemgroup : c__n_internaldataobj_detail {
         } while ((PBBoolean)!c__f_validateconnection.f_validateconnection(io_transactionobject));
         returnval = (PBLong)deleterow(row);
         // The earlier SQL runs on the same transaction object, so those changes are committed only
-        // when this save returns 1; on any other result nothing here commits them.
+        // when this save returns 1; on any other result they are rolled back.
         returnval = (PBLong)ids_data.pfc_update(new PBBoolean(true), new PBBoolean(true));
         if ((PBBoolean)(returnval ==(PBLong)new PBInt(1))) {
             io_transactionobject.of_commit();
+        } else {
+            io_transactionobject.of_rollback();
         }
         return (PBInt)returnval;
     }
