@@ -38,7 +38,7 @@ internal class c__n_intdata_job_xtra : c__n_internaldataobj_detail_xtra
                     IPBValue[] li_exists_Args = new IPBValue[]{li_exists};
                     // The count query is repeated for as long as f_validateconnection reports the
                     // connection as not valid.
-                    Sybase.PowerBuilder.DB.PBSQL.Select(Sybase.PowerBuilder.Win.PBSession.CurrentSession.RTThis, new Sybase.PowerBuilder.DB.DBStatement(new Sybase.PowerBuilder.DB.DBStatement(new [] {"select count (*) from dba.job_xtra where jobid = ","    "}, new IPBValue[]{id}), new Sybase.PowerBuilder.DB.DBOutputVarInfo[]{new Sybase.PowerBuilder.DB.DBOutputVarInfo(false)}), new IPBValue[] {id}, li_exists_Args, new PBDataType[] {(PBDataType)7}, this.ids_data.itr_object); li_exists = (PBInt)li_exists_Args[0];
+                    Sybase.PowerBuilder.DB.PBSQL.Select(Sybase.PowerBuilder.Win.PBSession.CurrentSession.RTThis, new Sybase.PowerBuilder.DB.DBStatement(new Sybase.PowerBuilder.DB.DBStatement(new [] {"select count (*) from dba.job where jobid = ","    "}, new IPBValue[]{id}), new Sybase.PowerBuilder.DB.DBOutputVarInfo[]{new Sybase.PowerBuilder.DB.DBOutputVarInfo(false)}), new IPBValue[] {id}, li_exists_Args, new PBDataType[] {(PBDataType)7}, this.ids_data.itr_object); li_exists = (PBInt)li_exists_Args[0];
             } while ((bool)!c__f_validateconnection.f_validateconnection(this.ids_data.itr_object)) ;
             // A new row is made only when the count is positive. With a count of zero, load still
             // returns 0.
