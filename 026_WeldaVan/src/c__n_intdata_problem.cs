@@ -69,6 +69,8 @@ internal class c__n_intdata_problem : c__n_internaldataobj_detail
 		// against the wrong case.
 		is_notes.AssignFrom(new PBUnboundedStringArray());
 		ii_notecount = (PBInt)0;
+		ib_clearrecall = (PBBoolean)0;
+		is_recalluser = new PBString("");
 		return (PBLong)of_saferetrieve_1_1875022546_1583897533(ids_data, new PBBoundedStringArray(new PBArray.ArrayBounds(new int[]
 		{
 			1,
@@ -305,7 +307,7 @@ internal class c__n_intdata_problem : c__n_internaldataobj_detail
 			noteindex = (PBInt)1;
 			// Each queued note becomes its own notepad row. It is linked to the shared
 			// spokehistoryid and stamped with its own save time.
-			while (noteindex <= (PBInt)PBSystemFunctions.UpperBound((PBAny)is_notes))
+			while (noteindex <= (PBInt)PBSystemFunctions.UpperBound((PBAny)is_notes) && ((PBLong)result) >= ((PBLong)((PBInt)0)))
 			{
 				notepad = (c__n_intdata_notepad)CreateInstance(typeof(c__n_intdata_notepad), new object[0]);
 				notepad.setapplication(getappobj());
@@ -318,9 +320,9 @@ internal class c__n_intdata_problem : c__n_internaldataobj_detail
 				notepad.setitem((PBLong)noterow, "notepad_notetext", (PBString)is_notes[(PBLong)noteindex]);
 				notepad.setitemnumber((PBLong)noterow, "notepad_spokehistoryid", (PBDouble)spokehistoryid);
 				notepad.setitemdatetime((PBLong)noterow, "notepad_notedatetime", PBSystemFunctions.DateTime(PBSystemFunctions.Today(), PBSystemFunctions.Now()));
-				// Each note saves with true. A later failure overwrites result, so only the last
-				// note's outcome decides the commit or rollback below.
-				result = notepad.save((PBBoolean)true);
+				// Each note saves with false inside this unit of work. The loop stops at the first
+				// failure, so any failed note decides the rollback below.
+				result = notepad.save((PBBoolean)false);
 				noteindex += (PBInt)(short)1;
 			}
 		}
@@ -330,6 +332,8 @@ internal class c__n_intdata_problem : c__n_internaldataobj_detail
 			{
 				ids_data.itr_object.of_commit();
 			}
+			is_notes.AssignFrom(new PBUnboundedStringArray());
+			ii_notecount = (PBInt)0;
 		}
 		else
 		{
