@@ -1184,6 +1184,7 @@ internal class c__n_intdata_quote : c__n_internaldataobj_detail
         // The totals are brought up to date so overall promotions qualify against the value after
         // line promotions.
         this.calculatetotals(new PBInt(1));
+        this.save(new PBBoolean(true));
         ln_validdates.DataObject = new PBString("d_list_quotehdr_promosoverall");
         ln_validdates.of_settransobject(ids_data.itr_object);
         ln_validdates.of_setbase(new PBBoolean(true));
