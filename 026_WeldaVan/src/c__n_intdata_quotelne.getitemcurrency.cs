@@ -114,8 +114,8 @@ internal partial class c__n_intdata_quotelne : c__n_internaldataobj_detail
         // The stored discount is scaled by 0.0001, so a stored 1250 becomes 0.125. At that rate a
         // line total of 200 becomes 200 × (1 − 0.125) = 175.
         discount.AssignFrom(discount * new PBDecimal(new decimal(1, 0, 0, false, (byte) 4)));
-        // Exchange values are read only when a currency is requested. The home path keeps its
-        // multiplier and rate at their defaults and always uses 2 decimals.
+        // Exchange values are read here only when a currency is requested. The home path keeps its
+        // multiplier and rate at their defaults, except for tax, and always uses 2 decimals.
         if ((bool)(currencycode > new PBString("")))
         {
             currencyMask = this.getquoteheaderobject().getitem(new PBLong(1), new PBString("fcurrency_fcurrmask"));
@@ -311,6 +311,8 @@ internal partial class c__n_intdata_quotelne : c__n_internaldataobj_detail
                 {
                     valueDecimals.AssignFrom(new PBDecimal(new decimal(2)));
                     applyConversion = new PBBoolean(true);
+                    exchangeMult = PBSystemFunctions.Long((PBAny) this.getquoteheaderobject().getitem(new PBLong(1), new PBString("quotehdr_fmult")));
+                    exchangeRate = PBSystemFunctions.Long((PBAny) this.getquoteheaderobject().getitem(new PBLong(1), new PBString("quotehdr_frate")));
                     // This is the same 0/1 flip as for cost rates, applied to the quotation header
                     // multiplier.
                     exchangeMult = (exchangeMult - new PBLong(1)) * new PBLong(-1);
