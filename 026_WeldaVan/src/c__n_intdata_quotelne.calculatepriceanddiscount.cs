@@ -33,7 +33,7 @@ internal partial class c__n_intdata_quotelne : c__n_internaldataobj_detail
 		PBLong ll_homecostdec = PBLong.DefaultValue;
 		PBLong ll_discount = PBLong.DefaultValue;
 		PBLong ll_taxvalue = PBLong.DefaultValue;
-		PBLong ll_taxrate = PBLong.DefaultValue;
+		PBDecimal ll_taxrate = new PBDecimal(0);
 		PBString ls_linedesc = PBString.DefaultValue;
 		PBString ls_pricetype = PBString.DefaultValue;
 		PBString ls_taxcode = PBString.DefaultValue;
