@@ -124,9 +124,11 @@ internal class c__n_intdata_sledger : c__n_internaldataobj_detail {
 		if((bool) (ls_modelaccount == "")) {
 			return new PBInt(-2);
 		}
-		// The result is not checked. If the model fails to load, the setitem calls below still run
-		// against row 1.
-		createfrommodelaccount( operatingcompany, ls_modelaccount );
+		// If the model does not load as exactly one row, its result is returned and no row changes.
+		PBInt li_modelresult = createfrommodelaccount( operatingcompany, ls_modelaccount );
+		if((bool) (li_modelresult != 1)) {
+			return li_modelresult;
+		}
 		PBString divname = division.getitem( 1, "division_divname" );
 		// A division without a name falls back to "forename surname" from its contact.
 		if((bool) (divname == "")) {
