@@ -219,7 +219,7 @@ internal class c__n_internal_connectionmanager : c__n_internalobject
         rc = new PBString("CON=SQLCA_XMLAPI;") + rc;
         ls_connectparm = nvo_string.of_globalreplace(ls_connectparm, new PBString("CommLinks=TCPIP("), rc);
         ltr_connection.DBParm = ls_connectparm ;
-        getappobj().writelogentry(ltr_connection.DBParm, log_section);
+        getappobj().writelogentry(new PBString("Connecting with DBMS: ") + ltr_connection.DBMS, log_section);
         ll_rc = ltr_connection.of_connect();
         
         // The authentication statement must run right after a successful connect, before other
