@@ -231,8 +231,8 @@ partial class c__n_internal_proditemquantity : c__n_internalobject
 						// when split is not allowed.
 						if(allowsplit)
 							ls_quantity = PBSystemFunctions.String(
-								PBSystemFunctions.Round((ld_valuetoformat * (PBDecimal)PBSystemFunctions.Pow(0.1, quantitydecimals)).ToPBDecimal(-1), (PBInt)quantitydecimals) - 
-								PBSystemFunctions.Truncate((ld_valuetoformat * (PBDecimal)PBSystemFunctions.Pow(0.1, quantitydecimals)).ToPBDecimal(-1), 0) * 
+								(PBSystemFunctions.Round((ld_valuetoformat * (PBDecimal)PBSystemFunctions.Pow(0.1, quantitydecimals)).ToPBDecimal(-1), (PBInt)quantitydecimals) - 
+								PBSystemFunctions.Truncate((ld_valuetoformat * (PBDecimal)PBSystemFunctions.Pow(0.1, quantitydecimals)).ToPBDecimal(-1), 0)) * 
 								(PBDecimal)PBSystemFunctions.Pow(10, quantitydecimals)
 							);
 						else
