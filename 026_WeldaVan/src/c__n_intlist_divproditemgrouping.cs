@@ -27,12 +27,15 @@ internal partial class c__n_intlist_divproditemgrouping : c__n_internaldataobj_l
 		// Set up call again for dropped connection
 		for (li = 1; li <= 5; li += (short)1)
 		{
-			// Each attempt is committed on success. On failure it is rolled back before the next
+			// Each attempt is committed on success when autocommit is set. On failure it is rolled back before the next
 			// try, so a retry starts from a clean transaction.
 			rtn = ids_data.pfc_update(true, true);
 			if (rtn == 1)
 			{
-				ids_data.itr_object.of_commit();
+				if (autocommit)
+				{
+					ids_data.itr_object.of_commit();
+				}
 				break;
 			}
 			ids_data.itr_object.of_rollback();
