@@ -18,12 +18,14 @@ partial class c__n_intlist_proditemgrouping : c__n_internaldataobj_list
 		if ((ll_rc < new PBInt(1))) {
 			return new PBInt(-1);
 		}
-		// Tries the update up to five times, committing on the first success; each failure is
+		// Tries the update up to five times, committing on the first success when autocommit is set; each failure is
 		// rolled back before another try.
 		for (i = new PBInt(1); (i <= new PBInt(5)); i += new PBInt(1)) {
 			li_rc = ids_data.pfc_update(new PBBoolean(true), new PBBoolean(true));
 			if ((li_rc == new PBInt(1))) {
-				ids_data.itr_object.of_commit();
+				if ((autocommit)) {
+					ids_data.itr_object.of_commit();
+				}
 				break;
 			}
 			else {
