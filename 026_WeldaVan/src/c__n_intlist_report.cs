@@ -361,8 +361,10 @@ internal class c__n_intlist_report : c__n_internaldataobj_list {
 		// The return value of pfc_update decides whether the transaction is committed or rolled
 		// back.
 		result = ids_data.pfc_update(new Sybase.PowerBuilder.PBBoolean(true), new Sybase.PowerBuilder.PBBoolean(true));
-		if (new Sybase.PowerBuilder.PBBoolean(new Sybase.PowerBuilder.PBBoolean(result == new Sybase.PowerBuilder.PBInt(1)) & new Sybase.PowerBuilder.PBBoolean(true))) {
-			ids_data.itr_object.of_commit();
+		if (new Sybase.PowerBuilder.PBBoolean(result == new Sybase.PowerBuilder.PBInt(1))) {
+			if (autocommit) {
+				ids_data.itr_object.of_commit();
+			}
 		}
 		else {
 			// The error text is read before rollback, because the rollback runs its own statement
