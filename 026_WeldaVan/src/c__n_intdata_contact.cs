@@ -7,8 +7,9 @@ internal class c__n_intdata_contact: c__n_internaldataobj_detail {
 	[PBFunction("load", new string[]{"long"}, PBModifier.Public, PBFunctionType.Event)]
 	public virtual PBLong load(PBLong contactid) {
 		is_notes.AssignFrom(((PBArray)new PBUnboundedStringArray())); ii_notecount.AssignFrom(((PBInt)0));
-		// Queued notes belong to the previous contact and are dropped before the retrieve. The id
-		// is passed as a one-element string argument.
+		ib_clearrecall.AssignFrom(((PBBoolean)false)); is_recalluser.AssignFrom(((PBString)""));
+		// Queued notes and recall changes belong to the previous contact and are dropped before the
+		// retrieve. The id is passed as a one-element string argument.
 		return (PBLong)of_saferetrieve_1_1875022546_1583897533(this.ids_data, new PBBoundedStringArray(new PBArray.ArrayBounds(new[]{1, 1}, false), new PBString[1]{PBSystemFunctions.String(contactid.ToAny())}).ToUnbounded(typeof(PBAny)));
 	}
 
@@ -182,6 +183,7 @@ internal class c__n_intdata_contact: c__n_internaldataobj_detail {
 			if ((PBBoolean)autocommit) {
 				this.ids_data.itr_object.of_commit();
 			}
+			is_notes.AssignFrom(((PBArray)new PBUnboundedStringArray())); ii_notecount.AssignFrom(((PBInt)0));
 		}
 		else {
 			// The error text is captured before the rollback, which would replace SQLErrText.

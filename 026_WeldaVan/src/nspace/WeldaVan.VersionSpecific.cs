@@ -68,10 +68,12 @@ using EnumSys = Sybase.PowerBuilder;
 		[Sybase.PowerBuilder.PBFunction("load",new string[] { "long", }, PBModifier.Public,PBFunctionType.Function)]
 		public virtual PBLong load(PBLong leadid)
 		{
-			// Loading a different lead discards notes queued for the previous one, so they are
-			// never saved against the wrong lead.
+			// Loading a different lead discards notes and recall changes queued for the previous
+			// one, so they are never saved against the wrong lead.
 			is_notes.AssignFrom(new PBUnboundedStringArray());
 			this.ii_notecount = new PBInt(0);
+			ib_clearrecall = false;
+			is_recalluser = "";
 			return this.of_saferetrieve_1_1875022546_1583897533(ids_data, new PBBoundedStringArray(new PBArray.ArrayBounds(new int[] { 1, 1, },false),new PBString[] { PBSystemFunctions.String(leadid), }).ToUnbounded(typeof(PBAny)));
 		}
 		[Sybase.PowerBuilder.PBFunction("addnote",new string[] { "string", }, PBModifier.Public,PBFunctionType.Function)]
@@ -212,7 +214,7 @@ using EnumSys = Sybase.PowerBuilder;
 			if( li_empcount >= new PBInt(0) )
 			{
 				li_count = new PBInt(1);
-				for (; li_count <= PBSystemFunctions.UpperBound(is_notes); li_count += (short)1)
+				for (; li_count <= PBSystemFunctions.UpperBound(is_notes) && li_empcount >= new PBInt(0); li_count += (short)1)
 				{
 					lnv_notepad = (c__n_intdata_notepad)(this.CreateInstance(typeof(c__n_intdata_notepad),new object[] {}));
 					lnv_notepad.setapplication(this.getappobj());
@@ -228,8 +230,8 @@ using EnumSys = Sybase.PowerBuilder;
 					lnv_notepad.setitemnumber(li_oldrowcount,"notepad_spokehistoryid",ll_spokeno);
 					lnv_notepad.setitemdatetime(li_oldrowcount,"notepad_notedatetime",PBSystemFunctions.DateTime(PBSystemFunctions.Today(),PBSystemFunctions.Now()));
 					// Each note gets its own notepad object and is saved with autocommit true, so
-					// each note is committed as soon as it is saved; the loop keeps going even if
-					// one note save returns a negative value.
+					// each note is committed as soon as it is saved; the loop stops at the first
+					// note save that returns a negative value.
 					li_empcount = lnv_notepad.save(true);
 				}
 			} 
@@ -239,6 +241,8 @@ using EnumSys = Sybase.PowerBuilder;
 				{
 					this.ids_data.itr_object.of_commit();
 				} 
+				is_notes.AssignFrom(new PBUnboundedStringArray());
+				this.ii_notecount = new PBInt(0);
 			} 
 			else
 			{
