@@ -82,6 +82,23 @@ namespace WeldaVan.VersionSpecific.Tests
         }
 
         [Fact]
+        public void AddNote_ThenSaveTwice_WritesTheNoteOnce()
+        {
+            var app = XmlApiSession.Get();
+            int contno = SavedContact(app, "Twice" + Guid.NewGuid().ToString("N").Substring(0, 12));
+            using (var c = new Contact(app))
+            {
+                Assert.Equal(1, c.Load(contno));
+                Assert.True(c.AddNote("Sent the brochure") > 0);
+                Assert.Equal(1, c.Save(true));
+                c.SetItem(1, "contact_forename", "Ada");
+                Assert.Equal(1, c.Save(true));
+            }
+            Assert.Equal(1L, Convert.ToInt64(XmlApiSession.Scalar("select count(*) from dba.notepad where contno = ?", contno)));
+            Assert.Equal(1L, Convert.ToInt64(XmlApiSession.Scalar("select count(*) from dba.spokehistory where contno = ?", contno)));
+        }
+
+        [Fact]
         public void Xtra_ExtraFieldsOfASavedContact_AreSavedAndLoaded()
         {
             var app = XmlApiSession.Get();
