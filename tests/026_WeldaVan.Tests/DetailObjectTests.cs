@@ -113,6 +113,19 @@ namespace WeldaVan.VersionSpecific.Tests
         }
 
         [Fact]
+        public void JobXtra_JobWithoutItsExtraRow_LoadsANewExtraRow()
+        {
+            var app = XmlApiSession.Get();
+            int jobid = Convert.ToInt32(XmlApiSession.Scalar("select coalesce(max(jobid), 0) + 1000 from dba.job"));
+            XmlApiSession.Sql("insert into dba.job (jobid, description, statusflag) values (?, 'No extra row', 'A')", jobid);
+            using (var x = new JobXtra(app))
+            {
+                Assert.Equal(1, x.Load(jobid));
+                Assert.Equal(jobid.ToString(), x.GetItem(1, "job_xtra_jobid"));
+            }
+        }
+
+        [Fact]
         public void Contract_NewSaveLoad()
         {
             var app = XmlApiSession.Get();
