@@ -134,6 +134,22 @@ namespace WeldaVan.VersionSpecific.Tests
     
 
         [Fact]
+        public void ContractSchedule_ChangeStatus_TakesAKnownStatusAndRefusesAnUnknownOne()
+        {
+            var app = XmlApiSession.Get();
+            XmlApiSession.Sql("insert into dba.contractschedulestatus (statuscode, description, statusflag) values ('T026LIVE', 'Live', 'A'), ('T026HOLD', 'On hold', 'I') on conflict do nothing");
+            int scheduleid = Convert.ToInt32(XmlApiSession.Scalar("select coalesce(max(scheduleid), 0) + 1000 from dba.contractschedule"));
+            XmlApiSession.Sql("insert into dba.contractschedule (scheduleid, description, statuscode) values (?, 'Monthly visit', 'T026LIVE')", scheduleid);
+            using (var s = new ContractSchedule(app))
+            {
+                Assert.Equal(1, s.Load(scheduleid));
+                Assert.Equal(1, s.ChangeStatus("T026HOLD"));
+                Assert.Equal(-4, s.ChangeStatus("T026NONE"));
+            }
+            Assert.Equal("T026HOLD", (string)XmlApiSession.Scalar("select statuscode from dba.contractschedule where scheduleid = ?", scheduleid));
+        }
+
+        [Fact]
         public void Problem_NewSaveLoad()
         {
             var app = XmlApiSession.Get();
