@@ -150,6 +150,27 @@ namespace WeldaVan.VersionSpecific.Tests
         }
 
         [Fact]
+        public void QuoteLine_ForeignCurrencyQuote_GivesItsTaxInTheHomeCurrencyConverted()
+        {
+            var app = XmlApiSession.Get();
+            string prodref = Setup("QCUST5");
+            XmlApiSession.Sql("insert into dba.fcurrency (opco_code, fcurrcode, fcurrdesc, fcurrrate, fcurrmult, fcurrdec, homecurrency, fcurrmask) values ('UK', 'T26', 'Test', 15000, 1, 2, 0, '#,##0.00') on conflict do nothing");
+            int quoteno = NewQuote(app, NewDivision(app, "QCUST5"), "0");
+            using (var quote = new Quote(app))
+            {
+                Assert.Equal(1, quote.Load(quoteno));
+                Assert.Equal(1, quote.SetCurrency(1, "T26"));
+                Assert.Equal(1, quote.Save(true));
+            }
+            using (var line = NewLine(app, quoteno, prodref, "4"))
+            {
+                // 4 x 8.33 (12.50 at 1.5) = 33.32; VAT at 20% = 6.66 in the quote's currency, 9.99 at home
+                Assert.Equal("6.66", line.GetItemCurrency(1, "quotelne_taxvalue", "T26", WeldaVan.Enumerations.CurrencyFormatStyle.DecimalFormat, WeldaVan.Enumerations.RoundingStyle.RoundNearest, false));
+                Assert.Equal("9.99", line.GetItemCurrency(1, "quotelne_taxvalue", "", WeldaVan.Enumerations.CurrencyFormatStyle.DecimalFormat, WeldaVan.Enumerations.RoundingStyle.RoundNearest, false));
+            }
+        }
+
+        [Fact]
         public void QuoteLine_LedgerTaxCode_TakesPrecedenceOverTheProducts()
         {
             var app = XmlApiSession.Get();
