@@ -47,8 +47,8 @@ internal partial class c__n_intlist_sqlsyntax:c__n_internaldataobj_list {
 
 		//-- Add Kludge to handle non-from sql statements
 		li_cstcount = new PBInt(1);
-		// UpperBound is read on each pass and the body extends lstr_sql, so the array grows while
-		// it is being walked.
+		// UpperBound is read on each pass. Extend(1) only makes sure element 1 exists, so the body
+		// writes to element 1 and the array does not grow while it is being walked.
 		while (li_cstcount <= PBSystemFunctions.UpperBound(lstr_sql)) {
 			//--- Add in a sys.dummy to any tablelist that has no from
 			if (!(PBSystemFunctions.Pos(((c__n_cst_sqlattrib)lstr_sql[li_cstcount]).s_tables, ",") > 0)) {
