@@ -47,13 +47,15 @@ namespace WeldaVan.BusinessObjects
 
         /// <summary>
         /// Provides the ability to change a type from one type into another, with special case support for Nullable - returns the underlying object 
-        /// of the nullable type.
+        /// of the nullable type. A null object gives default(TResult).
         /// </summary>
         /// <typeparam name="TResult">The target type</typeparam>
         /// <param name="obj">The object to change</param>
         /// <returns>The changed value or the original if the target was not of a valid type.</returns>
         public static TResult ChangeType<TResult>(object obj)
         {
+            if (obj == null)
+                return default(TResult);
             return (TResult)ChangeType(obj, typeof(TResult));
         }
     }

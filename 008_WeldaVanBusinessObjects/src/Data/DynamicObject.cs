@@ -51,8 +51,10 @@ namespace WeldaVan.BusinessObjects.Data
         /// </summary>
         private object WrapIfRequired(object obj)
         {
-            // A null property value throws here, so Get and TryGet cannot read a property whose
-            // value is null.
+            // A null property value is returned as null, so Get and TryGet can read a property
+            // whose value is null.
+            if (obj == null)
+                return null;
             Type type = obj.GetType();
             if (!type.IsValueType && (obj is string) == false)
             {
