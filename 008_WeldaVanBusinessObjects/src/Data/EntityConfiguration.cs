@@ -118,7 +118,7 @@ namespace WeldaVan.BusinessObjects.Data
             var property = Reflector.GetProperty(name);
             if (property == null)
                 throw new MissingMemberException("Unable to find property '" + name + "' on entity '" + EntityName + "'.");
-            return property.GetCustomAttribute<ColumnAttribute>() != null;
+            return property.GetCustomAttribute<ColumnAttribute>() == null;
         }
 
         public bool IsCore
