@@ -22,9 +22,9 @@ namespace WeldaVan.BusinessObjects.Extensions
             }
             else
             {
-                // Convert.ChangeType cannot target Nullable<T>, so nullable TValue throws for
-                // non-null values.
-                return (TValue)Convert.ChangeType(value, typeof(TValue));
+                // Convert.ChangeType cannot target Nullable<T>, so nullable TValue is converted
+                // to its underlying type.
+                return (TValue)Convert.ChangeType(value, Nullable.GetUnderlyingType(typeof(TValue)) ?? typeof(TValue));
             }
         }
     }
