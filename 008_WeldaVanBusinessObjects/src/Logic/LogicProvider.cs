@@ -46,9 +46,9 @@ namespace WeldaVan.BusinessObjects.Logic
 
         private void Entity_PropertyChanged(object sender, PropertyChangedEventArgs e)
         {
-            // Handlers are looked up by convention on the entity configuration's type but invoked
-            // on this provider, e.g. OnNameChanged(PropertyChangedEventArgs).
-            var attrib = Entity.Configuration.Reflector.GetMethod("On" + e.PropertyName + "Changed", new Type[] { typeof(PropertyChangedEventArgs) });
+            // Public handlers are looked up by convention on this provider's type and invoked on
+            // this provider, e.g. OnNameChanged(PropertyChangedEventArgs).
+            var attrib = reflector.GetMethod("On" + e.PropertyName + "Changed", new Type[] { typeof(PropertyChangedEventArgs) });
             if (attrib != null)
             {
                 try
@@ -66,7 +66,7 @@ namespace WeldaVan.BusinessObjects.Logic
 
         private void Entity_PropertyChanging(object sender, PropertyChangingEventArgs e)
         {
-            var attrib = Entity.Configuration.Reflector.GetMethod("On" + e.PropertyName + "Changing", new Type[] { typeof(PropertyChangingEventArgs) });
+            var attrib = reflector.GetMethod("On" + e.PropertyName + "Changing", new Type[] { typeof(PropertyChangingEventArgs) });
             if (attrib != null)
             {
                 try
