@@ -53,6 +53,10 @@ Public Class AgedDebtorsImportItem
 						l_report = SourceReport.SetItem(li_row, "sledgerid", o.Fields.Item("ACCOUNT_REF").Value)
 
 						AppObject.GetLogger.WriteLine("Get Aged Balances", LOG_SECTION)
+						If o_agedBalances IsNot Nothing AndAlso System.Runtime.InteropServices.Marshal.IsComObject(o_agedBalances) Then
+							System.Runtime.InteropServices.Marshal.FinalReleaseComObject(o_agedBalances)
+							o_agedBalances = Nothing
+						End If
 						o_agedBalances = o.GetAgedBalances()
 
 						AppObject.GetLogger.WriteLine("Set Aged Balance Date", LOG_SECTION)
