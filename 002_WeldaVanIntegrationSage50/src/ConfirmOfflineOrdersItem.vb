@@ -541,7 +541,8 @@ Public Class ConfirmOfflineOrdersItem
             ' The accounts id is shifted down by one before it is used as the Sage currency
             ' number, so AccountsId "3" becomes 2 and a non-numeric id (1) becomes 0. With Foreign
             ' Trader the shifted number is returned. Otherwise the customer's CURRENCY in Sage
-            ' must parse and be 0, and the result is Nothing, which SetCurrencyInfo sends as 0.
+            ' must parse and be 0, as must the shifted order number, and the result is Nothing,
+            ' which SetCurrencyInfo sends as 0.
             currencyNumber -= 1
             ' This needs a live Sage connection, which is why CreateOrder opens the connection
             ' before calling SetCurrencyInfo.
@@ -550,8 +551,7 @@ Public Class ConfirmOfflineOrdersItem
             Else
                 customerCurrency = _connection.GetCustomerField("CURRENCY")
                 If Integer.TryParse(customerCurrency, number) Then
-                    currencyNumber = number
-                    If currencyNumber = 0 Then
+                    If number = 0 AndAlso currencyNumber = 0 Then
                         GetForeignCurrencyNumber = Nothing
                     Else
                         Throw New ApplicationException("This order is in a foreign currency and your current Sage setup does not support foreign currency orders. You need to activate the Foreign Trader module in Sage to post orders in foreign currencies.")
