@@ -19,7 +19,7 @@ Public Class CurrenciesImportItem
         'Currency decimals
         'Sage50's Company.ini does not hold currency decimals, leaving it to be elicited from a system option
         Dim ls_currencyDecimals As String = Me.AppObject.GetPsSystem.GetSystemOption("sage currency decimals", OperatingCompany)
-        Integer.TryParse(ls_currencyDecimals, _currencyDecimals)
+        If Not Integer.TryParse(ls_currencyDecimals, _currencyDecimals) Then _currencyDecimals = 2
         MyBase.Start()
     End Sub
 
