@@ -37,6 +37,9 @@ Public Class ProductFactory
                                               .GetRequest(Of ProductItem)("ProductItems", parm) _
                                               .Value _
                                               .FirstOrDefault()
+        If product Is Nothing Then
+            Throw New Exception("The product " & prodref & " could not be found for operating company " & opco & ".")
+        End If
         Try
             If _connection Is Nothing Then
                 _connection = InitConnection.InitialiseSageConnection(opco, 1, AppObject)
