@@ -27,7 +27,7 @@ Partial Public Class MissingCustomerImportItem
     End Function
 
     ''' <summary>
-    ''' Both fields are set back to Nothing, so the next property read builds a fresh report or
+    ''' All three fields are set back to Nothing, so the next property read builds a fresh report or
     ''' opens a fresh connection.
     ''' </summary>
     Protected Overrides Sub CleanupIntegrationItem()
@@ -40,6 +40,10 @@ Partial Public Class MissingCustomerImportItem
         If _sageConnection IsNot Nothing Then
             _sageConnection.Dispose()
             _sageConnection = Nothing
+        End If
+        If _additionalEmailReport IsNot Nothing Then
+            _additionalEmailReport.Dispose()
+            _additionalEmailReport = Nothing
         End If
     End Sub
 
@@ -71,15 +75,18 @@ Partial Public Class MissingCustomerImportItem
     Public Property SageConnection As ConnectionManager
         Get
             If _sageConnection Is Nothing Then
-                _sageConnection = AppObject.GetConnectionFactory() _
+                Dim lo_connection As ConnectionManager = AppObject.GetConnectionFactory() _
                     .GetNewConnectionManager(AppObject.GetPsSystem() _
                     .GetConnectionName(OperatingCompany, ConnectionModule.Nominal))
-                Dim ll_rc As Integer = CInt(_sageConnection.Connect(New Transaction(AppObject)))
+                Dim ll_rc As Integer = CInt(lo_connection.Connect(New Transaction(AppObject)))
                 ' Any Connect result below 1 counts as a failure, and the code is put in the
-                ' message.
+                ' message. The field is set only once connected, so a failed connect, returned or
+                ' thrown, is tried again on the next read.
                 If ll_rc < 1 Then
+                    lo_connection.Dispose()
                     Throw New InvalidOperationException("Failed to connect to Sage: " & ll_rc)
                 End If
+                _sageConnection = lo_connection
             End If
             Return _sageConnection
         End Get
@@ -115,6 +122,9 @@ Partial Public Class MissingCustomerImportItem
             AdditionalEmailReport.SetItem(li_row_addemail, "description", "From Accounts")
 
             li_rc = AdditionalEmailReport.Save()
+            If li_rc <> 1 Then
+                OnMessage("Failed to save additional email " & ls_email & " for account " & ls_ledger & " (result " & li_rc & ").")
+            End If
         End If
     End Sub
 
