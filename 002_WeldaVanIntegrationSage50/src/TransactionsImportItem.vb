@@ -71,7 +71,7 @@ Public MustInherit Class TransactionsImportItem
             lo_invoiceItemTable = New InvoiceItem(lo_sdoHelper)
             lase_detail = lo_invoiceItemTable._invoiceItem
             lase_invoice.MoveFirst()
-            Do
+            Do While lb_ret
                 ' Lines are loaded only for headers of the subclass document type, and only when
                 ' _postedOnly is True.
                 If lo_invoiceTable.DocumentType = Me._docType And Me._postedOnly Then
@@ -126,7 +126,8 @@ Public MustInherit Class TransactionsImportItem
                         lb_ret = lase_detail.MoveNext()
                     End While
                 End If
-            Loop Until (Not lase_invoice.MoveNext())
+                lb_ret = lase_invoice.MoveNext()
+            Loop
 
             OnSourceEndRetrieved(li_sourceCount)
 
