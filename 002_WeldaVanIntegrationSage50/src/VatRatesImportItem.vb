@@ -36,6 +36,7 @@ Public Class VatRatesImportItem
 		Dim lds_rates As DataStore
 
 		lds_rates = New DataStore("d_accimp_sage_vatrate_source", SageImportItem.GetLibraryLocation(), Me.AppObject)
+		Try
 		lds_rates.SetTransaction(Me.GetSourceConnection(True).GetTransactionObject())
 		lds_rates.FixedTransaction = True
 		ll_rows = lds_rates.Retrieve()
@@ -92,7 +93,9 @@ Public Class VatRatesImportItem
 
 		Next
 
-		lds_rates.Dispose()
+		Finally
+			lds_rates.Dispose()
+		End Try
 
 		' Clears the new/modified flags so the generated rows are not seen as pending changes.
 		Me.SourceReport.ResetUpdateStatus()
