@@ -84,10 +84,10 @@ Public Module XmlApiExtensions
         ' its scale always come from the same side.
         If useForeignCurrency Then
             fieldName = "quotelne_fcurrprice"
-            Integer.TryParse(quoteLine.GetItem(1, "quotelne_fselldecimals"), fCurrDec)
+            If Not Integer.TryParse(quoteLine.GetItem(1, "quotelne_fselldecimals"), fCurrDec) Then fCurrDec = currencyDecimals
         Else
             fieldName = "quotelne_price"
-            Integer.TryParse(quoteLine.GetItem(1, "quotelne_selldecimals"), fCurrDec)
+            If Not Integer.TryParse(quoteLine.GetItem(1, "quotelne_selldecimals"), fCurrDec) Then fCurrDec = currencyDecimals
         End If
         ' The raw price text is scaled by the decimal count chosen above.
         Return CDbl(XmlApiUtilities.CurrencyValueToDecimal(quoteLine.GetItem(1, fieldName), fCurrDec))
