@@ -35,6 +35,20 @@ namespace WeldaVan.BusinessObjects.Tests
         public string Shout(int times) => string.Concat(System.Linq.Enumerable.Repeat(((Note)Entity).Text.ToUpper(), times));
     }
 
+    // An entity whose property raises the change events, and its provider's handler for them.
+    [Description("Memos")]
+    public class Memo : Entity
+    {
+        private string title;
+        public string Title { get { return title; } set { Set(this, ref title, value, nameof(Title)); } }
+    }
+
+    [Entity("Memo")]
+    public class MemoLogic : LogicProvider
+    {
+        public void OnTitleChanging(Data.PropertyChangingEventArgs e) => e.NewValue = ((string)e.NewValue).Trim();
+    }
+
     public class EntityLogicTests
     {
         public EntityLogicTests()
@@ -59,6 +73,22 @@ namespace WeldaVan.BusinessObjects.Tests
             var note = new Note { Text = "ab" };
             Assert.Equal("ABAB", note.Invoke("Shout", new Dictionary<string, object> { { "times", "2" } }));
             Assert.Throws<MissingMethodException>(() => note.Invoke("Whisper", new Dictionary<string, object>()));
+        }
+
+        [Fact]
+        public void PropertyChange_RunsTheProvidersHandlerWhichMayReplaceTheValue()
+        {
+            var memo = new Memo { Title = "  Agenda " };
+            Assert.Equal("Agenda", memo.Title);
+        }
+
+        [Fact]
+        public void Get_ReadsAPropertyWithoutAValueAsNull()
+        {
+            var note = new WrappedEntity(new Note());
+            Assert.Null(note.Get<string>("Text"));
+            Assert.True(note.TryGet("Text", out string text));
+            Assert.Null(text);
         }
 
         [Fact]
