@@ -41,20 +41,28 @@ Public Class QueueManager
     Private io_postActionQueue As New Queue(Of UIEvent)
     Private io_doActionQueue As New Queue(Of UIEvent)
     Private io_syncLock As New Object
+    Private io_pendingPostQueue As New Queue(Of UIEvent)
 
     Public Sub AddToPostQueue(ByVal ao_uiEvent As UIEvent)
-        ' Each call runs on its own thread, so two events added back to back can reach the queue
-        ' in either order.
+        ' Each call runs on its own thread; events are taken from a pending queue so they reach
+        ' the post queue in the order they were added.
         Dim eventThread As New Thread(AddressOf _AddToPostQueue)
 
+        SyncLock io_pendingPostQueue
+            io_pendingPostQueue.Enqueue(ao_uiEvent)
+        End SyncLock
         eventThread.Start(ao_uiEvent)
     End Sub
 
     Private Sub _AddToPostQueue(ByVal ao_uiEvent As UIEvent)
         Try
             SyncLock io_syncLock
-                io_postActionQueue.Enqueue(ao_uiEvent)
-                PostMessage(ao_uiEvent.Handle, 1024, 0, 0)
+                Dim lo_next As UIEvent
+                SyncLock io_pendingPostQueue
+                    lo_next = io_pendingPostQueue.Dequeue
+                End SyncLock
+                io_postActionQueue.Enqueue(lo_next)
+                PostMessage(lo_next.Handle, 1024, 0, 0)
             End SyncLock
         Catch ex As TypeLoadException
             ' No user32 here (Mono off Windows): the request stays queued, no window is poked.
@@ -138,15 +146,20 @@ Public Class QueueManager
             Dim ls_subKeys() As String = Split(Replace(as_path, "/", "\"), "\")
             Dim lk_regKey = ao_regKey
 
-            For Each ls_subKey As String In ls_subKeys
-                If lk_regKey.GetSubKeyNames().Contains(ls_subKey) Then
-                    lk_regKey = lk_regKey.OpenSubKey(ls_subKey, True)
-                Else
-                    lk_regKey = lk_regKey.CreateSubKey(ls_subKey)
-                End If
-            Next
-            lk_regKey.SetValue(as_key, as_value, RegistryValueKind.String)
-            lk_regKey.Close()
+            Try
+                For Each ls_subKey As String In ls_subKeys
+                    Dim lk_parent As RegistryKey = lk_regKey
+                    If lk_parent.GetSubKeyNames().Contains(ls_subKey) Then
+                        lk_regKey = lk_parent.OpenSubKey(ls_subKey, True)
+                    Else
+                        lk_regKey = lk_parent.CreateSubKey(ls_subKey)
+                    End If
+                    If lk_parent IsNot ao_regKey Then lk_parent.Close()
+                Next
+                lk_regKey.SetValue(as_key, as_value, RegistryValueKind.String)
+            Finally
+                If lk_regKey IsNot Nothing AndAlso lk_regKey IsNot ao_regKey Then lk_regKey.Close()
+            End Try
         Catch ex As Exception
             MessageBox.Show(ex.StackTrace, ex.Message)
         End Try
