@@ -1049,10 +1049,12 @@ Public Class App : Implements IDisposable
         ' The user is loaded once, with the ID current at the first call (the impersonated one
         ' if active). Later impersonation does not reload it.
         If _instanceShareMode = True Then
-            If _sharedCurrentUser Is Nothing Then
-                _sharedCurrentUser = New XmlApi.User(Me)
-                _sharedCurrentUser.Load(Me.GetUserID)
-            End If
+            SyncLock _sharedLock
+                If _sharedCurrentUser Is Nothing Then
+                    _sharedCurrentUser = New XmlApi.User(Me)
+                    _sharedCurrentUser.Load(Me.GetUserID)
+                End If
+            End SyncLock
 
             Return _sharedCurrentUser
 
@@ -1200,11 +1202,12 @@ Public Class App : Implements IDisposable
         If _instanceShareMode = True Then
             SyncLock (_sharedLock)
                 ' Initialise runs inside the lock, so other threads never receive a manager
-                ' before it has been initialised. If Initialise throws, the field is already
-                ' set, and later calls return this manager without repeating Initialise.
+                ' before it has been initialised. If Initialise throws, the field stays
+                ' Nothing, so a later call tries again.
                 If _sharedCacheManager Is Nothing Then
-                    _sharedCacheManager = New CacheManager(Me)
-                    _sharedCacheManager.Initialise()
+                    Dim newCacheManager As New CacheManager(Me)
+                    newCacheManager.Initialise()
+                    _sharedCacheManager = newCacheManager
                 End If
             End SyncLock
             Return _sharedCacheManager
