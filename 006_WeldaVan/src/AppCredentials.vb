@@ -64,7 +64,7 @@ Friend Class AppCredentials
         builder.AppendLine("Version: " & Version)
         ' Building this text creates and caches the "powerbuilder" connection string if it is not
         ' cached yet.
-        builder.AppendLine("ConnectionString: " & GetConnectionString("powerbuilder"))
+        builder.AppendLine("ConnectionString: " & If(GetConnectionString("powerbuilder") = "", "", "******"))
         Return builder.ToString()
     End Function
 
