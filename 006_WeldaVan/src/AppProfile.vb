@@ -24,7 +24,7 @@ Public Class AppProfile
     ''' fills it once and it is only read afterwards.
     ''' </summary>
     Private Shared _keywordLookup As Dictionary(Of String, AppProfileKeyword)
-    Private _syncLockSettings As New Object
+    Private Shared _syncLockSettings As New Object
     ''' <summary>
     ''' Shared by all instances. Once loaded, it is reused for the rest of the process.
     ''' </summary>
@@ -232,7 +232,7 @@ Partial Class AppProfile
     ''' value can sit inside a quoted find expression. Example: "O'Neil" becomes "o~'neil".
     ''' </summary>
     Private Function Sanitise(ByVal field As String) As String
-        Return Replace(LCase(field), "'", "~'")
+        Return Replace(Replace(LCase(field), "~", "~~"), "'", "~'")
     End Function
 
     ''' <summary>
@@ -407,13 +407,15 @@ Partial Class AppProfile
                         currrentRow = 0
                         AppObject.GetLogger.WriteLine("Settings RowCount = 0", LOG_SECTION)
                     Else
-                        ' Also accepts "%" rows for publisher and user. FindRow returns the first
-                        ' match in row order, so a "%" row ahead of a specific row wins.
+                        ' Also accepts "%" rows for publisher and user. Rows for this user are
+                        ' looked for first; otherwise FindRow returns the first match in row order.
                         Dim findString As String = "lower(sectionname) = '" & Sanitise(sectionName) & "' AND lower(settingname) = '" & Sanitise(settingname) & "' "
                         findString += " AND (lower(publisher) = '" & Sanitise(publisher) & "' OR lower(publisher) = '%') "
+                        Dim userFindString As String = findString & " AND lower(usercode) = '" & Sanitise(userid) & "' "
                         findString += " AND (lower(usercode) = '" & Sanitise(userid) & "' OR lower(usercode) = '%') "
                         AppObject.GetLogger.WriteLine("FindString=" & findString, LOG_SECTION)
-                        currrentRow = report.FindRow(findString, 1, report.RowCount)
+                        currrentRow = report.FindRow(userFindString, 1, report.RowCount)
+                        If currrentRow < 1 Then currrentRow = report.FindRow(findString, 1, report.RowCount)
                         AppObject.GetLogger.WriteLine("FindRow=" & currrentRow, LOG_SECTION)
                     End If
                     ' FindRow errors come back as negative numbers and also yield defaultValue.
