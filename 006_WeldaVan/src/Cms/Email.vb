@@ -28,7 +28,7 @@ Namespace Cms
                 Throw New Exception("SMTP details not set up")
             Else
                 'Set up email server
-                Dim oSmtpServer As New SmtpClient()
+                Using oSmtpServer As New SmtpClient()
                 ' The registry only supplies the host. Port 25 without SSL is fixed here.
                 oSmtpServer.EnableSsl = False
                 oSmtpServer.Host = _smtpserver
@@ -65,6 +65,7 @@ Namespace Cms
                     oMsg.Subject = MessageSubject
 
                     oSmtpServer.Send(oMsg)
+                End Using
                 End Using
             End If
         End Sub
