@@ -89,8 +89,9 @@ Namespace Configuration
             ' Create the summary report
             _cacheReport = GetLocalSavedReport("d_list_system_cache", InstallationShared.GetCrmLibraryList(AppObject.VersionSetup.FolderFullPath))
 
+            ' Without a saved copy the cache report is retrieved now, as the stored hash may match.
             If _cacheReport Is Nothing Then
-                _cacheReport = New PsDataWindow.DataStore("d_list_system_cache", InstallationShared.GetCrmLibraryList(AppObject.VersionSetup.FolderFullPath), AppObject)
+                ReloadCache()
             End If
 
             If HasCacheChanged Then
@@ -105,11 +106,15 @@ Namespace Configuration
 
             Dim cacheReport As PsDataWindow.DataStore
 
+            Dim summaryHash As String = GetDatabaseSummaryCacheValue()
+            If summaryHash Is Nothing Then summaryHash = ""
+
             cacheReport = New PsDataWindow.DataStore("d_list_system_cache", InstallationShared.GetCrmLibraryList(AppObject.VersionSetup.FolderFullPath), AppObject)
             cacheReport.Retrieve()
             SyncLock _syncLockCacheReport
                 _cacheReport = cacheReport
             End SyncLock
+            SetStoredCacheHash(HASH_SECTION_SYSTEM_CACHE, HASH_ITEMID_SYSTEM_CACHE, summaryHash)
 
             OnCacheRefreshed()
 
@@ -541,7 +546,7 @@ Namespace Configuration
 
             parameters.AppObject.GetLogger.WriteLine("LoadCachedReport, reportName :" & parameters.Name & ", loadType: " & CStr(parameters.LoadType), LOG_SECTION)
 
-            If IO.File.Exists(fileName) Then
+            If live AndAlso IO.File.Exists(fileName) Then
                 Try
                     Using fs As New IO.FileStream(fileName, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Read)
                         reportLite = CType(formatter.Deserialize(fs), PsDataWindow.DataStoreLite)
@@ -573,6 +578,7 @@ Namespace Configuration
                 End If
 
                 SaveDataStoreLite(reportLite, md5)
+                SetStoredReportHash(parameters.Name, parameters.ResourceManager.BaseName, parameters.Context, md5)
 
             End If
 
@@ -779,7 +785,7 @@ Namespace Configuration
 
             'see if there is an override value
             overRideValue = Microsoft.Win32.Registry.GetValue(REGKEY_CACHE_MANAGER, name, "##NO_VALUE_SET##")
-            If overRideValue = "##NO_VALUE_SET##" Then Exit Sub
+            If overRideValue Is Nothing OrElse overRideValue = "##NO_VALUE_SET##" Then Exit Sub
 
             value = overRideValue
 
@@ -1095,7 +1101,7 @@ Namespace Configuration
             connectionMgr = AppObject.GetConnectionFactory().GetConnectionManager()
             result = connectionMgr.ExecuteScalar(sql, as_docTypeName)
 
-            Return Not String.IsNullOrWhiteSpace(CStr(result)) AndAlso Not result.Equals("0")
+            Return Not result Is DBNull.Value AndAlso Not String.IsNullOrWhiteSpace(CStr(result)) AndAlso Not result.Equals("0")
 
         End Function
 
