@@ -233,7 +233,7 @@ Namespace Configuration
                     Dim directoryName As String = Path.GetDirectoryName(strLogFileLocation)
                     ' With location "C:\Logs\api.log" and schedule "7", this gives
                     ' "C:\Logs\Automation Manager - Schedule 7.log".
-                    Call SetLogFile(directoryName + "\Automation Manager - Schedule " + scheduleId + ".log")
+                    Call SetLogFile(directoryName + "\Automation Manager - Schedule " + _scheduleId + ".log")
                     enableLog = True
                 Else
                     'Schedule sending this request was not in our list.  Ignore it.
@@ -259,7 +259,11 @@ Namespace Configuration
             ' time.
             While _waitHandle.WaitOne()
                 While _logQueue.TryDequeue(val)
-                    Call WriteMessageToLog(val)
+                    Try
+                        Call WriteMessageToLog(val)
+                    Catch ex As Exception
+                        REM don't throw an exception within a logging routine.  The message is dropped and the thread continues.
+                    End Try
                 End While
             End While
         End Sub
@@ -424,7 +428,7 @@ Namespace Configuration
                     _logAll = True
                     Exit For
                 End If
-                SectionEnabled(section.Trim) = True
+                If section.Trim <> "" Then SectionEnabled(section.Trim) = True
             Next
         End Sub
 
@@ -582,9 +586,10 @@ Namespace Configuration
         End Sub
 #End Region
         Public Function IsLogSectionEnabled(LOG_SECTION_VERBOSE As String) As Boolean
-            ' Tests presence only: a section stored as False still returns True, and _logAll is
+            ' Tests the stored value: a section stored as False returns False, and _logAll is
             ' ignored.
-            Return _sections.ContainsKey(LOG_SECTION_VERBOSE)
+            Dim enabled As Boolean
+            Return _sections.TryGetValue(LOG_SECTION_VERBOSE, enabled) AndAlso enabled
         End Function
     End Class
 End Namespace
