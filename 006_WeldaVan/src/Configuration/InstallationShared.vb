@@ -579,8 +579,13 @@ Namespace Configuration
             ' cf starts as Nothing and is closed afterwards, so CreateProfileClient must assign
             ' it.
             Dim profileClient As IProfileHandler = Database.Utility.CreateProfileClient(cf)
-            profileClient.ClearPingCache()
-            cf.Close()
+            Try
+                profileClient.ClearPingCache()
+                cf.Close()
+            Catch
+                cf.Abort()
+                Throw
+            End Try
             Return True
         End Function
 
