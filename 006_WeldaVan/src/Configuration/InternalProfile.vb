@@ -61,6 +61,9 @@ Namespace Configuration
                 Case ProfileString.ProfileListPath
                     Return System.IO.Path.Combine(InstallationShared.GetInstallationString(InstallationString.AppDataPath), "Profiles")
 
+                Case ProfileString.ProfileDataPath
+                    Return System.IO.Path.Combine(GetProfileString(profileName, ProfileString.ProfileListPath), profileName)
+
                 Case ProfileString.ProfileSettingsPath
                     Return System.IO.Path.Combine(GetProfileString(profileName, ProfileString.ProfileDataPath), "Settings")
 
