@@ -17,9 +17,16 @@ Friend Class QueueHandler
 
         'Call web service to process the next batch request for this profileId and priority
         Dim service As IMessageSenderService = CreateMessageSenderService()
+        Dim communicationObject As ICommunicationObject = DirectCast(service, ICommunicationObject)
         ' The call is synchronous; a communication failure is not caught here and reaches the
         ' caller.
-        service.ProcessMessages(profileid, priority)
+        Try
+            service.ProcessMessages(profileid, priority)
+            communicationObject.Close()
+        Catch
+            communicationObject.Abort()
+            Throw
+        End Try
 
     End Sub
 
@@ -45,7 +52,9 @@ Friend Class QueueHandler
         Dim messageSenderServiceAddress As String = String.Format("http://queuingmanager.{0}/Services/MessageSenderService.svc?wsdl", endpointAddress)
         ' A new channel factory with default BasicHttpBinding settings is built on every call.
         Dim factory As New ChannelFactory(Of IMessageSenderService)(New BasicHttpBinding, New EndpointAddress(messageSenderServiceAddress))
-        Return factory.CreateChannel
+        Dim channel As IMessageSenderService = factory.CreateChannel
+        AddHandler DirectCast(channel, ICommunicationObject).Closed, Sub(sender, e) factory.Abort()
+        Return channel
 
     End Function
 
