@@ -25,8 +25,8 @@ Public Class WrapperFactory
         Dim o As BaseObject
         Dim ty As Type
         ' GetType returns Nothing if the name is absent, making CreateInstance throw.
-        ty = Assembly.GetAssembly(GetType(App)).GetType("WeldaVan.XmlApi.Division")
-        ' Requires a Division constructor taking App and Boolean, else CreateInstance throws.
+        ty = Assembly.GetAssembly(GetType(App)).GetType("WeldaVan.XmlApi." & objectName)
+        ' Requires a constructor on the named type taking App and Boolean, else CreateInstance throws.
         o = Activator.CreateInstance(ty, {App.SharedInstance, False})
         o.SetInternalObject(pbDotNet)
         Return o
