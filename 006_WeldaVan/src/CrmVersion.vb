@@ -245,15 +245,17 @@ Public Class CrmVersion
     ''' Compare 2 versions.
     ''' </summary>
     Public Function CompareTo(other As CrmVersion) As Integer Implements IComparable(Of CrmVersion).CompareTo
-        ' This compares InternalPatch rather than Patch, so the beta and preview offsets decide
-        ' the order.
+        ' Within one major.minor, betas and previews sort below the release and its patches, as in
+        ' the packed form. InternalPatch is then compared, so the offsets decide among them.
         Dim majorCompare As Integer = Major.CompareTo(other.Major),
             minorCompare As Integer = Minor.CompareTo(other.Minor),
+            releaseCompare As Integer = (other.InternalPatch >= 400).CompareTo(InternalPatch >= 400),
             patchCompare As Integer = InternalPatch.CompareTo(other.InternalPatch),
             ebfCompare As Integer = Ebf.CompareTo(other.Ebf)
 
         If majorCompare <> 0 Then Return majorCompare
         If minorCompare <> 0 Then Return minorCompare
+        If releaseCompare <> 0 Then Return releaseCompare
         If patchCompare <> 0 Then Return patchCompare
         If ebfCompare <> 0 Then Return ebfCompare
 
