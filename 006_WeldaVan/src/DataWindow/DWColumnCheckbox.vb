@@ -61,10 +61,10 @@ Public Class DWColumnCheckbox
 
     Public Property Scale() As Boolean
         Get
-            If Describeable.Describe(Name + ".CheckBox.LeftText") = "yes" Then Return True Else Return False
+            If Describeable.Describe(Name + ".CheckBox.Scale") = "yes" Then Return True Else Return False
         End Get
         Set(ByVal value As Boolean)
-            If value = True Then Describeable.Modify(Name + ".CheckBox.LeftText='yes'") Else Describeable.Modify(Name + ".CheckBox.LeftText='no'")
+            If value = True Then Describeable.Modify(Name + ".CheckBox.Scale='yes'") Else Describeable.Modify(Name + ".CheckBox.Scale='no'")
         End Set
     End Property
 
