@@ -71,9 +71,9 @@ Namespace DataWindow
         ls_parts = SplitSort(as_sortString)
 
         For i As Integer = 0 To ls_parts.Count - 1
-          ' The last character must be A or D after whitespace. Everything before that, spaces
-          ' included, is taken as the column.
-          lo_match = Regex.Match(ls_parts(i), "^(?<column>.+)\s(?<sort>[AD])$")
+          ' The last character must be A or D, in either case, after whitespace. Everything before
+          ' that, spaces included, is taken as the column.
+          lo_match = Regex.Match(ls_parts(i), "^(?<column>.+)\s(?<sort>[AaDd])$")
 
           ls_column = lo_match.Groups("column").Value
 
