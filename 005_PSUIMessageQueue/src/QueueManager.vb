@@ -42,6 +42,7 @@ Public Class QueueManager
     Private io_doActionQueue As New Queue(Of UIEvent)
     Private io_syncLock As New Object
     Private io_pendingPostQueue As New Queue(Of UIEvent)
+    Private io_pendingDoQueue As New Queue(Of UIEvent)
 
     Public Sub AddToPostQueue(ByVal ao_uiEvent As UIEvent)
         ' Each call runs on its own thread; events are taken from a pending queue so they reach
@@ -74,16 +75,23 @@ Public Class QueueManager
     Public Sub AddToDoQueue(ByVal ao_uiEvent As UIEvent)
         Dim doThread As New Thread(AddressOf _AddToDoQueue)
 
+        SyncLock io_pendingDoQueue
+            io_pendingDoQueue.Enqueue(ao_uiEvent)
+        End SyncLock
         doThread.Start(ao_uiEvent)
     End Sub
 
     Private Sub _AddToDoQueue(ByVal ao_uiEvent As UIEvent)
         Try
             SyncLock io_syncLock
-                io_doActionQueue.Enqueue(ao_uiEvent)
+                Dim lo_next As UIEvent
+                SyncLock io_pendingDoQueue
+                    lo_next = io_pendingDoQueue.Dequeue
+                End SyncLock
+                io_doActionQueue.Enqueue(lo_next)
                 ' SendMessage keeps the lock until the window's handler returns. DeQueue waits for
                 ' the lock on a new thread, so a handler that calls it returns without waiting.
-                SendMessage(ao_uiEvent.Handle, 1024, 0, 0)
+                SendMessage(lo_next.Handle, 1024, 0, 0)
             End SyncLock
         Catch ex As TypeLoadException
             ' No user32 here (Mono off Windows): the request stays queued, no window is poked.
