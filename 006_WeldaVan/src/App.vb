@@ -1215,8 +1215,9 @@ Public Class App : Implements IDisposable
         Else
             SyncLock (_instanceLock)
                 If _instanceCacheManager Is Nothing Then
-                    _instanceCacheManager = New CacheManager(Me)
-                    _instanceCacheManager.Initialise()
+                    Dim newCacheManager As New CacheManager(Me)
+                    newCacheManager.Initialise()
+                    _instanceCacheManager = newCacheManager
                 End If
             End SyncLock
             Return _instanceCacheManager
