@@ -137,6 +137,17 @@ Public Class DataStoreTests
     End Sub
 
     <Fact>
+    Public Sub SetSortString_ReadsALowerCaseDirection()
+        AddSystem(_prefix & "_a", "alpha")
+        AddSystem(_prefix & "_b", "beta")
+        Using ds = NewSystemsStore()
+            Assert.Equal(2, ds.Retrieve(_prefix & "%"))
+            ds.SetSortString("systemcode d")
+            Assert.Equal(_prefix & "_b", ds.GetItem(1, "systemcode"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub GenerateDataStoreBySql_TakesItsColumnsFromTheResultSet()
         AddSystem(_prefix & "_a", "alpha")
         Dim factory As New DataStoreFactory(_app)
