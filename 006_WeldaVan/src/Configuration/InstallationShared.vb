@@ -439,7 +439,7 @@ Namespace Configuration
             ' an empty override still replaces value and returns 1. The key read is
             ' Overrides\<section>.
             Dim result As String = Registry.GetValue(Path.Combine(REGKEY_CRM_OVERRIDES, section), name, "##NO_VALUE_SET##")
-            If result = "##NO_VALUE_SET##" Then
+            If result Is Nothing OrElse result = "##NO_VALUE_SET##" Then
                 Return 0
             Else
                 value = result
