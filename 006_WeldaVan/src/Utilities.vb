@@ -100,7 +100,9 @@ Public Module Utilities
     ''' </summary>
     Public Function CreateHostedTrackingService() As BraberexTrackingService.ITrackingController
         Dim channelFactory As New ChannelFactory(Of BraberexTrackingService.ITrackingController)(New BasicHttpsBinding(), New EndpointAddress("https://ws." + Configuration.InstallationShared.Get365Domain() + "/BraberexTrackingService.Controller.svc"))
-        Return channelFactory.CreateChannel()
+        Dim channel As BraberexTrackingService.ITrackingController = channelFactory.CreateChannel()
+        AddHandler DirectCast(channel, ICommunicationObject).Closed, Sub(sender, e) channelFactory.Abort()
+        Return channel
     End Function
 
     ''' <summary>

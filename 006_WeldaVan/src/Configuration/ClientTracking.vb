@@ -31,6 +31,7 @@ Public Class ClientTracking
                          End If
 
                          tService.TrackActivityByCompany(eventName, stsClientInfo.Contno, compno, profile, stsClientInfo.Name, stsClientInfo.Email, newSession, mdc)
+                         DirectCast(tService, ServiceModel.ICommunicationObject).Close()
 
                      Catch ex As Exception
                          ' The inner Try stops a failure while reporting the exception from

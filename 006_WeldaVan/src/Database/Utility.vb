@@ -15,6 +15,7 @@ Public Class Utility
             Dim props As IProfiles = Nothing
             props = CreateHostedManagementService()
             Dim connectionString As String = props.GetConnectionString(CStr(profileId), publisher, True, True, connectionType)
+            DirectCast(props, ICommunicationObject).Close()
             Dim credentials As String
             Dim IdAndPassword As String
             ' Trim of Nothing returns "", so a missing or blank user id drops the credentials. For
@@ -121,7 +122,9 @@ Public Class Utility
         If String.IsNullOrEmpty(address) Then address = "https://ws." + WeldaVan.Configuration.InstallationShared.Get365Domain() + "/BraberexManagementService.Controller.svc"
         Dim binding As Channels.Binding = If(address.StartsWith("http:", StringComparison.OrdinalIgnoreCase), New BasicHttpBinding(), New BasicHttpsBinding())
         Dim channelFactory As New ChannelFactory(Of BraberexHostedManagementService.IProfiles)(binding, New EndpointAddress(address))
-        Return channelFactory.CreateChannel()
+        Dim channel As BraberexHostedManagementService.IProfiles = channelFactory.CreateChannel()
+        AddHandler DirectCast(channel, ICommunicationObject).Closed, Sub(sender, e) channelFactory.Abort()
+        Return channel
     End Function
 
 End Class

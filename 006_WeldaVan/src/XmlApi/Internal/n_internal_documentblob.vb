@@ -52,6 +52,7 @@ Namespace XmlApi.Internal
             managementService = Database.Utility.CreateHostedManagementService()
 
             Dim documentUrl As String = managementService.GetDocumentLink(Me.AppObject.AccessToken, _documentId)
+            DirectCast(managementService, ServiceModel.ICommunicationObject).Close()
 
             If Uri.IsWellFormedUriString(documentUrl, UriKind.Absolute) Then
                 Using client As New Net.WebClient
