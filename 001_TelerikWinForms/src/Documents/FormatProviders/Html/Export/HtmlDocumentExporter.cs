@@ -2257,10 +2257,10 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html.Export
 
             if (tableCell.ColumnSpan > 1)
             {
-                // The loop starts at the cell's own column and stops one short of the last spanned
-                // column. With GridColumnIndex 1 and ColumnSpan 3, it adds columns 1 and 2 on top
+                // The loop starts after the cell's own column and ends at the last spanned
+                // column. With GridColumnIndex 1 and ColumnSpan 3, it adds columns 2 and 3 on top
                 // of the column 1 starting value.
-                for (int i = tableCell.GridColumnIndex; i < tableCell.ColumnSpan - 1 + tableCell.GridColumnIndex; i++)
+                for (int i = tableCell.GridColumnIndex + 1; i < tableCell.ColumnSpan + tableCell.GridColumnIndex; i++)
                 {
                     TableWidthUnit columnWidth = table.Grid.Columns[i].PreferredWidth;
                     if (columnWidth == null)
