@@ -11,8 +11,8 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html
     public class FloatingUIContainerImportingEventArgs : System.EventArgs
     {
         /// <summary>
-        /// Handled has only a private setter and is set to false in the constructor, so it stays
-        /// false for any instance of this class.
+        /// Handled is set to false in the constructor and can be set by event handlers
+        /// when the item is resolved.
         /// </summary>
         private bool handled;
         private string commentContent;
@@ -20,12 +20,12 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html
         private Paragraph targetParagraph;
 
         /// <summary>
-        /// Gets whether the UIContainer is successfully resolved
+        /// Gets or sets whether the UIContainer is successfully resolved
         /// </summary>
         public bool Handled
         {
             get { return this.handled; }
-            private set { this.handled = value; }
+            set { this.handled = value; }
         }
 
         /// <summary>
