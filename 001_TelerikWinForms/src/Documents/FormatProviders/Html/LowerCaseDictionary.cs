@@ -38,9 +38,8 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html
 
         public bool ContainsKey(string key)
         {
-            // The key is passed through unchanged, so lookups match only when the caller already
-            // supplies lower case: ContainsKey("Color") is false after Add("Color", v).
-            return this.dictionary.ContainsKey(key);
+            // Lower-cases the key like Add, so ContainsKey("Color") is true after Add("Color", v).
+            return this.dictionary.ContainsKey(key.ToLowerInvariant());
         }
 
         public ICollection<string> Keys
@@ -53,15 +52,14 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html
 
         public bool Remove(string key)
         {
-            // Removes only by the exact key given; a mixed-case key finds nothing and returns
-            // false.
-            return this.dictionary.Remove(key);
+            // Lower-cases the key before removing, so a mixed-case key finds its stored entry.
+            return this.dictionary.Remove(key.ToLowerInvariant());
         }
 
         public bool TryGetValue(string key, out T value)
         {
-            // Looks up the key as given, without lower-casing, like ContainsKey.
-            return this.dictionary.TryGetValue(key, out value);
+            // Lower-cases the key before looking it up, like ContainsKey.
+            return this.dictionary.TryGetValue(key.ToLowerInvariant(), out value);
         }
 
         public ICollection<T> Values
@@ -76,9 +74,9 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html
         {
             get
             {
-                // Reads with the key as given, so a mixed-case key throws KeyNotFoundException
-                // even when its lower-case form is stored.
-                return this.dictionary[key];
+                // Lower-cases the key before reading, so a mixed-case key finds the entry stored
+                // under its lower-case form.
+                return this.dictionary[key.ToLowerInvariant()];
             }
             set
             {
@@ -106,8 +104,8 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html
 
         bool ICollection<KeyValuePair<string, T>>.Contains(KeyValuePair<string, T> item)
         {
-            // Compares the pair's key as given, so a mixed-case key is never found.
-            return ((ICollection<KeyValuePair<string, T>>)this.dictionary).Contains(item);
+            // Lower-cases the pair's key like Add, then compares key and value.
+            return ((ICollection<KeyValuePair<string, T>>)this.dictionary).Contains(new KeyValuePair<string, T>(item.Key.ToLowerInvariant(), item.Value));
         }
 
         public void CopyTo(KeyValuePair<string, T>[] array, int arrayIndex)
@@ -133,9 +131,9 @@ namespace Telerik.WinForms.Documents.FormatProviders.Html
 
         bool ICollection<KeyValuePair<string, T>>.Remove(KeyValuePair<string, T> item)
         {
-            // Removes only a pair whose key and value match exactly; the key is not lower-cased
-            // first.
-            return ((ICollection<KeyValuePair<string, T>>)this.dictionary).Remove(item);
+            // Lower-cases the pair's key like Add, then removes the pair only when its value
+            // matches too.
+            return ((ICollection<KeyValuePair<string, T>>)this.dictionary).Remove(new KeyValuePair<string, T>(item.Key.ToLowerInvariant(), item.Value));
         }
 
         #endregion
