@@ -397,9 +397,9 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
             try
             {
                 this.ExportCommonStyleProperties(styleDefinition);
-                // Any ListId of -1 or above is written, so -1 is exported as well as real list
-                // ids.
-                if (styleDefinition.ParagraphProperties.ListId >= -1)
+                // Only a ListId of 0 or above is written, so the -1 value that means no list is
+                // left out.
+                if (styleDefinition.ParagraphProperties.ListId > -1)
                 {
                     this.Writer.WriteWmlStartElement(OpenXmlConstants.ParagraphProperties);
                     try
