@@ -357,11 +357,11 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Import
                             paragraph.Inlines.Add(currentField.FieldStart);
                         }
 
-                        // Count > 1 is checked after the pop here, so a parent two levels down is
-                        // used, unlike the "separate" branch.
-                        if (this.Reader.FieldsStack.Count > 1)
+                        // After the pop, Peek is the direct parent, the same fragment that
+                        // receives the end marker below.
+                        if (this.Reader.FieldsStack.Count > 0)
                         {
-                            FieldStartInfo parentFieldData = this.Reader.FieldsStack.DoublePeekFieldsStack();
+                            FieldStartInfo parentFieldData = this.Reader.FieldsStack.Peek();
                             parentFieldData.CurrentFragment.Add(currentField.FieldStart);
                         }
                     }
