@@ -877,7 +877,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml
                 case "page":
                     return HorizontalRelativeFrom.Page;
                 case "column":
-                    return HorizontalRelativeFrom.Margin;
+                    return HorizontalRelativeFrom.Paragraph;
                 case "rightMargin":
                     return HorizontalRelativeFrom.RightMargin;
                 default:
