@@ -663,6 +663,16 @@ namespace Telerik.WinForms.Documents.FormatProviders.Pdf
                     // covers them; a new fallback is looked up only when it doesn't.
                     if (activeFontKey == null || !this.fontPool.IsCharacterInFont(activeFontKey, ch))
                     {
+                        if (activeFontKey != null && stringBuilder.Length > 0)
+                        {
+                            yield return new PdfText(activeFontKey, stringBuilder.ToString(), location);
+
+                            SizeF fallbackSize = RadTextMeasurer.Measure(stringBuilder.ToString(), fontSize, new FontFamily(activeFontKey.FontFamily), activeFontKey.FontWeight, activeFontKey.FontStyle).Size;
+                            location.X += fallbackSize.Width;
+
+                            stringBuilder.Clear();
+                        }
+
                         // The fallback keeps the style and weight of the default font, so bold or
                         // italic carries over to substituted glyphs.
                         activeFontKey = new PdfFontKey(this.fontPool.FindFallback(ch), defaultFontKey.FontStyle, defaultFontKey.FontWeight);
