@@ -98,12 +98,12 @@ namespace Telerik.WinForms.Documents.FormatProviders.Pdf.RadPdf
 
         /// <summary>
         /// Entry i holds the kerning between characters i-1 and i, truncated to an int; entry 0 is
-        /// always 0. An empty string throws, because index 0 is written unconditionally.
+        /// always 0. An empty string gives an empty array.
         /// </summary>
         int[] CalculateKernings(string text, PdfType0Font font)
         {
             int[] kernings = new int[text.Length];
-            kernings[0] = 0;
+            if (kernings.Length > 0) kernings[0] = 0;
             for (int i = 1; i < text.Length; i++)
             {
                 char leftChar = text[i - 1];
