@@ -44,9 +44,9 @@ namespace Telerik.WinForms.Documents.FormatProviders.Pdf.RadPdf
                     sign = "+";
 
                 // The hours and minutes of a negative span are themselves negative, so west-of-UTC
-                // offsets are formatted with a minus sign after the "-" sign.
+                // offsets are formatted with their absolute values after the "-" sign.
                 this.Dictionary["CreationDate"] = string.Format("D:{0:yyyyMMddHHmmss}{1}{2:00}'{3:00}'", 
-                    now, sign, span.Hours, span.Minutes);
+                    now, sign, Math.Abs(span.Hours), Math.Abs(span.Minutes));
             }
         }
     }
