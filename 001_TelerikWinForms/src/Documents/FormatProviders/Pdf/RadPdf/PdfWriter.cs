@@ -137,14 +137,29 @@ namespace Telerik.WinForms.Documents.FormatProviders.Pdf.RadPdf
                 switch (c)
                 {
                     case '\n':
+                        result.Add('\\');
+                        c = 'n';
+                        break;
                     case '\r':
+                        result.Add('\\');
+                        c = 'r';
+                        break;
                     case '\t':
+                        result.Add('\\');
+                        c = 't';
+                        break;
                     case '\b':
+                        result.Add('\\');
+                        c = 'b';
+                        break;
                     case '\f':
+                        result.Add('\\');
+                        c = 'f';
+                        break;
                     case '(':
                     case ')':
                     case '\\':
-                        result.Add(c);
+                        result.Add('\\');
                         break;
                 }
 
@@ -166,7 +181,16 @@ namespace Telerik.WinForms.Documents.FormatProviders.Pdf.RadPdf
             // sits right after the opening one, so "é" is written as "(", FE FF, 00 E9, ")".
             this.WriteRaw("(");
             this.WriteRaw(runEncoding.GetPreamble());
-            this.WriteRaw(runEncoding.GetBytes(source));
+            if (useUnicode)
+            {
+                // A reader undoes the escapes on the bytes before it decodes UTF-16, so the
+                // UTF-16 bytes of the text are escaped, each taken as one raw char.
+                this.WriteRaw(this.rawEncoding.GetBytes(this.EscapeLiteralString(this.rawEncoding.GetString(runEncoding.GetBytes(s)), out useUnicode)));
+            }
+            else
+            {
+                this.WriteRaw(runEncoding.GetBytes(source));
+            }
             this.WriteRaw(")");
         }
 
