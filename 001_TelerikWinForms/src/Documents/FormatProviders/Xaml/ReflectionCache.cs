@@ -49,13 +49,16 @@ namespace Telerik.WinForms.Documents.FormatProviders.Xaml
                 get
                 {
                     TValue val;
-                    if (this.dictionary.TryGetValue(key, out val))
+                    lock (this.dictionary)
                     {
-                        return val;
+                        if (this.dictionary.TryGetValue(key, out val))
+                        {
+                            return val;
+                        }
                     }
                     // Misses fall through to a lock and a second lookup, so two threads missing on
-                    // the same key run the evaluator only once; the lock-free read above skips
-                    // locking once a key is cached.
+                    // the same key run the evaluator only once; the read above also holds the
+                    // lock so it never overlaps an insert.
                     lock (this.dictionary)
                     {
                         if (this.dictionary.TryGetValue(key, out val))
