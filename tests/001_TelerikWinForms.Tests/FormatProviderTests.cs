@@ -6,7 +6,9 @@ using Telerik.WinForms.Documents.FormatProviders.Rtf;
 using Telerik.WinForms.Documents.FormatProviders.Pdf;
 using Telerik.WinForms.Documents.FormatProviders.Txt;
 using Telerik.WinForms.Documents.FormatProviders.Xaml;
+using Telerik.WinForms.Documents.Lists;
 using Telerik.WinForms.Documents.Model;
+using Telerik.WinForms.Documents.Model.FloatingBlocks;
 using Xunit;
 
 namespace Telerik.WinControls.RichTextEditor.Tests
@@ -180,6 +182,86 @@ namespace Telerik.WinControls.RichTextEditor.Tests
                             || (string)t.Attribute("Extension") == Path.GetExtension(name).TrimStart('.'));
                     }
                 }
+            }
+        }
+
+        /// <summary>A cell spanning two columns is written as wide as those two columns together.</summary>
+        [Fact]
+        public void HtmlExportGivesASpanningCellTheWidthOfItsColumns()
+        {
+            RadDocument document = new HtmlFormatProvider().Import("<html><body><table><tr><td style='width:100px'>a</td><td style='width:50px'>b</td>"
+                + "<td style='width:30px'>c</td></tr><tr><td colspan=2>d</td><td>e</td></tr></table></body></html>");
+
+            Assert.Contains("width: 150px", new HtmlFormatProvider().Export(document));
+        }
+
+        [Fact]
+        public void DocxRoundTripKeepsAFloatingImageAnchoredToItsParagraph()
+        {
+            RadDocument document = CreateDocument("Text beside the picture");
+            byte[] png = System.Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAYAAAAfFcSJAAAADUlEQVR42mP8z8BQDwAEhQGAhKmMIQAAAABJRU5ErkJggg==");
+            document.EnumerateChildrenOfType<Paragraph>().First().Inlines.Add(new FloatingImageBlock(new MemoryStream(png), new Telerik.WinControls.RichTextEditor.UI.Size(20, 20), "png"));
+
+            using (MemoryStream output = new MemoryStream())
+            {
+                new DocxFormatProvider().Export(document, output);
+                FloatingImageBlock imported = new DocxFormatProvider().Import(output.ToArray()).EnumerateChildrenOfType<FloatingImageBlock>().Single();
+                Assert.Equal(HorizontalRelativeFrom.Paragraph, imported.HorizontalPosition.RelativeFrom);
+            }
+        }
+
+        [Fact]
+        public void PdfExportTakesAListLevelWithoutText()
+        {
+            RadDocument document = CreateDocument("first", "second");
+            document.MeasureAndArrangeInDefaultSize();
+            document.Selection.SelectAll();
+            ListStyle style = DefaultListStyles.CreateDefaultBulletedListStyle();
+            foreach (ListLevelStyle level in style.Levels)
+            {
+                level.LevelText = "";
+            }
+            new RadDocumentEditor(document).ChangeParagraphListStyle(style);
+
+            using (MemoryStream pdf = new MemoryStream())
+            {
+                new PdfFormatProvider().Export(document, pdf);
+                Assert.True(pdf.Length > 100);
+            }
+        }
+
+        /// <summary>Document info with parentheses, in plain and in UTF-16 strings, as poppler's pdfinfo reads it.</summary>
+        [Fact]
+        public void PdfDocumentInfoIsReadBackByPdfinfo()
+        {
+            string file = Path.Combine(Path.GetTempPath(), "weldavan-001-" + System.Guid.NewGuid().ToString("N") + ".pdf");
+            try
+            {
+                PdfFormatProvider provider = new PdfFormatProvider();
+                provider.ExportSettings.DocumentInfo.Title = "Quote (draft)";
+                provider.ExportSettings.DocumentInfo.Author = "M\u00fcller (Sales)";
+                using (FileStream output = File.Create(file))
+                {
+                    provider.Export(CreateDocument("Body"), output);
+                }
+
+                System.Diagnostics.ProcessStartInfo start = new System.Diagnostics.ProcessStartInfo("pdfinfo", "\"" + file + "\"")
+                {
+                    UseShellExecute = false,
+                    RedirectStandardOutput = true
+                };
+                using (System.Diagnostics.Process process = System.Diagnostics.Process.Start(start))
+                {
+                    string[] lines = process.StandardOutput.ReadToEnd().Split('\n').Select(l => System.Text.RegularExpressions.Regex.Replace(l, " +", " ")).ToArray();
+                    process.WaitForExit();
+                    Assert.Equal(0, process.ExitCode);
+                    Assert.Contains("Title: Quote (draft)", lines);
+                    Assert.Contains("Author: M\u00fcller (Sales)", lines);
+                }
+            }
+            finally
+            {
+                File.Delete(file);
             }
         }
 
