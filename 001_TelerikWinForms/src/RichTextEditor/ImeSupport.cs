@@ -91,11 +91,11 @@ namespace Telerik.WinForms.RichTextEditor
                     {
                         if (this.IsKorean() == true)
                         {
-                            // The flag must equal 0x0800 exactly; combined with other bits it does
-                            // not match. Korean text is then inserted as soon as it is reported,
+                            // The 0x0800 bit is tested, so it matches even when combined with other
+                            // bits. Korean text is then inserted as soon as it is reported,
                             // not only at the end.
                             int flag = (int)lParam;
-                            if (flag == 0x0800)
+                            if ((flag & 0x0800) != 0)
                             {
                                 var comp = ImeHelper.GetImmCompositionString(this.imeContext, 0x0800);
                                 // The last argument is true only while nothing has yet been
