@@ -260,9 +260,8 @@ namespace Telerik.WinForms.RichTextEditor
             this.InsertSymbolWindow.Show(
                 (char symbol, FontFamily fontFamily) =>
                 {
-                    // The symbol is inserted in the current span's font family, not the font
-                    // family the window passes back.
-                    DocumentSpan newSpan = DocumentSpan.Create(symbol.ToString(), document, this.CurrentSpanStyle.FontFamily);
+                    // The symbol is inserted in the font family the window passes back.
+                    DocumentSpan newSpan = DocumentSpan.Create(symbol.ToString(), document, fontFamily);
                     // A non-empty selection is replaced by the symbol. Otherwise the symbol is
                     // inserted at the caret.
                     if (!this.Document.Selection.IsEmpty)
