@@ -105,6 +105,8 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs {
             this.ThemeName = owner.ElementTree.ThemeName;
 
             this.context = context;
+            // Values typed in an earlier showing that was closed without OK or Cancel are dropped.
+            this.uncommittedValues.Clear();
             // Reset before the source is resolved so each showing starts with recommended fields
             // only.
             this.ShowAllBibliographyFields = false;
