@@ -152,7 +152,7 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
 
         protected override void OnClosing(CancelEventArgs args)
         {
-            base.OnClosed(args);
+            base.OnClosing(args);
 
             // This is cleared before the data sources are set to null. Clearing them can raise
             // selection-changed events, and UpdateCaptionDocument must not rebuild the preview
@@ -237,7 +237,7 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
             Paragraph begginingOfParagraph = this.context.Document.CaretPosition.GetCurrentParagraphBox().AssociatedParagraph;
             Paragraph paragraph = null;
 
-            if (this.radCheckBoxIncludeChapterNumber.IsChecked)
+            if (this.radCheckBoxIncludeChapterNumber.IsChecked && this.radDropDownListStartStyle.SelectedValue != null && this.radDropDownListSeparator.SelectedValue != null)
             {
                 paragraph = FieldsHelperMethods.GetPreviousParagraphWithStyle(
                     this.radDropDownListStartStyle.SelectedValue.ToString(),
@@ -309,7 +309,7 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
 
             // When the last field examined lies before the previous heading, no field of the
             // current chapter was met, so the number restarts at 1.
-            if (fieldStartPosition != null && previousHeadingPosition != null && fieldStartPosition < previousHeadingPosition)
+            if (this.radCheckBoxIncludeChapterNumber.IsChecked && fieldStartPosition != null && previousHeadingPosition != null && fieldStartPosition < previousHeadingPosition)
             {
                 number2 = 1;
             }
