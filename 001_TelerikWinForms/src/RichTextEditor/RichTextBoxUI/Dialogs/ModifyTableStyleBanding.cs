@@ -26,7 +26,8 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
         {
             this.InitializeComponent();
 
-            // One shared list feeds both drop-downs. Entry 0 shows the localized "no banding"
+            // One list of entries feeds both drop-downs, each bound to its own copy so their
+            // selections stay independent. Entry 0 shows the localized "no banding"
             // text, and entries 1 to 3 show plain digits for that band size.
             this.bandingInfoCollection = new List<BandingInfo>();
             this.bandingInfoCollection.Add(new BandingInfo(LocalizationManager.GetString("Documents_StyleFormattingPropertiesDialog_NoBandingValue"), 0));
@@ -42,7 +43,7 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
 
             this.radDropDownListColumns.DisplayMember = "Description";
             this.radDropDownListColumns.ValueMember = "Size";
-            this.radDropDownListColumns.DataSource = this.bandingInfoCollection;
+            this.radDropDownListColumns.DataSource = new List<BandingInfo>(this.bandingInfoCollection);
 
             // Runs after InitializeComponent, so the localized texts replace the designer
             // defaults.
