@@ -249,6 +249,12 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
         /// </summary>
         private void radioNoteType_Click(object sender, Telerik.WinControls.UI.StateChangedEventArgs e)
         {
+            // Only the button being turned on handles the switch, so it runs once per change.
+            if (e.ToggleState != Telerik.WinControls.Enumerations.ToggleState.On)
+            {
+                return;
+            }
+
             this.EnableDisableCombos();
             // Passing true saves the shared controls into the type that was checked before the
             // switch. Without it, the values the user just edited would be written into the newly
