@@ -68,6 +68,11 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
                     // This path requires the caret paragraph to belong to a list.
                     Paragraph currentParagraph = context.RadRichTextBox.Document.CaretPosition.GetCurrentParagraphBox().AssociatedParagraph;
                     DocumentList list = context.RadRichTextBox.Document.ListManager.GetDocumentListById(currentParagraph.ListId);
+                    if (list == null)
+                    {
+                        ShowAlert();
+                        return;
+                    }
                     // The lowest accepted value is one above the list's minimum. For example, if
                     // the minimum is 4, then 4 is rejected and 5 is accepted.
                     int minNumber = list.GetMinimumPossibleNumberForParagraph(currentParagraph) + 1;
