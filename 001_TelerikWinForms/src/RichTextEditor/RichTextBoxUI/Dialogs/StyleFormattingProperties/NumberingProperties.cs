@@ -203,6 +203,7 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs.StyleFormattingP
             this.radDropDownListBulletType.SelectedIndexChanged -= new Telerik.WinControls.UI.Data.PositionChangedEventHandler(this.radDropDownListBulletType_SelectedIndexChanged);
             this.radDropDownListBulletType.Rebind();
             this.radDropDownListBulletType.SelectedIndexChanged += new Telerik.WinControls.UI.Data.PositionChangedEventHandler(this.radDropDownListBulletType_SelectedIndexChanged);
+            this.listStyle.Levels[this.radDropDownListListLevels.SelectedIndex].FontFamily = fontFamily;
             foreach (RadListDataItem item in this.radDropDownListBulletType.Items)
             {
                 if (item.DataBoundItem == pseudoBulletsListPseudoBullet)
@@ -274,7 +275,10 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs.StyleFormattingP
             {
                 this.spanProperties1.SetCurrentListStyle(this.listStyle, this.radDropDownListListLevels.SelectedIndex);
                 this.OnListLevelChanged(this.radDropDownListListLevels.SelectedIndex);
+                bool notSuspended = this.notSuspendStyleDefinitionChanged;
+                this.notSuspendStyleDefinitionChanged = false;
                 this.ChangeSelectedBulletType(this.listStyle, this.radDropDownListListLevels.SelectedIndex);
+                this.notSuspendStyleDefinitionChanged = notSuspended;
             }
         }
 
@@ -343,6 +347,7 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs.StyleFormattingP
             {
                 this.radToggleButtonSymbolBullet.IsChecked = true;
             }
+            this.isRadioButtonChangedByBulletTypeComboBox = false;
         }
 
         private void radButtonOutdent_Click(object sender, EventArgs e)
