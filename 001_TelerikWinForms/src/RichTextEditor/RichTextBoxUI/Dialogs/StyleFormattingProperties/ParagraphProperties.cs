@@ -96,6 +96,10 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs.StyleFormattingP
             this.spanProperties1.SetCurrentStyleDefinition(styleDefinition);
             // An alignment other than the four known values shows as Left. The style keeps its own
             // value until the user picks a button.
+            this.radToggleButtonLeftAlign.IsChecked = false;
+            this.radToggleButtonCenterAlign.IsChecked = false;
+            this.radToggleButtonRightAlign.IsChecked = false;
+            this.radToggleButtonJustify.IsChecked = false;
             switch (this.StyleDefinition.ParagraphProperties.TextAlignment)
             {
                 case RadTextAlignment.Left: this.radToggleButtonLeftAlign.IsChecked = true; break;
@@ -108,6 +112,9 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs.StyleFormattingP
             // Earlier checked states can then stay visible for the new style.
             if (this.StyleDefinition.ParagraphProperties.LineSpacing > 0)
             {
+                this.radToggleButtonSingleLineSpacing.IsChecked = false;
+                this.radToggleButtonHalfLineSpacing.IsChecked = false;
+                this.radToggleButtonDoubleLineSpacing.IsChecked = false;
                 if (this.StyleDefinition.ParagraphProperties.LineSpacing == 1)
                     this.radToggleButtonSingleLineSpacing.IsChecked = true;
                 else if (this.StyleDefinition.ParagraphProperties.LineSpacing == 1.5)
