@@ -229,6 +229,7 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs.Styles {
             this.DetachToIsPrimaryEventOnStyleDefinitions(this.styles);
             foreach (StyleData item in this) {
                 item.DetachEvents();
+                item.RealStyleDefinition.PropertyChanged -= this.Style_PropertyChanged;
             }
             if (this.synchronizer != null) {
                 this.synchronizer.Dispose();
