@@ -371,8 +371,9 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs.TableBorders
         protected override void OnLoad(EventArgs e)
         {
             this.UpdatePreview();
-            // Handlers are first attached here, so changes made before the control loads raise no
-            // event.
+            // The handlers are attached here once. A SelectedBorder set before the control loads
+            // has attached them already, so they are detached first.
+            this.DetachEvents();
             this.AttachEvents();
         }
 
