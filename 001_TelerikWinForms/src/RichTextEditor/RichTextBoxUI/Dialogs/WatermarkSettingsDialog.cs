@@ -214,11 +214,14 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
                 documentWatermarkSettings.TextSettings.FontFamily = new FontFamily(fontName);
             }
 
-            if (this.radDropDownListSize.SelectedValue != null)
+            double fontSize;
+            if (double.TryParse(this.radDropDownListSize.Text, out fontSize))
             {
-                double fontSize = (double)this.radDropDownListSize.SelectedValue;
-                double.TryParse(this.radDropDownListSize.Text, out fontSize);
                 documentWatermarkSettings.TextSettings.FontSize = fontSize;
+            }
+            else if (this.radDropDownListSize.SelectedValue != null)
+            {
+                documentWatermarkSettings.TextSettings.FontSize = (double)this.radDropDownListSize.SelectedValue;
             }
 
             if (this.radRadioButtonDiagonal.IsChecked)
