@@ -20,6 +20,9 @@ namespace Telerik.WinForms.RichTextEditor
     {
         private RadRichTextBox richTextBox;
 
+        // The symbol a Ctrl+Alt shortcut inserted on the last key down; see ProcessKeyPress.
+        private string ctrlAltSymbol;
+
         public RichTextEditorInputBehavior(RadRichTextBox richTextBox)
         {
             this.richTextBox = richTextBox;
@@ -44,6 +47,7 @@ namespace Telerik.WinForms.RichTextEditor
         /// </summary>
         public virtual void ProcessKeyDown(KeyEventArgs e)
         {
+            this.ctrlAltSymbol = null;
             DocumentPresenterBase documentPresenter = this.richTextBox.ActiveEditorPresenter as DocumentPresenterBase;
             if (documentPresenter != null)
             {
@@ -227,15 +231,19 @@ namespace Telerik.WinForms.RichTextEditor
                 {
                     case Keys.R:
                         this.InsertText("®");
+                        this.ctrlAltSymbol = "®";
                         break;
                     case Keys.T:
                         this.InsertText("™");
+                        this.ctrlAltSymbol = "™";
                         break;
                     case Keys.C:
                         this.InsertText("©");
+                        this.ctrlAltSymbol = "©";
                         break;
                     case Keys.E:
                         this.InsertText("€");
+                        this.ctrlAltSymbol = "€";
                         break;
                 }
                 return;
@@ -696,6 +704,14 @@ namespace Telerik.WinForms.RichTextEditor
 
             char character = e.KeyChar;
             string text = character.ToString();
+            // A layout whose AltGr with that key gives the same symbol the Ctrl+Alt shortcut
+            // inserted on key down sends it again here; it is inserted once. Any other character
+            // of the layout is still typed.
+            if (text == this.ctrlAltSymbol)
+            {
+                return;
+            }
+
             this.InsertText(text);
         }
 
