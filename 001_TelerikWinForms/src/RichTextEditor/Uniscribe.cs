@@ -267,7 +267,7 @@ namespace Telerik.WinForms.RichTextEditor
                     // s must not be null. ScriptItemize reports a buffer too small for the runs as
                     // E_OUTOFMEMORY, which arrives here as OutOfMemoryException; any other failure
                     // propagates to the caller.
-                    Uniscribe.ScriptItemize(s, s.Length, itemArray.Length, control, state, itemArray, out outItems);
+                    Uniscribe.ScriptItemize(s, s.Length, itemArray.Length - 1, control, state, itemArray, out outItems);
                     // The returned count excludes the closing item that marks the end of the last
                     // run, so three runs give four entries.
                     outItems += 1; // It's the terminal one, we need it too.
