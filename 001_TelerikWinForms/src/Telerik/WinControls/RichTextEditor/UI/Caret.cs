@@ -221,6 +221,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
         public void Show()
         {
             this.IsBlinking = false;
+            this.performPaint = false;
             this.Timer_Tick(null, EventArgs.Empty);
             this.timer.Stop();
             this.timer.Start();
