@@ -40,7 +40,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
             base.OnMouseLeave(e);
             // Leave is also raised when the mouse moves onto a child element. The flag is cleared
             // only once the cursor is really outside the pane's bounds.
-            this.IsMouseIndirectlyOver = this.Bounds.Contains(this.PointFromScreen(System.Windows.Forms.Control.MousePosition));
+            this.IsMouseIndirectlyOver = new System.Drawing.Rectangle(System.Drawing.Point.Empty, this.Bounds.Size).Contains(this.PointFromScreen(System.Windows.Forms.Control.MousePosition));
         }
     }
 }
