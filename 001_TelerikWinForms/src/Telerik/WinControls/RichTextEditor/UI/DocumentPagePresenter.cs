@@ -734,6 +734,12 @@ namespace Telerik.WinControls.RichTextEditor.UI
                 return;
             }
 
+            if (sectionBox == null)
+            {
+                this.headerFooterEditModeOverlay.Visibility = ElementVisibility.Collapsed;
+                return;
+            }
+
             this.headerFooterContainer.UpdateUI(sectionBox, true);
 
             // The edit overlay covers the body area between the top and bottom page margins. Its
