@@ -471,8 +471,8 @@ namespace Telerik.WinControls.RichTextEditor.UI
         /// </summary>
         public void UpdateCursorOnCtrlKey()
         {
-            // This only applies in Click navigation mode.
-            if (this.Owner.HyperlinkNavigationMode != HyperlinkNavigationMode.Click)
+            // This does not apply in Click navigation mode.
+            if (this.Owner.HyperlinkNavigationMode == HyperlinkNavigationMode.Click)
             {
                 return;
             }
