@@ -844,7 +844,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
             double leftActiveSeparatorOffset = GetLeft(this.leftActiveSeparator);
 
             foreach(RulerThumb thumb in this.tabStopMapping.Keys){
-                if (this.textFlowDirection == FlowDirection.LeftToRight)
+                if (this.textFlowDirection == this.flowDirection)
                 {
                     SetLeft(thumb, leftActiveSeparatorOffset + this.tabStopMapping[thumb].Position * this.scaleFactor.Width);
                 }
@@ -1208,9 +1208,8 @@ namespace Telerik.WinControls.RichTextEditor.UI
                 this.horizontalRulerContainer.Visibility = ElementVisibility.Visible;
                 this.horizontalRulerContainer.Width = GetPageWidth();
 
-                // The offset here uses the ruler height, while the flow-direction path places the
-                // container at page.X alone.
-                SetLeft(this.horizontalRulerContainer, this.page.X + this.horizontalRulerHeight);
+                // The container is placed at page.X, the same as on the flow-direction path.
+                SetLeft(this.horizontalRulerContainer, this.page.X);
 
                 if (this.IsHorizontalRulerVisible)
                 {
@@ -3087,7 +3086,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
 
             paragraphRectangle.X = left;
             paragraphRectangle.Y = 0;
-            paragraphRectangle.Width = this.GetParagraphWidth();
+            paragraphRectangle.Width = this.GetParagraphWidth() * this.scaleFactor.Width;
             paragraphRectangle.Height = this.horizontalThumbsContainer.ActualHeight * this.scaleFactor.Height;
 
             if (!paragraphRectangle.Contains(mousePos))
