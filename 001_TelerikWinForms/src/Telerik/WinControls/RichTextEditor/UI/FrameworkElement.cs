@@ -359,10 +359,9 @@ namespace Telerik.WinControls.RichTextEditor.UI
                 RectangleF leftBorderRectangle = new RectangleF(PointF.Empty, new SizeF(this.BorderThickness.Left, this.Bounds.Height));
                 RectangleF rightBorderRectangle = new RectangleF(new PointF(this.Bounds.Width - this.BorderThickness.Right, 0), new SizeF(this.BorderThickness.Right, this.Bounds.Height));
                 RectangleF topBorderRectangle = new RectangleF(PointF.Empty, new SizeF(this.Bounds.Width, this.BorderThickness.Top));
-                // The bottom edge is placed using Bounds.Bottom, while the other edges use Width
-                // or Height from 0. Because of this, the two placements agree only when Bounds.Y
-                // is 0.
-                RectangleF bottomBorderRectangle = new RectangleF(new PointF(0, this.Bounds.Bottom - this.BorderThickness.Bottom), new SizeF(this.Bounds.Width, this.BorderThickness.Bottom));
+                // The bottom edge is placed using Bounds.Height from 0, like the other edges use
+                // Width or Height from 0, so it stays at the local bottom whatever Bounds.Y is.
+                RectangleF bottomBorderRectangle = new RectangleF(new PointF(0, this.Bounds.Height - this.BorderThickness.Bottom), new SizeF(this.Bounds.Width, this.BorderThickness.Bottom));
 
                 // The four edge strips overlap at the corners, so the corners are filled twice. An
                 // opaque brush looks the same either way.
