@@ -403,6 +403,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
 
             ParagraphLayoutBox paragraphBox = this.GetCurrentParagraphBox();
             this.verticalSeparators.Clear();
+            this.verticalMapping.Clear();
 
             if (paragraphBox == null)
             {
