@@ -34,6 +34,7 @@ namespace Telerik.WinControls.RichTextEditor.UI
 			if (float.IsInfinity(width) || float.IsInfinity(height))
 			{
 				width = System.Math.Min(width, height);
+				height = width;
 			}
 			else
 			{
