@@ -78,7 +78,8 @@ namespace Telerik.WinControls.RichTextEditor.UI
             {
                 // Font families are matched by display name because the family list binds
                 // DisplayName as its value member. A null family clears the selection.
-                this.radDropDownListFontFamily.SelectedValue = fontFamily == null ? null : FontManager.GetRegisteredFontFamilyInfo(fontFamily).DisplayName;
+                FontFamilyInfo fontFamilyInfo = fontFamily == null ? null : FontManager.GetRegisteredFontFamilyInfo(fontFamily);
+                this.radDropDownListFontFamily.SelectedValue = fontFamilyInfo == null ? null : fontFamilyInfo.DisplayName;
             }
 
             double? fontSize = styleUIHelper.GetFontSizeOfSpanStyle();
