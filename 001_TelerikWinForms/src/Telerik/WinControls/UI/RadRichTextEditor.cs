@@ -431,12 +431,12 @@ namespace Telerik.WinControls.UI
         {
             add
             {
-                richTextBox.SelectionChanged += value;
+                richTextBox.IsReadOnlyChanged += value;
             }
 
             remove
             {
-                richTextBox.SelectionChanged -= value;
+                richTextBox.IsReadOnlyChanged -= value;
             }
         }
 
