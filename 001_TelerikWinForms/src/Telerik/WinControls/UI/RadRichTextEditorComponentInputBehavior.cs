@@ -125,7 +125,7 @@ namespace Telerik.WinControls.UI
 
         public override bool OnClick(EventArgs e)
         {
-            RadElement elementAtPoint = this.Owner.ElementTree.GetElementAtPoint(Control.MousePosition);
+            RadElement elementAtPoint = this.Owner.ElementTree.GetElementAtPoint(this.OwnerControl.PointToClient(Control.MousePosition));
             if (elementAtPoint != null && elementAtPoint.FindAncestor<RadElementUIContainer>() != null)
             {
                 return base.OnClick(e);
@@ -175,7 +175,7 @@ namespace Telerik.WinControls.UI
         /// </summary>
         public override bool OnDoubleClick(EventArgs e)
         {
-            RadElement elementAtPoint = this.Owner.ElementTree.GetElementAtPoint(Control.MousePosition);
+            RadElement elementAtPoint = this.Owner.ElementTree.GetElementAtPoint(this.OwnerControl.PointToClient(Control.MousePosition));
             if (elementAtPoint != null && elementAtPoint.FindAncestor<RadElementUIContainer>() != null)
             {
                 return base.OnDoubleClick(e);
