@@ -250,9 +250,8 @@ namespace Telerik.Windows.Base
         private static RadDependencyProperty ValidateAndRegister(string name,
             Type propertyType, Type ownerType, RadPropertyMetadata defaultMetadata, bool isAttached)
         {
-            // Reflection creates the metadata from propertyType when none is given, which only
-            // works when propertyType is itself a RadPropertyMetadata with a public parameterless
-            // constructor. Otherwise it throws InvalidOperationException.
+            // When no metadata is given, one is created holding the default value of propertyType.
+            // If that value cannot be created, it throws InvalidOperationException.
             if (string.IsNullOrEmpty(name))
             {
                 throw new ArgumentException("The argument 'name' is null or empty.");
@@ -273,7 +272,8 @@ namespace Telerik.Windows.Base
             {
                 try
                 {
-                    finalizedMetadata = (RadPropertyMetadata)Activator.CreateInstance(propertyType);
+                    finalizedMetadata = new RadPropertyMetadata(
+                        propertyType.IsValueType ? Activator.CreateInstance(propertyType) : null);
                 }
                 catch
                 {
