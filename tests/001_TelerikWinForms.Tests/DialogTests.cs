@@ -206,13 +206,15 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             string font = this.editor.Document.EnumerateChildrenOfType<Span>().First().FontFamily.Source;
             this.editor.ShowInsertSymbolWindow();
             InsertSymbolDialog dialog = Application.OpenForms.OfType<InsertSymbolDialog>().Single();
+            ComboBox fonts = Find<ComboBox>(dialog);
+            fonts.SelectedItem = fonts.Items.Cast<string>().First(f => f != font);
             ListView symbols = Find<ListView>(dialog);
             symbols.Items[0].Selected = true;
             Click(dialog, Telerik.WinForms.RichTextEditor.LocalizationManager.GetString("Documents_InsertSymbolDialog_Insert"));
 
-            // The symbol takes the font of the text it replaces, not the font the window lists it in.
+            // The symbol takes the font the window lists it in, not the font of the text it replaces.
             Assert.Equal(symbols.Items[0].Text, this.Text());
-            Assert.Equal(font, this.editor.Document.EnumerateChildrenOfType<Span>().Single(s => s.Text.Length > 0).FontFamily.Source);
+            Assert.Equal((string)fonts.SelectedItem, this.editor.Document.EnumerateChildrenOfType<Span>().Single(s => s.Text.Length > 0).FontFamily.Source);
         }
 
         [Fact]
