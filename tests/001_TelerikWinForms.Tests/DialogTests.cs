@@ -277,6 +277,24 @@ namespace Telerik.WinControls.RichTextEditor.Tests
         }
 
         [Fact]
+        public void NotesDialogKeepsTheFootnoteStartAfterALookAtEndnotes()
+        {
+            this.Load("Body text");
+            this.editor.Document.Selection.Clear();
+            this.editor.Document.CaretPosition.MoveToLastPositionInDocument();
+            WhenShown<NotesDialog>(dialog =>
+            {
+                Named<NumericUpDown>(dialog, "radSpinEditorStartAt").Value = 5;
+                Named<RadioButton>(dialog, "radRadioButtonEndnotes").Checked = true;
+                Named<RadioButton>(dialog, "radRadioButtonFootnotes").Checked = true;
+                Named<Button>(dialog, "radButtonInsert").PerformClick();
+            });
+            this.editor.ShowNotesDialog();
+
+            Assert.Equal("Body text5", this.Text());
+        }
+
+        [Fact]
         public void TableBordersDialogGivesEveryEdgeTheDefaultBorderWithAll()
         {
             this.Load("Before");
