@@ -148,6 +148,23 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             }
         }
 
+        [Fact]
+        public void AltGrKeyGivingTheShortcutsSymbolTypesItOnce()
+        {
+            RadRichTextEditor editor;
+            using (Show("Price: ", out editor))
+            {
+                editor.Document.CaretPosition.MoveToLastPositionInDocument();
+                // AltGr is Ctrl+Alt: on a layout where AltGr+E gives the euro sign, the key press
+                // brings the same sign the Ctrl+Alt+E shortcut inserts on key down.
+                editor.RichTextBoxElement.InputHandler.ProcessKeyDown(new KeyEventArgs(Keys.E | Keys.Control | Keys.Alt));
+                editor.RichTextBoxElement.InputHandler.ProcessKeyPress(new KeyPressEventArgs('€'));
+                Pump();
+
+                Assert.Equal("Price: €", new TxtFormatProvider().Export(editor.Document));
+            }
+        }
+
         private static string[] PageHeaders(RadRichTextEditor editor)
         {
             return editor.RichTextBoxElement.ChildrenHierarchy.OfType<Telerik.WinControls.RichTextEditor.UI.HeaderPresenter>()
