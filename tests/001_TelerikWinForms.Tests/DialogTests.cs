@@ -427,5 +427,30 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             Assert.Equal(9, list.Levels.Count);
             Assert.Equal("Part {0}.", list.Levels[0].LevelText);
         }
+
+        [Fact]
+        public void ListStyleLevelsKeepTheirTextsWhenLookedThrough()
+        {
+            this.Load("Agenda");
+            WhenShown<StyleFormattingPropertiesDialog>(dialog =>
+            {
+                Named<RadTextBoxControl>(dialog, "radTextBoxControlStyleName").Text = "Outline";
+                WhenShown<ModifyMultiLevelListDialog>(levels =>
+                {
+                    Named<RadTextBoxControl>(levels, "radTextBoxControlLevel1").Text = "Part {1}.";
+                    Named<RadButton>(levels, "radButtonOK").PerformClick();
+                });
+                Named<RadButton>(dialog, "radButtonAdvanced").PerformClick();
+                RadDropDownList level = Named<RadDropDownList>(dialog, "radDropDownListListLevels");
+                level.SelectedIndex = 1;
+                level.SelectedIndex = 0;
+                Named<RadButton>(dialog, "radButtonOK").PerformClick();
+            });
+            this.editor.ShowDefineNewListStyleDialog();
+
+            Telerik.WinForms.Documents.Model.Styles.StyleDefinition outline = this.editor.Document.StyleRepository.GetValueOrNull("Outline", false);
+            ListStyle list = this.editor.Document.ListManager.GetDocumentListById(outline.ParagraphProperties.ListId).Style;
+            Assert.Equal("Part {0}.", list.Levels[0].LevelText);
+        }
     }
 }
