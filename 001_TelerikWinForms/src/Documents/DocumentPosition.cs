@@ -260,8 +260,8 @@ namespace Telerik.WinForms.Documents
         }
 
         /// <summary>
-        /// After this runs, the weak handler fields are null. Any later attach call needs
-        /// SubscribeToDocumentChangeEvents to run first.
+        /// After this runs, the weak handler fields are null. AttachInlineWeakEventHandlers
+        /// recreates them when it needs them.
         /// </summary>
         internal void UnsubscribeFromDocumentChangeEvents()
         {
@@ -310,6 +310,11 @@ namespace Telerik.WinForms.Documents
         {
             this.ExecuteSyncActionIfNotDisposed(() =>
                 {
+                    if (this.structureChangingWeakEventHandler == null || this.structureChangedWeakEventHandler == null)
+                    {
+                        this.InitializeWeakEventHandlers();
+                    }
+
                     currentInlineBox.ElementStructureChanging += this.structureChangingWeakEventHandler.Handler;
                     currentInlineBox.ElementStructureChanged += this.structureChangedWeakEventHandler.Handler;
                 });
@@ -809,14 +814,14 @@ namespace Telerik.WinForms.Documents
             }
 
             RadDocument document = this.documentBox.AssociatedDocument;
-            // While the document structure is changing, Location is not reliable. LocationChanged
-            // is deferred until PresentationChanged, and later calls return early until then.
+            // While the document structure is changing, Location is not reliable. For a tracking
+            // position, LocationChanged is deferred until PresentationChanged, and later calls
+            // return early until then.
             if (document.StructureChangeInProgress)
             {
-                this.locationChangedSuspended = true;
-
                 if (this.trackDocumentChangeEvents)
                 {
+                    this.locationChangedSuspended = true;
                     this.AttachPresentationChangedWeakEventHandler();
                 }
                 
@@ -2647,9 +2652,14 @@ namespace Telerik.WinForms.Documents
                             TableRow cellRow = table.Rows.First(r => r.GridRowIndex == moveToRowIndex);
                             this.position.positionHandlerWalker = new PositionHandlerWalker(cellRow.LastLayoutBox);
                         }
-                        else
+                        else if (table.PreviousSibling != null)
                         {
                             this.position.positionHandlerWalker = new PositionHandlerWalker(table.PreviousSibling.LastLayoutBox);
+                        }
+                        else
+                        {
+                            this.position.positionHandlerWalker = new PositionHandlerWalker(startPosition.positionHandlerWalker);
+                            return false;
                         }
                     }
                     else
