@@ -793,14 +793,14 @@ namespace Telerik.WinForms.Documents.DocumentStructure
                             return null;
                         }
 
-                        node = prevBox.Node;
+                        node = prevBox.Node is BoxStartNode ? ((BoxStartNode)prevBox.Node).End : prevBox.Node;
                         break;
                     }
 
                     node = node.Previous as BoxNode;
                 }
 
-                // After the jump, node is the previous flow box's start node, and each step back
+                // After the jump, node is the previous flow box's end node, and each step back
                 // from there moves one node in the chain.
                 while (node != null && levels > 1)
                 {
@@ -1228,7 +1228,7 @@ namespace Telerik.WinForms.Documents.DocumentStructure
         }
 
         /// <summary>
-        /// A container's last child is removed end node first, for the same reason as in
+        /// A container's last child is removed with its own children, through
         /// RemoveContainerChildBox.
         /// </summary>
         public void RemoveLastChild(LayoutBox parent)
@@ -1247,8 +1247,7 @@ namespace Telerik.WinForms.Documents.DocumentStructure
 
             if (lastChild is BoxStartNode)
             {
-                RemoveElementFromBoxCollection(lastChild.Next);
-                RemoveElementFromBoxCollection(lastChild);
+                RemoveContainerChildBox(lastChild.Value);
             }
             else
             {
