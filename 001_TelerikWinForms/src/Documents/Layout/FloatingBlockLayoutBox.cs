@@ -153,9 +153,11 @@ namespace Telerik.WinForms.Documents.Layout
         {
             SizeF size = base.ArrangeOverride(finalSize);
 
-            // Assumes a content box exists; when the block has no content this call fails, unlike
-            // in measure.
-            this.ContentBox.Arrange(new RectangleF(PointF.Empty, finalSize));
+            // The content box is arranged only when the block has content, as in measure.
+            if (this.ContentBox != null)
+            {
+                this.ContentBox.Arrange(new RectangleF(PointF.Empty, finalSize));
+            }
 
             return size;
         }
