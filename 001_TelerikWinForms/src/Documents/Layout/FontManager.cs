@@ -86,8 +86,8 @@ namespace Telerik.WinForms.Documents.Layout
         }
 
         /// <summary>
-        /// Caches each font's supported characters by Source, using double-checked locking. Reads
-        /// outside the lock go to a Dictionary that other threads may be writing to.
+        /// Caches each font's supported characters by Source. Lookups and writes to the Dictionary
+        /// are made under the lock.
         /// </summary>
         public static ICollection<char> GetSupportedCharacters(FontFamily fontFamily)
         {
@@ -106,16 +106,13 @@ namespace Telerik.WinForms.Documents.Layout
             }
 
             char[] supportedCharacters;
-            if (!FontManager.supportedFontCharacters.TryGetValue(fontFamily.Source, out supportedCharacters))
+            lock (FontManager.lockObject)
             {
-                lock (FontManager.lockObject)
+                if (!FontManager.supportedFontCharacters.TryGetValue(fontFamily.Source, out supportedCharacters))
                 {
-                    if (!FontManager.supportedFontCharacters.TryGetValue(fontFamily.Source, out supportedCharacters))
-                    {
-                        char[] result = FontManager.GetSupportedCharactersInternal(fontFamily);
-                        FontManager.supportedFontCharacters[fontFamily.Source] = result;
-                        return result;
-                    }
+                    char[] result = FontManager.GetSupportedCharactersInternal(fontFamily);
+                    FontManager.supportedFontCharacters[fontFamily.Source] = result;
+                    return result;
                 }
             }
 
@@ -132,9 +129,9 @@ namespace Telerik.WinForms.Documents.Layout
 
             foreach (FontRange range in rangesList)
             {
-                // A ushort counter is used here. If a range ended at 0xFFFF, i++ would wrap to
-                // zero and the loop would never end.
-                for (ushort i = range.Low; i <= range.High; i++)
+                // An int counter is used here, so a range ending at 0xFFFF does not wrap to
+                // zero and the loop ends.
+                for (int i = range.Low; i <= range.High; i++)
                 {
                     supportedCharacters.Add(Convert.ToChar(i));
                 }
