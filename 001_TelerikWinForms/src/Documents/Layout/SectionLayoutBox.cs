@@ -528,9 +528,15 @@ namespace Telerik.WinForms.Documents.Layout
                     LayoutBox next = DocumentStructureCollection.GetNextSibling(child);
                     ParagraphLayoutBox paragraphBox = child as ParagraphLayoutBox;
                     bool? childCanGrow = this.CanGrowVertically(child.DesiredSize.Height);
-                    // A child that does not fit, or a paragraph ending with a page break, sends
-                    // the following blocks to a new box; the last child stays even when it
-                    // overflows.
+                    // A child that does not fit moves to a new box together with the following
+                    // blocks; a first child that overflows the page, or a paragraph ending with a
+                    // page break, sends only the following blocks to a new box.
+                    if (childCanGrow == false)
+                    {
+                        this.CreateNewFragment(child);
+                        break;
+                    }
+
                     if (childCanGrow != true || (paragraphBox != null && paragraphBox.EndsWithPageBreakAndEnter))
                     {
                         if (next != null)
