@@ -217,11 +217,11 @@ namespace Telerik.WinForms.Documents.Layout
                 // receives special handling below.
                 if (shouldCreateNewFragment == false || shouldCreateNewFragment == null)
                 {
-                    // A later child that does not fit stays in this fragment and only the blocks
-                    // after it move on; if none follow, measuring simply stops.
+                    // A later child that does not fit moves, together with the blocks after it,
+                    // to a new fragment.
                     if (child.ChildIndex > 0)
                     {
-                        LayoutBox remainingBox = DocumentStructureCollection.GetNextSibling(child);
+                        LayoutBox remainingBox = child;
                         if (remainingBox == null)
                         {
                             break;
