@@ -655,6 +655,7 @@ namespace Telerik.WinForms.Documents.Lists
 			{
 				if (this.IsParagraphFake(paragraphs[i]))
 				{
+					this.fakeParagraphs.Add(paragraphs[i]);
 					this.paragraphs.RemoveAt(i);
 					invalidateGreaterIndexesFrom = i;
 				}
@@ -665,13 +666,13 @@ namespace Telerik.WinForms.Documents.Lists
 				this.EnsureSubsequentParagraphsMeasureIsInvalidated(invalidateGreaterIndexesFrom.Value);
 			}
 
-			while (this.fakeParagraphs.Count > 0)
+			for (int i = this.fakeParagraphs.Count - 1; i >= 0; i--)
 			{
-				Paragraph paragraph = this.fakeParagraphs[this.fakeParagraphs.Count - 1];
-				this.fakeParagraphs.RemoveAt(this.fakeParagraphs.Count - 1);
+				Paragraph paragraph = this.fakeParagraphs[i];
 
 				if (!IsParagraphFake(paragraph))
 				{
+					this.fakeParagraphs.RemoveAt(i);
 					this.paragraphs.Add(paragraph);
 					this.EnsureParagraphsMeasureIsInvalidated();
 					this.areIndexesDirty = true;
