@@ -28,6 +28,7 @@ namespace Telerik.WinForms.Documents.Proofing
         {
             get
             {
+                this.EnsureDictionaryLoaded();
                 return this.metaphoneByWord.Keys;
             }
         }
