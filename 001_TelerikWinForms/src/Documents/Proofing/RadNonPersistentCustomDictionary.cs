@@ -22,9 +22,10 @@ namespace Telerik.WinForms.Documents.Proofing
         /// <param name="word">The word.</param>
         public void AddWord(string word)
         {
-            // Unlike the isolated storage dictionary, this one stores the word with its case
-            // unchanged, while RemoveWord lower-cases, so a mixed-case word added here cannot be
-            // removed.
+            // Like the isolated storage dictionary, this one stores the word lower-cased,
+            // matching the lookup done in RemoveWord.
+            word = word.ToLower();
+
             if (!this.ContainsWord(word))
             {
                 DoubleMetaphone engine = new DoubleMetaphone();
