@@ -208,6 +208,11 @@ namespace Telerik.WinForms.Documents.UI.Layers.Revisions
                     {
                         currentValidBoxes.Add(layoutBox);
                     }
+                    else if (currentRevisionRange == null && currentInline.Properties.HasRevisions)
+                    {
+                        //formatting revision on the first box of the line
+                        this.AddToolTipElementForInlineLayoutBox(layoutBox);
+                    }
                 }
                 else if (currentInline is RevisionRangeStart)
                 {
