@@ -207,12 +207,9 @@ namespace Telerik.WinForms.Documents.UI.UIProviders
         {
             ResizeThumb resizeThumb = (ResizeThumb)sender;
             resizeThumb.AccumulatedDelta += (float)e.VerticalChange;
-            // The scroll offset is added to the running delta on every delta event and then
-            // subtracted once from the position, so scrolling during a drag shifts where the
-            // handle ends up.
-            resizeThumb.AccumulatedDelta += CurrentUpdateContext.ViewOffset.Y;
-
-            double topY = resizeThumb.StartDragValue + resizeThumb.AccumulatedDelta;
+            // The scroll offset is added once to the position here and then subtracted once
+            // after clamping.
+            double topY = resizeThumb.StartDragValue + resizeThumb.AccumulatedDelta + CurrentUpdateContext.ViewOffset.Y;
             // Clamping happens before the scroll offset is removed, so the minimum is checked
             // against the row's unscrolled top.
             topY = Math.Max(resizeThumb.MinCanvasTop + RowMinHeight, topY);
@@ -223,7 +220,7 @@ namespace Telerik.WinForms.Documents.UI.UIProviders
             resizeThumb.ResizeThumbDrag = topY;
             // The guide line may not go above the original border minus the row height plus
             // RowMinHeight, which is the smallest height a row is allowed.
-            this.MarkLine.Y1 = this.MarkLine.Y2 = Math.Max(this.marklineTopOffset - resizeThumb.CellBox.AssociatedTableCell.Row.FirstLayoutBox.ControlBoundingRectangle.Height + RowMinHeight, topY - CurrentUpdateContext.ViewOffset.Y);
+            this.MarkLine.Y1 = this.MarkLine.Y2 = Math.Max(this.marklineTopOffset - resizeThumb.CellBox.AssociatedTableCell.Row.FirstLayoutBox.ControlBoundingRectangle.Height + RowMinHeight, topY);
         }
 
         private void RowResizeThumb_DragCompleted(object sender, DragCompletedEventArgs e)
@@ -234,7 +231,6 @@ namespace Telerik.WinForms.Documents.UI.UIProviders
             // This is positive when the handle moved up, meaning the row gets shorter, and
             // negative when it moved down.
             double accumulatedDelta = resizeThumb.StartDragValue - resizeThumb.ResizeThumbDrag;
-            accumulatedDelta += +CurrentUpdateContext.ViewOffset.Y;
 
             var row = resizeThumb.CellBox.AssociatedTableCell.Row;
             var cellSpacingMultiplier = row.Table.CellSpacing;
