@@ -37,5 +37,21 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             Assert.Contains(spans, s => s.Text == "int" && s.StyleName == ClassificationTypes.Keyword.Name);
             Assert.Contains(spans, s => s.Text == "// one" && s.StyleName == ClassificationTypes.Comment.Name);
         }
+
+        [Fact]
+        public void CaretStaysInATableThatStartsTheDocumentWhenMovedUp()
+        {
+            RadDocument document = new RadDocument();
+            document.Sections.Add(new Section());
+            Table table = new Table(2, 2);
+            document.Sections.First.Blocks.Add(table);
+            document.Sections.First.Blocks.Add(new Paragraph());
+            document.MeasureAndArrangeInDefaultSize();
+            TableCell firstCell = table.Rows.First.Cells.First;
+            document.CaretPosition.MoveToStartOfDocumentElement(firstCell);
+
+            Assert.False(document.CaretPosition.MoveUp());
+            Assert.Same(firstCell, document.CaretPosition.GetCurrentTableCellBox().AssociatedTableCell);
+        }
     }
 }
