@@ -13,7 +13,8 @@ namespace Telerik.WinControls.RichTextEditor.Tests
     /// Printing to the print preview from the editor, run under xvfb-run: the print document asks the editor to lay
     /// its document out in pages for printing, which gives the page count, to draw each page, and to come back to its
     /// own view afterwards. Mono's page settings want an installed printer for the preview (the CUPS PDF printer that
-    /// .ci/run installs and starts).
+    /// .ci/run installs and starts). The pages themselves: a line or a table cell's paragraph that does not fit above
+    /// the bottom margin goes on to the next page.
     /// </summary>
     public class PrintingTests
     {
@@ -51,6 +52,51 @@ namespace Telerik.WinControls.RichTextEditor.Tests
                 editor.Insert("Still editable: ");
                 Assert.StartsWith("Still editable: ", new TxtFormatProvider().Export(editor.Document));
                 form.Close();
+            }
+        }
+
+        [Fact]
+        public void ALineThatDoesNotFitOnAPageStartsTheNextOne()
+        {
+            RadDocument document = new TxtFormatProvider().Import(string.Join("\r\n", Enumerable.Range(1, 60)));
+            document.LayoutMode = DocumentLayoutMode.Paged;
+            document.MeasureAndArrangeInDefaultSize();
+
+            AssertBlocksEndAboveTheBottomMargin(document.Sections.First, document.Sections.First.GetAssociatedLayoutBoxes());
+        }
+
+        [Fact]
+        public void ATableCellSplitOverPagesKeepsItsParagraphsInsideThePagesAndInOrder()
+        {
+            RadDocument document = new RadDocument { LayoutMode = DocumentLayoutMode.Paged };
+            document.Sections.Add(new Section());
+            Table table = new Table(1, 1);
+            document.Sections.First.Blocks.Add(table);
+            document.Sections.First.Blocks.Add(new Paragraph());
+            TableCell cell = table.Rows.First.Cells.First;
+            cell.Blocks.Clear();
+            for (int i = 1; i <= 60; i++)
+            {
+                Paragraph paragraph = new Paragraph();
+                paragraph.Inlines.Add(new Span(i.ToString()));
+                cell.Blocks.Add(paragraph);
+            }
+
+            document.MeasureAndArrangeInDefaultSize();
+
+            AssertBlocksEndAboveTheBottomMargin(document.Sections.First, cell.GetAssociatedLayoutBoxes());
+            Block[] blocks = cell.Blocks.ToArray();
+            Assert.All(Enumerable.Range(1, blocks.Length - 1), i => Assert.Same(blocks[i - 1], blocks[i].PreviousSibling));
+        }
+
+        private static void AssertBlocksEndAboveTheBottomMargin(Section section, System.Collections.Generic.IEnumerable<Telerik.WinForms.Documents.Layout.LayoutBox> containers)
+        {
+            Assert.True(containers.Count() > 1);
+            foreach (Telerik.WinForms.Documents.Layout.LayoutBox container in containers)
+            {
+                float pageTop = container.GetCurrentSectionBox().BoundingRectangle.Top;
+                float contentBottom = pageTop + (float)(section.PageSize.Height - section.ActualPageMargin.Bottom);
+                Assert.All(container.ChildLayoutBoxes.Cast<Telerik.WinForms.Documents.Layout.LayoutBox>(), block => Assert.True(block.BoundingRectangle.Bottom <= contentBottom, block.BoundingRectangle.Bottom + " > " + contentBottom));
             }
         }
     }
