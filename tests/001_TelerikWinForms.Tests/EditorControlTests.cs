@@ -6,6 +6,8 @@ using Telerik.WinForms.Documents.FormatProviders.Txt;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.UI.Annotations;
 using Xunit;
+using MouseButtonEventArgs = Telerik.WinControls.RichTextEditor.UI.MouseButtonEventArgs;
+using ResizeThumb = Telerik.WinControls.RichTextEditor.UI.ResizeThumb;
 
 // Windows Forms on Mono is not thread-safe: test classes that make windows must not run side by side.
 [assembly: CollectionBehavior(DisableTestParallelization = true)]
@@ -16,7 +18,8 @@ namespace Telerik.WinControls.RichTextEditor.Tests
     /// The editor control in a window (run under xvfb-run): it lays out a paged document with its
     /// header and footer editors, takes typed text and paints the page, white and centred in a view
     /// wider than it, with the text on the page inside its margins; once closed, nothing of it runs on.
-    /// A comment shows in a balloon beside the page; a header typed on one page shows on every page.
+    /// A comment shows in a balloon beside the page; a header typed on one page shows on every page. A table row's
+    /// border dragged with the mouse gives the row the height dragged to, on any page.
     /// </summary>
     public class EditorControlTests
     {
@@ -169,6 +172,32 @@ namespace Telerik.WinControls.RichTextEditor.Tests
         {
             return editor.RichTextBoxElement.ChildrenHierarchy.OfType<Telerik.WinControls.RichTextEditor.UI.HeaderPresenter>()
                 .Select(h => new TxtFormatProvider().Export(h.FindDescendant<Telerik.WinForms.RichTextEditor.RadRichTextBox>().Document)).ToArray();
+        }
+
+        [Fact]
+        public void DraggingARowBorderOnTheSecondPageGivesTheRowTheDraggedHeight()
+        {
+            RadRichTextEditor editor;
+            using (Show(string.Join("\r\n", Enumerable.Range(1, 30)), out editor))
+            {
+                editor.Document.CaretPosition.MoveToLastPositionInDocument();
+                editor.InsertTable(3, 2);
+                Pump();
+                TableRow row = editor.Document.EnumerateChildrenOfType<Table>().Single().Rows.First;
+                Assert.True(row.FirstLayoutBox.GetCurrentSectionBox().BoundingRectangle.Top > 0);
+                ResizeThumb thumb = editor.RichTextBoxElement.ChildrenHierarchy.OfType<ResizeThumb>().Single(t => t.GetAssociatedLayoutBox() == row.FirstLayoutBox);
+                float height = row.FirstLayoutBox.ControlBoundingRectangle.Height;
+
+                thumb.CallDoMouseDown(new MouseButtonEventArgs(new MouseEventArgs(MouseButtons.Left, 1, 10, 10, 0)));
+                for (int y = 20; y <= 50; y += 10)
+                {
+                    thumb.CallDoMouseMove(new MouseButtonEventArgs(new MouseEventArgs(MouseButtons.Left, 0, 10, y, 0)));
+                }
+
+                thumb.CallDoMouseUp(new MouseButtonEventArgs(new MouseEventArgs(MouseButtons.Left, 1, 10, 50, 0)));
+
+                Assert.InRange(row.Height, height + 39, height + 41);
+            }
         }
     }
 }
