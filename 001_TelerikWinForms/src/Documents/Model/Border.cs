@@ -18,6 +18,8 @@ public class Border : System.IComparable<Border> {
     this.style = border.Style;
     this.color = border.Color;
     this.themeColor = border.ThemeColor;
+    this.themeColorShade = border.ThemeColorShade;
+    this.themeColorTint = border.ThemeColorTint;
   }
 
   public Border(BorderStyle style) {
