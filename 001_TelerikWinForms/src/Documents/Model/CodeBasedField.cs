@@ -221,9 +221,9 @@ namespace Telerik.WinForms.Documents.Model
             this.dateTimeFormatting.CopyPropertiesFrom(fromCodeField.dateTimeFormatting);
             this.generalFormatting.CopyPropertiesFrom(fromCodeField.generalFormatting);
             this.numericFormatting.CopyPropertiesFrom(fromCodeField.numericFormatting);
-            // The validity flag is copied with the code fragment, so a valid copied code fragment
-            // is not rebuilt on the next read.
-            this.isCodeValid = fromCodeField.isCodeValid;
+            // The code builder is not copied, so the code is rebuilt from the copied properties
+            // on the next read.
+            this.InvalidateCode();
         }
 
         protected string GetNumberResultWithFormatting(int number)
