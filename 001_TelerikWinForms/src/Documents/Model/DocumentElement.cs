@@ -685,8 +685,9 @@ namespace Telerik.WinForms.Documents.Model
 		{
 			if (cachedParent != null)
 			{
-				this.SetNewParent(this.cachedParent);
+				DocumentElement newParent = this.cachedParent;
 				cachedParent = null;
+				this.SetNewParent(newParent);
 			}
 		}
 
