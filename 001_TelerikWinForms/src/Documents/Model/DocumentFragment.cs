@@ -188,10 +188,10 @@ namespace Telerik.WinForms.Documents.Model
 
                     SplitAndAddSelectionRange(ranges[i], previousRange, nextRange);
 
-                    // A row selection appends to the table already at the end of the list instead
-                    // of adding a new element. Pairing from the saved index would then rescan the
-                    // whole table, so only the newest row is paired.
-                    if (ranges[i].SelectedElement is TableRow)
+                    // A row selection, or a cell merged into the table already at the end of the
+                    // list, adds no new element. Pairing from the saved index would then rescan the
+                    // whole table or find nothing, so only the newest row is paired.
+                    if (ranges[i].SelectedElement is TableRow || this.DocumentElementsList.Count == lastIndexOfPairingAnnotationRanges)
                     {
                         this.PairAnnotationRangesForLastRow();
                     }
