@@ -44,13 +44,15 @@ namespace Telerik.WinForms.Documents.Model.Fields.CodeExpressions
             List<FieldCodeToken> result = new List<FieldCodeToken>();
             StringBuilder builder = new StringBuilder();
             bool quotesOpen = false;
+            bool escapePending = false;
 
             for (int i = 0; i < fieldCode.Length; i++)
             {
-                // Looks at the raw previous character, so inside quotes an escaped backslash
-                // followed by a quote still counts as escaped.
+                // Inside quotes, a backslash escapes the next character unless it was itself
+                // escaped, so an escaped backslash followed by a quote does not escape the quote.
                 bool isPrecedingSpace = i == 0 || Char.IsWhiteSpace(fieldCode[i - 1]);
-                bool isEscaped = i > 0 && fieldCode[i - 1] == BACKSLASH;
+                bool isEscaped = escapePending;
+                escapePending = false;
                 if (quotesOpen)
                 {
                     if (fieldCode[i] == BACKSLASH)
@@ -58,6 +60,10 @@ namespace Telerik.WinForms.Documents.Model.Fields.CodeExpressions
                         if (isEscaped)
                         {
                             builder.Append(fieldCode[i]);
+                        }
+                        else
+                        {
+                            escapePending = true;
                         }
                     }
                     else if (fieldCode[i] == QUOTE && !isEscaped)
