@@ -355,10 +355,10 @@ namespace Telerik.WinForms.Documents.Model
 
             foreach (StylePropertyBase property in this.SpanProperties.StyleProperties)
             {
-                propertyValues.Add(property);
+                propertyValues.Add(property.GetValueAsObject(null));
             }
 
-            return TelerikHelper.GetCombinedHashCode(new object[] { propertyValues });
+            return TelerikHelper.GetCombinedHashCode(propertyValues.ToArray());
         }
         public event PropertyChangedEventHandler PropertyChanged;
     }
