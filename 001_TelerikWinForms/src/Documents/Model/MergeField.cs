@@ -161,7 +161,7 @@ namespace Telerik.WinForms.Documents.Model
 
         /// <summary>
         /// Order: null gives empty, a string is used as is, a DateTime uses DateTimeFormatting, and
-        /// anything else is tried as a decimal with NumericFormatting.
+        /// anything else is tried as a decimal with NumericFormatting, else shown as its own text.
         /// </summary>
         protected virtual string ConvertToString(object value)
         {
@@ -189,7 +189,7 @@ namespace Telerik.WinForms.Documents.Model
                 }
                 catch
                 {
-                    result = string.Empty;
+                    result = value.ToString();
                 }
             }
 
