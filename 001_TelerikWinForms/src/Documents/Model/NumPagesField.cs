@@ -47,11 +47,12 @@ namespace Telerik.WinForms.Documents.Model
         protected override DocumentFragment GetResultFragment()
         {
             int pageCount;
-            // A restored count is used on every evaluation and is never cleared, unlike PageField,
-            // so the count stays fixed after RestoreState until a new instance is created.
+            // A restored count is used for the next evaluation and then cleared, as in PageField,
+            // so later evaluations read the current layout.
             if (this.cachedPagesNumber.HasValue)
             {
                 pageCount = this.cachedPagesNumber.Value;
+                this.cachedPagesNumber = null;
             }
             else
             {
