@@ -62,10 +62,11 @@ namespace Telerik.WinForms.Documents.Model
             fieldStartPosition.MoveToStartOfDocumentElement(this.FieldStart);
 
             PageReferenceFieldState fieldState;
-            // A restored state is used on every evaluation and is not cleared, unlike PageField.
+            // A restored state is used for one evaluation and then cleared, like PageField.
             if (this.cachedPageReferenceFieldState != null)
             {
                 fieldState = this.cachedPageReferenceFieldState;
+                this.cachedPageReferenceFieldState = null;
             }
             else
             {
