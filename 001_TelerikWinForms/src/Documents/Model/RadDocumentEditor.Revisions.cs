@@ -54,6 +54,7 @@ namespace Telerik.WinForms.Documents.Model
                 DocumentPosition selectionFocus = new DocumentPosition(this.Document);
                 selectionFocus.MoveToStartOfDocumentElement(hyperlinkRangeStart.End);
 
+                this.Document.Selection.Clear();
                 this.Document.Selection.AddSelectionStart(selectionAnchor);
                 this.Document.Selection.AddSelectionEnd(selectionFocus);
 
@@ -364,7 +365,7 @@ namespace Telerik.WinForms.Documents.Model
             using (new UndoGroupScope(this.Document, this.GetDisplayText("Documents_Commands_AcceptAllRevisionsCommand_Name")))
             {
                 // Ranges are read again after every pass because accepting one range can remove or
-                // merge others; the loop ends when no revision ranges remain.
+                // merge others; the loop ends when no revision ranges remain or a pass accepts none.
                 List<RevisionRangeStart> ranges = this.Document.GetAnnotationMarkersOfType<RevisionRangeStart>().ToList();
                 List<RevisionRangeStart> allowedRanges = null;
                 while (ranges.Count > 0)
@@ -372,16 +373,23 @@ namespace Telerik.WinForms.Documents.Model
                     // Unlike the check inside the loop, this filter is called without the second
                     // argument, so the two checks can differ.
                     allowedRanges = ranges.Where(r => this.permissionChecker.HasEditingPermissionsForAnnotationRange(r)).ToList();
+                    bool processedAny = false;
                     foreach (RevisionRangeStart range in allowedRanges)
                     {
                         if (!this.permissionChecker.HasEditingPermissionsForAnnotationRange(range, true))
                         {
                             // The break only ends the current pass; the while loop then reads the
-                            // ranges again and goes on while any remain.
+                            // ranges again and goes on while any remain and the pass accepted one.
                             break;
                         }
 
                         this.AcceptRangeRevision(range);
+                        processedAny = true;
+                    }
+
+                    if (!processedAny)
+                    {
+                        break;
                     }
 
                     ranges = this.Document.GetAnnotationMarkersOfType<RevisionRangeStart>().ToList();
@@ -444,13 +452,14 @@ namespace Telerik.WinForms.Documents.Model
         {
             using (new UndoGroupScope(this.Document, this.GetDisplayText("Documents_Commands_RejectAllRevisionsCommand_Name")))
             {
-                // Mirrors AcceptAllRevisions in the same order: text ranges until none remain,
-                // then table rows, paragraphs and formatting.
+                // Mirrors AcceptAllRevisions in the same order: text ranges until none remain or a
+                // pass rejects none, then table rows, paragraphs and formatting.
                 List<RevisionRangeStart> ranges = this.Document.GetAnnotationMarkersOfType<RevisionRangeStart>().ToList();
                 List<RevisionRangeStart> allowedRanges = null;
                 while (ranges.Count > 0)
                 {
                     allowedRanges = ranges.Where(r => this.permissionChecker.HasEditingPermissionsForAnnotationRange(r)).ToList();
+                    bool processedAny = false;
                     foreach (RevisionRangeStart range in allowedRanges)
                     {
                         if (!this.permissionChecker.HasEditingPermissionsForAnnotationRange(range, true))
@@ -459,6 +468,12 @@ namespace Telerik.WinForms.Documents.Model
                         }
 
                         this.RejectRangeRevision(range);
+                        processedAny = true;
+                    }
+
+                    if (!processedAny)
+                    {
+                        break;
                     }
 
                     ranges = this.Document.GetAnnotationMarkersOfType<RevisionRangeStart>().ToList();
