@@ -299,7 +299,7 @@ namespace Telerik.WinForms.Documents.Model
                     using (var endOfRangeEndPosition = new DocumentPosition(finalDeleteRangeStart, false))
                     {
                         endOfRangeEndPosition.MoveToPrevious();
-                        isStartAtParagraphEnd = DocumentPosition.IsAtParagraphStart(endOfRangeEndPosition);
+                        isStartAtParagraphEnd = DocumentPosition.IsAtParagraphEnd(endOfRangeEndPosition);
                         isEndAtParagraphStart = DocumentPosition.IsAtParagraphEnd(finalDeleteRangeEnd);
 
                         if (selectionRange.IsLastParagraphSymbolSelected && isStartAtParagraphEnd && isEndAtParagraphStart)
