@@ -474,10 +474,10 @@ namespace Telerik.WinForms.Documents.Model {
             using (UndoGroupScope group = new UndoGroupScope(this.Document, GetDisplayText("Documents_Commands_DeleteTableColumnCommand_Name"))) {
                 Table table = currentCell.Row.Table;
                 List<TableRow> rowsToRemove = new List<TableRow>();
-                // A row whose first cell occupies only the deleted grid column (no span) is
-                // removed as a whole before the column command runs. Rows with no cells are
-                // skipped here.
-                foreach (TableRow tableRow in table.Rows.Where(row => row.Cells.Count > 0)) {
+                // A row whose only cell occupies only the deleted grid column (no span) is
+                // removed as a whole before the column command runs. Rows with no cells or
+                // several cells are skipped here.
+                foreach (TableRow tableRow in table.Rows.Where(row => row.Cells.Count == 1)) {
                     if (tableRow.Cells.First.ColumnSpan <= 1 && tableRow.Cells.First.GridColumnIndex == currentCell.GridColumnIndex) {
                         rowsToRemove.Add(tableRow);
                     }
