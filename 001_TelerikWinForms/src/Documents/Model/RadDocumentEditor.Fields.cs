@@ -375,9 +375,9 @@ namespace Telerik.WinForms.Documents.Model
                         SelectionRange firstSelectionRange = this.Document.Selection.Ranges.First;
                         if ((firstSelectionRange.RangeType == SelectionRangeType.TableCell || firstSelectionRange.SelectedElement != null) && firstSelectionRange.StartPosition.IsPositionInsideTable)
                         {
-                            // The table is found from EndPosition even though the check used
-                            // StartPosition; the caret goes just before the table.
-                            Table table = firstSelectionRange.EndPosition.GetCurrentTableCellBox().AssociatedTableCell.Row.Table;
+                            // The table is found from StartPosition, as in the check above; the
+                            // caret goes just before the table.
+                            Table table = firstSelectionRange.StartPosition.GetCurrentTableCellBox().AssociatedTableCell.Row.Table;
                             this.Document.CaretPosition.MoveToStartOfDocumentElement((DocumentElement)table);
                             this.Document.CaretPosition.MoveToPrevious();
                             insertBefore = true;
