@@ -316,8 +316,8 @@ namespace Telerik.WinForms.Documents.Model
 		}
 
 		/// <summary>
-		/// Runs the list indent command once per paragraph, so a list with several selected
-		/// paragraphs is shifted once for each of them. The returned list holds each affected
+		/// Runs the list indent command once per list, so a list with several selected
+		/// paragraphs is shifted only once. The returned list holds each affected
 		/// DocumentList only once.
 		/// </summary>
 		private List<DocumentList> ExecuteIncreaseLeftIndentOfDocumentLists(double value, IEnumerable<Paragraph> paragraphsForListIndent)
@@ -326,14 +326,13 @@ namespace Telerik.WinForms.Documents.Model
 
 			foreach (Paragraph paragraph in paragraphsForListIndent)
 			{
-				IncreaseDocumentListLeftIndentCommandContext indentContext = new IncreaseDocumentListLeftIndentCommandContext(this.Document, paragraph.ListId, value);
-				DocumentCommands.IncreaseDocumentListLeftIndent.Execute(indentContext);
-
 				DocumentList documentList = this.Document.ListManager.GetDocumentListById(paragraph.ListId);
-				// This check only keeps the returned list free of duplicates; it does not stop a
-				// list from being indented again.
+				// This check keeps the returned list free of duplicates and stops a list from
+				// being indented again.
 				if (!alreadyIndentedLists.Contains(documentList))
 				{
+					IncreaseDocumentListLeftIndentCommandContext indentContext = new IncreaseDocumentListLeftIndentCommandContext(this.Document, paragraph.ListId, value);
+					DocumentCommands.IncreaseDocumentListLeftIndent.Execute(indentContext);
 					alreadyIndentedLists.Add(documentList);
 				}
 			}
@@ -413,9 +412,9 @@ namespace Telerik.WinForms.Documents.Model
 				// The clamp is computed from each paragraph's own current indent, so paragraphs
 				// with different indents stay apart after the shift.
 				double validLeftIndent = this.GetValidParagraphLeftIndent(paragraph, paragraph.LeftIndent + value);
-				// This context names no paragraphs, unlike the list level context, so which
-				// paragraphs the command applies to is decided inside the command.
-				ChangeParagraphStylePropertyCommandContext<double> commandContext = new ChangeParagraphStylePropertyCommandContext<double>(this.Document, validLeftIndent);
+				// This context names only this paragraph, like the list level context, so the
+				// value is applied to it alone.
+				ChangeParagraphStylePropertyCommandContext<double> commandContext = new ChangeParagraphStylePropertyCommandContext<double>(this.Document, validLeftIndent, Enumerable.Repeat(paragraph, 1));
 
 				DocumentCommands.ChangeParagraphLeftIndent.Execute(commandContext);
 			}
@@ -560,7 +559,7 @@ namespace Telerik.WinForms.Documents.Model
 			}
 			using (new UndoGroupScope(this.Document, GetDisplayText("Documents_Commands_ListCommand_Name")))
 			{
-				IEnumerable<Paragraph> paragraphs = CommandHelper.GetSelectedParagraphs(this.Document).ToList();
+				IEnumerable<Paragraph> paragraphs = CommandHelper.GetSelectedParagraphs(this.Document).Where(p => p.ListId >= 0).ToList();
 				this.ExecuteIncrementParagraphsListLevel(value, paragraphs);
 			}
 		}
@@ -582,8 +581,7 @@ namespace Telerik.WinForms.Documents.Model
 		private int GetValidParagraphListLevel(Paragraph paragraph, int listLevel)
 		{
 			// Assumes the paragraph belongs to a list; this is only reached for paragraphs with
-			// ListId of zero or more through IncreaseLeftIndent, while IncrementParagraphListLevel
-			// passes every selected paragraph.
+			// ListId of zero or more through IncreaseLeftIndent and IncrementParagraphListLevel.
 			DocumentList list = this.Document.ListManager.GetDocumentListById(paragraph.ListId);
 			return System.Math.Max(0, System.Math.Min(listLevel, list.ActualStyle.Levels.Count - 1));
 		}
