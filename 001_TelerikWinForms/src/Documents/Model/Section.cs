@@ -333,7 +333,7 @@ namespace Telerik.WinForms.Documents.Model
             }
         }
 
-        [XamlSerializable(Lists.ListNumberingFormat.Decimal)]
+        [XamlSerializable(Lists.ListNumberingFormat.LowerRoman)]
         public Lists.ListNumberingFormat EndnotesNumberingFormat
         {
             get
