@@ -167,6 +167,7 @@ namespace Telerik.WinForms.Documents.Model
             this.VerifyChildren(newItem);
 
             innerCollection.AddBefore(item, newItem);
+            this.elementAtEnumerationIndex = null;
 
             this.OnElementAdded(newItem);
             this.OnCollectionChanged();
@@ -177,6 +178,7 @@ namespace Telerik.WinForms.Documents.Model
             this.VerifyChildren(newItem);
 
             innerCollection.AddAfter(item, newItem);
+            this.elementAtEnumerationIndex = null;
 
             this.OnElementAdded(newItem);
             this.OnCollectionChanged();
@@ -188,6 +190,7 @@ namespace Telerik.WinForms.Documents.Model
         public void Clear()
         {
             innerCollection.Clear();
+            this.elementAtEnumerationIndex = null;
 
             this.OnCollectionChanged();
         }
@@ -280,6 +283,7 @@ namespace Telerik.WinForms.Documents.Model
         public bool Remove(TInheritor item)
         {
             bool success = innerCollection.Remove(item);
+            this.elementAtEnumerationIndex = null;
 
             if (success)
             {
@@ -295,6 +299,7 @@ namespace Telerik.WinForms.Documents.Model
         /// </summary>
         public bool Detach(TInheritor item)
         {
+            this.elementAtEnumerationIndex = null;
             return innerCollection.Detach(item);
         }
 
