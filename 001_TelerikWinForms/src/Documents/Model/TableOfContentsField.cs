@@ -847,6 +847,7 @@ namespace Telerik.WinForms.Documents.Model
         internal List<Paragraph> GetAllParagraphEntries()
         {
             List<Paragraph> result = new List<Paragraph>();
+            Error = null;
             try
             {
                 result = GetAllParagraphEntries(this.EvaluationContext.Document);
