@@ -80,7 +80,7 @@ namespace Telerik.WinForms.Documents.RichTextBoxCommands
             // Registered names win; only if none matches is the id parsed as an integer key into
             // ListStylesInUse. For example "3" first looks for a style named "3", then for in-use
             // id 3.
-            bool converted = DefaultListStyles.RegisteredStyles.TryGetValue(id, out listStyle);
+            bool converted = id != null && DefaultListStyles.RegisteredStyles.TryGetValue(id, out listStyle);
             int lsid;
             if (!converted && int.TryParse(id, out lsid))
             {
