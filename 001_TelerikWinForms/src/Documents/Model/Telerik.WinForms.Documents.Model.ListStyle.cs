@@ -158,7 +158,7 @@ namespace Telerik.WinForms.Documents.Model
         public override int GetHashCode()
         {
             // Hashes only Levels, which are also compared in Equals.
-            return TelerikHelper.GetCombinedHashCode(this.Levels);
+            return TelerikHelper.GetCombinedHashCode(this.Levels.ToArray());
         }
 
         internal event EventHandler StyleLinkChanged;
