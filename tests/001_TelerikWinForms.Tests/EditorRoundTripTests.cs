@@ -127,6 +127,8 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             public string Name { get; set; }
 
             public string City { get; set; }
+
+            public System.Guid Id { get; set; }
         }
 
         /// <summary>The document's own field calls (insert, switch display mode, update) put the field's content between its markers.</summary>
@@ -185,6 +187,39 @@ namespace Telerik.WinControls.RichTextEditor.Tests
         }
 
         [Fact]
+        public void MergeFieldShowsAValueThatIsNeitherTextNorNumber()
+        {
+            RadDocument document;
+            RadDocumentEditor editor = CreateEditor("Ref ", out document);
+            document.CaretPosition.MoveToLastPositionInDocument();
+            editor.InsertField(new MergeField { PropertyPath = "Id" }, FieldDisplayMode.Code);
+            editor.Insert(".");
+            System.Guid id = new System.Guid("0f8fad5b-d9cb-469f-a165-70867728950e");
+            document.MailMergeDataSource.ItemsSource = new[] { new Customer { Name = "Ann", Id = id } };
+            Assert.Equal("Ref " + id + ".", Text(editor.MailMerge(false)).Trim());
+        }
+
+        [Fact]
+        public void PageCountFieldFollowsAddedPages()
+        {
+            RadDocument document;
+            RadDocumentEditor editor = CreateEditor("Pages ", out document);
+            document.LayoutMode = DocumentLayoutMode.Paged;
+            document.MeasureAndArrangeInDefaultSize();
+            document.CaretPosition.MoveToLastPositionInDocument();
+            editor.InsertField(new NumPagesField(), FieldDisplayMode.Result);
+            editor.UpdateAllFields();
+            Assert.StartsWith("Pages 1", Text(document));
+
+            document.CaretPosition.MoveToLastPositionInDocument();
+            editor.InsertPageBreak();
+            editor.Insert("more");
+            document.MeasureAndArrangeInDefaultSize();
+            editor.UpdateField(document.EnumerateChildrenOfType<FieldRangeStart>().Single());
+            Assert.StartsWith("Pages 2", Text(document));
+        }
+
+        [Fact]
         public void SelectionWithAHyperlinkCanBeDeleted()
         {
             RadDocument document;
@@ -196,6 +231,31 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             document.Selection.SelectAll();
             Assert.True(editor.Delete(false));
             Assert.Equal(string.Empty, Text(document));
+            Assert.Empty(document.EnumerateChildrenOfType<HyperlinkRangeStart>());
+        }
+
+        [Fact]
+        public void RemovingAHyperlinkKeepsItsTextWhileOtherTextIsSelected()
+        {
+            RadDocument document;
+            RadDocumentEditor editor = CreateEditor("abc ", out document);
+            document.CaretPosition.MoveToLastPositionInDocument();
+            editor.InsertHyperlink(new HyperlinkInfo { NavigateUri = "http://example.com" }, "link");
+            editor.Insert(" end");
+            DocumentPosition start = new DocumentPosition(document);
+            DocumentPosition end = new DocumentPosition(document);
+            for (int i = 0; i < 3; i++)
+            {
+                end.MoveToNext();
+            }
+
+            document.Selection.SetSelectionStart(start);
+            document.Selection.AddSelectionEnd(end);
+            HyperlinkRangeStart link = document.EnumerateChildrenOfType<HyperlinkRangeStart>().Single();
+            document.CaretPosition.MoveToStartOfDocumentElement(link.End);
+
+            editor.DeleteHyperlink(link);
+            Assert.Equal("abc link end", Text(document));
             Assert.Empty(document.EnumerateChildrenOfType<HyperlinkRangeStart>());
         }
 
@@ -290,6 +350,32 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             TableCell merged = table.Rows.First.Cells.Single();
             Assert.Equal(2, merged.ColumnSpan);
             Assert.Equal("A1", Text(document).Split(new[] { "\r\n" }, System.StringSplitOptions.None)[1].Trim());
+        }
+
+        [Fact]
+        public void DeletingTheFirstTableColumnKeepsTheRows()
+        {
+            RadDocument document;
+            RadDocumentEditor editor = CreateEditor("abc", out document);
+            document.CaretPosition.MoveToLastPositionInDocument();
+            editor.InsertTable(2, 2);
+            Table table = document.EnumerateChildrenOfType<Table>().Single();
+            document.CaretPosition.MoveToStartOfDocumentElement(table.Rows.First.Cells.First);
+            editor.DeleteTableColumn();
+
+            Assert.Equal(2, table.Rows.Count);
+            Assert.All(table.Rows, row => Assert.Single(row.Cells));
+        }
+
+        [Fact]
+        public void IndentingParagraphsShiftsEachFromItsOwnIndent()
+        {
+            RadDocument document;
+            RadDocumentEditor editor = CreateEditor("one\r\ntwo", out document);
+            document.EnumerateChildrenOfType<Paragraph>().First().LeftIndent = 48;
+            document.Selection.SelectAll();
+            editor.IncrementParagraphLeftIndent();
+            Assert.Equal(new double[] { 72, 24 }, document.EnumerateChildrenOfType<Paragraph>().Select(p => p.LeftIndent).ToArray());
         }
     }
 }
