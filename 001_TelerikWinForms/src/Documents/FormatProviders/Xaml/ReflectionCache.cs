@@ -49,16 +49,8 @@ namespace Telerik.WinForms.Documents.FormatProviders.Xaml
                 get
                 {
                     TValue val;
-                    lock (this.dictionary)
-                    {
-                        if (this.dictionary.TryGetValue(key, out val))
-                        {
-                            return val;
-                        }
-                    }
-                    // Misses fall through to a lock and a second lookup, so two threads missing on
-                    // the same key run the evaluator only once; the read above also holds the
-                    // lock so it never overlaps an insert.
+                    // The lookup and the insert share one lock, so a read never overlaps an insert
+                    // and two threads missing on the same key run the evaluator only once.
                     lock (this.dictionary)
                     {
                         if (this.dictionary.TryGetValue(key, out val))
