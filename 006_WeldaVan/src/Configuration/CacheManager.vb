@@ -90,11 +90,10 @@ Namespace Configuration
             _cacheReport = GetLocalSavedReport("d_list_system_cache", InstallationShared.GetCrmLibraryList(AppObject.VersionSetup.FolderFullPath))
 
             ' Without a saved copy the cache report is retrieved now, as the stored hash may match.
+            ' ReloadCache stores the current hash, so the change check is needed only otherwise.
             If _cacheReport Is Nothing Then
                 ReloadCache()
-            End If
-
-            If HasCacheChanged Then
+            ElseIf HasCacheChanged Then
                 ReloadCache()
             End If
 
