@@ -927,7 +927,7 @@ Public Class DWCriteria
 
     Public Property Dialog As Boolean
         Get
-            Return _baseDataWindowControl.Describeable.Describe(_baseDataWindowControl.Name & ".Criteria.Dialog")
+            Return LCase(_baseDataWindowControl.Describeable.Describe(_baseDataWindowControl.Name & ".Criteria.Dialog")) = "yes"
         End Get
         Set(value As Boolean)
             If value Then
