@@ -330,6 +330,7 @@ Public Class DataStore
                     _modifyText.Append(syntax)
                 End If
                 l_syntax = _modifyText.ToString
+                _modifyText = Nothing
             Else
                 l_syntax = syntax
             End If
@@ -838,6 +839,7 @@ Public Class DataStore
 #End Region
 
     Public Overloads Sub DbCancel()
+        _cancelRequested = True
         RaiseEvent DbCancelRequested(Me, EventArgs.Empty)
 
         ' This condition was added to check whether the window contains a datastore.  By this time
@@ -1132,6 +1134,7 @@ Public Class DataStore
                     Exit While
                 Catch ex As Sybase.DataWindow.DbErrorException When ex.SqlDbCode = -308
                     App.SharedInstance().GetConnectionFactory().GetConnectionManager().ValidateTransactionObject(ltxt_transaction, ex, liCount)
+                    If liCount = 5 Then Throw
                 Catch ex As Sybase.DataWindow.DbErrorException When ex.SqlDbCode = -308
                     App.SharedInstance().GetConnectionFactory().GetConnectionManager().ValidateTransactionObject(ltxt_transaction, ex, liCount)
                 End Try
@@ -1244,12 +1247,13 @@ Public Class DataStore
                             ElseIf TypeOf (ao_retArgs(liRetrievalIndex)) Is String Then
                                 lao_returnValue.Add(Split(CType(ao_retArgs(liRetrievalIndex), String), ","))
                             Else
-                                lao_returnValue.Add(New String() {ao_retArgs.ToString()})
+                                lao_returnValue.Add(New String() {Convert.ToString(ao_retArgs(liRetrievalIndex))})
                             End If
                         Case Else
                             lao_returnValue.Add(ao_retArgs(liRetrievalIndex))
                     End Select
                 Catch ex As Exception
+                    lao_returnValue.Add(ao_retArgs(liRetrievalIndex))
                     'here we need to log information about the data retrieval so that we can handle error conditions
                     'gracefully or at least trace the error far enough to identify the problem
                     App.SharedInstance().GetLogger().WriteLine("Failed to handle argument: " & l_value.ToString(), "convert_retrieval_arguments")
@@ -1502,12 +1506,18 @@ Public Class DataStore
                 'Process for each Prompt, as determined by having a value
                 lsOriginalSelectParts = Split(lsOriginalSelect, "WHERE")
                 If lsOriginalSelectParts.Length = 2 Then
-                    lsNewSelect = lsOriginalSelectParts(0) + " WHERE " + as_clause + " AND " + lsOriginalSelectParts(1)
+                    Dim lsRest As String = lsOriginalSelectParts(1)
+                    Dim liEnd As Integer = lsRest.Length
+                    For Each lsKeyword As String In New String() {"GROUP BY", "HAVING", "ORDER BY"}
+                        Dim liPos As Integer = lsRest.IndexOf(lsKeyword)
+                        If liPos >= 0 AndAlso liPos < liEnd Then liEnd = liPos
+                    Next
+                    lsNewSelect = lsOriginalSelectParts(0) + " WHERE " + as_clause + " AND (" + lsRest.Substring(0, liEnd) + ") " + lsRest.Substring(liEnd)
                     Exit For
                 End If
 
                 lsOriginalSelectParts = Split(lsOriginalSelect, "ORDER BY")
-                If lbAddOrderPerformed = False And lsOriginalSelectParts.Length = 2 Then
+                If lbAddOrderPerformed = False And lsOriginalSelectParts.Length = 2 AndAlso Not lsOriginalSelect.Contains("GROUP BY") Then
                     lsNewSelect = lsOriginalSelectParts(0) + " WHERE " + as_clause + " ORDER BY " + lsOriginalSelectParts(1)
                     Exit For
                 End If
@@ -1626,7 +1636,7 @@ Public Class DataStore
                     lsWhereClause = lsWhereClause & " <= '" & ls_quotedValue & "')"
 
                 Case CriteriaMatchType.SoundsLike
-                    lsWhereClause = lsWhereClause & " SOUNDEX '" & ls_quotedValue & "')"
+                    lsWhereClause = " ( SOUNDEX(" & lsFieldName & ") = SOUNDEX('" & ls_quotedValue & "'))"
 
                 Case Else
                     Return -2
@@ -1728,7 +1738,7 @@ Public Class DataStore
 
             End Try
 
-            sortSyntaxRule = io_sort(0).Column & " " & CType(io_sort(0).Direction.ToString(), Char)
+            sortSyntaxRule = sortSyntax & " " & CType(io_sort(0).Direction.ToString(), Char)
 
             For index = 1 To io_sort.Count - 1
                 sortSyntax = io_sort(index).Column
@@ -1737,7 +1747,7 @@ Public Class DataStore
                 Catch ex As Exception
 
                 End Try
-                sortSyntaxRule = sortSyntaxRule & ", " & io_sort(index).Column & " " & CType(io_sort(index).Direction.ToString(), Char)
+                sortSyntaxRule = sortSyntaxRule & ", " & sortSyntax & " " & CType(io_sort(index).Direction.ToString(), Char)
             Next
         Else
             Return -1
@@ -2325,6 +2335,7 @@ Public Class DataStore
                 l_maskInstance = MaskBase.ParseMask(MaskDataType.DecimalMask, ls_maskFormatted, System.Globalization.CultureInfo.CurrentCulture, False)
 
             Case "numbe",       ' Number
+                "int",
                 "long",
                 "ulong",
                 "real"

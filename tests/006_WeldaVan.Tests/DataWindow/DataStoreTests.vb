@@ -113,6 +113,17 @@ Public Class DataStoreTests
     End Sub
 
     <Fact>
+    Public Sub AddSelectCriteria_NarrowsEveryTermOfAnOrInTheSelect()
+        AddSystem(_prefix & "_a", "alpha")
+        AddSystem(_prefix & "_b", "beta")
+        Using ds = NewSystemsStore()
+            ds.SetSqlSelect("SELECT systemcode, description FROM dba.system_dbsystem WHERE systemcode = :as_prefix OR systemcode = '" & _prefix & "_b' ORDER BY systemcode")
+            ds.AddSelectCriteria("description = 'alpha'")
+            Assert.Equal(1, ds.Retrieve(_prefix & "_a"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub FilterFindAndSort_WorkOnTheRetrievedRows()
         AddSystem(_prefix & "_a", "Beta")
         AddSystem(_prefix & "_b", "alpha")
