@@ -37,7 +37,7 @@ Public Class DataStoreFactory
 
     Public Sub New(appObject As App, connectionFactory As ConnectionFactory)
         MyBase.New(appObject)
-        Me._connectionFactory = appObject.GetConnectionFactory()
+        Me._connectionFactory = connectionFactory
     End Sub
 #End Region
 
@@ -89,8 +89,8 @@ Public Class DataStoreFactory
     End Function
 
     Public Function GenerateDataStoreSyntaxBySQL(sql As String, connectionManager As Database.ConnectionManager, dataWindowStyle As DataWindowStyle) As String
-        ' The transaction is marked in use before the loop. Every caught path clears InUse so it
-        ' can be handed out again.
+        ' The transaction is marked in use before the loop. Every caught path that gives it up
+        ' clears InUse so it can be handed out again.
         Dim transaction As Database.Transaction = connectionManager.GetAvailableTransactionAndSetInUse()
         Dim retry As Integer
         Dim powerBuilderReportSyntax As String
@@ -131,7 +131,7 @@ Public Class DataStoreFactory
                 Throw
             Catch ex As Sybase.DataWindow.TransactionException
                 If Not IsNothing(transaction) Then
-                    transaction.InUse = False
+                    If retry = 5 Then transaction.InUse = False
                     Me.AppObject.GetLogger().WriteLine("TransactionException Exception, sqldbcode =" & ex.SqlDbCode & " : " & transaction.Name & ", " & retry, LOG_SECTION)
                 Else
                     Me.AppObject.GetLogger().WriteLine("TransactionException Exception, sqldbcode =" & ex.SqlDbCode & " : no transaction, " & retry, LOG_SECTION)
@@ -154,7 +154,7 @@ Public Class DataStoreFactory
                 End If
             Catch ex As Sybase.DataWindow.DbErrorException
                 If Not IsNothing(transaction) Then
-                    transaction.InUse = False
+                    If retry = 5 Then transaction.InUse = False
                     Me.AppObject.GetLogger().WriteLine("DbErrorException Exception, sqldbcode =" & ex.SqlDbCode & " : " & transaction.Name & ", " & retry, LOG_SECTION)
                 Else
                     Me.AppObject.GetLogger().WriteLine("DbErrorException Exception, sqldbcode =" & ex.SqlDbCode & " : no transaction, " & retry, LOG_SECTION)
@@ -177,7 +177,7 @@ Public Class DataStoreFactory
             Catch ex As AccessViolationException
                 If Not IsNothing(transaction) Then
                     ' If an Access Violation Occurs , remove the datastore and try again
-                    transaction.InUse = False
+                    If retry = 5 Then transaction.InUse = False
                     Me.AppObject.GetLogger().WriteLine("AccessViolationException Exception: " & transaction.Name & ", " & retry, LOG_SECTION)
                 Else
                     Me.AppObject.GetLogger().WriteLine("AccessViolationException Exception: no transaction, " & retry, LOG_SECTION)
@@ -199,16 +199,15 @@ Public Class DataStoreFactory
                 Throw
             End Try
         Next
-        ' Reached only when the fifth attempt fails with a connection error and a connected
-        ' replacement transaction was still obtained.
+        ' Not reached in practice; the fifth attempt either returns or throws.
         Return ""
     End Function
 
     ''' <summary>
     ''' Retires a failed transaction and swaps in a fresh one through the ByRef parameter, so the
     ''' caller's next attempt uses it. The old transaction is marked died and destroyed after use.
-    ''' Only a connected replacement is taken. On the fifth attempt with no connected replacement,
-    ''' the original exception is thrown again.
+    ''' Only a connected replacement is taken. On the fifth attempt the original exception is
+    ''' thrown again.
     ''' </summary>
     Private Sub ValidateTransactionObject(ex As System.Exception, currentCount As Integer, ByRef transaction As Database.Transaction, connectionManager As ConnectionManager)
         Me.AppObject.GetLogger().WriteLine("ValidateTransactionObject: " & (New ErrorObject(ex)).ToString(), LOG_SECTION)
@@ -217,10 +216,16 @@ Public Class DataStoreFactory
             transaction.DestroyAfterUse = True
             transaction.InUse = False
         End If
+        If currentCount = 5 Then
+            Throw ex
+        End If
         Dim newTransaction = connectionManager.GetAvailableTransactionAndSetInUse
         If Not newTransaction Is Nothing AndAlso newTransaction.IsConnected Then
             transaction = newTransaction
         Else
+            If Not newTransaction Is Nothing Then
+                newTransaction.InUse = False
+            End If
             If currentCount = 5 Then
                 Throw ex
             Else
@@ -529,6 +534,8 @@ Public Class DataStoreFactory
         If lb_hasOpco Then
             If ao_arguments Is Nothing Then
                 ao_arguments = New List(Of KeyValuePair(Of String, String))
+            Else
+                ao_arguments = New List(Of KeyValuePair(Of String, String))(ao_arguments)
             End If
             ' Add in the opco data store argument.
             ao_arguments.Insert(0, New KeyValuePair(Of String, String)("opco", "string"))
@@ -557,6 +564,7 @@ Public Class DataStoreFactory
 
         ' Need to create it a second time because the first time corrupts something 
         ' internally with the data store.
+        ldw.Dispose()
         ldw = New DataStore(Me.AppObject)
         ldw.Create(ldw_syntax)
 
