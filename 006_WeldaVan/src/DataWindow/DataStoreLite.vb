@@ -115,7 +115,7 @@ Namespace DataWindow
             Else
                 Me.RetrieveSql = defintion
                 _definition = New Xml.XmlDocument
-                _definition.LoadXml("<report><select>" & defintion & "</select></report>")
+                _definition.LoadXml("<report><select>" & System.Security.SecurityElement.Escape(defintion) & "</select></report>")
                 _TablesToUpdate = Nothing
             End If
 
@@ -215,6 +215,11 @@ Namespace DataWindow
             Me.UpdatedRows = New Dictionary(Of DataRow, RowState)
             Me.DeletedRows = New HashSet(Of Object())
         End Sub
+
+        <System.Runtime.Serialization.OnDeserialized()>
+        Private Sub ResetModifiedState(context As System.Runtime.Serialization.StreamingContext)
+            ResetModifiedState() 'The tracked rows are not serialized.
+        End Sub
 #End Region
 
 #Region "Properties"
@@ -263,8 +268,26 @@ Namespace DataWindow
         ''' Rows are keyed by DataRow reference. While a filter is set, edits are keyed to rows of
         ''' the filtered copy, not to rows of DataTable.
         ''' </summary>
-        Private Property UpdatedRows As New Dictionary(Of DataRow, RowState) 'The RowState object holds the pre-update value of each updated field
-        Private Property InsertedRows As New HashSet(Of DataRow)
+        Private Property UpdatedRows As Dictionary(Of DataRow, RowState) 'The RowState object holds the pre-update value of each updated field
+            Get
+                Return _updatedRows
+            End Get
+            Set(value As Dictionary(Of DataRow, RowState))
+                _updatedRows = value
+            End Set
+        End Property
+        <NonSerialized()>
+        Private _updatedRows As New Dictionary(Of DataRow, RowState)
+        Private Property InsertedRows As HashSet(Of DataRow)
+            Get
+                Return _insertedRows
+            End Get
+            Set(value As HashSet(Of DataRow))
+                _insertedRows = value
+            End Set
+        End Property
+        <NonSerialized()>
+        Private _insertedRows As New HashSet(Of DataRow)
 
         Private Property TablesToUpdate As List(Of TableToUpdate)
 
@@ -327,7 +350,10 @@ Namespace DataWindow
 
             ' The values are captured before Remove detaches the row. Rows after the deleted one
             ' move up by one number.
-            DeletedRows.Add(dr.ItemArray)
+            Me.UpdatedRows.Remove(dr)
+            If Not Me.InsertedRows.Remove(dr) Then
+                DeletedRows.Add(dr.ItemArray)
+            End If
             GetActiveDataTable.Rows.Remove(dr)
         End Sub
 
@@ -360,8 +386,8 @@ Namespace DataWindow
 
         Public Function FindRow(findString As String, startRow As Integer, endRow As Integer) As Integer
 
-            ' Only the bounds are checked. Select runs over the whole active table and returns the
-            ' first row it yields. On an empty table every startRow throws.
+            ' Select runs over the whole active table, and the lowest matching row between startRow
+            ' and endRow is returned. On an empty table every startRow throws.
             If startRow < 1 OrElse startRow > Me.GetActiveDataTable.Rows.Count Then
                 Throw New ArgumentOutOfRangeException("The startRow " & startRow & " is not a valid row number.")
             ElseIf endRow < 1 OrElse endRow > Me.GetActiveDataTable.Rows.Count Then
@@ -373,7 +399,14 @@ Namespace DataWindow
                 Return -1
             End If
 
-            Return Me.GetActiveDataTable.Rows.IndexOf(results(0)) + 1
+            Dim found As Integer = -1
+            For Each result As DataRow In results
+                Dim idx As Integer = Me.GetActiveDataTable.Rows.IndexOf(result) + 1
+                If idx >= startRow AndAlso idx <= endRow AndAlso (found = -1 OrElse idx < found) Then
+                    found = idx
+                End If
+            Next
+            Return found
 
         End Function
 
@@ -399,12 +432,16 @@ Namespace DataWindow
 
             Dim updates As New List(Of KeyValuePair(Of String, List(Of Object)))
 
-            _saveConnection = _appObject.GetConnectionFactory.GetConnectionManager(ConnectionName).GetOneOffConnection
+            If Me.TablesToUpdate Is Nothing Then
+                Throw New InvalidOperationException("Unable to save because the report " & Me.Name & " does not define any tables to update.")
+            End If
 
-            _saveTransaction = _saveConnection.BeginTransaction
+            If _saveTransaction Is Nothing Then
+                ResetSaveConnection()
+                _saveConnection = _appObject.GetConnectionFactory.GetConnectionManager(ConnectionName).GetOneOffConnection
 
-            Dim cmd As Data.IDbCommand = _saveConnection.CreateCommand
-            cmd.Transaction = _saveTransaction
+                _saveTransaction = _saveConnection.BeginTransaction
+            End If
 
             ' The order is updates, then deletes, then inserts. All statements for all tables run
             ' in one transaction on a one-off connection.
@@ -439,6 +476,10 @@ Namespace DataWindow
                         appendComma = True
                     Next
 
+                    If updateStmt.Length = 0 Then
+                        Continue For
+                    End If
+
                     sql.Append(updateStmt.ToString) 'This statement contains the argument variables.
                     sql.Append(" WHERE ")
 
@@ -447,14 +488,14 @@ Namespace DataWindow
                     ' ODBC and OLE DB bind "?" by position, so argList must hold the SET values
                     ' first and then the key values, in clause order. Example: "UPDATE t SET name
                     ' = ?  WHERE id = ? ;" takes [newName, id]. Key values come from the row's
-                    ' current contents.
+                    ' original values.
                     For Each pkFldName As String In tblToUpdate.PKFields
                         If appendComma Then
                             sql.Append(" AND ")
                         End If
                         sql.Append(pkFldName)
                         sql.Append(" = ? ")
-                        argList.Add(kvp.Key.Item(pkFldName))
+                        argList.Add(kvp.Value.GetOriginalValue(pkFldName))
                         appendComma = True
                     Next
 
@@ -534,28 +575,31 @@ Namespace DataWindow
                 Next
             Next
 
-            For Each kvp As KeyValuePair(Of String, List(Of Object)) In updates
-                cmd.CommandText = kvp.Key
-                Dim args As List(Of Object) = kvp.Value
-                If args IsNot Nothing Then
-                    cmd.Parameters.Clear()
-                    For i = 0 To args.Count - 1
-                        If TypeOf cmd Is System.Data.Odbc.OdbcCommand Then
-                            ' The "@arg" names have no effect on binding. Only the order in which
-                            ' parameters are added counts.
-                            DirectCast(cmd, System.Data.Odbc.OdbcCommand).Parameters.AddWithValue("@arg" & i, args(i))
-                        ElseIf TypeOf cmd Is System.Data.OleDb.OleDbCommand Then
-                            DirectCast(cmd, System.Data.OleDb.OleDbCommand).Parameters.AddWithValue("@arg" & i, args(i))
-                        Else
-                            Throw New InvalidOperationException("Unsupported connection type. Only ODBC and OLEDB are currently supported.")
-                        End If
-                    Next
-                End If
+            Using cmd As Data.IDbCommand = _saveConnection.CreateCommand
+                cmd.Transaction = _saveTransaction
+                For Each kvp As KeyValuePair(Of String, List(Of Object)) In updates
+                    cmd.CommandText = kvp.Key
+                    Dim args As List(Of Object) = kvp.Value
+                    If args IsNot Nothing Then
+                        cmd.Parameters.Clear()
+                        For i = 0 To args.Count - 1
+                            If TypeOf cmd Is System.Data.Odbc.OdbcCommand Then
+                                ' The "@arg" names have no effect on binding. Only the order in which
+                                ' parameters are added counts.
+                                DirectCast(cmd, System.Data.Odbc.OdbcCommand).Parameters.AddWithValue("@arg" & i, args(i))
+                            ElseIf TypeOf cmd Is System.Data.OleDb.OleDbCommand Then
+                                DirectCast(cmd, System.Data.OleDb.OleDbCommand).Parameters.AddWithValue("@arg" & i, args(i))
+                            Else
+                                Throw New InvalidOperationException("Unsupported connection type. Only ODBC and OLEDB are currently supported.")
+                            End If
+                        Next
+                    End If
 
-                ' The scalar result is ignored. If a statement throws, the transaction stays open
-                ' in _saveConnection until Commit or Rollback is called.
-                cmd.ExecuteScalar()
-            Next
+                    ' The scalar result is ignored. If a statement throws, the transaction stays open
+                    ' in _saveConnection until Commit or Rollback is called.
+                    cmd.ExecuteScalar()
+                Next
+            End Using
 
             ' With autoCommit False, the transaction stays open until Commit or Rollback. Retrieve
             ' and a new definition both dispose it without committing.
@@ -651,8 +695,8 @@ Namespace DataWindow
             End If
 
             Dim dr As DataRow = Me.GetActiveDataTable.Rows(row - 1)
-            ' A null current cell returns "" even when the original value is requested.
-            If dr.IsNull(columnName) Then Return ""
+            ' A null current cell returns "" unless a recorded original value is requested.
+            If dr.IsNull(columnName) AndAlso Not (originalValue AndAlso Me.UpdatedRows.ContainsKey(dr) AndAlso Me.UpdatedRows.Item(dr).OriginalValues.ContainsKey(columnName)) Then Return ""
 
             Dim result As Object
             If originalValue AndAlso Me.UpdatedRows.ContainsKey(dr) Then 'get original value
@@ -812,11 +856,9 @@ Namespace DataWindow
             For Each arg As KeyValuePair(Of String, String) In Me._PBArgTypes
                 Dim argName As String = Strings.LCase(arg.Key)
                 Dim fullArgName As String = ":" & argName
-                Dim loc As Integer = sql.IndexOf(fullArgName)
-                While loc >= 0
-                    argLocations.Add(New KeyValuePair(Of Integer, String)(loc, argName))
-                    loc = sql.IndexOf(fullArgName, loc + 1)
-                End While
+                For Each m As Match In Regex.Matches(sql, Regex.Escape(fullArgName) & "(?!\w)")
+                    argLocations.Add(New KeyValuePair(Of Integer, String)(m.Index, argName))
+                Next
             Next
 
             'Sort the list by the index. This will set the order of the arguments
@@ -830,7 +872,7 @@ Namespace DataWindow
             For Each argName As String In resultArgList
                 ' A name that repeats in the list only matches on its first replace, because every
                 ' occurrence is already gone.
-                Me.RetrieveSql = Regex.Replace(Me.RetrieveSql, ":" & argName, "?", RegexOptions.IgnoreCase)
+                Me.RetrieveSql = Regex.Replace(Me.RetrieveSql, Regex.Escape(":" & argName) & "(?!\w)", "?", RegexOptions.IgnoreCase)
             Next
         End Sub
 
@@ -881,6 +923,8 @@ Namespace DataWindow
         Protected Overridable Sub Dispose(disposing As Boolean)
             If Not Me.disposedValue Then
                 If disposing Then
+                    ResetSaveConnection()
+                    ResetFilteredRowsDataTable()
                     If Me._DataTable IsNot Nothing Then
                         Me._DataTable.Dispose()
                         Me._DataTable = Nothing

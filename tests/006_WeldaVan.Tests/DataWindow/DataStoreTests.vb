@@ -27,6 +27,12 @@ Public Class DataStoreTests
         "column(band=detail id=1 x=""9"" width=""380"" name=systemcode edit.limit=30 )" & vbCrLf &
         "column(band=detail id=2 x=""400"" width=""900"" name=description edit.limit=128 )" & vbCrLf
 
+    ''' <summary>The systems table as a DataStoreLite definition: key systemcode, both columns updateable.</summary>
+    Private Const SystemsLiteDefinition As String =
+        "<?xml version=""1.0""?><report><retrieve><select>SELECT systemcode, description FROM dba.system_dbsystem WHERE systemcode LIKE :as_prefix</select>" &
+        "<arguments><argument name=""as_prefix"" type=""string"" /></arguments></retrieve><updates><update tablename=""dba.system_dbsystem"">" &
+        "<field columnname=""systemcode"" pk=""true"" updateable=""true"" /><field columnname=""description"" updateable=""true"" /></update></updates></report>"
+
     Private ReadOnly _app As App
     Private ReadOnly _manager As ConnectionManager
     Private ReadOnly _prefix As String = "dw" & Guid.NewGuid().ToString("N").Substring(0, 8)
@@ -178,6 +184,20 @@ Public Class DataStoreTests
             Assert.Equal(1, lite.Retrieve())
             Assert.Equal("0", lite.GetItem(1, "dummy_col"))
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub DataStoreLite_Save_UpdatesAnEditedKeyAndSkipsARowInsertedThenDeleted()
+        AddSystem(_prefix & "_a", "alpha")
+        Using lite As New DataStoreLite(_app)
+            lite.Initialise("systems", SystemsLiteDefinition, _app)
+            Assert.Equal(1, lite.Retrieve(_prefix & "%"))
+            lite.SetItem(1, "systemcode", _prefix & "_k")
+            lite.DeleteRow(lite.InsertRow())
+            lite.Save()
+        End Using
+        Assert.Equal("alpha", _manager.ExecuteScalar("select description from dba.system_dbsystem where systemcode = ?", _prefix & "_k"))
+        Assert.Equal(0, CInt(_manager.ExecuteScalar("select count(*) from dba.system_dbsystem where systemcode = ?", _prefix & "_a")))
     End Sub
 
     <Fact>
