@@ -116,9 +116,9 @@ Namespace DataWindow
         ls_field = lo_col.DBName.ToLower
         lsa_parts = Split(ls_field, ".")
 
-        If ls_field.Count > 1 Then
+        If lsa_parts.Count > 1 Then
           If lsa_parts(0) = ls_tableNoOwner Then
-            ls_updateableColumns.Add(lo_col.Name)
+            ls_updateableColumns.Add(lo_col.Name.ToLower)
           End If
         End If
       Next
@@ -396,6 +396,7 @@ Namespace DataWindow
       Catch ex As Exception
         ' Puts rows and statuses back as they were before the call.
         _dataWindow.SetFullState(_fullState)
+        If Not lo_transaction Is Nothing Then lo_transaction.Rollback()
         Throw
       Finally
         If Not lo_transaction Is Nothing Then
