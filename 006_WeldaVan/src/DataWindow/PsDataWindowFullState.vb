@@ -27,10 +27,11 @@ Public Class PsDataWindowFullState
         If Not Trim(LCase(fileName)).EndsWith(".psdwfs") Then
             Throw New ArgumentException("The filename must be in the format *.psdwfs")
         End If
-        Dim fs As New FileStream(fileName, FileMode.OpenOrCreate)
-        Dim serialiser As New BinaryFormatter
-        serialiser.Serialize(fs, Me)
-        fs.Close()
+        Using fs As New FileStream(fileName, FileMode.OpenOrCreate)
+            Dim serialiser As New BinaryFormatter
+            serialiser.Serialize(fs, Me)
+            fs.Close()
+        End Using
     End Sub
 
     Public Shared Function LoadFromDisk(ByVal fileName As String) As PsDataWindowFullState
