@@ -78,13 +78,16 @@ Public Class ConnectionFactory
                 ' Someone could have locked/obtained the lock since I failed the first attempt above and added it already
                 ' I need to try and access the Value using data already checked before I attempted the get
                 connectionManager = Me._connections.GetOrAdd(connectionNameUppercase, Function(v) Me.GetNewConnectionManager(as_connectionName))
+                If connectionManager Is Nothing Then
+                    DirectCast(Me._connections, ICollection(Of KeyValuePair(Of String, ConnectionManager))).Remove(New KeyValuePair(Of String, ConnectionManager)(connectionNameUppercase, Nothing))
+                End If
             End SyncLock
 
         End If
 
         ' Existing entries are read without locking. Misses are created under the lock, so
-        ' concurrent callers share one manager per name. A Nothing result is stored like any other
-        ' entry.
+        ' concurrent callers share one manager per name. A Nothing result is returned but not kept
+        ' in the cache.
         Return connectionManager
     End Function
 
@@ -147,12 +150,14 @@ Public Class ConnectionFactory
         Dim connectionManager As ConnectionManager = Nothing
 
         ' Any previous manager under the name is disposed before the new one is stored.
-        If Me._connections.TryRemove(connectionNameUpperCase, connectionManager) Then
-            connectionManager.Dispose()
-            connectionManager = Nothing
-        End If
+        SyncLock Me._connections
+            If Me._connections.TryRemove(connectionNameUpperCase, connectionManager) Then
+                If connectionManager IsNot Nothing Then connectionManager.Dispose()
+                connectionManager = Nothing
+            End If
 
-        Me._connections.TryAdd(connectionNameUpperCase, ao_connectionManager)
+            Me._connections.TryAdd(connectionNameUpperCase, ao_connectionManager)
+        End SyncLock
     End Sub
 
     Private disposedValue As Boolean
@@ -163,7 +168,7 @@ Public Class ConnectionFactory
                 If Me._connections IsNot Nothing Then
                     ' This disposes a snapshot of the entries rather than the live dictionary.
                     For Each connectionManager In Me._connections.ToList()
-                        connectionManager.Value.Dispose()
+                        If connectionManager.Value IsNot Nothing Then connectionManager.Value.Dispose()
                         ' Don't need to remove it since we are going to release the collection when we release the conn factory
                     Next
                     Me._connections = Nothing
@@ -208,8 +213,7 @@ Public Class ConnectionFactory
             AppObject.GetLogger.WriteLine("Attempting to remove: " & connectionManagerName, LOG_SECTION)
             ' When another caller has already removed the entry, nothing is disposed here.
             If Me._connections.TryRemove(connectionManagerName, out) Then
-                ' Entries can be Nothing when they were cached while external connections were
-                ' disabled.
+                ' Entries can be Nothing when SetConnectionManager stored Nothing.
                 If out IsNot Nothing Then
                     out.Dispose()
                     out = Nothing
