@@ -121,8 +121,8 @@ Public Class ErrorObject
                 'No Additional Information
             ElseIf TypeOf _ex Is System.Reflection.ReflectionTypeLoadException Then
                 Dim ex As System.Reflection.ReflectionTypeLoadException = CType(_ex, System.Reflection.ReflectionTypeLoadException)
-                errorDetails.Add("Loader Exceptions", ex.LoaderExceptions.ToString)
-                errorDetails.Add("Types", ex.Types.ToString)
+                errorDetails.Add("Loader Exceptions", String.Join(Of Exception)(vbCrLf, ex.LoaderExceptions))
+                errorDetails.Add("Types", String.Join(Of Type)(vbCrLf, ex.Types))
             ElseIf TypeOf _ex Is System.Threading.AbandonedMutexException Then
                 Dim ex As System.Threading.AbandonedMutexException = CType(_ex, System.Threading.AbandonedMutexException)
                 errorDetails.Add("Mutex", ex.Mutex.ToString)
@@ -131,7 +131,7 @@ Public Class ErrorObject
                 'No Additional Information
             ElseIf TypeOf _ex Is System.Threading.ThreadAbortException Then
                 Dim ex As System.Threading.ThreadAbortException = CType(_ex, System.Threading.ThreadAbortException)
-                errorDetails.Add("Exception State", ex.ExceptionState.ToString)
+                errorDetails.Add("Exception State", Convert.ToString(ex.ExceptionState))
             ElseIf TypeOf _ex Is System.Threading.ThreadInterruptedException Then
                 'No Additional Information
             ElseIf TypeOf _ex Is System.Threading.ThreadStateException Then
@@ -153,7 +153,7 @@ Public Class ErrorObject
                 'No Additional Information
             ElseIf TypeOf _ex Is System.Security.Principal.IdentityNotMappedException Then
                 Dim ex As System.Security.Principal.IdentityNotMappedException = CType(_ex, System.Security.Principal.IdentityNotMappedException)
-                errorDetails.Add("Unmapped Identities", ex.UnmappedIdentities.ToString)
+                errorDetails.Add("Unmapped Identities", String.Join(Of System.Security.Principal.IdentityReference)(vbCrLf, ex.UnmappedIdentities))
             ElseIf TypeOf _ex Is System.IO.IOException Then
                 'No Additional Information
             ElseIf TypeOf _ex Is System.IO.InvalidDataException Then
