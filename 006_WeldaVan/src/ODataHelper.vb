@@ -155,7 +155,9 @@ Public Class ODataHelper
                 _appObject.GetLogger().WriteLine("Attempt " & attempt & "resulted in the following exception" & vbCrLf & ex.ToString(), LOG_SECTION)
 
                 ' Delay with linear backoff
-                Thread.Sleep(1000 * attempt * 10)
+                If attempt < 10 Then
+                    Thread.Sleep(1000 * attempt * 10)
+                End If
 
                 ' Only the last failure reaches the caller. Failures from earlier attempts
                 ' exist only in the log.
@@ -339,7 +341,7 @@ Public Class ODataHelper
 
         ' Returns non-string values without quotes
         If TypeOf key Is Integer Or TypeOf key Is Boolean Or TypeOf key Is Decimal Then
-            result = key.ToString()
+            result = Convert.ToString(key, Globalization.CultureInfo.InvariantCulture)
         Else
             result = key.ToString()
 
@@ -406,7 +408,9 @@ Public Class ODataHelper
                 _appObject.GetLogger().WriteLine("Attempt " & attempt & "resulted in the following exception" & vbCrLf & ex.ToString(), LOG_SECTION)
 
                 ' Delay with linear backoff
-                Thread.Sleep(1000 * attempt * 10)
+                If attempt < 10 Then
+                    Thread.Sleep(1000 * attempt * 10)
+                End If
 
                 ' Unlike GetRequestValue, the last failure here is rethrown as-is, without
                 ' adding the HTTP status or body.
@@ -475,9 +479,6 @@ Public Class ODataHelper
             Catch ex As Exception
                 _appObject.GetLogger().WriteLine("Attempt " & attempt & "resulted in the following exception" & vbCrLf & ex.ToString(), LOG_SECTION)
 
-                ' Delay with linear backoff
-                Thread.Sleep(1000 * attempt * 10)
-
                 If attempt = 10 Then
                     If HandleResponseException(ex) Then
                         Throw New ODataRequestException("Response exception handled", ex)
@@ -486,6 +487,9 @@ Public Class ODataHelper
                     End If
                 End If
             End Try
+
+            ' Delay with linear backoff (VB allows no Await in a Catch)
+            Await Task.Delay(1000 * attempt * 10)
         Next
 
         ' Should never be reached
@@ -498,9 +502,9 @@ Public Class ODataHelper
         ' The installation setting ODataApiAddress points it at another host, as GetBaseUrl does.
         Dim address As String = ConfiguredAddress()
         If Not String.IsNullOrEmpty(address) Then baseUrl = address.TrimEnd("/"c)
-        Dim httpClient As New HttpClient()
+        Using httpClient As New HttpClient()
         httpClient.DefaultRequestHeaders.Authorization = New AuthenticationHeaderValue("Bearer", AppObject.ODataToken)
-        Dim response As HttpResponseMessage = Await httpClient.GetAsync(baseUrl & "/_odata/gp_SystemService.svc/WhoAmI")
+        Using response As HttpResponseMessage = Await httpClient.GetAsync(baseUrl & "/_odata/gp_SystemService.svc/WhoAmI")
 
         If response.IsSuccessStatusCode Then
             Dim responseText As String = Await response.Content.ReadAsStringAsync()
@@ -513,6 +517,8 @@ Public Class ODataHelper
         Else
             Throw New InvalidOperationException("OData Failed")
         End If
+        End Using
+        End Using
 
     End Function
 
