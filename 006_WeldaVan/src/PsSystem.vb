@@ -144,7 +144,7 @@ Public Class PsSystem
         ' This always goes to the database, even on client installs. A report already loaded by
         ' XmlApiOptionsReport is not reloaded here, so GetXmlApiOption on a client can keep
         ' returning the earlier value in this instance.
-        sql = "update ""dba"".""xmlapioptions"" set ""value"" = ? where ""xmlapioption"" = ?"
+        sql = "update ""dba"".""xmlapioptions"" set ""optionvalue"" = ? where ""xmlapioption"" = ?"
 
         Dim conMgr = AppObject.GetConnectionFactory().GetConnectionManager()
         affectedCount = conMgr.ExecuteNonQuery(sql, value, optionName)
@@ -399,6 +399,11 @@ Public Class PsSystem
             If Not _modulesList Is Nothing Then
                 _modulesList.Dispose()
                 _modulesList = Nothing
+            End If
+
+            If Not _systemOptionsXmlApiReport Is Nothing Then
+                _systemOptionsXmlApiReport.Dispose()
+                _systemOptionsXmlApiReport = Nothing
             End If
         End If
     End Sub

@@ -31,6 +31,18 @@ Public Class SystemTests
     End Sub
 
     <Fact>
+    Public Sub SetXmlApiOption_UpdatesTheStoredOptionValue()
+        Dim manager As ConnectionManager = _app.GetConnectionFactory().GetConnectionManager()
+        manager.ExecuteNonQuery("insert into dba.xmlapioptions (xmlapioption, optionvalue) values ('test006', 'old') on conflict (xmlapioption) do update set optionvalue = 'old'")
+        Try
+            Assert.Equal(1, _app.GetPsSystem().SetXmlApiOption("test006", "new"))
+            Assert.Equal("new", manager.ExecuteScalar("select optionvalue from dba.xmlapioptions where xmlapioption = 'test006'"))
+        Finally
+            manager.ExecuteNonQuery("delete from dba.xmlapioptions where xmlapioption = 'test006'")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub IsModuleLicensed_IsFalseWithoutALicensedModuleRow()
         Assert.False(_app.GetPsSystem().IsModuleLicensed(PscrmModules.CampaignManager))
         Assert.False(_app.GetPsSystem().IsModuleLicensed("campaign_manager"))
