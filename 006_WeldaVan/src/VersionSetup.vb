@@ -43,12 +43,15 @@ Friend Class VersionSetup
 	''' ToString. When the key or value is missing, the local application data folder is used.
 	''' </summary>
 	Public Shared Function GetBaseDataPath() As String
-		Dim settingKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software", False).OpenSubKey("WeldaVan", False)
-		If settingKey IsNot Nothing Then
-			Dim v As Object = settingKey.GetValue("BaseDataPath")
+		Using softwareKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software", False)
+			Using settingKey As RegistryKey = softwareKey.OpenSubKey("WeldaVan", False)
+				If settingKey IsNot Nothing Then
+					Dim v As Object = settingKey.GetValue("BaseDataPath")
 
-			If v IsNot Nothing Then Return v.ToString
-		End If
+					If v IsNot Nothing Then Return v.ToString
+				End If
+			End Using
+		End Using
 
 		Return GenerateBaseDataPath()
 	End Function
@@ -262,9 +265,9 @@ Friend Class VersionSetup
 		' Requires _iniFile to be set first, as GetConnectionString does.
 		Dim dbParm As String = _iniFile.Read("Profile Tele2 User Data", "DbParm")
 
-		' The match is greedy, so the capture runs to the last quote. For example,
+		' The match is lazy, so the capture stops at the first closing quote. For example,
 		' "ConnectString='DSN=CRM'" gives "CRM".
-		Dim rex As New Text.RegularExpressions.Regex("ConnectString='DSN=(.+)'")
+		Dim rex As New Text.RegularExpressions.Regex("ConnectString='DSN=(.+?)'")
 		Dim match As Text.RegularExpressions.Match = rex.Match(dbParm)
 
 		If match Is Nothing Then
