@@ -83,6 +83,7 @@ Namespace XmlApi.Common
                 ls_lastLine = Trim(la_Lines.Item(ll_loop))
                 'get xor line
                 ls_inputsplits = Split(ls_lastLine, "[#XOR]")
+                ls_lastLine = ""
                 For ll_loop2 = LBound(ls_inputsplits) To UBound(ls_inputsplits) Step 1
                     If Trim(ls_inputsplits(ll_loop2)) <> "" Then
                         ls_lastLine = Trim(ls_inputsplits(ll_loop2))
@@ -235,6 +236,7 @@ Namespace XmlApi.Common
             ls_formattedOption = Trim(Replace(ls_formattedOption, "[LD]", LocationDescription))
 
             ls_inputsplits = Split(ls_formattedOption, "[#XOR]")
+            ls_formattedOption = ""
             For ll_loop2 = LBound(ls_inputsplits) To UBound(ls_inputsplits) Step 1
                 If Trim(ls_inputsplits(ll_loop2)) <> "" Then
                     ls_formattedOption = Trim(ls_inputsplits(ll_loop2))
