@@ -66,6 +66,21 @@ Public Class SearchAndReplace
     ''' before company because the company number is division_compno.
     ''' </summary>
     Private Sub PopulateObjects(objectType As String, objectId As String, userId As String)
+        If _company IsNot Nothing Then _company.Dispose()
+        If _companyxtra IsNot Nothing Then _companyxtra.Dispose()
+        If _contact IsNot Nothing Then _contact.Dispose()
+        If _contactxtra IsNot Nothing Then _contactxtra.Dispose()
+        If _division IsNot Nothing Then _division.Dispose()
+        If _divisionxtra IsNot Nothing Then _divisionxtra.Dispose()
+        If _problem IsNot Nothing Then _problem.Dispose()
+        If _problemxtra IsNot Nothing Then _problemxtra.Dispose()
+        If _lead IsNot Nothing Then _lead.Dispose()
+        If _leadxtra IsNot Nothing Then _leadxtra.Dispose()
+        If _document IsNot Nothing Then _document.Dispose()
+        If _documentxtra IsNot Nothing Then _documentxtra.Dispose()
+        If _quote IsNot Nothing Then _quote.Dispose()
+        If _quotextra IsNot Nothing Then _quotextra.Dispose()
+        If _user IsNot Nothing Then _user.Dispose()
         _company = New Company(AppObject)
         _companyxtra = New CompanyXtra(AppObject)
         _contact = New Contact(AppObject)
@@ -390,7 +405,7 @@ Public Class SearchAndReplace
                 Else
                     Return _quote.GetItem(1, fieldname)
                 End If
-            Case "quote_xtra"
+            Case "quotehdr_xtra"
                 If _quotextra Is Nothing Then
                     Return ""
                 Else
