@@ -40,7 +40,7 @@ Public Class n_internal_doctypeblob
         Dim result As Object = Me.AppObject.GetConnectionFactory() _
                                    .GetConnectionManager() _
                                    .ExecuteScalar(sqlCommand, Me.DocTypeCd)
-        If TypeOf (result) Is System.DBNull Then
+        If result Is Nothing OrElse TypeOf (result) Is System.DBNull Then
             Return -1
         Else
             dataResult = DirectCast(result, Byte())
@@ -84,8 +84,8 @@ Public Class n_internal_doctypeblob
             End If
         End Using
 
-        ' BlobExists is the value read by Load, which tells whether a doctypeblob row already
-        ' exists for this code.
+        ' BlobExists is set by Load, and by a successful insert here, and tells whether a
+        ' doctypeblob row already exists for this code.
         If Me.BlobExists Then
             sqlCommand = "update dba.doctypeblob set documentblob = ? where doctypecd = ?"
         Else
@@ -94,6 +94,7 @@ Public Class n_internal_doctypeblob
         result = Me.AppObject.GetConnectionFactory() _
                              .GetConnectionManager() _
                              .ExecuteScalar(sqlCommand, compressed, Me.DocTypeCd)
+        _BlobExists = True
 
         'return success
         Return 1
@@ -154,6 +155,9 @@ Public Class n_internal_doctypeblob
 
                 'export to the new file name
                 result = Me.ExportToFile(targetFile)
+                If result < 1 Then
+                    Return result
+                End If
             End If
 
             Return targetFile   'full file path of exported file
@@ -167,7 +171,7 @@ Public Class n_internal_doctypeblob
     ''' when compression gives nothing, -2 when compression fails and -10 when no type code is set.
     ''' </summary>
     Public Function GetCompressedFileSize(sourceFileName As String) As Integer
-        If Me.DocTypeCd < 1 Then
+        If String.IsNullOrEmpty(Me.DocTypeCd) Then
             Return -10
         End If
 
@@ -218,7 +222,7 @@ Public Class n_internal_doctypeblob
                                    setfilenameField As Boolean,
                                    setfilepathfield As Boolean,
                                    setfileextfield As Boolean) As Integer
-        If Me.DocTypeCd < 1 Then
+        If String.IsNullOrEmpty(Me.DocTypeCd) Then
             Return -1   'document type code not set
         End If
 
@@ -259,7 +263,7 @@ Public Class n_internal_doctypeblob
     Public Function Load(doctypecd As String) As Integer
         Dim sqlCommand As String = "select doctype.doctypecd as doctype, doctypeblob.documentblob as docblob, doctype.email, doctype.texttemplate, fromname, fromaddress, ccaddress,bccaddress, toaddress, subject from dba.doctype left outer join dba.doctypeblob on doctype.doctypecd = doctypeblob.doctypecd where doctype.doctypecd = ?"
 
-        Dim reader As IDataReader = Me.AppObject.GetConnectionFactory() _
+        Using reader As IDataReader = Me.AppObject.GetConnectionFactory() _
                                           .GetConnectionManager() _
                                           .ExecuteReader(sqlCommand, doctypecd)
         If Not reader.Read() Then
@@ -338,6 +342,7 @@ Public Class n_internal_doctypeblob
         Else
             _Subject = result.ToString
         End If
+        End Using
 
         Return 1
     End Function
@@ -353,6 +358,9 @@ Public Class n_internal_doctypeblob
     Public Function ViewDocument(openreadonly As Boolean) As Integer
         Dim exportedFile As String
         exportedFile = Me.ExportToTempFile()
+        If IsNumeric(exportedFile) Then
+            Return CInt(exportedFile)
+        End If
 
         Dim finfo As New System.IO.FileInfo(exportedFile)
         ' Passing False also clears a read-only attribute left by an earlier view of the same temp
