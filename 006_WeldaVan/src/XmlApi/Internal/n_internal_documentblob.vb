@@ -38,8 +38,7 @@ Namespace XmlApi.Internal
         ''' <summary>
         ''' Gets a link for the document from the hosted management service, using the app's access
         ''' token, and downloads it. A malformed link throws InvalidOperationException. A web error
-        ''' whose message contains "404" is caught, and blobData is left as it was. Other web errors
-        ''' propagate.
+        ''' whose message contains "404" is caught and gives -1. Other web errors propagate.
         ''' </summary>
         Private Function DownloadBlobFromAzureStorage(ByRef blobData As Byte()) As Integer
 
@@ -59,6 +58,7 @@ Namespace XmlApi.Internal
                     Try
                         blobData = client.DownloadData(documentUrl)
                     Catch ex As Net.WebException When ex.Message.Contains("404")
+                        Return -1
                     End Try
                 End Using
             Else
@@ -140,6 +140,7 @@ Namespace XmlApi.Internal
             result = Me.AppObject.GetConnectionFactory() _
                                  .GetConnectionManager() _
                                  .ExecuteScalar(sqlCommand, compressed, Me._documentId)
+            Me._blobExists = True
 
             'return success
             Return 1
@@ -161,7 +162,9 @@ Namespace XmlApi.Internal
             If dr.Read Then
                 filename = CStr(IIf(TypeOf (dr(0)) Is DBNull, "", dr(0)))
                 fileext = CStr(IIf(TypeOf (dr(1)) Is DBNull, "", dr(1)))
+                dr.Close()
             Else
+                dr.Close()
                 Return -1
             End If
 
@@ -194,6 +197,7 @@ Namespace XmlApi.Internal
                 If exportResult < 0 Then
                     Dim i As Integer = filename.LastIndexOf(".")
                     If i < 0 Then
+                        fileext = ""
                     Else
                         fileext = filename.Substring(i)
                         filename = filename.Substring(0, i)
@@ -205,6 +209,9 @@ Namespace XmlApi.Internal
 
                     'export to the new file name
                     exportResult = Me.ExportToFile(targetFile)
+                    If exportResult < 1 Then
+                        Return exportResult
+                    End If
                 End If
 
                 Return targetFile   'full file path of exported file
@@ -316,16 +323,18 @@ Namespace XmlApi.Internal
                     Return -3   'failed due to file size
                 End If
 
-                blobSetResult = Me.SetDocumentBlob(fileData)
-                If blobSetResult < 1 Then
-                    Return blobSetResult
-                End If
-
                 'determine the correct storage type for the uploaded document
+                Dim previousStorageType As Integer = Me._storageType
                 If LCase(fInfo.Extension) = ".msg" Then
                     Me._storageType = 4
                 Else
                     Me._storageType = 5
+                End If
+
+                blobSetResult = Me.SetDocumentBlob(fileData)
+                If blobSetResult < 1 Then
+                    Me._storageType = previousStorageType
+                    Return blobSetResult
                 End If
 
                 ' The column list grows with each flag. Params must stay in the same order as the
@@ -369,11 +378,13 @@ Namespace XmlApi.Internal
                                               .GetConnectionManager() _
                                               .ExecuteReader(sqlCommand, documentId)
             If Not reader.Read() Then
+                reader.Close()
                 Return 0
             End If
 
             Dim result As Object = reader(0)
             If TypeOf (result) Is DBNull Then
+                reader.Close()
                 Return 0
             Else
                 Me._documentId = CInt(result)
@@ -392,6 +403,7 @@ Namespace XmlApi.Internal
                 Me._blobExists = True
             End If
 
+            reader.Close()
             Return 1
         End Function
 
