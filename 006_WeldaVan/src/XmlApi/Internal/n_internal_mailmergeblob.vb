@@ -13,8 +13,8 @@ Public Class n_internal_mailmergeblob
         ''' </summary>
         Private _mailmergeId As Integer
         ''' <summary>
-        ''' This is set only by Load, and SetDocumentBlob reads it to choose between update and
-        ''' insert.
+        ''' This is set by Load and by SetDocumentBlob after a save, and SetDocumentBlob reads it
+        ''' to choose between update and insert.
         ''' </summary>
         Private _blobExists As Boolean
 
@@ -49,8 +49,8 @@ Public Class n_internal_mailmergeblob
             Dim uncompressedBlobData As Byte() = Nothing
             Dim result As Integer
 			Dim dbResult As Object = AppObject.GetConnectionFactory().GetConnectionManager().ExecuteScalar(sql, _mailmergeId)
-			' A null documentblob column is reported as -1, before any decompression is tried.
-			If TypeOf dbResult Is System.DBNull Then
+			' A null documentblob column or a missing row is reported as -1, before any decompression is tried.
+			If dbResult Is Nothing OrElse TypeOf dbResult Is System.DBNull Then
                 Return -1
             End If
             documentBlobFromDb = CType(dbResult, Byte())
@@ -102,8 +102,8 @@ Public Class n_internal_mailmergeblob
 				End If
 			End Using
 
-            ' This choice follows what Load found. A row that Load saw as missing gets an insert,
-            ' and an existing one gets an update.
+            ' This choice follows what Load found or an earlier save stored. A missing row gets an
+            ' insert, and an existing one gets an update.
             If _blobExists Then
                 sql = "update dba.mailmergeblob set documentblob = ? where mailmergeid = ?"
             Else
@@ -114,6 +114,7 @@ Public Class n_internal_mailmergeblob
 			' Both statements take the blob first and the id second, so this argument order must
 			' match the placeholders in either one.
 			blobdbResult = AppObject.GetConnectionFactory().GetConnectionManager().ExecuteScalar(sql, compressedBlobData, _mailmergeId)
+			_blobExists = True
 
 			Return 1
 
@@ -189,7 +190,10 @@ Public Class n_internal_mailmergeblob
                     result = ExportToFile(targetFilePath)
                 End If
 
-                ' The path is returned whichever way the second export ends.
+                ' The path is returned only when an export succeeded; otherwise the error code is.
+                If result < 0 Then
+                    Return CStr(result)
+                End If
                 Return targetFilePath
             Else
                 Return -10
@@ -341,6 +345,7 @@ Public Class n_internal_mailmergeblob
             Dim reader As IDataReader
             Dim dbResult As Object
             reader = AppObject.GetConnectionFactory().GetConnectionManager().ExecuteReader(sql, mailmergeId)
+            Using reader
 
 			' When no row is found, 0 is returned and both fields keep their previous values.
 			If reader.Read() Then
@@ -359,6 +364,7 @@ Public Class n_internal_mailmergeblob
             Else
                 Return 0
             End If
+            End Using
 
         End Function
 
@@ -381,6 +387,9 @@ Public Class n_internal_mailmergeblob
         ''' <returns>The result of opening the exported document.</returns>
         Public Function ViewDocument(ByVal openreadonly As Boolean) As Integer
             Dim tempfileName As String = ExportToTempFile()
+            If IsNumeric(tempfileName) Then
+                Return CInt(tempfileName)
+            End If
             Dim fileInfo As System.IO.FileInfo = New System.IO.FileInfo(tempfileName)
             ' The read-only flag stays on the temp file after it is opened. The next export to the
             ' same name then fails, which sends ExportToTempFile to a numbered name.
