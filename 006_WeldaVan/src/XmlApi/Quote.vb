@@ -149,7 +149,7 @@ Namespace XmlApi
             ' The version check runs before the internal object is touched, so the internal call
             ' is never made when the check fails.
             AppObject.VerifyMinimumVersion("651401000")
-            Return GetInternalObject().calculatepromotions(1)
+            Return GetInternalObject().calculatepromotions(row)
         End Function
 
         <ComVisible(False)>
