@@ -14,7 +14,7 @@ Public Class User
     Private _usercode As String
     ''' <summary>
     ''' Filled on the first GetUserRoles call and returned as-is afterwards, so the roles query runs
-    ''' at most once per instance.
+    ''' at most once per loaded user; Load(usercode) clears it.
     ''' </summary>
     Private _userroles As List(Of String)
     ''' <summary>
@@ -139,6 +139,7 @@ Public Class User
     ''' </summary>
     Public Overloads Function Load(ByVal usercode As String) As Integer
         _usercode = usercode
+        _userroles = Nothing
         Return GetInternalObject().load(usercode)
     End Function
 
