@@ -41,20 +41,21 @@ Public Class NotepadList
         ' that type and id.
         Select Case UCase(objecttype)
             Case "DIVISION"
-                sql = "select top(200) notedatetime, usercode, notepad.notetext FROM dba.notepad where divno = ? order by notedatetime desc "
+                sql = "select top(" + noteCount.ToString() + ") notedatetime, usercode, notepad.notetext FROM dba.notepad where divno = ? order by notedatetime desc "
                 AppObject.GetLogger().WriteLine("GetNotepad, SQL: " + sql, LOG_SECTION)
                 ' objectid is bound to the ? placeholder as a parameter, not spliced into the SQL.
                 rho = AppObject.GetConnectionFactory().GetConnectionManager().ExecuteReader(sql, objectid)
             Case "CONTACT"
-                sql = "select top(200) notedatetime, usercode, notepad.notetext FROM dba.notepad where contno = ? order by notedatetime desc "
+                sql = "select top(" + noteCount.ToString() + ") notedatetime, usercode, notepad.notetext FROM dba.notepad where contno = ? order by notedatetime desc "
                 AppObject.GetLogger().WriteLine("GetNotepad, SQL: " + sql, LOG_SECTION)
                 rho = AppObject.GetConnectionFactory().GetConnectionManager().ExecuteReader(sql, objectid)
             Case Else
-                sql = "select top(200) notedatetime, usercode, notepad.notetext from dba.system_getchildobjects(?,?,0) co join dba.notepad on co.objecttype = notepad.objecttype and co.objectid = notepad.objectid order by notedatetime desc"
+                sql = "select top(" + noteCount.ToString() + ") notedatetime, usercode, notepad.notetext from dba.system_getchildobjects(?,?,0) co join dba.notepad on co.objecttype = notepad.objecttype and co.objectid = notepad.objectid order by notedatetime desc"
                 AppObject.GetLogger().WriteLine("GetNotepad, SQL: " + sql, LOG_SECTION)
                 rho = AppObject.GetConnectionFactory().GetConnectionManager().ExecuteReader(sql, objecttype, objectid)
         End Select
         AppObject.GetLogger().WriteLine("GetNotepad, Finished loading reader.", LOG_SECTION)
+        Try
         While rho.Read()
             ' Rows without a date are skipped because the date heads each entry.
             If rho.IsDBNull(0) Then
@@ -78,6 +79,9 @@ Public Class NotepadList
             s.AppendLine(notetext)
             s.AppendLine()
         End While
+        Finally
+            rho.Dispose()
+        End Try
         AppObject.GetLogger().WriteLine("GetNotepad, Finished building string.", LOG_SECTION)
         GetFormattedNotepad = s.ToString()
 
