@@ -89,6 +89,7 @@ Public Class WhereClause
             ' StartsWith (019's quick search by company) matches the right side followed by anything: without this
             ' and its LIKE below, the clause held " UNKNOWN-MATCH-TYPE " and the search's SQL failed.
             If Me.io_matchType = CriteriaMatchType.StartsWith Then ls_rightSide &= " || '%'"
+            If Me.io_matchType = CriteriaMatchType.SoundsLike Then ls_leftSide = "SOUNDEX(" & ls_leftSide & ")" : ls_rightSide = "SOUNDEX(" & ls_rightSide & ")"
             Debug.WriteLine("Left side" & ls_leftSide)
             Debug.WriteLine("Match Type" & Me.GetMatchOperator(Me.io_matchType))
             Debug.WriteLine("Right side" & ls_rightSide)
@@ -175,7 +176,7 @@ Public Class WhereClause
             Case CriteriaMatchType.Pattern, CriteriaMatchType.StartsWith
                 ls_temp = " LIKE "
             Case CriteriaMatchType.SoundsLike
-                ls_temp = " SOUNDEX "
+                ls_temp = " = "
             Case CriteriaMatchType.JoinAnd
                 ls_temp = " AND "
             Case CriteriaMatchType.JoinOr
