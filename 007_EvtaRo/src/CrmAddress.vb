@@ -89,6 +89,7 @@ Public Class CrmAddress
         ' The first non-blank [#XOR] alternative wins. For example, "[CN][#XOR][DN]" with an empty
         ' contact name and the division name "Acme" gives "Acme".
         s_array = Split(psDelCaption, "[#XOR]")
+        psDelCaption = ""
 
         Dim i As Integer
 
@@ -138,6 +139,7 @@ Public Class CrmAddress
                 as_line = Trim(s_Address(row))
 
                 s_array = Split(as_line, "[#XOR]")
+                as_line = ""
 
                 For i = LBound(s_array) To UBound(s_array)
                     If Trim(s_array(i)) <> "" Then

@@ -36,6 +36,12 @@ Public Class AddressTests
     End Sub
 
     <Fact>
+    Public Sub ALineWhoseAlternativesAreAllBlankIsLeftEmpty()
+        Dim lo_address As New EvtaRo.CrmAddress() With {.ContactName = "", .DivisionName = "", .AddressLine1 = "1 High Street"}
+        Assert.Equal({"", "1 High Street"}, lo_address.GetFormattedLinesByOption("[CN][#XOR][DN][#NL][A1]"))
+    End Sub
+
+    <Fact>
     Public Sub DeliveryAddressDialogFillsABlankQuoteAddressFromTheDivisionAndSavesIt()
         XmlApiSession.Initialised()
         Dim li_id As Integer = 860000000 + New Random().Next(99999)
