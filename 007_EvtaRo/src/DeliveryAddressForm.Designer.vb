@@ -27,7 +27,7 @@ Partial Class DeliveryAddressForm
         Me.lblTitle = New WeldaVan.UI.Forms.Label()
         Me.cbCancel = New WeldaVan.UI.Forms.Button()
         Me.cbOK = New WeldaVan.UI.Forms.Button()
-        Me.cm_DeliveryOptions = New System.Windows.Forms.ContextMenuStrip()
+        Me.cm_DeliveryOptions = New System.Windows.Forms.ContextMenuStrip(Me.components)
         Me.mi_ThisDivision = New System.Windows.Forms.ToolStripMenuItem()
         Me.mi_AnotherDivision = New System.Windows.Forms.ToolStripMenuItem()
         Me.mi_ThisContact = New System.Windows.Forms.ToolStripMenuItem()
