@@ -62,6 +62,7 @@ Public Class DeliveryAddressForm
         If al_rows < 1 Then
             MsgBox("Unable to load the quote: " & _quoteNo, MsgBoxStyle.OkOnly, Config.ApplicationTitle)
             DialogResult = DialogResult.Abort
+            Exit Sub
         End If
 
 
@@ -126,7 +127,6 @@ Public Class DeliveryAddressForm
     Private Sub cbOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbOK.Click
         Try
             UpdateAddress()
-            DialogResult = DialogResult.OK
         Catch ex As Exception
             ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
