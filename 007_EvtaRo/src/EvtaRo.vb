@@ -245,24 +245,26 @@ Public Class Notify
 
         ' Get the request stream.
         Dim lo_dataStream As Stream = lo_webRequest.GetRequestStream()
-
-        ' Write the data to the request stream.
-        lo_dataStream.Write(lui_byteArray, 0, lui_byteArray.Length)
-
-        ' Close the Stream object.
-        lo_dataStream.Close()
+        Try
+            ' Write the data to the request stream.
+            lo_dataStream.Write(lui_byteArray, 0, lui_byteArray.Length)
+        Finally
+            ' Close the Stream object.
+            lo_dataStream.Close()
+        End Try
 
         ' Get the response.
         Dim lo_webResponse As WebResponse = lo_webRequest.GetResponse()
+        Try
+            ' The cast only holds for http or https URLs. Any other scheme throws here, and _DoNotify
+            ' catches it.
+            Dim lo_httpResponse As HttpWebResponse = DirectCast(lo_webResponse, HttpWebResponse)
 
-        ' The cast only holds for http or https URLs. Any other scheme throws here, and _DoNotify
-        ' catches it.
-        Dim lo_httpResponse As HttpWebResponse = DirectCast(lo_webResponse, HttpWebResponse)
-
-        PostTextToURL = lo_httpResponse.StatusCode
-
-        lo_dataStream.Close()
-        lo_webResponse.Close()
+            PostTextToURL = lo_httpResponse.StatusCode
+        Finally
+            lo_dataStream.Close()
+            lo_webResponse.Close()
+        End Try
     End Function
 
     Private Sub _DoNotify(ByVal ao_details As NotifyDetails)
