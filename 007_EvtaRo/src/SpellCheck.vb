@@ -39,6 +39,7 @@ Public Class SpellCheck
 	Public Function CheckSpelling(as_text As String, ab_forceCheck As Boolean, al_handle As Long) As Long
 
 		Me.is_originalText = as_text
+		Me.ib_requestCancelled = False
 
 		Dim nw As New NativeWindow
 

@@ -86,6 +86,28 @@ Public Class EvtaRoTests
     End Sub
 
     <Fact>
+    Public Sub ASpellCheckAfterACancelledOneIsNotCancelled()
+        Dim lo_user As New Timer() With {.Interval = 200}
+        AddHandler lo_user.Tick, Sub()
+                                     Dim lo_dialog = Application.OpenForms.OfType(Of Form).FirstOrDefault(Function(f) f.Visible AndAlso f.Text = "Spell Check")
+                                     If lo_dialog Is Nothing Then Return
+                                     lo_user.Stop()
+                                     lo_dialog.BeginInvoke(New Action(AddressOf lo_dialog.Controls.Find("btnCancel", True).OfType(Of Button).Single().PerformClick))
+                                 End Sub
+        lo_user.Start()
+        Using lo_owner As New Form()
+            lo_owner.CreateControl()
+            Dim lo_spellCheck As New EvtaRo.SpellCheck()
+            Assert.Equal(-1, lo_spellCheck.CheckSpelling("What lovely wether today", False, lo_owner.Handle.ToInt64()))
+            Assert.True(lo_spellCheck.RequestCancelled())
+            ' Spelt right: no dialog, the check passes.
+            Assert.Equal(1, lo_spellCheck.CheckSpelling("What lovely weather today", False, lo_owner.Handle.ToInt64()))
+            Assert.False(lo_spellCheck.RequestCancelled())
+        End Using
+        lo_user.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub XmlRowsBecomeACsvWithAHeader()
         Dim ls_folder = Path.Combine(Path.GetTempPath(), "007tests_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(ls_folder)
