@@ -53,25 +53,31 @@ Public Class [Object]
             Dim input_list As New List(Of String)
             Dim ls_Domain As String = System.Environment.UserDomainName
 
-            Dim myentry As DirectoryEntry = New DirectoryEntry("LDAP://" & ls_Domain)
+            Using myentry As DirectoryEntry = New DirectoryEntry("LDAP://" & ls_Domain)
 
-            Dim mysearcher As DirectorySearcher = New DirectorySearcher(myentry)
+            Using mysearcher As DirectorySearcher = New DirectorySearcher(myentry)
             mysearcher.Filter = "(&" & "(objectCategory=user)(objectClass=person))"
 
-            ' PageSize is left at 0, so no paging is requested and the server's size limit caps
-            ' how many users come back.
-            Dim searchResultCollection As SearchResultCollection = mysearcher.FindAll()
+            ' PageSize is set, so the results are requested in pages and the server's size limit
+            ' does not cap how many users come back.
+            mysearcher.PageSize = 1000
+            Using searchResultCollection As SearchResultCollection = mysearcher.FindAll()
             Dim ls_Name As String
 
             ls_return = ""
             For Each result As SearchResult In searchResultCollection
                 ' Value is Nothing when the account has no sAMAccountName. Those entries and blank
                 ' ones are skipped.
-                ls_Name = result.GetDirectoryEntry.Properties("sAMAccountName").Value
+                Using lo_userEntry As DirectoryEntry = result.GetDirectoryEntry
+                    ls_Name = lo_userEntry.Properties("sAMAccountName").Value
+                End Using
                 If Not ls_Name Is Nothing Then
                     If ls_Name.Trim <> "" Then ls_return += ls_Domain & "\" & ls_Name & Chr(9)
                 End If
             Next
+            End Using
+            End Using
+            End Using
 
             ' Strips the trailing tab. When no names were added the string is empty, the length
             ' passed is -1, Left throws, and the catch returns an empty string.
@@ -135,6 +141,7 @@ Public Class [Object]
 
             ' Returns as soon as the start call succeeds. It does not wait for the process, and p
             ' may be Nothing when an existing process handled the request.
+            If p IsNot Nothing Then p.Dispose()
             Return 1
         Catch ex As Exception
             ' WRITE EXCEPTION INTO ERROR LOG
@@ -315,15 +322,25 @@ Public Class [Object]
         Catch ex As Exception
             _appObject.GetLogger.WriteLine(New ErrorObject(ex).ToString, "systemcontrol2.object")
             Return -1
+        Finally
+            If ao_searcher IsNot Nothing Then ao_searcher.Dispose()
+            If currentUser IsNot Nothing Then currentUser.Dispose()
         End Try
 
     End Function
 
     Private Function IsMemberOf(as_group As String, ao_result As SearchResult) As Boolean
 
+        Return IsMemberOf(as_group, ao_result, New HashSet(Of String)(StringComparer.OrdinalIgnoreCase))
+
+    End Function
+
+    Private Function IsMemberOf(as_group As String, ao_result As SearchResult, ao_visited As HashSet(Of String)) As Boolean
+
         Dim ls_value As String
         Dim currentUser As DirectoryEntry
         Dim ao_searcher As DirectorySearcher
+        Dim ao_groupResult As SearchResult
 
         ' Walks nested groups depth-first, checking each direct group and then that group's own
         ' MemberOf, and stops at the first match.
@@ -337,20 +354,36 @@ Public Class [Object]
             ' CHECK THIS GROUP
             If ls_value = as_group Then Return True
 
+            ' A group already visited is not searched again, so cyclic nesting ends.
+            If Not ao_visited.Add(ls_value) Then Continue For
+
             ' CHECK PARENT GROUPS
             currentUser = New DirectoryEntry("LDAP://" & System.Environment.UserDomainName, Nothing, Nothing, AuthenticationTypes.Secure)
             ao_searcher = New DirectorySearcher(currentUser)
 
-            ao_searcher.Filter = "(&(name=" & ls_value & ")(objectClass=group))"
-            ao_searcher.PropertiesToLoad.Add("MemberOf")
+            Try
+                ao_searcher.Filter = "(&(name=" & EscapeLdapFilterValue(ls_value) & ")(objectClass=group))"
+                ao_searcher.PropertiesToLoad.Add("MemberOf")
+
+                ao_groupResult = ao_searcher.FindOne()
+            Finally
+                ao_searcher.Dispose()
+                currentUser.Dispose()
+            End Try
 
             ' FindOne returns Nothing when no group has that name. The exception this raises
             ' reaches IsCurrentUserInADGroup, which returns -1.
-            If IsMemberOf(as_group, ao_searcher.FindOne()) Then Return True
+            If IsMemberOf(as_group, ao_groupResult, ao_visited) Then Return True
 
         Next
 
         Return False
+
+    End Function
+
+    Private Shared Function EscapeLdapFilterValue(as_value As String) As String
+
+        Return as_value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
 
     End Function
 
@@ -604,34 +637,37 @@ Public Class Outlook
             lo_RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Office\8.0\Outlook\Security", False)
             ' GetValue returns Nothing when the value is missing. Directory.Exists(Nothing) is
             ' False, so ClearFolder then does nothing.
-            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder"))
+            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder")) : lo_RegistryKey.Close()
 
             lo_RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Office\8.5\Outlook\Security", False)
-            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder"))
+            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder")) : lo_RegistryKey.Close()
 
             lo_RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Office\9.0\Outlook\Security", False)
-            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder"))
+            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder")) : lo_RegistryKey.Close()
 
             lo_RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Office\10.0\Outlook\Security", False)
-            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder"))
+            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder")) : lo_RegistryKey.Close()
 
             lo_RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Office\11.0\Outlook\Security", False)
-            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder"))
+            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder")) : lo_RegistryKey.Close()
 
             lo_RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Office\12.0\Outlook\Security", False)
-            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder"))
+            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder")) : lo_RegistryKey.Close()
 
             lo_RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Office\13.0\Outlook\Security", False)
-            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder"))
+            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder")) : lo_RegistryKey.Close()
 
             lo_RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Office\14.0\Outlook\Security", False)
-            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder"))
+            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder")) : lo_RegistryKey.Close()
 
             lo_RegistryKey = Registry.CurrentUser.OpenSubKey("SOFTWARE\Microsoft\Office\15.0\Outlook\Security", False)
-            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder"))
+            If lo_RegistryKey IsNot Nothing Then ClearFolder(lo_RegistryKey.GetValue("OutlookSecureTempFolder")) : lo_RegistryKey.Close()
 
+            Return True
         Catch ex As Exception
             Return False
+        Finally
+            If lo_RegistryKey IsNot Nothing Then lo_RegistryKey.Close()
         End Try
 
     End Function
@@ -651,7 +687,6 @@ Public Class Outlook
                     ' case-insensitively. The first failed deletion ends the scan of that
                     ' folder.
                     If ls_file.Extension.ToLower = ".prospectproblem" Then
-                        MsgBox("About to delete")
                         ls_file.Delete()
                     End If
                 Catch ex As Exception
