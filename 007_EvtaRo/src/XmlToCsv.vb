@@ -85,9 +85,16 @@ Public Class XmlToCsv
         " --><xsl:if test=""position() != last()"">,</xsl:if><!--" & vbCrLf & _
         "--></xsl:template>" & vbCrLf & _
         "<xsl:template match=""*""><!-- fakespace" & vbCrLf & _
-        " -->""<xsl:value-of select="".""/>""<!-- fakespace" & vbCrLf & _
+        " -->""<xsl:call-template name=""csvescape""><xsl:with-param name=""s"" select="".""/></xsl:call-template>""<!-- fakespace" & vbCrLf & _
         " --><xsl:if test=""position() != last()"">,</xsl:if><!--" & vbCrLf & _
         "--></xsl:template>" & vbCrLf & _
+        "<xsl:template name=""csvescape"">" & vbCrLf & _
+        " <xsl:param name=""s""/>" & vbCrLf & _
+        " <xsl:choose>" & vbCrLf & _
+        "  <xsl:when test=""contains($s, '&quot;')""><xsl:value-of select=""substring-before($s, '&quot;')""/><xsl:text>""""</xsl:text><xsl:call-template name=""csvescape""><xsl:with-param name=""s"" select=""substring-after($s, '&quot;')""/></xsl:call-template></xsl:when>" & vbCrLf & _
+        "  <xsl:otherwise><xsl:value-of select=""$s""/></xsl:otherwise>" & vbCrLf & _
+        " </xsl:choose>" & vbCrLf & _
+        "</xsl:template>" & vbCrLf & _
         "</xsl:stylesheet>"
 
       ' A fixed temp file name is used, so each call overwrites the previous stylesheet.
@@ -113,6 +120,7 @@ Public Class XmlToCsv
 
     Catch ex As Exception
       MsgBox(ex.StackTrace, MsgBoxStyle.OkOnly, ex.Message)
+      Return -1
     End Try
 
   End Function

@@ -122,4 +122,18 @@ Public Class EvtaRoTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub QuotesInAValueAreDoubledInTheCsv()
+        Dim ls_folder = Path.Combine(Path.GetTempPath(), "007tests_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(ls_folder)
+        Try
+            Dim ls_xml = Path.Combine(ls_folder, "orders.xml")
+            File.WriteAllText(ls_xml, "<orders><orders_row><name>Ann ""Nan"" Page</name></orders_row></orders>")
+            Assert.Equal(0, New EvtaRo.XmlToCsv().convertXMLtoCSV(ls_xml, ""))
+            Assert.Equal({"""name""", """Ann """"Nan"""" Page"""}, File.ReadAllLines(Path.Combine(ls_folder, "orders.csv")))
+        Finally
+            Directory.Delete(ls_folder, True)
+        End Try
+    End Sub
+
 End Class
