@@ -21,6 +21,8 @@ Imports BrileTro.HelperErrorHandler
     Private _detailTabIsValidCache As Dictionary(Of String, String)
     Private _installation As WeldaVan.Configuration.Installation = New WeldaVan.Configuration.Installation(Me.AppObject)
     Private _syncLockCacheReport As Object = New Object
+    Private _syncLockSystemImage As Object = New Object
+    Private _syncLockSystemObjects As Object = New Object
     Private _reportsMenuReport As WeldaVan.DataWindow.DataStore
     Private _systemImage As WeldaVan.DataWindow.DataStore
     Private CACHE_SECTIONS_GETSYSTEMIMAGE() As String = {"datavalues\system_image"}
@@ -148,6 +150,7 @@ Imports BrileTro.HelperErrorHandler
         'Get System Image
 
         Try
+            SyncLock _syncLockSystemImage
             If _systemImage Is Nothing Then
                 _systemImage = GetCacheManager().LoadCachedReport("d_cache_systemimage",
                                                                        "",
@@ -169,6 +172,7 @@ Imports BrileTro.HelperErrorHandler
                 ' ignored.
                 Return _systemImage.GetItem(1, field)
             End If
+            End SyncLock
         Catch ex As Exception
             WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
 
@@ -184,6 +188,7 @@ Imports BrileTro.HelperErrorHandler
         'Get System Object
 
         Try
+            SyncLock _syncLockSystemObjects
             If _systemObjects Is Nothing Then
                 _systemObjects = GetCacheManager().LoadCachedReport("d_cache_systemobject",
                                                                        "",
@@ -204,6 +209,7 @@ Imports BrileTro.HelperErrorHandler
             If _systemObjects.RowCount > 0 Then
                 Return _systemObjects.GetItem(1, field)
             End If
+            End SyncLock
         Catch ex As Exception
             WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
 
