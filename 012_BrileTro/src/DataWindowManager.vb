@@ -155,6 +155,7 @@ Public Class DataWindowManager
 
                 Dim ldw_library3 As New Sybase.DataWindow.DataStore
                 ldw_library3.LibraryList = as_v126ExportFileName
+                ldw_library3.Dispose()
 
                 ' Reports are exported only when a full export is forced or the cache manager
                 ' reports a change in the reportdefs cache. Otherwise this method does nothing
@@ -185,11 +186,12 @@ Public Class DataWindowManager
                         _appObject.GetLogger.WriteLine("There are " + CStr(ao_nonCachedReports.Count) + " reports to export.", LOG_SECTION)
                         ' All ids go to the list report as one comma-separated retrieve argument.
                         Dim as_report As String = String.Join(",", ao_nonCachedReports.ToArray)
+                        Dim ab_exportFailed As Boolean = False
                         Using ao_reportDefsAdmin As New ReportDefsDetailAdmin(AppObject)
                             Dim as_reportId As String = ""
                             Dim as_errors As String = ""
                             Dim ctx As Integer
-                            Dim ldw_libraryExporter As New Sybase.DataWindow.DataStore
+                            Using ldw_libraryExporter As New Sybase.DataWindow.DataStore
                             ldw_libraryExporter.LibraryList = as_v126ExportFileName
                             Dim as_requiresRecentHistory As Boolean
                             Dim as_connectionName As String
@@ -296,17 +298,21 @@ Public Class DataWindowManager
                                             ldw_libraryExporter.DataWindowObject = as_reportId
                                             Me.SaveReportDetails(as_reportId, as_requiresRecentHistory, as_connectionName)
                                         Catch ex As Exception
+                                            ab_exportFailed = True
                                             AppObject.GetLogger.WriteLine("Failed to export report " + as_reportId + vbNewLine + ex.ToString, LOG_SECTION)
                                             Telemetry.Value.TrackException(ex, New Dictionary(Of String, String) From {{"ToString", ex.ToString}})
                                         End Try
                                     Next
                                 End Using
                             End Using
+                            End Using
                         End Using
                         ' The local cache is overwritten with every report id in the database,
-                        ' including reports that failed above. The next incremental run treats
-                        ' those as already known.
-                        Me.LocalReportDefsReport = ao_cachedReports
+                        ' but only when no report failed above, so failed reports are tried again
+                        ' on the next run.
+                        If Not ab_exportFailed Then
+                            Me.LocalReportDefsReport = ao_cachedReports
+                        End If
                     End Using
                     _appObject.GetLogger.WriteLine("Finished Exporting 126 Reports", LOG_SECTION)
                     If ab_v115 Then
@@ -319,7 +325,7 @@ Public Class DataWindowManager
                             File.WriteAllText(GetTempReportListPath, AO_LISTBUILDER.ToString)
                             ' The profile report path is quoted so that a path with spaces reaches
                             ' the exporter as one argument.
-                            Dim ao_proc As System.Diagnostics.Process = System.Diagnostics.Process.Start("LibraryExporterFor365V115.exe", """" + Me.GetProfileReportPath + """")
+                            Using ao_proc As System.Diagnostics.Process = System.Diagnostics.Process.Start("LibraryExporterFor365V115.exe", """" + Me.GetProfileReportPath + """")
                             If obj IsNot Nothing Then
                                 Dim v126FileLength As Int64
                                 Dim v115StartFileLength As Int64 = 0
@@ -375,6 +381,7 @@ Public Class DataWindowManager
                                 ' exits, with no timeout.
                                 ao_proc.WaitForExit()
                             End If
+                            End Using
                             _appObject.GetLogger.WriteLine("Finished Exporting 115 Reports", LOG_SECTION)
                         End If
                     End If
@@ -487,9 +494,10 @@ Public Class DataWindowManager
         Using ao_dwReport As New DataStore(dwName, App.SharedInstance)
             Dim dwFull As Sybase.DataWindow.DataWindowFullState = Sybase.DataWindow.DataWindowFullState.FromByteArray(dwFullState)
             ao_dwReport.SetFullState(dwFull)
-            Dim ao_choiceDialog As New UI.DataWindow.ChooseMoveColumns
-            ao_choiceDialog.SetDataWindow(ao_dwReport, dwName, "", "")
-            ao_choiceDialog.ShowDialog(UI.Config.ParentForm)
+            Using ao_choiceDialog As New UI.DataWindow.ChooseMoveColumns
+                ao_choiceDialog.SetDataWindow(ao_dwReport, dwName, "", "")
+                ao_choiceDialog.ShowDialog(UI.Config.ParentForm)
+            End Using
             Return ao_dwReport.GetFullState.ToByteArray
         End Using
     End Function
@@ -771,7 +779,7 @@ Public Class DataWindowManager
 
             _appObject.GetLogger.WriteLine("Thread started to load report: " & ao_reportToRetrieve.ReportName, "crm_dwmanager")
             'convert nulls to nothings
-            For li_arg As Int32 = 0 To UBound(ao_reportToRetrieve.Args)
+            For li_arg As Int32 = 0 To If(ao_reportToRetrieve.Args Is Nothing, -1, UBound(ao_reportToRetrieve.Args))
                 If IsDBNull(ao_reportToRetrieve.Args(li_arg)) Then
                     ao_reportToRetrieve.Args(li_arg) = Nothing
                 End If
@@ -837,10 +845,11 @@ Public Class DataWindowManager
                                     Exit For
                                 Catch ex As Sybase.DataWindow.DbErrorException
                                     ao_tx.DestroyAfterUse = True
+                                    If li_count = 5 Then Throw
                                 Finally
                                     ' The transaction is released after every attempt, whether it
                                     ' succeeded or not.
-                                    ao_tx.InUse = False
+                                    If ao_tx IsNot Nothing Then ao_tx.InUse = False
                                 End Try
                             Next
                         Next
@@ -1084,6 +1093,7 @@ Public Class DataWindowManager
     Public Function RetrieveAndGetFullState(as_connectionName As String, as_syntax As String, ao_args() As String) As Byte()
         Try
             Using ao_dsToRetrieve As New DataStore(AppObject)
+                If Not String.IsNullOrEmpty(as_connectionName) Then ao_dsToRetrieve.SetConnectionManager(_appObject.GetConnectionFactory.GetConnectionManager(as_connectionName))
                 ao_dsToRetrieve.Create(as_syntax)
                 ao_dsToRetrieve.RetrieveArgsByArray(ao_args)
                 Return ao_dsToRetrieve.GetFullState.ToByteArray

@@ -84,6 +84,22 @@ Public Class FrameworkTests
     End Sub
 
     <Fact>
+    Public Sub ReportLoadWithoutAnArgumentArrayIsPostedBackAsLoaded()
+        Using window As New AskingWindow()
+            window.CreateControl()
+            Dim manager = _cache.GetDwManager()
+            Dim requestId = manager.LoadReportWithParameters("", "d_cache_systemobject", CUInt(window.Handle.ToInt64()), "", Nothing, False, "")
+            Dim waited = Stopwatch.StartNew()
+            While window.Posted.Count = 0 AndAlso waited.Elapsed.TotalSeconds < 30
+                System.Windows.Forms.Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            End While
+            Assert.Equal(Tuple.Create(requestId, 1), window.Posted.Single())
+            Assert.NotNull(manager.GetData(requestId))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BlobIsSetAndReadBack()
         Dim manager = _cache.GetDwManager()
         Dim documentNo As Integer = 900000 + New Random().Next(99999)
