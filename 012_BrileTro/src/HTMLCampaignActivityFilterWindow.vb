@@ -21,8 +21,9 @@ Public Class HTMLCampaignActivityFilterWindow
     ''' Blocks until the user closes the filter form, then always returns 1 whatever was chosen.
     ''' </summary>
     Public Function Open(ByVal objectid As String) As Object
-        Dim activityFilterForm As New CreateCampaignActivityFilterForm(objectid)
-        CType(activityFilterForm, Form).ShowDialog(Config.ParentForm)
+        Using activityFilterForm As New CreateCampaignActivityFilterForm(objectid)
+            CType(activityFilterForm, Form).ShowDialog(Config.ParentForm)
+        End Using
         Return 1
     End Function
 End Class
