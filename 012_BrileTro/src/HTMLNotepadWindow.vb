@@ -119,7 +119,7 @@ Public Class HTMLNotepadWindow
 
             ' Object type and id follow the #, so they are a URL fragment. The browser does not
             ' send the fragment to the server.
-            url = String.Format("{0}?env={1}&at={2}&usr={3}&ctno={4}&name={5}&crmdel={6}&crmadm={7}&prof={8}&crm=true#objecttype={9}&objectid={10}", domain, instanceEnv, at, usr, ctno, name, crmdel, crmadm, profileId, objectType, objectId)
+            url = String.Format("{0}?env={1}&at={2}&usr={3}&ctno={4}&name={5}&crmdel={6}&crmadm={7}&prof={8}&crm=true#objecttype={9}&objectid={10}", domain, instanceEnv, Uri.EscapeDataString(If(at, "")), Uri.EscapeDataString(If(usr, "")), Uri.EscapeDataString(If(ctno, "")), Uri.EscapeDataString(If(name, "")), crmdel, crmadm, Uri.EscapeDataString(If(profileId, "")), Uri.EscapeDataString(If(objectType, "")), Uri.EscapeDataString(If(objectId, "")))
         Catch e As Exception
             SharedInstance.GetLogger().WriteLine("Failed generate notepad URL: " + e.ToString(), NOTEPAD_HTML_LOG)
         End Try
