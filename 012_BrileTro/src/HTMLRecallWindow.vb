@@ -20,8 +20,9 @@ Public Class HTMLRecallWindow
         ' The comparison is ordinal and case-sensitive, so only exactly "contactb2c" becomes
         ' "contact".
         objectType = If(String.Equals(objectType, "contactb2c"), "contact", objectType)
-        Dim recallForm As New CreateRecallForm(objectid, objectType)
-        CType(recallForm, Form).ShowDialog(Config.ParentForm)
+        Using recallForm As New CreateRecallForm(objectid, objectType)
+            CType(recallForm, Form).ShowDialog(Config.ParentForm)
+        End Using
         Return 1
     End Function
 End Class
