@@ -37,7 +37,8 @@ Public Class Setup
             ' Seeds the VB Rnd generator from the system timer.
             Randomize()
 
-            SetLibraryList(as_libraryList)
+            Dim li_result As Integer = SetLibraryList(as_libraryList)
+            If li_result <> 1 Then Return li_result
             Config.Initialise("Prospect 365")
 
             Return 1
