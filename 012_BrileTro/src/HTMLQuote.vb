@@ -35,7 +35,7 @@ Public Class HTMLQuote
             End If
             ' Opens the address in the default browser. A failure is only logged, so the caller
             ' gets no signal.
-            Process.Start(url)
+            Process.Start(url)?.Dispose()
         Catch e As Exception
             SharedInstance.GetLogger().WriteLine("Failed generate notepad URL: " + e.ToString(), QUOTE_HTML_LOG)
         End Try
