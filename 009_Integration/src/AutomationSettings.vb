@@ -86,10 +86,10 @@ Public Class AutomationSettings
     ''' </summary>
     Public Shared Property ServerInstallationDrive() As String
         Get
-            Dim driveLetter As String = Environment.ExpandEnvironmentVariables("PSCRMDRIVE")
+            Dim driveLetter As String = Environment.ExpandEnvironmentVariables("%PSCRMDRIVE%")
 
             'If the PSCRMDRIVE environment is not set, lets try to auto detect the server installation drive
-            If Trim(driveLetter) = "" Or driveLetter = "PSCRMDRIVE" Then
+            If Trim(driveLetter) = "" Or driveLetter = "%PSCRMDRIVE%" Then
                 ' Cleared so the literal variable name is never returned as a drive.
                 driveLetter = ""
                 ' Fixed drives are checked in GetDrives order; the first one holding
