@@ -20,7 +20,9 @@ Public Class BaseDataPathValidationItem
         Dim ao_regKey As RegistryKey
 
         'Retrieve the base data path from the registry.
-        ao_regKey = Registry.LocalMachine.OpenSubKey("Software", False).OpenSubKey("WeldaVan", False)
+        Dim ao_softwareKey As RegistryKey = Registry.LocalMachine.OpenSubKey("Software", False)
+        ao_regKey = ao_softwareKey.OpenSubKey("WeldaVan", False)
+        ao_softwareKey.Close()
 
         Dim as_basedatapath As String = ""
         Dim ao_valObj As Object
@@ -34,6 +36,8 @@ Public Class BaseDataPathValidationItem
             If Not ao_valObj Is Nothing Then
                 as_basedatapath = ao_valObj.ToString
             End If
+
+            ao_regKey.Close()
 
         End If
 
@@ -148,10 +152,11 @@ Public Class BaseDataPathValidationItem
             Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan", "BaseDataPath", _
                     as_path, RegistryValueKind.ExpandString)
 
-            AppObject.GetConnectionFactory.EnableNewConnections()
-
         Catch ao_ex As Exception
             WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ao_ex)
+            Throw New SolutionFailedException(ao_ex.Message)
+        Finally
+            AppObject.GetConnectionFactory.EnableNewConnections()
         End Try
 
     End Sub
