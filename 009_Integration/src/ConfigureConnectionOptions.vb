@@ -199,8 +199,8 @@ Public Class ConfigureConnectionOptions
         Using appProfile As New AppProfile(App)
             Dim conName As ModuleConnection = conn.ModuleConnections.First()
             If chkExchMapNetworkDrive.Checked Then
-                ' Returns before any write and without restarting, but btnSave_Click still closes
-                ' the form, so edits are lost.
+                ' Returns before any write and without restarting; btnSave_Click then leaves the
+                ' form open so the path can be entered.
                 If String.IsNullOrWhiteSpace(txtExchNetworkDrivePath.Text) Then
                     MessageBox.Show("You must specify a network drive path.")
                     Exit Sub
@@ -236,6 +236,7 @@ Public Class ConfigureConnectionOptions
             Select Case LCase(conn.System)
                 Case "exchequer"
                     SaveExchequerOptions()
+                    If chkExchMapNetworkDrive.Checked AndAlso String.IsNullOrWhiteSpace(txtExchNetworkDrivePath.Text) Then Exit Sub
                 Case "sage50"
                     SaveSageOptions()
             End Select
