@@ -36,7 +36,9 @@ Public Class DsnListForm
                 If driverName Like "*dbodbc9.dll" Then
                     AddItemToGroup(dsnKey)
                 End If
+                subKey.Close()
             Next
+            parentKey.Close()
 
         Catch ex As Exception
             ' A failure stops the scan. Rows added before it stay in the list.
