@@ -123,7 +123,7 @@ Partial Class ExtensionLoadFailedForm
         'btnCopyToClipboard
         '
         Me.btnCopyToClipboard.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
-        Me.btnCopyToClipboard.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.btnCopyToClipboard.DialogResult = System.Windows.Forms.DialogResult.None
         Me.btnCopyToClipboard.FlatAppearance.BorderSize = 0
         Me.btnCopyToClipboard.FlatStyle = System.Windows.Forms.FlatStyle.Flat
         Me.btnCopyToClipboard.Image = Global.Integration.My.Resources.Resources.Clipboard_Large_With_Paper
