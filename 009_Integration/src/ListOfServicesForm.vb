@@ -67,12 +67,15 @@ Public Class ListOfServicesForm
                 End Using
                 'Get the current schedule id
                 Dim ldw_services As WeldaVan.DataWindow.DataStore = Me.rvMain.GetDataStore
-                ' The schedule id is read before Reset below clears the rows; the selection is
-                ' restored by matching this id, not by row number, because rows are rebuilt in
-                ' enumeration order each time.
+                ' The schedule and profile ids are read before Reset below clears the rows; the
+                ' selection is restored by matching these ids, not by row number, because rows are
+                ' rebuilt in enumeration order each time.
                 Dim li_scheduleId As Integer
+                Dim li_profileId As Integer
                 If Me.rvMain.CurrentRow > 0 Then _
                             li_scheduleId = Me.rvMain.GetItem(Me.rvMain.CurrentRow, "scheduleid")
+                If Me.rvMain.CurrentRow > 0 Then _
+                            li_profileId = Me.rvMain.GetItem(Me.rvMain.CurrentRow, "profileid")
                 ldw_services.Reset()
                 Dim li_newRow As Integer
                 For Each l_controller As ServiceController In Me._serviceManager.GetScheduleServiceControllers()
@@ -83,15 +86,18 @@ Public Class ListOfServicesForm
                     Try
                         ls_serviceName = l_controller.ServiceName
                     Catch ioe As InvalidOperationException
+                        l_controller.Dispose()
                         Continue For
                     Catch nie As NotImplementedException
                         ' No service control manager here (Mono's ServiceController): the service cannot be asked either.
+                        l_controller.Dispose()
                         Continue For
                     End Try
                     Dim lo_profileId As Object = Me._serviceManager.GetProfileIdFromServiceName(l_controller.ServiceName)
                     Dim li_tempScheduleId As Integer = Me._serviceManager.GetScheduleIdFromServiceName(l_controller.ServiceName)
                     If Me._serviceManager.IsScheduleMarkedForDeletion(li_tempScheduleId, CInt(lo_profileId)) Then
                         'omit from the list
+                        li_newRow = 0
                     Else
                         li_newRow = ldw_services.InsertRow()
                         ldw_services.SetItem(li_newRow, "profileid", CStr(lo_profileId))
@@ -102,7 +108,7 @@ Public Class ListOfServicesForm
                         If l_controller.Status <> ServiceControllerStatus.Stopped Then _
                             ldw_services.SetItem(li_newRow, "running", "1")
                     End If
-                    If li_tempScheduleId = li_scheduleId AndAlso li_newRow > 0 Then
+                    If li_tempScheduleId = li_scheduleId AndAlso CInt(lo_profileId) = li_profileId AndAlso li_newRow > 0 Then
                         Me.rvMain.DataWindowControl.SetRow(li_newRow)
                         Me.SelectedServiceChanged(li_newRow)
                     End If
@@ -371,7 +377,7 @@ Public Class ListOfServicesForm
 
     Private Sub _removeMonitor(ByVal ao_nothing As Object)
         Try
-            Dim l_controller As ServiceController = Me._serviceManager.GetMonitorServiceController
+            Using l_controller As ServiceController = Me._serviceManager.GetMonitorServiceController
             ' Only a Running monitor is stopped; on a 30 s timeout the user is told and
             ' InstallMonitorService is still called.
             If l_controller.Status = ServiceControllerStatus.Running Then
@@ -383,7 +389,7 @@ Public Class ListOfServicesForm
                 End Try
             End If
             Me._serviceManager.InstallMonitorService(True)
-            l_controller.Dispose()
+            End Using
             Me.RefreshServicesList()
         Catch ex As Exception
             ExceptionManager.HandleError(ex)
