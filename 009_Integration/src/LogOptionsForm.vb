@@ -46,6 +46,7 @@ Public Class LogOptionsForm
     Private Sub btnStop_Click(sender As Object, e As EventArgs) Handles btnStop.Click
         ' Only the enabled flag is cleared, so the stored expiry and schedule list stay.
         FileLogger.SetLogFileEnabledKey(False)
+        App.SharedInstance.GetLogger().SetLogEnabled(False)
         nudDuration.Enabled = True
 
         Me.Close()
