@@ -163,6 +163,8 @@ Public Class LoginForm
             If Not frmRetryOrRemove.ShowDialog = DialogResult.OK Then
                 Return Nothing
             End If
+        Finally
+            frmRetryOrRemove.Dispose()
         End Try
         ' If user clicked OK, try again
         Return Await GetWhoAmI()
