@@ -217,7 +217,7 @@ Public Class MainForm
     ' {0} is replaced by the extension's assembly name. Only non-obsolete schedules are listed,
     ' with just the three fields the grid shows.
     Dim ls_filter As String = "AutomationSchedules?$select=ScheduleId,DisplayName,OperatingCompanyCode&$filter=ExtensionId eq '{0}' AND Obsolete eq 0"
-    Dim lo_dw As DataStore = New DataStore("d_list_integration_schedules_by_extensionid", GlobalSettings.LibraryLocation)
+    Dim lo_dw As DataStore = Nothing
     Dim lo_extension As ScheduleExtension = DirectCast(lstExtensions.SelectedItem, ScheduleExtension)
     Dim ll_row As Integer
     Dim odata As ODataResponse(Of AutomationSchedule)
@@ -229,6 +229,7 @@ Public Class MainForm
       ' The DataStore is attached only on the first load. Later loads reuse the one already in
       ' place.
       If rvSchedules.GetDataStore Is Nothing Then
+        lo_dw = New DataStore("d_list_integration_schedules_by_extensionid", GlobalSettings.LibraryLocation)
         rvSchedules.SetDataStore(lo_dw, True)
       End If
 
@@ -728,7 +729,10 @@ Public Class MainForm
 
         config.DefaultProfileConfig(CStr(selectedProfile.Id))
 
+      Catch ex As FileNotFoundException
+        ' No monitor configuration on this machine: there is no file to hold the profile.
       Catch ex As Exception
+        ErrorHandler.ExceptionManager.HandleError(ex)
       End Try
 
     Catch ex As Exception
