@@ -37,7 +37,12 @@ Class ManageProfiles
     Private Shared _client As IProfileHandler
     Public Shared ReadOnly Property ClientService As IProfileHandler
         Get
-            ' One channel is created on first use and shared by every dialog.
+            ' One channel is created on first use and shared by every dialog; a faulted one is replaced.
+            Dim channel As ICommunicationObject = TryCast(_client, ICommunicationObject)
+            If channel IsNot Nothing AndAlso (channel.State = CommunicationState.Faulted OrElse channel.State = CommunicationState.Closed) Then
+                channel.Abort()
+                _client = Nothing
+            End If
             If _client Is Nothing Then _client = CreateProfileClient()
             Return _client
         End Get
