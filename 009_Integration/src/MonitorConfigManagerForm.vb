@@ -133,10 +133,11 @@ Public Class MonitorConfigManagerForm
 
         txtUser.Text = _config.GetValue(key, "username", "")
         If txtUser.Text = "" Then
-            ' With no stored username, the app's own login is shown. The flag stays set from
-            ' TextChanged, so these values are written to the profile on the next write-back.
+            ' With no stored username, the app's own login is shown. The flag is set (the text may
+            ' not change), so these values are written to the profile on the next write-back.
             txtUser.Text = WeldaVan.App.SharedInstance.GetUserID()
             txtPassword.Text = WeldaVan.App.SharedInstance.GetPassword()
+            _passwordChanged = True
         Else
             If _config.GetValue(key, "passwordsec", "").Length > 0 Then
                 txtPassword.Text = "********"
@@ -322,7 +323,7 @@ Public Class MonitorConfigManagerForm
         ' The index advances only when nothing was removed, because a removal shifts the later
         ' keys down.
         Do While i < _config.Sections.Keys.Count
-            If _config.Sections.Keys(i).StartsWith(profile & "-", StringComparison.InvariantCultureIgnoreCase) Then
+            If _config.Sections.Keys(i).Equals(profile & "-settings", StringComparison.InvariantCultureIgnoreCase) OrElse _config.Sections.Keys(i).Equals(profile & "-emails", StringComparison.InvariantCultureIgnoreCase) Then
                 _config.Sections.Remove(_config.Sections.Keys(i))
             Else
                 i += 1
@@ -332,7 +333,7 @@ Public Class MonitorConfigManagerForm
         Dim lastIndex As Integer = lbSections.Items.Count - 1
         i = 0
         Do While i <= lastIndex
-            If lbSections.Items(i).StartsWith(profile & " ", System.StringComparison.InvariantCultureIgnoreCase) Then
+            If lbSections.Items(i).ToString().Equals(profile & " " & SETTINGS_SUFFIX, System.StringComparison.InvariantCultureIgnoreCase) OrElse lbSections.Items(i).ToString().Equals(profile & " " & EMAILS_SUFFIX, System.StringComparison.InvariantCultureIgnoreCase) Then
                 lbSections.Items.RemoveAt(i)
                 lastIndex -= 1
             Else

@@ -257,6 +257,31 @@ Public Class ManagerTests
     End Sub
 
     <Fact>
+    Public Sub ManageConfigFile_RemovingAProfileKeepsTheProfileWhoseNameBeginsWithIt()
+        Dim ini = Path.Combine(Path.GetTempPath(), "weldavan-009-" & Guid.NewGuid().ToString("N") & ".ini")
+        File.WriteAllText(ini, "[settings]" & vbLf & "memwarning=80%" & vbLf & "memcritical=95%" & vbLf & "[sales-settings]" & vbLf & "publisher=consolidated" & vbLf & "[sales-emails]" & vbLf & "sales@example.com" & vbLf & "[sales-east-settings]" & vbLf & "publisher=consolidated" & vbLf & "[sales-east-emails]" & vbLf & "east@example.com")
+        SetValue("SOFTWARE\WeldaVan\Integration", "AutomationMonitorConfigLocation", ini)
+        Try
+            Using form = LoadedMainForm()
+                WhenShown(Of MonitorConfigManagerForm)(Sub(dialog)
+                                                           DirectCast(dialog.Controls.Find("lbSections", True).Single(), ListBox).SelectedItem = "sales Settings"
+                                                           Dim remove = DirectCast(dialog.Controls.Find("llblRemoveProfile", True).Single(), LinkLabel)
+                                                           GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(remove, {New LinkLabelLinkClickedEventArgs(remove.Links(0))})
+                                                           DirectCast(dialog.Controls.Find("btnOK", True).Single(), Button).PerformClick()
+                                                       End Sub)
+                MenuItem(form, "ManageConfigFileToolStripMenuItem").PerformClick()
+            End Using
+            Assert.Empty(_errors)
+
+            Dim config As New ConfigHelper(ini)
+            config.Read()
+            Assert.Equal({"sales-east-emails", "sales-east-settings", "settings"}, config.Sections.Keys.OrderBy(Function(k) k))
+        Finally
+            File.Delete(ini)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ValidateSetup_RunsTheExtensionsValidationItemsAndShowsTheResults()
         ' 024 (Access Dimensions) registered as an integration extension in the extensions folder; its one connection fails.
         Const access As String = "WeldaVan.Integration.AccessDimensions.IntegrationExtension"
