@@ -29,7 +29,7 @@ Public Class OptionsForm
 
         Dim strLocation As String = Me.txtInstallUtilLocation.Text
         ' SetValue creates the Integration key if it does not exist yet.
-        Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan\Integration", "InstallUtilLocation", strLocation)
+        Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan\Integration", "InstallUtilLocation-v4", strLocation)
 
         strLocation = Me.txtZalbeZaLocation.Text
         Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan\Integration", "ServiceLocation", strLocation)
@@ -41,13 +41,17 @@ Public Class OptionsForm
     Private Sub cbInstallUtilLocation_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbInstallUtilLocation.Click
         Try
             Dim ofdFile As New OpenFileDialog
-            Dim ofi As New System.IO.FileInfo(Me.txtInstallUtilLocation.Text)
             Dim strStartingFolder As String
 
             ' Only an existing file's folder is used; an empty InitialDirectory lets the dialog
             ' choose its own start.
-            If ofi.Exists Then
-                strStartingFolder = ofi.Directory.FullName
+            If Me.txtInstallUtilLocation.Text <> "" Then
+                Dim ofi As New System.IO.FileInfo(Me.txtInstallUtilLocation.Text)
+                If ofi.Exists Then
+                    strStartingFolder = ofi.Directory.FullName
+                Else
+                    strStartingFolder = ""
+                End If
             Else
                 strStartingFolder = ""
             End If

@@ -116,6 +116,27 @@ Public Class ManagerTests
     End Sub
 
     <Fact>
+    Public Sub Options_ShowsTheSavedInstallUtilLocationWhenReopened()
+        SetValue("SOFTWARE\WeldaVan\Integration", "InstallUtilLocation-v4", "")
+        Dim shown As String = Nothing
+        Using form = LoadedMainForm()
+            WhenShown(Of OptionsForm)(Sub(dialog)
+                                          dialog.Controls.Find("txtInstallUtilLocation", True).Single().Text = "/usr/lib/mono/4.5/installutil.exe"
+                                          DirectCast(dialog.Controls.Find("cbSave", True).Single(), Button).PerformClick()
+                                      End Sub)
+            MenuItem(form, "OptionsToolStripMenuItem").PerformClick()
+            WhenShown(Of OptionsForm)(Sub(dialog)
+                                          shown = dialog.Controls.Find("txtInstallUtilLocation", True).Single().Text
+                                          dialog.Close()
+                                      End Sub)
+            MenuItem(form, "OptionsToolStripMenuItem").PerformClick()
+        End Using
+
+        Assert.Equal("/usr/lib/mono/4.5/installutil.exe", shown)
+        Assert.Empty(_errors)
+    End Sub
+
+    <Fact>
     Public Sub AddSchedule_CreatesTheScheduleForTheSelectedExtensionAndListsIt()
         Using form = LoadedMainForm()
             WhenShown(Of NewScheduleForm)(Sub(dialog)
