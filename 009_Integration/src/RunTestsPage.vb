@@ -40,8 +40,8 @@ Public Class RunTestsPage
    End Function
 
    Protected Overrides Function OnWizardNext() As String
-      'If there are remaining errors, continue to the next page.
-      If Me.WizardForm.FinalErrorCount > 0 Then
+      'If there are remaining errors, continue to the next page (an item that threw has none to show there).
+      If Me.WizardForm.Errors.Count > 0 Then
          Return MyBase.OnWizardNext()
       End If
 
@@ -161,8 +161,8 @@ Public Class RunTestsPage
             End If
 
             currentErrorCount = validationItem.ErrorList.Count
-            ' This sums the errors left after the fixes. An item whose Run throws adds nothing to
-            ' the count.
+            ' This sums the errors left after the fixes. An item whose Run throws is counted as one
+            ' error in the Catch block.
             Me.WizardForm.FinalErrorCount += currentErrorCount
             Dim text As String = ""
             Select Case validationItem.ErrorList.Count
@@ -192,6 +192,7 @@ Public Class RunTestsPage
          Catch ea As Exception
             GlobalSettings.GlobalAppObject.GetLogger.WriteLine(ExceptionManager.ProcessException(ea).ToString)
             ' The exception message goes in the Result column with the failure icon.
+            Me.WizardForm.FinalErrorCount += 1
             Me.UpdateListItem(listItem, ea.Message, 2)
          End Try
 
