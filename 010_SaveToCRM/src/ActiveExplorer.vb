@@ -46,11 +46,7 @@ Public Class ActiveExplorer
                 STCRMAddin.HandleMultipleItems(CurrentFolder, io_explorer.Selection)
             End If
         Catch ex As System.Runtime.InteropServices.COMException
-            ' Only this COM error code is reported. Other COM errors end here silently.
-            If (ex.ErrorCode = -936247287) Then
-                HandleError(ex)
-                Exit Sub
-            End If
+            HandleError(ex)
         Catch ex As System.Exception
             HandleError(ex)
         End Try
