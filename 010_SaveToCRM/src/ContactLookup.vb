@@ -106,9 +106,11 @@ Public Class ContactLookup
         ' Suppressing the key stops the normal backspace from deleting one more character after
         ' the address is removed.
         If (e.KeyCode = Keys.Back) Then
-            sender.text = processBackspace(sender.text)
+            Dim before As String = sender.text
+            Dim after As String = processBackspace(before)
+            sender.text = after
             sender.SelectionStart = sender.text.length
-            e.SuppressKeyPress = True
+            e.SuppressKeyPress = (after <> before)
         End If
     End Sub
     Private Function processBackspace(ByVal startstring As String) As String
@@ -123,16 +125,20 @@ Public Class ContactLookup
 
     Private Sub txtCC_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txtCC.KeyDown
         If (e.KeyCode = Keys.Back) Then
-            sender.text = processBackspace(sender.text)
+            Dim before As String = sender.text
+            Dim after As String = processBackspace(before)
+            sender.text = after
             sender.SelectionStart = sender.text.length
-
+            e.SuppressKeyPress = (after <> before)
         End If
     End Sub
     Private Sub txtBCC_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles txtBCC.KeyDown
         If (e.KeyCode = Keys.Back) Then
-            sender.text = processBackspace(sender.text)
+            Dim before As String = sender.text
+            Dim after As String = processBackspace(before)
+            sender.text = after
             sender.SelectionStart = sender.text.length
-
+            e.SuppressKeyPress = (after <> before)
         End If
     End Sub
 
