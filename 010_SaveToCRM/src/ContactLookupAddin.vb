@@ -53,7 +53,7 @@ Module ContactLookupAddin
                 item.save()
 
             End If
-            clookup = Nothing
+            clookup.Dispose()
         Catch ex As Exception
             HelperFunctions.HandleError(ex)
         Finally
