@@ -183,7 +183,7 @@ Module HelperFunctions
             For x As Integer = 0 To 15
                 For y As Integer = 0 To 15
                     'If it's transparent, then set it to white
-                    If lo_bmpMask.GetPixel(x, y) = System.Drawing.Color.Transparent _
+                    If lo_bmpMask.GetPixel(x, y).A = 0 _
                     Or lo_bmpMask.GetPixel(x, y).Name = "0" Then
                         lo_bmpMask.SetPixel(x, y, System.Drawing.Color.White)
                     Else
@@ -194,6 +194,8 @@ Module HelperFunctions
 
             'Set Mask
             button.Mask = ConvertImage.Convert(lo_bmpMask)
+            lo_bmpMask.Dispose()
+            lo_imglst.Dispose()
         Catch ex As System.Exception
             ' On failure the error is shown and the button keeps whatever icon it already had.
             MessageBox.Show(ex.Message)
