@@ -15,9 +15,10 @@ Public Class InspectorHandler
     Private Sub io_inspector_Close() Handles io_inspector.Close
         Try
             ' Clearing the WithEvents field stops events from this window before its email is
-            ' released.
+            ' released, when the shared handler still points at this window.
+            Dim lb_isActive As Boolean = ThisAddIn.io_ActiveInspectorHandler.io_inspector Is io_inspector
             io_inspector = Nothing
-            ThisAddIn.io_ActiveInspectorHandler.releaseEmail()
+            If lb_isActive Then ThisAddIn.io_ActiveInspectorHandler.releaseEmail()
         Catch ex As Exception
             HelperFunctions.HandleError(ex)
         End Try

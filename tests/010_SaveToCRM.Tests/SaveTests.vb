@@ -186,4 +186,26 @@ Public Class SaveTests
         Assert.Equal({"w_sheet_detail_document.refreshfromdb  "}, _crm.Actions)
         Assert.Equal("Outbox", mail.Folder)
     End Sub
+
+    <Fact>
+    Public Sub SaveOnSend_StillSavesAfterAnotherMailWindowInTheBackIsClosed()
+        Dim documentno = _ids.Next(100000000, 900000000)
+        Crm.Execute("insert into dba.document (documentno, contno, divno, description) values (?, ?, ?, 'Reply')", documentno, _contno, _divno)
+        Dim messageId = Guid.NewGuid().ToString()
+        Dim mail = CType(OutlookHost.App().CreateItem(Outlook.OlItemType.olMailItem), Outlook.MailItem)
+        mail.To = "ann.tester@" & _prefix & ".example"
+        mail.Subject = "Your answer"
+        mail.UserProperties.Add("MessageID", Outlook.OlUserPropertyType.olText).Value = messageId
+        SaveSetting(Crm.SettingsApp, messageId, "PSCRMObjectID01", CStr(documentno))
+        SaveSetting(Crm.SettingsApp, messageId, "PSCRMObjectType01", "document")
+        SaveSetting(Crm.SettingsApp, messageId, "PSCRMObjectHandle01", "4242")
+        Dim other = OutlookHost.OpenInspector(OutlookHost.IncomingMail("Other", "ann@example.com", "Hello"))
+        OutlookHost.OpenInspector(mail)
+
+        CType(other, Outlook._Inspector).Close(Outlook.OlInspectorClose.olDiscard)
+        CType(mail, Outlook._MailItem).Send()
+
+        Assert.Empty(_dialogs.Errors)
+        Assert.Equal("Your answer", CStr(Crm.Scalar("select coalesce(emailsubject, '') from dba.document where documentno = ?", documentno)))
+    End Sub
 End Class
