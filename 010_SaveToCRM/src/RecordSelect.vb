@@ -256,6 +256,7 @@ Public Class RecordSelect
             ' call clicking ok button
 
             If Not IsControlSelected(getSelectedSearchControl()) Then
+                Me.DialogResult = Windows.Forms.DialogResult.OK
                 btnOK_Click(sender, e)
             End If
         End If
