@@ -59,6 +59,7 @@ Module STCRMAddin
         Dim lstr_direction As String = "4"
         Dim loXmlDoc As XmlApi.Document = New XmlApi.Document(HelperFunctions.CRMApp)
         ib_openInPS = False
+        io_parentObject = Nothing
 
         ' An email counts as already filed only when it carries a document id other than "" or
         ' "0".
@@ -111,8 +112,7 @@ Module STCRMAddin
                 Dim lstr_description As String = loForm.txtDescription.Text
                 Dim l_ob As UI.DataWindow.DrillDownService.DrillDownValue = loForm.SelectedObject
                 ' This is kept at module level so the parent can be opened after the upload. It is
-                ' only set on the new-record path, so an update keeps the parent from the previous
-                ' save.
+                ' only set on the new-record path, so an update leaves it empty.
                 io_parentObject = l_ob
                 Dim lint_divno As Long = 0
                 Dim lstr_contact As String = Nothing
@@ -292,7 +292,7 @@ Module STCRMAddin
                                 ib_openParentInPS = GetSetting("PSCRMSaveToCRM", "Settings", "OpenParentDefault", CStr(True)) = "True"
                                 ib_showCRM = GetSetting("PSCRMSaveToCRM", "Settings", "ShowCRM", CStr(True)) = "True"
 
-                                If ib_openParentInPS Then
+                                If ib_openParentInPS AndAlso io_parentObject IsNot Nothing Then
                                     HelperFunctions.openParentInPS(io_parentObject)
                                 End If
                                 If ib_openInPS Then
