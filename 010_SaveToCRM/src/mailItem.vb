@@ -530,6 +530,8 @@ Public Class MailItem
                 End Select
             End If
         Next
+        folderDialog.Dispose()
+        fileDialog.Dispose()
     End Sub
 
     Public Overrides Function ToString() As String
@@ -649,6 +651,7 @@ Public Class MailItem
                 Return 0
             End If
         Catch ex As Exception
+            ignoresend = False
             Return -1
         End Try
     End Function
