@@ -290,8 +290,9 @@ Imports WeldaVan.UI.ErrorHandler
             _number.DateAndTime_Renamed = Now()
             go_logger.WriteLine("Phone number object configured")
         Else
-            ' Number not found in xml, the _number object has been
-            '   created, but no number or type was set yet
+            ' Number not found in xml, drop the empty _number object
+            '   so the next dial uses the typed number
+            _number = Nothing
         End If
     End Sub
 
@@ -334,6 +335,8 @@ Imports WeldaVan.UI.ErrorHandler
         '    CLID but open nothing - only a message
 
         If li_rows = 0 Then
+            _lastObjectType = ""
+            _lastObjectID = ""
             ' Len returns 0 for Nothing as well as for "", so both count as no caller ID.
             If Len(_currentIncommingNumber) = 0 Then
                 ' No CallerID recieved from the switchboard
@@ -385,6 +388,7 @@ Imports WeldaVan.UI.ErrorHandler
                 ' Fill the last number object for history logging later
                 Me._lastIncomingNumber.ObjectID = _lastObjectID
                 Me._lastIncomingNumber.ObjectType = _lastObjectType
+                Me._lastIncomingNumber.Number = _currentIncommingNumber
                 Me._lastIncomingNumber.AddPhoneDesc = ls_addPhoneDesc
             Else
                 ' Show a note below the text

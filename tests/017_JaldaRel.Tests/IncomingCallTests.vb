@@ -85,6 +85,28 @@ Public Class IncomingCallTests
     End Sub
 
     <Fact>
+    Public Sub AnsweringACallFromAnUnknownNumberOpensNoRecordOfAnEarlierCaller()
+        Dim li_contno As Integer = 880000000 + New Random().Next(99999)
+        Dim ls_number As String = "01555" & CStr(li_contno).Substring(4)
+        Dim lo_db = App.SharedInstance.GetConnectionFactory().GetConnectionManager()
+        lo_db.ExecuteNonQuery("insert into dba.contact (contno, forename, surname, primephone) values (?, 'Tel', 'Caller', ?)", li_contno, ls_number)
+        Try
+            etLine.Devices(0).IncomingCall(ls_number, "Tel Caller")
+            etLine.Devices(0).RemoteAnswer()
+            etLine.Devices(0).RemoteHangup()
+            Assert.Contains("OpenWindow|", _actions)
+            _actions.Clear()
+
+            etLine.Devices(0).IncomingCall("019" & CStr(li_contno), "")
+            etLine.Devices(0).RemoteAnswer()
+            etLine.Devices(0).RemoteHangup()
+            Assert.DoesNotContain("OpenWindow|", _actions)
+        Finally
+            lo_db.ExecuteNonQuery("delete from dba.contact where contno = ?", li_contno)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub NumberDialledFromThePhoneTabIsCalledAndLoggedAsOutgoing()
         Dim lo_message As New WeldaVan.XmlApi.EventMessage()
         lo_message.ClearData()
