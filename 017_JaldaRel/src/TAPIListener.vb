@@ -151,6 +151,7 @@ Public Class TAPIListener
 		' Replacing the WithEvents field moves all Handles _line handlers to the new object. A
 		' rerun from showConfigForm therefore stops event delivery from the line the config form
 		' edited.
+		If Me._line IsNot Nothing Then Me._line.DeviceActive = False
 		Me._line = New etLine
 		Me._line.AboutCompany = "WeldaVan"
 		Me._line.AboutLevel = "Express"
@@ -201,6 +202,7 @@ Public Class TAPIListener
 		Dim lfrmConfig As New frmConfig
 		lfrmConfig.etLine = Me._line
 		lfrmConfig.ShowDialog(Config.ParentForm)
+		lfrmConfig.Dispose()
 		' Rereads all registry settings after the dialog closes and builds a fresh line object, so
 		' saved changes take effect without a restart.
 		initObject(gs_regAppExtension)
