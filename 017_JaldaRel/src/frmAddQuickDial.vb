@@ -51,6 +51,7 @@ Friend Class frmAddQuickDial
                     ' Style 0 + 64 + 0 is an OK button with the information icon. Exit Sub leaves
                     ' the dialog open so the user can pick a row or switch mode.
                     MsgBox("You must select a number or choose to enter one manually", 0 + 64 + 0, "Number Required")
+                    mo_phoneNumber = Nothing
                     Exit Sub
                 End If
             Else
@@ -160,10 +161,6 @@ Friend Class frmAddQuickDial
         Try
             Dim cancel As Boolean = eventArgs.Cancel
             Dim UnloadMode As System.Windows.Forms.CloseReason = eventArgs.CloseReason
-
-            cancel = True
-
-            Me.Close()
 
             eventArgs.Cancel = cancel
         Catch ex As Exception
