@@ -36,7 +36,7 @@ Friend Class frmConfig
         For ll_index As Integer = 0 To mo_line.DeviceCount - 1
             AppObject.GetLogger.WriteLine("Device: " & ll_index, "crmtapi")
             ' Setting DeviceID switches which device the capability and name properties below
-            ' describe. After the loop it is left on the last index.
+            ' describe. After the loop it is set back to the selected device.
             mo_line.DeviceID = ll_index
             ' Lists only devices with voice bearer mode and either interactive or automated voice
             ' media mode.
@@ -54,6 +54,10 @@ Friend Class frmConfig
                 End If
             End If
         Next ll_index
+
+        If mo_devices.ContainsKey(Me.lstDevices.Text) Then
+            mo_line.DeviceID = mo_devices.Item(Me.lstDevices.Text)
+        End If
 
         AppObject.GetLogger.WriteLine("Got Device Info", "crmtapi")
 
@@ -135,6 +139,16 @@ Friend Class frmConfig
             Return False
         End If
 
+        If chkLogEvents.CheckState = System.Windows.Forms.CheckState.Checked And Me.txtLogFile.Text = "" Then
+            MsgBox("Please select a log file", MsgBoxStyle.Information, "Validation Error")
+            Return False
+        End If
+
+        If Not IsNumeric(Me.txtInternalLength.Text) Then
+            MsgBox("Please enter a number for the internal number length", MsgBoxStyle.Information, "Validation Error")
+            Return False
+        End If
+
         ' Save Select Device
         If chkEnabled.CheckState = System.Windows.Forms.CheckState.Checked Then
             SaveSetting(gs_fullRegAppName, "DeviceConfig", "DeviceName", lstDevices.Text)
@@ -152,13 +166,8 @@ Friend Class frmConfig
 
         ' Save Logging
         If chkLogEvents.CheckState = System.Windows.Forms.CheckState.Checked Then
-            If Me.txtLogFile.Text <> "" Then
-                SaveSetting(gs_fullRegAppName, "Logging", "Log", 1)
-                SaveSetting(gs_fullRegAppName, "Logging", "LogFile", Me.txtLogFile.Text)
-            Else
-                MsgBox("Please select a log file", MsgBoxStyle.Information, "Validation Error")
-                Return False
-            End If
+            SaveSetting(gs_fullRegAppName, "Logging", "Log", 1)
+            SaveSetting(gs_fullRegAppName, "Logging", "LogFile", Me.txtLogFile.Text)
         Else
             SaveSetting(gs_fullRegAppName, "Logging", "Log", 0)
         End If
@@ -177,7 +186,7 @@ Friend Class frmConfig
         End If
 
         SaveSetting(gs_fullRegAppName, "Dialling", "StripPrefixOnIncoming", ls_strip)
-        ' CInt throws on empty or non-numeric text, after the earlier keys have been written.
+        ' The text was checked above before any key was written, so CInt does not throw here.
         SaveSetting(gs_fullRegAppName, "Dialling", "InternalNumberLength", CInt(Me.txtInternalLength.Text))
 
         'Save RecentlyDialled
