@@ -99,7 +99,7 @@ Public Class AccountDiscountImportItem
 		If status < 0 Then Return status
 		Dim largs As Long = 0
 		largs += status
-		OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(largs - 1))
+		OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(largs))
 		Return largs
 	End Function
 
@@ -121,8 +121,8 @@ Public Class AccountDiscountImportItem
 		If discount.adUseEffectiveDates Then
 			effectiveFrom = discount.adDateEffectiveFrom
 			effectiveTo = discount.adDateEffectiveTo
-			startDate = _dateConverter.GetDateOrNull(effectiveFrom)
-			endDate = _dateConverter.GetDateOrNull(effectiveTo)
+			startDate = If(_dateConverter.GetDateOrNull(effectiveFrom), _minDate)
+			endDate = If(_dateConverter.GetDateOrNull(effectiveTo), _maxDate)
 			SourceReport.SetItem(row, "exch_sp_accountdiscount_useeffectivedates", "1")
 		Else
 			startDate = _minDate
@@ -182,8 +182,8 @@ Public Class AccountDiscountImportItem
 		If qtyBreak.qbUseEffectiveDates Then
 			effectiveFrom = qtyBreak.qbDateEffectiveFrom
 			effectiveTo = qtyBreak.qbDateEffectiveTo
-			startDate = _dateConverter.GetDateOrNull(effectiveFrom)
-			endDate = _dateConverter.GetDateOrNull(effectiveTo)
+			startDate = If(_dateConverter.GetDateOrNull(effectiveFrom), _minDate)
+			endDate = If(_dateConverter.GetDateOrNull(effectiveTo), _maxDate)
 			SourceReport.SetItem(row, "exch_sp_accountdiscount_useeffectivedates", "1")
 		Else
 			startDate = _minDate
@@ -216,7 +216,7 @@ Public Class AccountDiscountImportItem
 		'customsort
 		Dim customHash = Import.ImportItem.HashString(Import.ImportItem.HashString(sledgerId) + Import.ImportItem.HashString(stockCode) + Import.ImportItem.HashString(psCurrencyCode) +
 						Import.ImportItem.HashString(consolidated.ToString) + Import.ImportItem.HashString(startDate.Value.ToString("yyyy-MM-dd")) +
-						FormatNumber(qtyBreak.qbQuantityFrom, 6))
+						FormatNumber(qtyBreak.qbQuantityFrom, 6, GroupDigits:=TriState.False))
 		SourceReport.SetItem(row, "customsort", customHash)
 
 		Return row
@@ -309,13 +309,15 @@ Public Class AccountDiscountImportItem
 						' parent discount.
 						Case Enterprise04.TDiscountType.dtQtyBreak
 							lt_QtyBreak = lt_CI.adQtyBreaks
-							li_qtyret = lt_CI.adQtyBreaks.GetFirst
+							li_qtyret = lt_QtyBreak.GetFirst
 							Do While li_qtyret = 0
 								AddLine(ls_accCode, ls_stockCode, lt_QtyBreak)
 								largs += 1
 
 								li_qtyret = lt_QtyBreak.GetNext
 							Loop
+							Runtime.InteropServices.Marshal.FinalReleaseComObject(lt_QtyBreak)
+							lt_QtyBreak = Nothing
 
 						Case Else
 							AddLine(ls_accCode, ls_stockCode, lt_CI)
@@ -326,6 +328,8 @@ Public Class AccountDiscountImportItem
 					OnSourceRetrieved("Loading " & ls_accCode & " " & al_counter)
 					li_rc = lt_CI.GetNext
 				Loop
+				Runtime.InteropServices.Marshal.FinalReleaseComObject(lt_CI)
+				lt_CI = Nothing
 
 ' Accounts skipped by the GoTo still advance the cursor and raise the row event.
 NoPrices:
@@ -337,7 +341,6 @@ NoPrices:
 
 			sw.Stop()
 			AppObject.GetLogger.WriteLine("Time taken: " & sw.Elapsed.ToString(), LOG_SECTION)
-			OnSourceEndRetrieved(al_counter)
 		Finally
 			' Finally also runs on the -1 returns, so the COM objects and converters are released
 			' on every exit.
@@ -363,7 +366,7 @@ NoPrices:
 			End If
 		End Try
 
-		Return 1
+		Return largs
 	End Function
 
 	''' <summary>
@@ -373,8 +376,8 @@ NoPrices:
 		Dim li_prop As Import.ImportProperties = MyBase.ComparePrimaryKey(ai_sourceRow, ai_targetRow)
 		Select Case li_prop
 			Case Import.ImportProperties.DeleteTargetRow
-				AppObject.GetLogger.WriteLine("Deleting Row, customer '" & MyBase.TargetReport.GetItem(ai_targetRow, "pricelist_pricelistcode") &
-												"', product '" & MyBase.TargetReport.GetItem(ai_targetRow, "pricelist_prodref") & "'", LOG_SECTION)
+				AppObject.GetLogger.WriteLine("Deleting Row, customer '" & MyBase.TargetReport.GetItem(ai_targetRow, "exch_sp_accountdiscount_sledgerid") &
+												"', product '" & MyBase.TargetReport.GetItem(ai_targetRow, "exch_sp_accountdiscount_stockcode") & "'", LOG_SECTION)
 			Case Import.ImportProperties.UpdateTargetRow
 			Case Import.ImportProperties.InsertTargetRow
 			Case Import.ImportProperties.NoChange

@@ -75,6 +75,23 @@ Public Class PricingTests
     End Sub
 
     <Fact>
+    Public Sub AccountDiscounts_AnOpenEndedPriceAndABreakFromAThousandAreLeftAsTheyAreByALaterRun()
+        WriteFile("system", "{'Currencies': [{}, {'scSymbol': 'GBP'}]}")
+        WriteFile("customers", "[{'acCode': 'ACME01', 'Discounts': [{'adStockCode': 'T11PUMP', 'adType': 5, 'adCurrency': 1, 'adDiscValue': 7.5, 'adUseEffectiveDates': true, 'adDateEffectiveFrom': '20260101'}, " &
+                  "{'adStockCode': 'T11VALVE', 'adType': 4, 'QtyBreaks': [{'qbQuantityFrom': 1000, 'qbQuantityTo': 5000, 'qbType': 0, 'qbCurrency': 1, 'qbPriceBand': 'B', 'qbPrice': 12}]}]}]")
+        For run As Integer = 1 To 2
+            Using item As New AccountDiscountImportItem(_app) With {.OperatingCompany = Opco}
+                Dim errors As List(Of String) = RunImport(item)
+                Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+                If run = 2 Then Assert.Equal(0, item.RowsInserted + item.RowsDeleted)
+            End Using
+        Next
+        ' A price without an end date runs to 2500.
+        Assert.Equal({"T11PUMP|2026-01-01|2500-01-01|0", "T11VALVE|1901-01-01|2500-01-01|1000"},
+                     Rows(_manager, "select stockcode, startdate::text, enddate::text, trim_scale(startqty) from zaccounts.exch_sp_accountdiscount where opco_code = ? order by stockcode"))
+    End Sub
+
+    <Fact>
     Public Sub ProductSuppliers_AreTheStockItemsSuppliersCodesAndReorderPrices()
         WriteFile("system", "{'Currencies': [{}, {'scSymbol': 'GBP'}, {'scSymbol': 'EUR'}], 'ssCostDecimals': 2}")
         WriteFile("stock", "[{'stCode': 'T11PUMP', 'stType': 1, 'AltCodes': [{'ascAltCode': 'GF-100', 'ascAltDesc': 'Pump 100', 'ascAcCode': 'PARTS1', 'ascUseReorderPrice': true, 'ascReorderPrice': 42.5, 'ascReorderCurrency': 2, 'ascUseReorderQty': true, 'ascReorderQty': 6}, " &
