@@ -53,6 +53,9 @@ Public Class ContactUpdateImportItem
 
             ll_rows = Me.ConnectExchequerTransaction
             Me.AppObject.GetLogger.WriteLine("Load Source: After connect to Exchequer - " & ll_rows, "exchequerimportitem")
+            If ll_rows <> 1 Then
+                Throw New ApplicationException("Unable to open the Exchequer toolkit: " & ExchequerIntegrationExtension.GetToolkitOpenErrorText(CInt(ll_rows)))
+            End If
 
             Me.SourceReport.SetSort("")
             Me.SourceReport.Sort()
@@ -72,9 +75,9 @@ Public Class ContactUpdateImportItem
                 Me.AppObject.GetLogger.WriteLine("Load Source: Before Close Toolkit", "exchequerimportitem")
                 ' The toolkit must be closed while the reference is still live, before the COM
                 ' object is released.
-                ll_rows = Me.ExchequerToolkit.CloseToolkit
+                Me.ExchequerToolkit.CloseToolkit()
                 Me.AppObject.GetLogger.WriteLine("Load Source: Before release COM object", "exchequerimportitem")
-                ll_rows = System.Runtime.InteropServices.Marshal.ReleaseComObject(io_exchToolkit)
+                System.Runtime.InteropServices.Marshal.ReleaseComObject(io_exchToolkit)
                 Me.AppObject.GetLogger.WriteLine("Load Source: Before Set Nothing", "exchequerimportitem")
                 ' Clearing the field makes the next SetupToolkit create a new toolkit instead
                 ' of reusing a released one.
@@ -99,7 +102,7 @@ Public Class ContactUpdateImportItem
         Me.AppObject.GetLogger.WriteLine("ConnectExchequerTransaction: ConnectionString:='" & ls_connstring & "'", "exchequerimportitem")
 
         Dim ll_rows As Long
-        Me.SetupToolkit(ls_connstring)
+        ll_rows = Me.SetupToolkit(ls_connstring)
 
         Return ll_rows
 
@@ -228,7 +231,7 @@ Public Class ContactUpdateImportItem
             ll_record = lt_account.GetNext
         Loop
 
-        Me.OnSourceEndRetrieved(ll_contno)
+        Me.OnSourceEndRetrieved(i)
 
         Me.AppObject.GetLogger.WriteLine("Finished loadings contacts...", "contactupdate")
 
