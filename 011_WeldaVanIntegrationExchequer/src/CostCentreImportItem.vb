@@ -101,7 +101,7 @@ Public Class CostCentreImportItem
                     ExchequerRecords += 1
                     retVal = cCostCentre.GetNext
                 Loop
-                OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(ExchequerRecords - 1))
+                OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(ExchequerRecords))
             Else
                 'We didn't find any records that match our constraint
                 '  Get the error message
