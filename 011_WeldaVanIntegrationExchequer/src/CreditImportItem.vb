@@ -258,7 +258,7 @@ Public Class PurchaseCreditImportItem
                                     ' account then replaces the credit's own account in
                                     ' inv_account.
                                     If crTrans.thMatching.maType = Enterprise04.TMatchingSubType.mstMatchPayment And Left(crTrans.thMatching.maPayRef, 3) = "POR" Then
-                                        crTrans.GetEqual(crTrans.BuildOurRefIndex(crTrans.thMatching.maDocYourRef))
+                                        crTrans.GetEqual(crTrans.BuildOurRefIndex(crTrans.thMatching.maPayRef))
                                         strInvRef = crTrans.thAcCode
                                         bMatchFound = True
                                     Else

@@ -130,4 +130,19 @@ Public Class HistoryTests
         Assert.Equal({"PCR0000001-|1|PCR0000001|RET-1|PARTS1|T11PUMP|Circulating pump|-2500|-3000|GBP|2026-03-10|2026-03-12"},
                      Rows(_manager, "select orderno, inv_line, inv_document, inv_orderno, pledgerid, prodref, description, inv_linevalue, valuegross, currcode, inv_invoicedate::text, inv_duedate::text from dba.purchaseinvoice where opco = ?"))
     End Sub
+
+    <Fact>
+    Public Sub PurchaseCredits_TakeTheAccountOfThePurchaseOrderTheyArePaidAgainst()
+        WriteFile("system", "{'Currencies': [{}, {'scSymbol': 'GBP'}]}")
+        WriteFile("suppliers", "[{'acCode': 'PARTS1'}, {'acCode': 'PARTS2'}]")
+        WriteFile("transactions", "[{'thOurRef': 'PCR0000001', 'thDocType': 12, 'thAcCode': 'PARTS1', 'thRunNo': 3, 'thTransDate': '20260310', " &
+                  "'Matching': [{'maType': 0, 'maPayRef': 'POR0000001', 'maDocYourRef': 'ORDER-7'}], 'Lines': [{'tlLineNo': 1, 'tlQty': 1, 'tlNetValue': 5, 'tlCurrency': 1, 'tlLineDate': '20260312'}]}, " &
+                  "{'thOurRef': 'POR0000001', 'thDocType': 18, 'thAcCode': 'PARTS2', 'thYourRef': 'ORDER-7', 'thRunNo': -50}]")
+        _manager.ExecuteNonQuery("insert into dba.purchaseinvoice (opco, orderno, inv_line) values (?, 'PCR0000001-', 1)", Opco)
+        Using item As New PurchaseCreditImportItem(_app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        Assert.Equal({"PCR0000001-|PARTS2|PARTS1"}, Rows(_manager, "select orderno, pledgerid, inv_ledger from dba.purchaseinvoice where opco = ?"))
+    End Sub
 End Class
