@@ -128,7 +128,7 @@ Public Class CurrencyConverter
 			cursymbol = ExchequerToolkit.SystemSetup.ssCurrency(ai_exch_currencyno).scSymbol
 
 			'Special cases are set up to force some Exchequer currency indicators to meet ISO currency code equivalents
-			If Asc(cursymbol) = 156 Then cursymbol = "£"
+			If Len(cursymbol) > 0 AndAlso Asc(cursymbol) = 156 Then cursymbol = "£"
 
 			io_exchToPsCurrCode.Add(ai_exch_currencyno, cursymbol)
 
@@ -164,7 +164,7 @@ Public Class CurrencyConverter
 			Dim s_symbol As String = ExchequerToolkit.SystemSetup.ssCurrency(i_currency).scSymbol
 			' A blank symbol, or one whose first character code is 156, is compared as "£", so
 			' the first such currency answers "£".
-			If Trim(s_symbol) = "" Or Asc(s_symbol) = 156 Then
+			If Trim(s_symbol) = "" OrElse Asc(s_symbol) = 156 Then
 				'need to special case this - it should default to 1 or GBP which is number 1 
 				s_symbol = "£"
 			End If

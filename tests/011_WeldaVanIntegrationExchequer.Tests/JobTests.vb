@@ -64,4 +64,16 @@ Public Class JobTests
         Assert.Equal({"T11EXJ|Site survey|ACME01|9999|2026-01-05|SYSTEM", "T11JOB1|Boiler install||125050||OFFLINE"}, jobs)
         Assert.Contains("T11JOB1", IO.File.ReadAllText(IO.Path.Combine(DataDirectory, "jobs.json")))
     End Sub
+
+    <Fact>
+    Public Sub JobImport_TakesAJobQuotedInTheConsolidatedCurrencyWithoutASymbol()
+        WriteFile("system", "{'Currencies': [{}, {'scSymbol': 'GBP'}]}")
+        WriteFile("jobs", "[{'jrCode': 'T11EXJ', 'jrDesc': 'Site survey', 'jrQuotePrice': 99.99, 'jrQuotePriceCurr': 0}]")
+        _manager.ExecuteNonQuery("delete from zaccounts.exch_jc_job where opco_code = ?", Opco)
+        Using item As New JobImportItem(_app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        Assert.Equal({"T11EXJ|9999|"}, Rows(_manager, "select code, quoted_price, coalesce(quotedcurr, '') from zaccounts.exch_jc_job where opco_code = ?"))
+    End Sub
 End Class
