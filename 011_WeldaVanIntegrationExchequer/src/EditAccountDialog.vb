@@ -10,25 +10,7 @@ Public Class EditAccountDialog
         Me.InitializeComponent()
 
         ' Add any initialization after the InitializeComponent() call.
-        mo_ledger = ao_ledger
-
-        ' MaxLength limits typing only, so longer values set here are shown in full.
-        txtAccountCode.Text = mo_ledger.Code
-        txtAccountName.Text = mo_ledger.Name
-
-        txtPhone.Text = mo_ledger.Phone
-        txtFax.Text = mo_ledger.Fax
-        txtMobile.Text = mo_ledger.Mobile
-
-        txtAddress1.Text = mo_ledger.Address1
-        txtAddress2.Text = mo_ledger.Address2
-        txtAddress3.Text = mo_ledger.Address3
-        txtAddress4.Text = mo_ledger.Address4
-        txtAddress5.Text = mo_ledger.Address5
-
-        txtPostcode.Text = mo_ledger.Postcode
-        txtName.Text = mo_ledger.ContactName
-
+        Me.Ledger = ao_ledger
     End Sub
 
     Public Property Ledger() As Ledger
@@ -36,9 +18,25 @@ Public Class EditAccountDialog
             Return mo_ledger
         End Get
         Set(value As Ledger)
-            ' Setting a new ledger does not refresh the text boxes, so OK writes the values loaded
-            ' from the earlier ledger onto it.
+            ' Setting a new ledger refreshes the text boxes from it.
             mo_ledger = value
+
+            ' MaxLength limits typing only, so longer values set here are shown in full.
+            txtAccountCode.Text = mo_ledger.Code
+            txtAccountName.Text = mo_ledger.Name
+
+            txtPhone.Text = mo_ledger.Phone
+            txtFax.Text = mo_ledger.Fax
+            txtMobile.Text = mo_ledger.Mobile
+
+            txtAddress1.Text = mo_ledger.Address1
+            txtAddress2.Text = mo_ledger.Address2
+            txtAddress3.Text = mo_ledger.Address3
+            txtAddress4.Text = mo_ledger.Address4
+            txtAddress5.Text = mo_ledger.Address5
+
+            txtPostcode.Text = mo_ledger.Postcode
+            txtName.Text = mo_ledger.ContactName
         End Set
     End Property
 
