@@ -93,7 +93,7 @@ Public Class ExchequerDiscountsImportItem
             ll_added = ll_added + ll_newitems
         End If
 
-        OnSourceEndRetrieved(ll_added - 1)
+        OnSourceEndRetrieved(ll_added)
 
         LoadSourceFromExchequer = ll_added
     End Function
@@ -113,6 +113,7 @@ Public Class ExchequerDiscountsImportItem
         Dim l_rc As Long
         Dim l_adrc As Long
         Dim ldec_rowhandle As Decimal
+        Dim ll_rowsadded As Long = 0
         Dim ldec_index As Decimal
         Dim ldec_adtype As Decimal
         Dim ldec_qbtype As Decimal
@@ -325,6 +326,7 @@ Public Class ExchequerDiscountsImportItem
                                         ldec_rowhandle = ldec_rowhandle
                                     Else
                                         ldec_rowhandle = SourceReport.InsertRow()
+                                        If ldec_rowhandle >= 1 Then ll_rowsadded = ll_rowsadded + 1
                                     End If
                                     ls_currentadstockcode = Trim$(GoCustDiscISS4.adStockCode)
 
@@ -429,7 +431,7 @@ Public Class ExchequerDiscountsImportItem
             GC.Collect()
         End Try
         '*** Return Number of Lines Added
-        RetrieveCustomerSpecialDiscounts = CLng(ldec_rowhandle)
+        RetrieveCustomerSpecialDiscounts = ll_rowsadded
     End Function
 
     ''' <summary>
