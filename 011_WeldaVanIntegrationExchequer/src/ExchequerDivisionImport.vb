@@ -27,8 +27,9 @@ Public MustInherit Class ExchequerDivisionImport
 
     ''' <summary>
     ''' The toolkit and the website field number are set up before MyBase.LoadSource runs, because
-    ''' rows are read from the toolkit using that field. The value returned is MyBase.LoadSource's
-    ''' result. Any exception is passed to OnError and gives -1.
+    ''' rows are read from the toolkit using that field. If the toolkit cannot be opened, -1 is
+    ''' returned. Otherwise the value returned is MyBase.LoadSource's result. Any exception is
+    ''' passed to OnError and gives -1.
     ''' </summary>
     Public Overrides Function LoadSource() As Long
         Try
@@ -36,6 +37,10 @@ Public MustInherit Class ExchequerDivisionImport
 
             ' Open Exchequer Access
             LoadSource = ConnectExchequerTransaction(lo_transaction)
+            If LoadSource <> 1 Then
+                Call OnError(New InvalidOperationException("Unable to open the Exchequer toolkit."))
+                Return -1
+            End If
 
             Call LoadSystemSettings()
 
@@ -80,6 +85,7 @@ Public MustInherit Class ExchequerDivisionImport
         ls_connName = AppObject.GetPsSystem().GetConnectionName(OperatingCompany, Database.ConnectionModule.Transaction)
         ls_connParams = AppObject.GetPsSystem().GetConnectionParameters(ls_connName)
         ll_rc = SetupToolkit(ls_connParams)
+        Return ll_rc
 
     End Function
 
@@ -397,10 +403,10 @@ EndOfMethod:
 
         If GetLedgerType() = DivisionImportLedger.Customer Then
             ExchequerToolkit.Customer.Index = TAccountIndex.acIdxCode
-            ll_rc = ExchequerToolkit.Customer.GetEqual(as_ledgerId)
+            ll_rc = ExchequerToolkit.Customer.GetEqual(ExchequerToolkit.Customer.BuildCodeIndex(as_ledgerId))
         ElseIf GetLedgerType() = DivisionImportLedger.Supplier Then
             ExchequerToolkit.Supplier.Index = TAccountIndex.acIdxCode
-            ll_rc = ExchequerToolkit.Supplier.GetEqual(as_ledgerId)
+            ll_rc = ExchequerToolkit.Supplier.GetEqual(ExchequerToolkit.Supplier.BuildCodeIndex(as_ledgerId))
         End If
 
         If ll_rc <> 0 Then
