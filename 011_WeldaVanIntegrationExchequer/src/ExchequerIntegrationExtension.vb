@@ -318,7 +318,6 @@ Public Class ExchequerIntegrationExtension
             ' built.
             If UseJobReports Then
                 reval.Add(New CostCentreImportItem(AppObject))
-                reval.Add(New DepartmentImportItem(AppObject))
                 reval.Add(New JobTypesImportItem(AppObject))
                 reval.Add(New JobAnalysesImportItem(AppObject))
                 reval.Add(New JobImportItem(AppObject))
@@ -389,7 +388,7 @@ Public Class ExchequerIntegrationExtension
     ''' </summary>
     Private Function CreateSalesLedger(ByVal ai_divno As Integer, ByVal ab_silent As Boolean, ByVal as_pk As String, ByVal ao_parent As System.Windows.Forms.IWin32Window) As Long
         Dim lo_ledger As New Ledger()
-        Dim lo_division As New WeldaVan.XmlApi.Division(AppObject)
+        Using lo_division As New WeldaVan.XmlApi.Division(AppObject)
         If lo_division.Load(ai_divno) < 0 Then Return -1
 
         lo_ledger = mo_ledgerGenerator(ai_divno)
@@ -406,6 +405,7 @@ Public Class ExchequerIntegrationExtension
         ' The account is written to the sales ledger connection of the division's operating
         ' company.
         Return CreateSalesLedger(lo_division.GetItem(1, "division_opcompany"), lo_ledger)
+        End Using
     End Function
 
     ''' <summary>
@@ -577,7 +577,7 @@ Public Class ExchequerIntegrationExtension
             If lo_div.Load(ai_divno) < 0 Then Return ""
 
             Dim ls_opco As String = lo_div.GetItem(1, "division_opcompany")
-            Dim ls_pk As String = lo_div.GetItem(1, "division_divname").Substring(0, 4).ToUpper()
+            Dim ls_pk As String = Strings.Left(lo_div.GetItem(1, "division_divname"), 4).ToUpper()
 
             ' Each probe opens and closes a toolkit connection, so up to 99 connections may be
             ' made.
