@@ -271,6 +271,7 @@ Public Class ExchequerPcPriceList
                                         ls_pricebreakque(i) = ""
                                     Next
                                     ll_nextok = 0
+                                    ll_currcode = 0
 
                                     'Add price list details for customer-based prices
                                     Me.SourceReport.SetItem(ll_pricelistrow, "opco", Me.OperatingCompany)
