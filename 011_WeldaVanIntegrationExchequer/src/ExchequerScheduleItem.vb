@@ -88,18 +88,19 @@ Public Class ExchequerScheduleItem
         pi_MapDrive.StartInfo = psiToolkit
         pi_MapDrive.Start()
 
-        ' The wait is capped at 10 seconds and the process is not killed afterwards. Only the
-        ' first line of standard error is logged.
-        pi_MapDrive.WaitForExit(10000)
-        srToolkit = pi_MapDrive.StandardError
-        MyBase.AppObject.GetLogger.WriteLine(srToolkit.ReadLine(), LOG_SECTION)
+        ' The wait is capped at 10 seconds and the process is not killed afterwards. When it
+        ' exits in time, only the first line of standard error is logged.
+        If pi_MapDrive.WaitForExit(10000) Then
+          srToolkit = pi_MapDrive.StandardError
+          MyBase.AppObject.GetLogger.WriteLine(srToolkit.ReadLine(), LOG_SECTION)
+        End If
         pi_MapDrive.Close()
       Else
         MyBase.AppObject.GetLogger.WriteLine("MapNetworkDrive: Drive already exists", LOG_SECTION)
       End If
 
       MyBase.AppObject.GetLogger.WriteLine("MapNetworkDrive: Location='" & as_path & "'", LOG_SECTION)
-      If IO.Directory.GetDirectories(as_drive & ":\").Count > 0 Then
+      If IO.Directory.Exists(as_drive & ":\") AndAlso IO.Directory.GetDirectories(as_drive & ":\").Count > 0 Then
         MyBase.AppObject.GetLogger.WriteLine("MapNetworkDrive: Location exists", LOG_SECTION)
       Else
         MyBase.AppObject.GetLogger.WriteLine("MapNetworkDrive: Location doesn't exist", LOG_SECTION)
@@ -121,9 +122,10 @@ Public Class ExchequerScheduleItem
           pi_Register.StartInfo = psiToolkit
           pi_Register.Start()
 
-          pi_Register.WaitForExit(10000)
-          srToolkit = pi_Register.StandardError
-          MyBase.AppObject.GetLogger.WriteLine(srToolkit.ReadLine(), LOG_SECTION)
+          If pi_Register.WaitForExit(10000) Then
+            srToolkit = pi_Register.StandardError
+            MyBase.AppObject.GetLogger.WriteLine(srToolkit.ReadLine(), LOG_SECTION)
+          End If
           pi_Register.Close()
         Else
           MyBase.AppObject.GetLogger.WriteLine("MapNetworkDrive: Toolkit does not exist in path: " & as_path & "'", LOG_SECTION)
