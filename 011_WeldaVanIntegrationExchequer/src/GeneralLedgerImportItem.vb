@@ -124,7 +124,7 @@ Public Class GeneralLedgerImportItem
                     ExchequerRecords += 1
                     retVal = cGeneralLedger.GetNext
                 Loop
-                OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(ExchequerRecords - 1))
+                OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(ExchequerRecords))
             Else
                 'We didn't find any records that match our constraint
                 '  Get the error message
