@@ -251,13 +251,14 @@ Public Class InvoicesImportItem
 						ll_position = lo_trans.thMatching.GetFirst
 						Do While ll_position = 0
 							' Only matches of type 1 against SOR documents count. The first
-							' becomes the held quote ref. Later ones go into a
+							' becomes the held quote ref. Every one goes into a
 							' comma-terminated list, which GetIdFromLineDesc searches for
 							' "ref,".
 							If lo_trans.thMatching.maType = 1 And Left(lo_trans.thMatching.maPayRef, 3) = Me.ls_IDType_SOR Then
 
 								If Len(ls_holdQuoteRef) = 0 Then
 									ls_holdQuoteRef = lo_trans.thMatching.maPayRef
+									ls_SOR = ls_SOR & lo_trans.thMatching.maPayRef & ","
 								Else
 									ls_SOR = ls_SOR & lo_trans.thMatching.maPayRef & ","
 								End If
@@ -565,6 +566,7 @@ Public Class InvoicesImportItem
 						ls_quoteRef = ""
 						ls_holdInvOrderNo = ""
 						ls_holdCustRef = ""
+						ls_orderDate = ""
 						ls_SDN = ""
 						ls_holdSDN = ""
 						ls_SQU = ""
@@ -601,7 +603,7 @@ Public Class InvoicesImportItem
 					End If
 
 				End While
-				Me.OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(CInt(ll_returnCursor - 1)))
+				Me.OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(CInt(ll_returnCursor)))
 				' Clears the new and modified flags left by InsertRow and SetItem.
 				Me.SourceReport.ResetUpdateStatus()
 				Return 1

@@ -73,6 +73,20 @@ Public Class HistoryTests
     End Sub
 
     <Fact>
+    Public Sub Invoices_TakeTheOrderDateOfTheOrderTheyAreMatchedToOnly()
+        WriteFile("system", "{'Currencies': [{}, {'scSymbol': 'GBP'}]}")
+        WriteFile("stock", "[{'stCode': 'T11PUMP', 'stType': 1}]")
+        WriteFile("transactions", "[{'thOurRef': 'SIN0000001', 'thDocType': 0, 'thAcCode': 'ACME01', 'thRunNo': 5, 'Matching': [{'maType': 1, 'maPayRef': 'SOR0000001'}], 'Lines': [{'tlLineNo': 1, 'tlStockCode': 'T11PUMP', 'tlQty': 1, 'tlNetValue': 10, 'tlCurrency': 1}]}, " &
+                  "{'thOurRef': 'SIN0000002', 'thDocType': 0, 'thAcCode': 'ACME01', 'thRunNo': 5, 'Lines': [{'tlLineNo': 1, 'tlStockCode': 'T11PUMP', 'tlQty': 1, 'tlNetValue': 20, 'tlCurrency': 1}]}, " &
+                  "{'thOurRef': 'SOR0000001', 'thDocType': 8, 'thAcCode': 'ACME01', 'thRunNo': -40, 'thTransDate': '20260310'}]")
+        Using item As New InvoicesImportItem(_app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        Assert.Equal({"SIN0000001|True", "SIN0000002|False"}, Rows(_manager, "select invoiceno, orderdate is not null from dba.salestrans where opco = ? order by invoiceno"))
+    End Sub
+
+    <Fact>
     Public Sub PurchaseOrders_AreTheLinesStillToBeDeliveredOfExchequersPurchaseOrders()
         WriteFile("system", "{'Currencies': [{}, {'scSymbol': 'GBP'}], 'VATRates': [{'svCode': 'S', 'svRate': 0.2}]}")
         WriteFile("stock", "[{'stCode': 'T11PUMP', 'stType': 1}]")
