@@ -92,7 +92,7 @@ Public Class JobAnalysesImportItem
                     rowCount += 1
                     stResult = IJA.GetNext()
                 Loop
-                OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(rowCount - 1))
+                OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(rowCount))
             Else
                 ' This runs inside the Try, so a throw from HandleJobError is caught below and
                 ' rethrown through HandleJobException.
