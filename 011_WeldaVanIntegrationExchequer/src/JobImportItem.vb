@@ -35,9 +35,12 @@ Public Class JobImportItem
     ''' </summary>
     Public Overrides Sub Start()
         ConnectExchequerTransaction()
-        SyncOfflineJobs()
-        MyBase.Start()
-        CloseToolkit()
+        Try
+            SyncOfflineJobs()
+            MyBase.Start()
+        Finally
+            CloseToolkit()
+        End Try
     End Sub
 
     ''' <summary>
@@ -219,7 +222,7 @@ Public Class JobImportItem
                         stResult = IJC.GetNext()
                     End With
                 Loop
-                OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(lngRowCount - 1))
+                OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(lngRowCount))
             Else
                 Return JobAnalysesImportItem.HandleJobError(Me, ExchequerToolkit.LastErrorString)
             End If
