@@ -83,7 +83,7 @@ Public Class JobTypesImportItem
                     rowCount += 1
                     stResult = IJT.GetNext()
                 Loop
-                OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(rowCount - 1))
+                OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(rowCount))
             Else
                 ' An empty job type table returns -1 with a message rather than failing.
                 Return JobAnalysesImportItem.HandleJobError(Me, ExchequerToolkit.LastErrorString)
