@@ -60,7 +60,7 @@ Public Class LocalDataValidationItem : Inherits ValidationItem
             If as_path2 <> as_path Then
                 ' An empty local path means the drive is not mapped to a share on this
                 ' computer.
-                If Trim(as_path2) = "" OrElse Not Directory.Exists(as_path) Then
+                If Trim(as_path2) = "" OrElse Not Directory.Exists(as_path2) Then
                     ls_error = New ValidationErrorItem("Connection parameters do not point files on the local server", "The location of the Exchequer data must be on the local server for the Automation Service to run. If you wish to run the accounts import as a service it will need to run on the server where the Exchequer data is stored.")
                     ls_error.Severity = ErrorSeverity.Warning
                     ErrorList.Add(ls_error)
@@ -162,7 +162,7 @@ Public Class LocalDataValidationItem : Inherits ValidationItem
             as_path2 = GetLocalDataPath(as_path)
 
             ' Only a problem if they're different
-            If as_path2 <> as_path AndAlso Trim(as_path2) <> "" AndAlso Directory.Exists(as_path) AndAlso Directory.Exists(as_path) Then
+            If as_path2 <> as_path AndAlso Trim(as_path2) <> "" AndAlso Directory.Exists(as_path) AndAlso Directory.Exists(as_path2) Then
                 Using ls_profile As New AppProfile(AppObject)
                     ' The override goes into the profile; system_dbconnections is left
                     ' unchanged.
@@ -193,7 +193,7 @@ Public Class LocalDataValidationItem : Inherits ValidationItem
 
         ' Each share is a multi-string value with entries such as "Path=D:\acc"; Substring(5)
         ' strips the "Path=" prefix.
-        Dim regKeyValues() As String = Registry.GetValue("HKEY_LOCAL_MACHINE\SYSTEM\ControlSet001\Services\lanmanserver\Shares", shareName, "")
+        Dim regKeyValues() As String = Registry.GetValue("HKEY_LOCAL_MACHINE\SYSTEM\ControlSet001\Services\lanmanserver\Shares", shareName, New String() {})
 
         For Each key As String In regKeyValues
             If Left(key, 5) = "Path=" Then
