@@ -101,7 +101,7 @@ Public Class DepartmentImportItem
                     ExchequerRecords += 1
                     retVal = cCCDepartment.GetNext
                 Loop
-                OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(ExchequerRecords - 1))
+                OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(ExchequerRecords))
             Else
                 'We didn't find any records that match our constraint
                 '  Get the error message
