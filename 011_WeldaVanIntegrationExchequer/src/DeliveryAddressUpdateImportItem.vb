@@ -152,7 +152,7 @@ Public Class DeliveryAddressUpdateImportItem
             Loop
         End With
 
-        OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(li_count - 1))
+        OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(li_count))
         AppObject.GetLogger().WriteLine("Finished loadings contacts...", "contactupdate")
         Return 1
     End Function
