@@ -61,8 +61,8 @@ Public Class PaymentsImportItem
             ptObj = CType(ExchequerToolkit.Transaction, Enterprise04.ITransaction5)
 
             ' The first three characters of From pick the start point. A From shorter than
-            ' three characters makes Substring throw.
-            LastRef = GetIntegrationItemSettings.From.Substring(0, 3).ToUpper
+            ' three characters falls back to the default start.
+            LastRef = Strings.Left(GetIntegrationItemSettings.From, 3).ToUpper
 
             ' When From begins with one of the four sales prefixes, reading starts at From.
             ' Otherwise it starts at "SCR".
