@@ -406,6 +406,7 @@ Public Class PriceListCustomerImportItem
                                         Try
                                             stk5 = CType(ehCust2Disc.adStockCodeI, Enterprise04.IStock5)
                                             retq1 = ehCust2Disc.adQtyBreaks.GetFirst() ' assign the first break in the list
+                                            If retq1 <> 0 Then GoTo nextdcust2
                                             If retq1 = 0 Then
                                                 While retq1 = 0 And qtynum2 < 10
                                                     ' The row's own selling price for a quantity-break
@@ -459,7 +460,7 @@ Public Class PriceListCustomerImportItem
                                                             currcurrbill2 = stk5.stCostPriceCur
                                                             defcostprice = CType(stk5.stCostPrice, Decimal)
                                                             sellcost2 = defcostprice / (1 - (ehCust2Disc.adQtyBreaks.qbMarkupMarginPercent / 100))
-                                                            stkConverter.Cost_ExchToWeldaVan(strcode, sellcost2, costdefault, costdecimals, defstockcode)
+                                                            stkConverter.Price_ExchToWeldaVan(strcode, sellcost2, costdefault, defstaffcode)
                                                             qtyfrom = CType(ehCust2Disc.adQtyBreaks.qbQuantityFrom, Decimal)
                                                             start_qty(qtynum2) = CLng(qtyfrom)
                                                             QtyPrice(qtynum2) = costdefault
@@ -470,7 +471,7 @@ Public Class PriceListCustomerImportItem
                                                             currcurrbill2 = stk5.stCostPriceCur
                                                             defcostprice = CType(stk5.stCostPrice, Decimal)
                                                             sellcost2 = defcostprice * (1 + (ehCust2Disc.adQtyBreaks.qbMarkupMarginPercent / 100))
-                                                            stkConverter.Cost_ExchToWeldaVan(strcode, sellcost2, costdefault, costdecimals, defstockcode)
+                                                            stkConverter.Price_ExchToWeldaVan(strcode, sellcost2, costdefault, defstaffcode)
                                                             qtyfrom = CType(ehCust2Disc.adQtyBreaks.qbQuantityFrom, Decimal)
                                                             start_qty(qtynum2) = CLng(qtyfrom)
                                                             QtyPrice(qtynum2) = costdefault
