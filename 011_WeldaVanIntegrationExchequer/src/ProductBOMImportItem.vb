@@ -141,7 +141,7 @@ Public Class ProductBOMImportItem
                     li_rtnVal = mystock.GetNext
                     OnSourceRowRetrieved(Me, New RowRetrievedEventArgs(SourceReport.RowCount))
                 Loop
-                OnSourceEndRetrieved(Me, New EndRetrieveEventArgs(li_count - 1))
+                OnSourceEndRetrieved(Me, New EndRetrieveEventArgs(SourceReport.RowCount))
                 ' Loaded rows are marked unmodified so they count as retrieved data, not as
                 ' pending inserts.
                 SourceReport.ResetUpdateStatus()
