@@ -81,8 +81,8 @@ Public Class ProductCategoriesImportItem
         Try
             io_exchstock5 = CType(Me.ExchequerToolkit.Stock, Enterprise04.IStock5)
             ll_rowsprocessed = 0
-            ' May be empty. The fallback name is applied only to the extra row added after the
-            ' loop.
+            ' May be empty. The fallback name is then used both for matching groups in the loop
+            ' and for the extra row added after the loop.
             ls_defaultProductCode = AppObject.GetPsSystem.GetSystemOption("unassigned product category code", OperatingCompany)
 
             io_exchstock5.Index = Enterprise04.TStockIndex.stIdxCode
@@ -112,8 +112,8 @@ Public Class ProductCategoriesImportItem
                             SourceReport.SetItem(ll_insertedRow, "customsort", ls_customSort1)
 
                             If lb_defaultExists = False Then
-                                ' A case-sensitive comparison against the trimmed code.
-                                If Trim(SourceReport.GetItem(ll_insertedRow, "prodcateg")) = ls_defaultProductCode Then
+                                ' A case-insensitive comparison against the trimmed code.
+                                If UCase(Trim(SourceReport.GetItem(ll_insertedRow, "prodcateg"))) = UCase(If(ls_defaultProductCode Is Nothing OrElse Trim(ls_defaultProductCode) = "", "UNASSIGNED CATEGORY", ls_defaultProductCode)) Then
                                     lb_defaultExists = True
                                 End If
                             End If
