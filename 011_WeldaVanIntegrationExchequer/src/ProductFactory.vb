@@ -125,16 +125,16 @@ Public Class ProductFactory
                     stk.stSalesBands("A").stPrice = (CDbl(updateFields("proditem_prodsell")) / (1 * (10 ^ CLng(updateFields("proditem_selldecimals")))))
                     Dim memoLines() As String = SplitString(updateFields("proditem_memo"), 35)
                     Dim toIndex As Integer
-                    If UBound(memoLines) - LBound(memoLines) > 5 Then
-                        toIndex = LBound(memoLines) + 5
+                    If UBound(memoLines) - LBound(memoLines) > 4 Then
+                        toIndex = LBound(memoLines) + 4
                     Else
                         toIndex = UBound(memoLines)
                     End If
                     ' At most five memo slices are written, into stDesc(2) to stDesc(6),
-                    ' because stDesc(1) holds the product description. The loop stops one
-                    ' before toIndex. For example, a 35-character memo splits into slots 0 and
-                    ' 1, and only slot 0 goes to stDesc(2).
-                    For i As Integer = LBound(memoLines) To toIndex - 1
+                    ' because stDesc(1) holds the product description. The loop runs up to
+                    ' toIndex. For example, a 35-character memo splits into slots 0 and
+                    ' 1, which go to stDesc(2) and stDesc(3).
+                    For i As Integer = LBound(memoLines) To toIndex
                         stk.stDesc(i + 2) = memoLines(i)
                     Next
                     stk.stAltCode = updateFields("proditem_altref1")
@@ -332,18 +332,18 @@ Public Class ProductFactory
                     Dim memoLines() As String = SplitString(updateFields("proditem_memo"), 35)
                     Dim NoOfMemoLines As Integer = Len(updateFields("proditem_memo"))
                     Dim toIndex As Integer
-                    If UBound(memoLines) - LBound(memoLines) > 5 Then
-                        toIndex = LBound(memoLines) + 5
+                    If UBound(memoLines) - LBound(memoLines) > 4 Then
+                        toIndex = LBound(memoLines) + 4
                     Else
                         toIndex = UBound(memoLines)
                     End If
-                    For i As Integer = LBound(memoLines) To toIndex - 1
-                        stk.stDesc(i + 2) = memoLines(i)
+                    For i As Integer = LBound(memoLines) To LBound(memoLines) + 4
+                        stk.stDesc(i + 2) = If(i <= toIndex, memoLines(i), "")
                     Next
                     stk.stAltCode = updateFields("proditem_altref1")
-                    ' Location and VAT code are overwritten with the CRM values as they are,
-                    ' with no template fallback and no "*NOTSET*" handling, unlike creation.
-                    stk.stLocation = updateFields("proditem_defaultwarehouse")
+                    ' Location and VAT code are overwritten with the CRM values, with no
+                    ' template fallback, unlike creation. A "*NOTSET*" location is left empty.
+                    stk.stLocation = If("*NOTSET*".Equals(updateFields("proditem_defaultwarehouse")), Nothing, updateFields("proditem_defaultwarehouse"))
                     stk.stVATCode = updateFields("proditem_vatcode")
                     Dim saveVal As Long = stk.Save
                     If saveVal <> 0 Then Throw New ApplicationException("Error updating the product in Exchequer! - " & saveVal)

@@ -35,8 +35,9 @@ Public Class PushTests
         Dim stock = Newtonsoft.Json.Linq.JArray.Parse(IO.File.ReadAllText(IO.Path.Combine(DataDirectory, "stock.json")))
         Dim product = stock.Single(Function(s) CStr(s("stCode")) = "T11PROD")
         Assert.Equal("Combi boiler", CStr(product("stDesc")(1)))
-        ' The memo goes into the further description lines 35 characters a line (all but its last part).
+        ' The memo goes into the further description lines 35 characters a line.
         Assert.Equal("Wall hung 30 kW combination boiler,", CStr(product("stDesc")(2)))
+        Assert.Equal(" natural gas", CStr(product("stDesc")(3)))
         Assert.Equal(1299.0, CDbl(product("SalesBands")("A")("stPrice")))
         Assert.Equal(800.5, CDbl(product("stCostPrice")))
         Assert.Equal(4000, CInt(product("stSalesGL")))
