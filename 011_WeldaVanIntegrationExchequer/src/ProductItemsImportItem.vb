@@ -301,8 +301,10 @@ Public Class ProductItemsImportItem
                         ' prodcost.
                         If Not useDefaultCostValue = 1 Then
                             ldec_cost = New Decimal(mystock.stReorder.stReorderPrice)
+                            li_priceCurrency = mystock.stReorder.stReorderCur
                         Else
                             ldec_cost = New Decimal(mystock.stCostPrice)
+                            li_priceCurrency = mystock.stCostPriceCur
                         End If
 
                         ldec_sell = New Decimal(mystock.stSalesBands(useRRPPriceBand).stPrice)
@@ -311,7 +313,7 @@ Public Class ProductItemsImportItem
                         ' Sell and cost are each converted from their own Exchequer currency with
                         ' the current Exchequer rate before scaling.
                         ldec_sell = currencyConverter.ConvertCurrency_UseExchCurrentRate(ldec_sell, ll_currency, 0)
-                        ldec_cost = currencyConverter.ConvertCurrency_UseExchCurrentRate(ldec_cost, mystock.stCostPriceCur, 0)
+                        ldec_cost = currencyConverter.ConvertCurrency_UseExchCurrentRate(ldec_cost, li_priceCurrency, 0)
 
                         ' The converters fill ll_sell, ls_pack, ll_cost and ls_cost for this
                         ' product.
@@ -427,7 +429,7 @@ Public Class ProductItemsImportItem
                     OnSourceRowRetrieved(Me, New RowRetrievedEventArgs(SourceReport.RowCount))
                 Loop
                 AppObject.GetLogger().WriteLine("Finished looping because GetNext = " & li_rtnVal, LOG_SECTION)
-                OnSourceEndRetrieved(Me, New EndRetrieveEventArgs(li_count - 1))
+                OnSourceEndRetrieved(Me, New EndRetrieveEventArgs(li_count))
                 ' Loaded rows are marked unmodified so the comparison treats them as retrieved
                 ' data.
                 SourceReport.ResetUpdateStatus()
