@@ -183,8 +183,8 @@ Public Class PurchaseInvoiceImportItem
 
                             CObj(.thMatching).masearchtype = 1
 
-                            ' The first matched order goes into ls_matchsor. Every later one
-                            ' is added to ls_matchdocs with a trailing comma, e.g.
+                            ' The first matched order goes into ls_matchsor. Every one, the
+                            ' first too, is added to ls_matchdocs with a trailing comma, e.g.
                             ' "POR000002,POR000003,", which the lookup in GetIdFromLineDesc
                             ' depends on.
                             ll_findcount = .thMatching.GetFirst
@@ -195,6 +195,7 @@ Public Class PurchaseInvoiceImportItem
 
                                     If Len(ls_matchsor) = 0 Then
                                         ls_matchsor = .thMatching.maPayRef
+                                        ls_matchdocs = ls_matchdocs + .thMatching.maPayRef + ","
 
                                     Else
                                         ls_matchdocs = ls_matchdocs + .thMatching.maPayRef + ","
