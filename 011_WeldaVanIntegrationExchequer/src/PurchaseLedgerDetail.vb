@@ -40,7 +40,7 @@ Public Class PurchaseLedgerDetail
 
     ''' <summary>
     ''' The base argument is one ID: the first character is the company and the rest is the
-    ''' supplier code. "A12345" gives {"12345", "A"}. An ID of two characters or fewer gives an
+    ''' supplier code. "A12345" gives {"12345", "A"}. An ID of one character or fewer gives an
     ''' empty code.
     ''' </summary>
     Protected Overrides Function GetRetrievalArguments() As IEnumerable(Of Object)
@@ -50,7 +50,7 @@ Public Class PurchaseLedgerDetail
         Dim opco As String = Microsoft.VisualBasic.Left(CStr(objectID), 1)
         AppObject.GetLogger.WriteLine("Opco: " & opco, "detail")
         Dim pledgerid As String
-        If objectID.Length > 2 Then pledgerid = objectID.Substring(1) Else pledgerid = ""
+        If objectID.Length > 1 Then pledgerid = objectID.Substring(1) Else pledgerid = ""
         AppObject.GetLogger.WriteLine("Pledgerid: " & pledgerid, "detail")
 
         ' Callers read the code at index 0 and the company at index 1, so keep this order.
@@ -177,9 +177,9 @@ Public Class PurchaseLedgerDetail
                 dw.SetItem(1, "creditlimit", CStr(creditLimit))
                 ' Negative values show with a trailing minus, so -750 shows as 750.00-.
                 dw.Modify("creditavailable.format = '#,##0.00;#,##0.00-'")
-                ' This uses the unflipped toolkit values and then flips the result. Limit
-                ' 1000, balance 200 and committed 50 give (1000 - 200 - 50) * -1 = -750.
-                dw.SetItem(1, "creditavailable", CStr((creditLimit - retrieveDec - committed) * -1))
+                ' This takes the shown balance and committed, which are the toolkit values
+                ' flipped, from the limit. Limit 1000, shown balance 200 and committed 50 give 750.
+                dw.SetItem(1, "creditavailable", CStr(creditLimit + retrieveDec + committed))
 
                 ' Clears the update flags so the filled row is not treated as a pending edit.
                 dw.ResetUpdateStatus()

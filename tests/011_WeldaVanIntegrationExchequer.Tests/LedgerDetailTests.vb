@@ -55,5 +55,7 @@ Public Class LedgerDetailTests
         Assert.Equal("Parts Ltd", report.GetItem(1, "company"))
         Assert.Equal("400", report.GetItem(1, "balance"))
         Assert.Equal("100", report.GetItem(1, "committed"))
+        ' 2000 - 400 - 100 available.
+        Assert.Equal("1500", report.GetItem(1, "creditavailable"))
     End Sub
 End Class
