@@ -77,7 +77,6 @@ Public Class PurchasePaymentsImportItem
             End If
             lo_trans.Index = TTransactionIndex.thIdxOurRef
             ll_rtn = lo_trans.GetGreaterThanOrEqual(lo_trans.BuildOurRefIndex(ls_temp))
-            ll_rtn = DirectCast(ExchequerToolkit, Enterprise04.IToolkit3).Transaction.GetGreaterThanOrEqual(lo_trans.BuildAccountIndex("PCR"))
 
             MyBase.SourceReport.Reset()
 
