@@ -217,6 +217,9 @@ Public Class ReceiptFactory
             ' with an empty currency code.
             Dim paymentCurrencyCode = If(currencyObject IsNot Nothing, currencyObject.CurrencyCode, "")
             paymentTypeCurrency = GetPaymentTypeCurrency(ls_typecode, paymentCurrencyCode)
+            If paymentTypeCurrency Is Nothing Then
+                Throw New ApplicationException("No payment type currency has been set up for payment type '" & ls_typecode & "' and currency '" & paymentCurrencyCode & "'. Please review the currency admin tables for processing credit card transactions.")
+            End If
             ls_paymentControlCode = paymentTypeCurrency.GeneralLedgerCode
             Dim ls_currencyGeneralLedgerType = paymentTypeCurrency.GeneralLedgerType
             Dim ls_currencyCurrencyCode = paymentTypeCurrency.CurrencyCode
@@ -233,6 +236,9 @@ Public Class ReceiptFactory
             'has the GL code been overridden on this eft record?
             If Not String.IsNullOrWhiteSpace(ls_ledgercode) Then
                 ls_paymentControlCode = ls_ledgercode
+                If doPayment AndAlso Not IsNumeric(ls_paymentControlCode) Then
+                    Throw New ApplicationException("The general ledger code '" & ls_paymentControlCode & "' must be a number for Exchequer.")
+                End If
             End If
 
             If doPayment Then
@@ -252,6 +258,9 @@ Public Class ReceiptFactory
                             currencyConverter = New WeldaVan.Integration.Exchequer.CurrencyConverter(CType(toolkit, Enterprise04.Toolkit), Nothing, "")
 
 
+                            If currencyObject Is Nothing Then
+                                Throw New ApplicationException("The currency '" & ls_currencycode & "' on this receipt is not set up in the currency admin tables.")
+                            End If
                             Dim currencyCode As String = currencyObject.CurrencyCode
                             'Check if IS0 code '0' is setup in Exch. Nominal and if so use that instead of the ISO code from currencies table //
                             If .glCurrency = 0 Then
