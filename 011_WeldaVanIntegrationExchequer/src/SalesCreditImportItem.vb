@@ -474,7 +474,7 @@ Public Class SalesCreditImportItem
                                     ' reference starts with "SOR" is used; the order's account
                                     ' and long reference then replace the credit's.
                                     If SCR.thMatching.maType = TMatchingSubType.maSOR And Left(SCR.thMatching.maPayRef, 3) = "SOR" Then
-                                        SCR.GetEqual(SCR.BuildOurRefIndex(SCR.thMatching.maDocYourRef))
+                                        SCR.GetEqual(SCR.BuildOurRefIndex(SCR.thMatching.maPayRef))
                                         ls_inv_account = SCR.thAcCode
                                         ls_ourref = SCR.thLongYourRef
                                         SourceReport.SetItem(li_Row, "quoteref", ls_ourref)
