@@ -175,13 +175,13 @@ Public Class SalesLedgerFactory
                             account.acDiscountBand = GetString(reader.GetValue(2))
                             account.acUserDef1 = GetString(reader.GetValue(3))
                             account.acUserDef4 = GetString(reader.GetValue(4))
-                            If Not GetString(reader.GetValue(5)) Is Nothing Then
+                            If Not String.IsNullOrEmpty(GetString(reader.GetValue(5))) Then
                                 account.acSalesGL = CInt(GetString(reader.GetValue(5)))
                             End If
-                            If Not GetString(reader.GetValue(6)) Is Nothing Then
+                            If Not String.IsNullOrEmpty(GetString(reader.GetValue(6))) Then
                                 account.acCostCentre = GetString(reader.GetValue(6))
                             End If
-                            If Not GetString(reader.GetValue(7)) Is Nothing Then
+                            If Not String.IsNullOrEmpty(GetString(reader.GetValue(7))) Then
                                 account.acDepartment = GetString(reader.GetValue(7))
                             End If
 
@@ -191,7 +191,9 @@ Public Class SalesLedgerFactory
                             If ec = "1" Then
                                 account.acECMember = True
                                 account.acSSDDeliveryTerms = GetString(reader.GetValue(10))
-                                account.acSSDModeOfTransport = CInt(GetString(reader.GetValue(11)))
+                                If Not String.IsNullOrEmpty(GetString(reader.GetValue(11))) Then
+                                    account.acSSDModeOfTransport = CInt(GetString(reader.GetValue(11)))
+                                End If
                             End If
                         End If
                     ElseIf belrovoCustomer_udfName = MAIxnezoCompanyName Then
