@@ -438,7 +438,9 @@ Public Class SalesLedgerImportItem
             ' A failure on one ledger is reported and the loop moves on to the next.
             For Each item In salesLedgerFactory.GetListOfNewOrModifiedLedgers(Me.OperatingCompany)
                 Try
-                    ScheduleItem.SetEntity("SalesLedger", item.SalesLedgerId)
+                    If Not ScheduleItem Is Nothing Then
+                        ScheduleItem.SetEntity("SalesLedger", item.SalesLedgerId)
+                    End If
                     salesLedgerFactory.UpsertSalesLedger(Me.OperatingCompany, item.SalesLedgerId)
                 Catch ex As Exception
                     OnError(ex)

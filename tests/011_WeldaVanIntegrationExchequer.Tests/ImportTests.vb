@@ -203,6 +203,21 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub SalesLedgers_RunWithoutAScheduleFirstPushTheCrmsNewLedgersToExchequer()
+        WriteFile("system", "{'ssCurrentYear': 2026, 'ssCurrentPeriod': 6}")
+        WriteFile("customers", "[]")
+        WriteFile("transactions", "[]")
+        _manager.ExecuteNonQuery("insert into dba.sledger (opco, sledgerid, name, creditlimit, balance, ismodelaccount, closed, settlementdays1, settlementdays2, compoundoveralldiscount, tempaccount, modifiedoffline) values (?, 'T11NEW', 'Newco Ltd', 2500, 0, '0', '0', 0, 0, 0, '1', 1)", Opco)
+        Using item As New SalesLedgerImportItem(_app, New ExchequerIntegrationExtension(_app)) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        Dim account = Newtonsoft.Json.Linq.JArray.Parse(IO.File.ReadAllText(IO.Path.Combine(DataDirectory, "customers.json"))).Single()
+        Assert.Equal("T11NEW", CStr(account("acCode")))
+        Assert.Equal("Newco Ltd", CStr(account("acCompany")))
+    End Sub
+
+    <Fact>
     Public Sub PurchaseLedgers_ComeFromTheToolkitsSuppliersAndOnesGoneAreClosed()
         WriteFile("system", "{'ssCurrentYear': 2026, 'ssCurrentPeriod': 6}")
         WriteFile("suppliers", "[{'acCode': 'PARTS1', 'acCompany': 'Parts Ltd', 'acPostCode': 'M1 1AA'}, {'acCode': 'SHUT01', 'acCompany': 'Shut Ltd', 'acAccStatus': 3}]")
