@@ -125,6 +125,7 @@ Public Class StockByWarehouseImportItem
     ''' </summary>
     Private Sub LoadWarehouseList()
         Try
+            ib_importAll = False
             io_warehouseList = New Dictionary(Of String, String)
             Using crmlibs As New Configuration.Installation(AppObject)
                 Using ds_warehouses As New DataWindow.DataStore("d_admin_warehouse", crmlibs.GetCrmLibraryList, AppObject)
@@ -150,8 +151,8 @@ Public Class StockByWarehouseImportItem
 
     ''' <summary>
     ''' Walks stock records in code order, from the first record or from the range start.
-    ''' Returns the last inserted row number (0 if none), 1 on a stop request or on reaching the
-    ''' first code past the range, and -1 when Exchequer has no stock records. Other toolkit
+    ''' Returns the last inserted row number (0 if none), 1 on a stop request, and -1 when
+    ''' Exchequer has no stock records. Reaching the first code past the range ends the walk. Other toolkit
     ''' errors are thrown.
     ''' </summary>
     Protected Overrides Function LoadSourceFromExchequer() As Long
@@ -205,7 +206,7 @@ Public Class StockByWarehouseImportItem
                     ' Codes arrive in ascending order, so every later code is also out of
                     ' range.
                     If Not GetIntegrationItemSettings.IsValueInRange(ls_exchstockcode) Then
-                        Return 1
+                        Exit Do
                     End If
 
                     ' Group, description and discontinued records produce no row but still
