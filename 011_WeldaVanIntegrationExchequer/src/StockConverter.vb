@@ -223,9 +223,9 @@ Public Class StockConverter
 				'NB al_cost is entered into the underlying SQL table exactly as it appears on the stock screen
 
 				ad_returnCost = (al_cost / (10 ^ ai_costDecimals)) 'this is the same as val(formatfloat etc) as it converts back to the same - 123456 becomes 1234.56 etc.
-				' Method 0 divides by sales units, and a second time when shown as packs. E.g.
+				' Method 0 divides by sales units once, whether or not shown as packs. E.g.
 				' 7404 at 2 decimals is 74.04, and / 6 gives 12.34.
-				ad_returnCost = ad_returnCost / ldblSalesUnits
+				If mbase.stShowQtyAsPacks = False Then ad_returnCost = ad_returnCost / ldblSalesUnits
 
 				If mbase.stShowQtyAsPacks = True Then
 					ad_returnCost = ad_returnCost / ldblSalesUnits
