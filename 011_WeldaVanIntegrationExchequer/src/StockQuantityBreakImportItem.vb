@@ -114,7 +114,6 @@ Public Class StockQuantityBreakImportItem : Inherits ExchequerImportItem
             Return ll_ret
         Else
             ll_count += ll_ret
-            OnSourceEndRetrieved(Me, New EndRetrieveEventArgs(CInt(ll_count - 1)))
             Return ll_count
         End If
 
@@ -143,9 +142,9 @@ Public Class StockQuantityBreakImportItem : Inherits ExchequerImportItem
         ' never empty and the key stays stable.
         If qtyBreak.qbUseEffectiveDates Then
             as_date = qtyBreak.qbDateEffectiveFrom
-            ad_dateFrom = _dateConverter.GetDateOrNull(as_date)
+            ad_dateFrom = If(_dateConverter.GetDateOrNull(as_date), _minDate)
             as_date = qtyBreak.qbDateEffectiveTo
-            ad_dateTo = _dateConverter.GetDateOrNull(as_date)
+            ad_dateTo = If(_dateConverter.GetDateOrNull(as_date), _maxDate)
             SourceReport.SetItem(ll_row, "exch_sp_stockqtybreak_useeffectivedates", "1")
         Else
             ad_dateFrom = _minDate
@@ -153,7 +152,7 @@ Public Class StockQuantityBreakImportItem : Inherits ExchequerImportItem
             SourceReport.SetItem(ll_row, "exch_sp_stockqtybreak_useeffectivedates", "0")
         End If
 
-        ' If the converter returned Nothing, .Value throws InvalidOperationException.
+        ' An empty or unreadable date falls back to _minDate or _maxDate above.
         SourceReport.SetItemDate(ll_row, "exch_sp_stockqtybreak_startdate", ad_dateFrom.Value)
         SourceReport.SetItemDate(ll_row, "exch_sp_stockqtybreak_enddate", ad_dateTo.Value)
 
@@ -200,7 +199,8 @@ Public Class StockQuantityBreakImportItem : Inherits ExchequerImportItem
     ' Retrieve special prices
     Private Function RetrieveCustomerSpecialPrices(ByVal al_counter As Long) As Long
         ' Walks stock records in code order and adds a row for each quantity break. Returns -1
-        ' when there are no records, on a toolkit error or on a stop request, and 1 otherwise.
+        ' when there are no records, on a toolkit error or on a stop request, and otherwise the
+        ' number of stock items read.
         Dim ll_counter As Long = 0
         Dim la_watch As New Stopwatch
         Dim ls_error As String, ll_ret As Long, ll_lines As Long
@@ -336,7 +336,7 @@ Public Class StockQuantityBreakImportItem : Inherits ExchequerImportItem
 
         End Try
 
-        Return 1
+        Return ll_lines - al_counter
 
     End Function
 
@@ -348,8 +348,8 @@ Public Class StockQuantityBreakImportItem : Inherits ExchequerImportItem
 
         Select Case li_ret
             Case ImportProperties.DeleteNotInSource
-                AppObject.GetLogger().WriteLine("Deleting Row, customer '" + TargetReport.GetItem(ai_targetRow, "pricelist_pricelistcode") + "', product '" + _
-                             TargetReport.GetItem(ai_targetRow, "pricelist_prodref") + "'", LOG_SECTION)
+                AppObject.GetLogger().WriteLine("Deleting Row, product '" + Convert.ToString(TargetReport.GetItem(ai_targetRow, "exch_sp_stockqtybreak_stockcode")) + "', start quantity '" + _
+                             Convert.ToString(TargetReport.GetItem(ai_targetRow, "exch_sp_stockqtybreak_startqty")) + "'", LOG_SECTION)
             Case ImportProperties.AmendedInSource
 
             Case ImportProperties.Duplicates

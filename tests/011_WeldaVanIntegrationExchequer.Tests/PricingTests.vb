@@ -60,6 +60,17 @@ Public Class PricingTests
     End Sub
 
     <Fact>
+    Public Sub QuantityBreaks_ADatedBreakWithoutAnEndDateRunsTo2500()
+        WriteFile("system", "{'Currencies': [{}, {'scSymbol': 'GBP'}]}")
+        WriteFile("stock", "[{'stCode': 'T11PUMP', 'stType': 1, 'QtyBreaks': [{'qbQuantityFrom': 50, 'qbQuantityTo': 99, 'qbType': 0, 'qbCurrency': 1, 'qbPriceBand': 'A', 'qbPrice': 80, 'qbUseEffectiveDates': true, 'qbDateEffectiveFrom': '20260101'}]}]")
+        Using item As New StockQuantityBreakImportItem(_app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        Assert.Equal({"2026-01-01|2500-01-01|50|80"}, Rows(_manager, "select startdate::text, enddate::text, trim_scale(startqty), trim_scale(price) from zaccounts.exch_sp_stockqtybreak where opco_code = ?"))
+    End Sub
+
+    <Fact>
     Public Sub AccountDiscounts_AreTheCustomersSpecialPricesAndTheirQuantityBreaks()
         WriteFile("system", "{'Currencies': [{}, {'scSymbol': 'GBP'}]}")
         WriteFile("customers", "[{'acCode': 'ACME01', 'Discounts': [{'adStockCode': 'T11PUMP', 'adType': 5, 'adCurrency': 1, 'adDiscValue': 7.5}, " &
