@@ -139,7 +139,7 @@ Public MustInherit Class UserDefinedFieldsImportItem(Of TExchequerObject)
 
                         'Add a new import field mapping
                         mappings.Add(New FieldMapping(xtraField, sqlField, _
-                                                      report.GetItem(row, Me.ExchequerField), report.GetItem(row, Me.PscrmLookupField)))
+                                                      report.GetItem(row, Me.ExchequerField), Trim(report.GetItem(row, Me.PscrmLookupField))))
                     Next row
 
                     'add in the xtra primary key
