@@ -72,11 +72,12 @@ Public Class VATCountryImportItem
                 "NL", "PL", "PT", "SK", "SI", "ES", "SE"},
             as_country() As String = {"Austria", "Belgium", "Cyprus", "Czech Republic", "Denmark", "Estonia", _
                 "Finland", "France", "Germany", "Greece", "United Kingdom", "Hungary", "Ireland", "Italy", "Latvia", "Lithuania", _
-                "Luxembourg", "Malta", "Netherlands", "Poland", "Portugal", "Slocak Republic", "Slovenia", "Spain", "Sweden"},
+                "Luxembourg", "Malta", "Netherlands", "Poland", "Portugal", "Slovak Republic", "Slovenia", "Spain", "Sweden"},
             as_home As String
 
 
         'get home vat country
+        Me.ExchequerToolkit.SystemSetup.Refresh()
         If Me.ExchequerToolkit.SystemSetup.ssCompanyCountryCode = "044" Then
             as_home = "GB"
         ElseIf Me.ExchequerToolkit.SystemSetup.ssCompanyCountryCode = "353" Then
@@ -87,7 +88,6 @@ Public Class VATCountryImportItem
             as_home = ""
         End If
         'end getting home vat country
-        Me.ExchequerToolkit.SystemSetup.Refresh()
 
         li_tmpRow = 0
 
