@@ -79,12 +79,12 @@ Public Class PriceListStandardImportItem
 
       lNextRowCount = RetrievePriceBands(lCurrentRowCount)
       ' A negative result from RetrievePriceBands signals failure and is returned unchanged.
-      ' Otherwise the end-retrieved event receives the total less one.
+      ' Otherwise the end-retrieved event receives the total.
       If lNextRowCount < 0 Then 'Error.
          lReturn = lNextRowCount
       Else
          lCurrentRowCount += lNextRowCount
-         OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(lCurrentRowCount - 1))
+         OnSourceEndRetrieved(Me, New Sybase.DataWindow.EndRetrieveEventArgs(lCurrentRowCount))
 
          lReturn = lCurrentRowCount
       End If
@@ -313,9 +313,9 @@ Public Class PriceListStandardImportItem
                                  ' 100.
                                  dTempNewBandPrice = dTempBandPrice / (1 - (oStock4.stQtyBreaks.qbMarkupMarginPercent / 100))
 
-                                 ' Cost-based breaks are converted with the cost decimals, while
-                                 ' band rows report the sales decimals in selldecimals.
-                                 oStockConverter.Cost_ExchToWeldaVan(sStockCode, dTempNewBandPrice, dTempFinalNewAltPrice, iCostDec, sWktCostHelpMessage)
+                                 ' Cost-based breaks are converted as prices, with the sales
+                                 ' decimals that band rows report in selldecimals.
+                                 oStockConverter.Price_ExchToWeldaVan(sStockCode, dTempNewBandPrice, dTempFinalNewAltPrice, sWktHelpMessage)
                                  dTempQuantity = oStock4.stQtyBreaks.qbQuantityFrom
                                  lAQuantity(lQBCounter) = dTempQuantity
                                  lAPrice(lQBCounter) = dTempFinalNewAltPrice
@@ -329,7 +329,7 @@ Public Class PriceListStandardImportItem
                                  ' = 75.
                                  dTempNewBandPrice = dTempBandPrice * (1 + (oStock4.stQtyBreaks.qbMarkupMarginPercent / 100))
 
-                                 oStockConverter.Cost_ExchToWeldaVan(sStockCode, dTempNewBandPrice, dTempFinalNewAltPrice, iCostDec, sWktCostHelpMessage)
+                                 oStockConverter.Price_ExchToWeldaVan(sStockCode, dTempNewBandPrice, dTempFinalNewAltPrice, sWktHelpMessage)
                                  dTempQuantity = oStock4.stQtyBreaks.qbQuantityFrom
                                  lAQuantity(lQBCounter) = dTempQuantity
                                  lAPrice(lQBCounter) = dTempFinalNewAltPrice
