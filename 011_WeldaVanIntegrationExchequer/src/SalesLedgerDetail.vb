@@ -38,7 +38,7 @@ Public Class SalesLedgerDetail
 
     ''' <summary>
     ''' The first character is the company and the rest is the customer code, so "B900" gives
-    ''' {"900", "B"}. An ID of two characters or fewer gives an empty code.
+    ''' {"900", "B"}. An ID of one character or fewer gives an empty code.
     ''' </summary>
     Protected Overrides Function GetRetrievalArguments() As IEnumerable(Of Object)
         Dim objectID As String = CStr(MyBase.GetRetrievalArguments().First)
@@ -47,7 +47,7 @@ Public Class SalesLedgerDetail
         Dim opco As String = Microsoft.VisualBasic.Left(CStr(objectID), 1)
         AppObject.GetLogger.WriteLine("Opco: " & opco, "detail")
         Dim sledgerid As String
-        If objectID.Length > 2 Then sledgerid = objectID.Substring(1) Else sledgerid = ""
+        If objectID.Length > 1 Then sledgerid = objectID.Substring(1) Else sledgerid = ""
         AppObject.GetLogger.WriteLine("Sledgerid: " & sledgerid, "detail")
 
         ' Index 0 is the code and index 1 the company, and _loadMainDetail reads them in that
