@@ -309,7 +309,7 @@ Public Class TransactionSerialBatchImportItem : Inherits ExchequerImportItem
                     End If
                 Loop
 
-                OnSourceEndRetrieved(Me, New EndRetrieveEventArgs(CInt(l_recCount - 1)))
+                OnSourceEndRetrieved(Me, New EndRetrieveEventArgs(CInt(l_recCount)))
                 CType(SourceReport, Sybase.DataWindow.DataStore).ResetUpdateStatus()
                 Return 1
             Else
