@@ -9,6 +9,7 @@ Public Class TestDivisionImportItem
     Inherits Common.DivisionImportItem
 
     Private ReadOnly _ledger As Common.DivisionImportLedger
+    Public ReadOnly ContactLedgers As New List(Of String)
 
     Public Sub New(app As App, ledger As Common.DivisionImportLedger)
         MyBase.New(app)
@@ -20,6 +21,7 @@ Public Class TestDivisionImportItem
     End Function
 
     Public Overrides Function ImportContacts(ai_row As Integer) As Long
+        ContactLedgers.Add(SourceReport.GetItem(ai_row, "ledgerid"))
         Return 1
     End Function
 End Class
@@ -48,7 +50,7 @@ Public Class DivisionImportTests
         _manager.ExecuteNonQuery("delete from dba.role where rolecd = 'T15R'")
     End Sub
 
-    Private Function Import(ledger As Common.DivisionImportLedger) As List(Of String)
+    Private Function Import(ledger As Common.DivisionImportLedger, Optional contactLedgers As List(Of String) = Nothing) As List(Of String)
         Dim errors As New List(Of String)
         Using item As New TestDivisionImportItem(_app, ledger) With {.OperatingCompany = "T15"}
             item.Initialise()
@@ -61,6 +63,7 @@ Public Class DivisionImportTests
             item.PreStart()
             item.Start()
             item.PostFinish()
+            contactLedgers?.AddRange(item.ContactLedgers)
         End Using
         Return errors
     End Function
@@ -85,5 +88,13 @@ Public Class DivisionImportTests
             Assert.True(reader.Read(), "No division was made for the supplier")
             Assert.Equal({"Supplyco Ltd", "", "LS1 2BB"}, Enumerable.Range(0, 3).Select(Function(i) reader.GetValue(i).ToString()).ToArray())
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub SupplierWithUnknownCurrency_GetsNoContactsAndTheNextSupplierIsStillImported()
+        _manager.ExecuteNonQuery("insert into dba.pledger (opco, pledgerid, name, currencycode) values ('T15', 'T15XYZ', 'Faraway Ltd', 'XYZ'), ('T15', 'T15ZED', 'Zedco Ltd', '')")
+        Dim contactLedgers As New List(Of String)
+        Import(Common.DivisionImportLedger.Supplier, contactLedgers)
+        Assert.Equal({"T15ZED"}, contactLedgers)
     End Sub
 End Class

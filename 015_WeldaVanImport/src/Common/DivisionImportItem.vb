@@ -249,16 +249,21 @@ Public MustInherit Class DivisionImportItem
 
         ' Note, this function gets called when in a transaction.
 
-        ' Import the company, division.
-        Me.ImportCompanyDivision(ai_row)
-
-        Me.ImportContacts(ai_row)
+        ' Import the company, division. A row that fails returns 0, so it is skipped without
+        ' stopping the list.
+        Dim ll_result As Long = 0
+        If Me.ImportCompanyDivision(ai_row) >= 0 Then
+            Me.ImportContacts(ai_row)
+            ll_result = 1
+        End If
         ' Each row must start from empty detail objects. Otherwise the number lookups would find
         ' the previous row's saved keys and skip creating new records.
         Me.Company.ClearData()
         Me.Division.ClearData()
         Me.Address.ClearData()
         Me.Contact.ClearData()
+
+        Return ll_result
 
     End Function
 
@@ -275,7 +280,7 @@ Public MustInherit Class DivisionImportItem
             ll_retrieve = ldw_currencies.Retrieve()
 
             If ll_retrieve < 0 Then
-                MyBase.OnError(New InvalidOperationException("Failed to retrieve the list of foreign currencies."))
+                Throw New InvalidOperationException("Failed to retrieve the list of foreign currencies.")
             End If
 
             Dim ll_rowCount As Integer = ldw_currencies.RowCount
@@ -376,7 +381,7 @@ Public MustInherit Class DivisionImportItem
             If Not io_currencies.ContainsKey(ls_foreignCurrency) Then
                 MyBase.OnError(New InvalidOperationException("The currency '" & ls_foreignCurrency & "' doesn't exist in the foreign currencies list."))
                 ' The row is abandoned before any company, address or division is written.
-                Return 1
+                Return -1
             End If
         End If
 
@@ -441,7 +446,7 @@ Public MustInherit Class DivisionImportItem
 
             If ll_retrieve <> 1 Then
                 MyBase.OnError(New InvalidOperationException("Error saving new address."))
-                Return ll_retrieve
+                Return -1
             End If
 
             ll_addressNo = Me.GetAddressNumber()
@@ -493,7 +498,7 @@ Public MustInherit Class DivisionImportItem
 
             If ll_retrieve <> 1 Then
                 MyBase.OnError(New InvalidOperationException("Error saving new division."))
-                Return ll_retrieve
+                Return -1
             End If
 
             ll_divisionNo = Me.GetDivisionNumber()
