@@ -162,6 +162,7 @@ Public MustInherit Class ProditemImportItem
             Me.ProcessList()
         Catch ex As Exception
             OnError(ex)
+            Me.CleanupIntegrationItem()
         Finally
             CleanUp()
         End Try
@@ -395,9 +396,9 @@ Public MustInherit Class ProditemImportItem
             GetProditemSupplierReport().SetItem(1, "proditemsupplier_cataloguecode", GetCatalogueCode())
             lb_updatedone = True
         End If
-        ' This loop reads the source columns directly, so the exclusions built in ConfigureImport
-        ' do not apply here. Only the Key flag keeps key columns out.
-        For Each kvp As KeyValuePair(Of String, WeldaVan.DataWindow.BaseDataWindowChild) In SourceReport.GetControlObjects(DataWindow.ControlType.Column)
+        ' This loop reads the columns kept by ConfigureImport, and the Key flag also keeps key
+        ' columns out.
+        For Each kvp As KeyValuePair(Of String, WeldaVan.DataWindow.BaseDataWindowChild) In Me.io_columnsToCopy
             ls_column = kvp.Key
             If ls_column.StartsWith("proditemsupplier_") AndAlso CType(kvp.Value, DataWindow.DWColumn).Key = False Then
                 Try
