@@ -290,7 +290,7 @@ Public Class DataStoreDataTableService
                 ll_rows = lo_dwTemp.RetrieveByDataTable(lo_table)
 
                 If ll_rows > 0 Then
-                    ll_lastRowCounter = Me._dataStore.RowCount
+                    ll_lastRowCounter = Me._dataStore.RowCount + 1
 
                     ' RowsCopy takes a row number of at least 1, so an empty DataStore receives
                     ' the rows starting at row 1.
@@ -303,6 +303,7 @@ Public Class DataStoreDataTableService
                     ' update.
                     Me._dataStore.ResetUpdateStatus()
                 End If
+                Return ll_rows
             End Using
         End Using
     End Function
