@@ -52,7 +52,7 @@ Public Class FileTransfer
     ''' </summary>
     Public Overridable Function IsFileNewer() As Boolean
         If Me.ProtocolSet.DoesFileExist() Then
-            If Me.ProtocolGet.GetFileTimestamp() >= Me.ProtocolSet.GetFileTimestamp() Then
+            If Me.ProtocolGet.GetFileTimestamp() <= Me.ProtocolSet.GetFileTimestamp() Then
                 Return False
             Else
                 Return True
