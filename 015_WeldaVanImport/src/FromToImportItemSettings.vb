@@ -45,7 +45,7 @@ Public Class FromToImportItemSettings : Inherits ImportItemSettings
     <Obsolete("Use the RangeType field instead")> _
     Public Property UseRange() As Boolean
         Get
-            Return RangeType
+            Return Me.RangeType = Import.RangeType.UseRange
         End Get
         Set(ByVal value As Boolean)
 
