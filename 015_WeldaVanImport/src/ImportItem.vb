@@ -286,8 +286,8 @@ Public MustInherit Class ImportItem
 
     ''' <summary>
     ''' Reads the catalogue list through the target application. On SQL code -141 the lists stay
-    ''' unloaded and no error is raised. Other errors go to the exception manager and initialisation
-    ''' carries on.
+    ''' unloaded and no error is raised. Other errors go to the exception manager and are then
+    ''' rethrown, so initialisation stops.
     ''' </summary>
     Private Sub InitialiseCatalogueChecks()
         If Me.PerformCataloguePriorityChecks Then
@@ -311,6 +311,7 @@ Public MustInherit Class ImportItem
                 'does not exist or you do not have permission to view it.
             Catch ex As Exception
                 WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
+                Throw
             End Try
 
         End If
@@ -2395,9 +2396,9 @@ Public MustInherit Class ImportItem
         ' parts. An empty key list throws on the first index.
         Do
 
-            ' Ordinal comparison compares digits as characters: "10" sorts before "9" because '1'
-            ' is lower than '9'.
-            li_stringDifference = String.Compare(lsa_sourcePrimaryKeyValues(li_count), lsa_targetPrimaryKeyValues(li_count), StringComparison.OrdinalIgnoreCase)
+            ' With the default ordinal comparison, digits compare as characters: "10" sorts before
+            ' "9" because '1' is lower than '9'.
+            li_stringDifference = String.Compare(lsa_sourcePrimaryKeyValues(li_count), lsa_targetPrimaryKeyValues(li_count), CompareMethod())
 
             li_count = li_count + 1
         Loop Until li_count > lsa_sourcePrimaryKeyValues.Count - 1 Or li_stringDifference <> 0
