@@ -42,6 +42,12 @@ Public Class ImportItemControl
     End Sub
 
     Private Sub io_importItem_CleanupStarting(sender As Object, e As EventArgs) Handles io_importItem.CleanupStarting
+        If Me.InvokeRequired Then
+            Dim d As New EventHandler(Of EventArgs)(AddressOf io_importItem_CleanupStarting)
+            Me.Invoke(d, New Object() {sender, e})
+            Return
+        End If
+
         Dim li_verbosity As Integration.OutputVerbosity
         li_verbosity = GetOutputVerbosity()
 
@@ -116,7 +122,7 @@ Public Class ImportItemControl
                         ' verbose mode.
                         Me.rvSource.DataWindowControl.ScrollToRow(e.RowNumber)
                     End If
-                    Me.lblSourceRows.Text = e.RowNumber & "/" & rvSource.RowCount
+                    Me.lblSourceRows.Text = e.RowNumber & "/" & io_importItem.SourceReport.RowCount
                 End If
 
             End If
@@ -171,7 +177,7 @@ Public Class ImportItemControl
                     If GetOutputVerbosity() = Integration.OutputVerbosity.Verbose Then
                         Me.rvTarget.DataWindowControl.ScrollToRow(e.RowNumber)
                     End If
-                    Me.lblTargetRows.Text = e.RowNumber & "/" & rvTarget.RowCount
+                    Me.lblTargetRows.Text = e.RowNumber & "/" & io_importItem.TargetReport.RowCount
                 End If
             End If
         Catch ex As Exception
