@@ -25,6 +25,10 @@ Public Class InvalidSyntaxException
 
     Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
         MyBase.New(info, context)
+        cs_line = info.GetString("cs_line")
+        ci_lineNo = info.GetInt32("ci_lineNo")
+        ci_position = info.GetInt32("ci_position")
+        cs_expected = info.GetString("cs_expected")
     End Sub
 
     Public ReadOnly Property Line() As String
@@ -54,5 +58,9 @@ Public Class InvalidSyntaxException
     <System.Security.Permissions.SecurityPermission(System.Security.Permissions.SecurityAction.LinkDemand, Flags:=System.Security.Permissions.SecurityPermissionFlag.SerializationFormatter)> _
     Public Overrides Sub GetObjectData(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
         MyBase.GetObjectData(info, context)
+        info.AddValue("cs_line", cs_line)
+        info.AddValue("ci_lineNo", ci_lineNo)
+        info.AddValue("ci_position", ci_position)
+        info.AddValue("cs_expected", cs_expected)
     End Sub
 End Class
