@@ -76,6 +76,7 @@ Public MustInherit Class ProcessListItem
         Catch ex As Exception
             ' Errors from loading or processing are reported here instead of propagating.
             Me.OnError(ex)
+            Me.CleanupIntegrationItem()
         End Try
     End Sub
 
@@ -124,11 +125,11 @@ Public MustInherit Class ProcessListItem
         ' still reports 0 items.
         For li_count = 1 To SourceReport.RowCount
             OnSourceRowFocusChanged(New RowFocusChangedEventArgs(li_count))
-            ii_processedCount += 1
 
             If ScheduleItem IsNot Nothing AndAlso ScheduleItem.StopRequested Then
                 Exit For
             End If
+            ii_processedCount += 1
 
             ' Always row 1: each finished row is deleted, so the next unprocessed row moves to the
             ' top. li_count is only the row's original position, used for events and messages.
