@@ -103,7 +103,12 @@ Public Class SeparatedValuesReader
         Me.cb_trim = ab_trim
         ' The first line is consumed here, at construction, either as headers or as the first data
         ' row.
-        Me.ReadHeaders(ab_hasHeaders)
+        Try
+            Me.ReadHeaders(ab_hasHeaders)
+        Catch
+            Me.co_reader.Dispose()
+            Throw
+        End Try
     End Sub
 
     Private Sub ReadHeaders(ByVal hasHeaders As Boolean)
@@ -155,7 +160,7 @@ Public Class SeparatedValuesReader
 		Me.ci_line += 1
         Me.AppObject.GetLogger.WriteLine("Entering Readline: " & Me.ci_line, LOG_SECTION)
 
-        Dim ls_csvLine = Me.co_reader.ReadLine()
+        Dim ls_csvLine = If(Me.co_reader.ReadLine(), String.Empty)
         Dim las_row As List(Of String) = New List(Of String)
         Dim li_start As Integer = 0
         Dim ls_delimiter As String = Me.cc_delimiter
@@ -335,7 +340,7 @@ Public Class SeparatedValuesReader
 	''' <returns></returns>
 	''' <remarks></remarks>
 	Public Function NextResult() As Boolean Implements IDataReader.NextResult
-		Me.Read()
+		Return False
 	End Function
 
 	''' <summary>
@@ -438,7 +443,7 @@ Public Class SeparatedValuesReader
 			ByVal length As Integer) _
 		As Long Implements IDataReader.GetBytes
 
-        Return Encoding.Default.GetBytes(Me.cs_row(i), CInt(fieldOffset), length, buffer, bufferoffset)
+        Return Encoding.Default.GetBytes(Me.cs_row(i), CInt(fieldOffset), Math.Min(length, Me.cs_row(i).Length - CInt(fieldOffset)), buffer, bufferoffset)
 	End Function
 
 	''' <summary>
@@ -718,7 +723,7 @@ Public Class SeparatedValuesReader
             values(i) = Me.cs_row(i)
         Next
 
-		Return max
+		Return max + 1
 	End Function
 
 	''' <summary>

@@ -73,4 +73,12 @@ Public Class SeparatedValuesImportTests
         End Using
         Assert.Equal({"NORTH=North, Leeds", "SOUTH=South"}, rows)
     End Sub
+
+    <Fact>
+    Public Sub EmptyCsvFile_HasNoRows()
+        IO.File.WriteAllText(_file, "")
+        Using reader As New SeparatedValuesReader(_app, _file)
+            Assert.False(reader.Read())
+        End Using
+    End Sub
 End Class
