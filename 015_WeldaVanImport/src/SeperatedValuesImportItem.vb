@@ -48,12 +48,12 @@ Public MustInherit Class SeperatedValuesImportItem
         ' A new reader is made for each load and disposed by CleanUp, so SourceReader is
         ' Nothing before a load and after a completed one.
         Me.io_svr = Me.GetNewSeperatedValuesReader()
-
-        Dim li_sourceRow As Integer
-        Dim li_nextRecordToTick As Integer = 1
-        ' A stop request is checked before each Read, so the current row always finishes
-        ' importing.
-        While (Not Me.StopRequested AndAlso Me.io_svr.Read)
+        Try
+            Dim li_sourceRow As Integer
+            Dim li_nextRecordToTick As Integer = 1
+            ' A stop request is checked before each Read, so the current row always finishes
+            ' importing.
+            While (Not Me.StopRequested AndAlso Me.io_svr.Read)
                 ' The check runs with the reader already on the row, so overrides can inspect
                 ' it through SourceReader. Rejected rows insert nothing.
                 If Me.IsSourceRowValid Then
@@ -63,12 +63,13 @@ Public MustInherit Class SeperatedValuesImportItem
                     Me.OnSourceRowRetrieved(li_sourceRow)
                     li_nextRecordToTick = li_nextRecordToTick + 1
                 End If
-        End While
+            End While
 
-        ' Passes the last inserted row number, 0 when no row was inserted.
-        Me.OnSourceEndRetrieved(li_sourceRow)
-
-        Me.CleanUp()
+            ' Passes the last inserted row number, 0 when no row was inserted.
+            Me.OnSourceEndRetrieved(li_sourceRow)
+        Finally
+            Me.CleanUp()
+        End Try
 
         Return 1
     End Function
