@@ -38,6 +38,11 @@ Public Class ProcessListItemControl : Inherits WeldaVan.Integration.IntegrationI
     ''' </summary>
     Private Sub io_processListItem_CleanupStarting(ByVal sender As Object, ByVal e As System.EventArgs) Handles io_processListItem.CleanupStarting
         Try
+            If InvokeRequired Then
+                Dim ld_cleanup As EventHandler(Of EventArgs) = AddressOf io_processListItem_CleanupStarting
+                Invoke(ld_cleanup, sender, e)
+                Return
+            End If
             If GetOutputVerbosity() = OutputVerbosity.MaximumOutput Then
                 rvSource.SetDataStore(Nothing, True)
                 rvSource.DataWindowControl.Reset()
