@@ -217,8 +217,8 @@ Namespace Animation
         Protected Overridable Sub Animate()
             ' Interval is copied once, so changing it during a run has no effect. The tick count
             ' is recomputed from Duration and Interval rather than taken from Steps, while each
-            ' transition yields the Steps it was created with. CInt rounds to nearest, so 400 ms
-            ' runs ticks 0 to 24, and 31.25 runs ticks 0 to 30.
+            ' transition yields the Steps it was created with. The count is rounded up as in the
+            ' constructor, so 400 ms runs ticks 0 to 24, and 31.25 runs ticks 0 to 31.
             Dim interval As Integer = Me.Interval
             Dim steps As Double = Me.Duration.TotalMilliseconds / (interval + 3)
             Dim watch As New Stopwatch
@@ -229,7 +229,7 @@ Namespace Animation
             ' was added twice.
             Dim transitioners = Me.Transitions.ToDictionary(Function(t) t, Function(t) t.Values.GetEnumerator)
             ' start the animation loop:
-            For tick As Integer = 0 To CInt(steps - 1)
+            For tick As Integer = 0 To CInt(Math.Ceiling(steps)) - 1
                 watch.Reset()
                 watch.Start()
                 ' for each cycle of the loop, for each transition in the array
@@ -247,16 +247,17 @@ Namespace Animation
                         ' The For variable is shared across iterations, and the queued delegate
                         ' may run after tick has moved on, so the hook receives this copy.
                         Dim currentTick As Integer = tick
+                        Dim currentValue = t.Value.Current
                         Try
                             ' BeginInvoke queues the update on the Invoker's UI thread and returns
                             ' at once; the worker does not wait for it. Current is read when the
-                            ' delegate runs, not when it is queued.
+                            ' delegate is queued, not when it runs.
                             Me.Invoker.BeginInvoke(Sub()
                                                        ' When PreventCapture is on, which is the default,
                                                        ' mouse capture is released on the UI thread before
                                                        ' every set.
                                                        If Me.PreventCapture Then Me.Invoker.Capture = False
-                                                       theTransition.Element.Member.Set(t.Value.Current)
+                                                       theTransition.Element.Member.Set(currentValue)
                                                        If theTransition.Hook IsNot Nothing Then theTransition.Hook.Invoke(theTransition, currentTick)
                                                    End Sub)
                         Catch ex As Exception
