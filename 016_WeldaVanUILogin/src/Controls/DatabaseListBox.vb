@@ -69,22 +69,28 @@ Partial Friend Class DatabaseListBox
 
                                       Try
                                           ' The profile callback arrives off the UI thread. Errors
-                                          ' from Invoke, for example once the control is gone, are
-                                          ' swallowed.
+                                          ' from SetProfileList are reported; errors from Invoke,
+                                          ' for example once the control is gone, are swallowed.
                                           Invoke(Sub() SetProfileList(config, client))
                                       Catch ex As Exception
-
+                                          Try
+                                              Invoke(Sub()
+                                                         ResumeLayout()
+                                                         DirectCast(FindForm(), SplashScreen).HandleError(ex)
+                                                     End Sub)
+                                          Catch
+                                          End Try
                                       End Try
                                   End Sub, 'complete
                                   Sub(ex)
 
                                       Try
+                                          Invoke(Sub()
+                                                     prgSpinner.Visible = False
+                                                     prgSpinner.Stop()
 
-                                          prgSpinner.Visible = False
-                                          prgSpinner.Stop()
-
-
-                                          DirectCast(FindForm(), SplashScreen).HandleError(ex)
+                                                     DirectCast(FindForm(), SplashScreen).HandleError(ex)
+                                                 End Sub)
                                       Catch
 
                                       End Try
@@ -238,6 +244,9 @@ Partial Friend Class DatabaseListBox
         Private _failoverTask As Task(Of Braberex.PingResult)
 
         Private _failoverState As ActiveState
+        Private _failoverChecked As Boolean
+        Private _consolidatedReported As Boolean
+        Private ReadOnly _consolidatedLock As New Object
 
         Private _profile As Integer
         Private _force As Boolean
@@ -277,14 +286,18 @@ Partial Friend Class DatabaseListBox
         End Function
 
         Public Sub [Stop]()
-            _tasks.Clear()
+            SyncLock _tasks
+                _tasks.Clear()
+            End SyncLock
         End Sub
         Public Sub Start()
 
             For Each database As Braberex.Database In _databases
                 Dim db = database
                 Dim task = PingManager.Ping(_profile, db, _force)
-                _tasks.Add(task)
+                SyncLock _tasks
+                    _tasks.Add(task)
+                End SyncLock
                 If db.Type = "F" Then
                     _failoverTask = task
                 ElseIf db.Type = "C" Then
@@ -304,9 +317,12 @@ Partial Friend Class DatabaseListBox
         Private Sub HandleTaskComplete(database As Braberex.Database, task As Task(Of Braberex.PingResult))
             ' Stop only empties _tasks and does not cancel the pings. Any ping that completes
             ' after a Stop is dropped here.
-            If Not _tasks.Contains(task) Then Return 'Stopped
+            SyncLock _tasks
+                If Not _tasks.Contains(task) Then Return 'Stopped
+            End SyncLock
             If task.IsFaulted Then
                 OnDatabaseChecked(database, TaskFaulted(database, task))
+                If database.Type = DatabaseListBox.DB_ENUM_FAILOVER AndAlso _consolidatedTask IsNot Nothing AndAlso _consolidatedTask.IsCompleted AndAlso Not _consolidatedTask.IsFaulted Then ConsolidatedPinged(_consolidatedTask)
             Else
                 Select Case database.Type
                     Case DatabaseListBox.DB_ENUM_CONSOLIDATED
@@ -353,9 +369,12 @@ Partial Friend Class DatabaseListBox
                 OnDatabaseChecked(task.Result.Database, task.Result)
             End Try
 
+            SyncLock _consolidatedLock
+                _failoverChecked = True
+            End SyncLock
+
             ' Re-runs the consolidated check that may have returned early while failover was
-            ' pending. If the consolidated ping finished before the failover task was recorded in
-            ' Start, it was already reported once, and this raises it a second time.
+            ' pending. The consolidated result is reported only once.
             If _consolidatedTask IsNot Nothing AndAlso (_consolidatedTask.IsCompleted OrElse _consolidatedTask.IsFaulted) Then
                 ConsolidatedPinged(_consolidatedTask)
             End If
@@ -367,10 +386,14 @@ Partial Friend Class DatabaseListBox
                 ' The consolidated result is held back until the failover ping finishes, because
                 ' an enabled failover turns the consolidated database inactive. FailoverPinged
                 ' calls back in here once it has its state.
-                If (_failoverTask IsNot Nothing AndAlso Not _failoverTask.IsCompleted) AndAlso Not _failoverTask.IsFaulted Then
-                    'Failover hasn't been pinged yet, so don't update the UI.
-                    Return
-                End If
+                SyncLock _consolidatedLock
+                    If _failover IsNot Nothing AndAlso Not _failoverChecked AndAlso Not (_failoverTask IsNot Nothing AndAlso _failoverTask.IsFaulted) Then
+                        'Failover hasn't been pinged yet, so don't update the UI.
+                        Return
+                    End If
+                    If _consolidatedReported Then Return
+                    _consolidatedReported = True
+                End SyncLock
 
                 ' A faulted failover never reaches FailoverPinged, so _failoverState keeps its
                 ' default of Disabled and the consolidated status is left unchanged.
