@@ -213,6 +213,7 @@ Public ReadOnly Property ClientXml As String
           ' Design mode is on only while the styles below are applied, and is switched off after
           ' the last change.
           doc2.designMode = "On"
+          Try
 
           Dim element = htmlDoc.getElementById("loginlogo")
           If element IsNot Nothing Then
@@ -246,7 +247,9 @@ Public ReadOnly Property ClientXml As String
             div.style.textDecorationUnderline = True
           End If
 
+          Finally
           doc2.designMode = "Off"
+          End Try
         End If
       End If
     Catch ex As Exception
