@@ -246,8 +246,9 @@ Public Class LoginProvider
         ' A splash already exists, so the login is run again on its form. Resetting the block
         ' first means the wait returns only on the next Initialised or SplashClosing signal.
         If Splash IsNot Nothing Then
+            Me.Block.Reset()
             Dim thrd As New Thread(Sub() Splash.ShowLogin(True, skipCache)) : thrd.Start()
-            Me.Block.Reset() : Me.Block.WaitOne()
+            Me.Block.WaitOne()
 
             Return Splash.ClientInfo
         End If
@@ -368,8 +369,8 @@ Public Class LoginProvider
 
             AddHandler Splash.loginBrowser.LoginPageLoaded,
                 Sub()
-                    logoutEvent.Set()
                     success = True
+                    logoutEvent.Set()
                 End Sub
 
             AddHandler Splash.loginBrowser.PageError,
@@ -434,7 +435,7 @@ Public Class LoginProvider
     End Sub
 
     Private Function IsSingleInstance() As Boolean
-        Dim procName As String = Path.GetFileNameWithoutExtension(TargetApplicationPath)
+        Dim procName As String = Path.GetFileNameWithoutExtension(If(TargetApplicationPath, Process.GetCurrentProcess().MainModule.FileName))
         ' Adding the current ticks gives PB126 a new mutex name on every call, so the
         ' single-instance check never finds another PB126 running.
         If procName.Equals("PB126", StringComparison.OrdinalIgnoreCase) Then procName &= Date.Now.Ticks.ToString()
@@ -801,30 +802,40 @@ Public Class LoginProvider
             'Bit of a hack to deal with old versions and new versions still browsing the old URL.
             If code = -7998 Then
                 SetSplashStatus("Please upgrade your CRM installation.")
-                Using downloadIcon As Icon = Icon.FromHandle(UI.Resources.PSCRM32.icons_general_download_32_download_ascii_png.GetHicon())
-                    Dim browseResult As Integer = UI.Forms.MessageDialog.Show(Config.ParentForm, $"Your CRM Desktop App isn't the same version as the profile you are connecting to.{vbNewLine}{vbNewLine}Would you like to upgrade your App now?", "Upgrade Required", New List(Of String) From {"Upgrade", "Exit"}, downloadIcon)
-                    ' Index 0 is the first button, "Upgrade". Choosing "Exit" or closing the
-                    ' dialog opens nothing.
-                    If browseResult = 0 Then
-                        Using install As New Installation(App.SharedInstance)
-                            Process.Start("https://my." & install.Get365Domain() & "/Software.aspx")
-                        End Using
-                    End If
-                End Using
+                Dim downloadHandle As IntPtr = UI.Resources.PSCRM32.icons_general_download_32_download_ascii_png.GetHicon()
+                Try
+                    Using downloadIcon As Icon = Icon.FromHandle(downloadHandle)
+                        Dim browseResult As Integer = UI.Forms.MessageDialog.Show(Config.ParentForm, $"Your CRM Desktop App isn't the same version as the profile you are connecting to.{vbNewLine}{vbNewLine}Would you like to upgrade your App now?", "Upgrade Required", New List(Of String) From {"Upgrade", "Exit"}, downloadIcon)
+                        ' Index 0 is the first button, "Upgrade". Choosing "Exit" or closing the
+                        ' dialog opens nothing.
+                        If browseResult = 0 Then
+                            Using install As New Installation(App.SharedInstance)
+                                Process.Start("https://my." & install.Get365Domain() & "/Software.aspx")
+                            End Using
+                        End If
+                    End Using
+                Finally
+                    NativeMethods.DestroyIcon(downloadHandle)
+                End Try
             ElseIf code = -7997 Then
                 SetSplashStatus("CRM Upgrade available")
-                Using downloadIcon As Icon = Icon.FromHandle(UI.Resources.PSCRM32.icons_general_download_32_download_ascii_png.GetHicon())
-                    Dim browseResult As Integer = UI.Forms.MessageDialog.Show(Config.ParentForm, $"There's a new version available for your CRM Desktop App.{vbNewLine}{vbNewLine}Would you like to download it now?",
-                                                                              "New Version Available",
-                                                                              New List(Of String) From {"Upgrade Now", "Not Now"},
-                                                                              downloadIcon)
-                    ' Index 0 is "Upgrade Now". "Not Now" continues without downloading.
-                    If browseResult = 0 Then
-                        Using install As New Installation(App.SharedInstance)
-                            Process.Start("https://my." & install.Get365Domain() & "/Software.aspx")
-                        End Using
-                    End If
-                End Using
+                Dim downloadHandle As IntPtr = UI.Resources.PSCRM32.icons_general_download_32_download_ascii_png.GetHicon()
+                Try
+                    Using downloadIcon As Icon = Icon.FromHandle(downloadHandle)
+                        Dim browseResult As Integer = UI.Forms.MessageDialog.Show(Config.ParentForm, $"There's a new version available for your CRM Desktop App.{vbNewLine}{vbNewLine}Would you like to download it now?",
+                                                                                  "New Version Available",
+                                                                                  New List(Of String) From {"Upgrade Now", "Not Now"},
+                                                                                  downloadIcon)
+                        ' Index 0 is "Upgrade Now". "Not Now" continues without downloading.
+                        If browseResult = 0 Then
+                            Using install As New Installation(App.SharedInstance)
+                                Process.Start("https://my." & install.Get365Domain() & "/Software.aspx")
+                            End Using
+                        End If
+                    End Using
+                Finally
+                    NativeMethods.DestroyIcon(downloadHandle)
+                End Try
             Else
                 ' All other codes are passed to the shared initialise-result handling.
                 Utilities.HandleAppInitialiseReturn(code)

@@ -31,6 +31,15 @@ Public Class LoginTests
     End Sub
 
     <Fact>
+    Public Sub SilentLogin_AsASingleInstanceBeforeAnySplashLogsIn()
+        Dim provider As New LoginProvider()
+        provider.StoreLogin(AppName, "dba", "sql", 1, "consolidated", "Test Profile", "Consolidated")
+        Disconnect()
+
+        Assert.Equal(LoginProvider.LoginResult.OK, provider.SilentLogin(AppId(), DeveloperId(), "1", "consolidated", AppName, True))
+    End Sub
+
+    <Fact>
     Public Sub SavedLogin_WithoutAStoredLoginThrows()
         Assert.Throws(Of ArgumentNullException)(Function() New LoginProvider().TryInitialiseWithSavedInfo(AppId(), DeveloperId(), AppName, "1", "never-stored"))
     End Sub
