@@ -66,7 +66,7 @@ Public Class MemberAccess(Of TValue)
     ''' <param name="target">The target object, or Nothing for static members</param>
     ''' <param name="get">The function to get a property value</param>
     ''' <param name="set">The action to set a property value</param>
-    Sub New(target As TValue, [get] As Func(Of Object, TValue), [set] As Action(Of Object, TValue))
+    Sub New(target As Object, [get] As Func(Of Object, TValue), [set] As Action(Of Object, TValue))
         ' Both delegates receive the owner as Object and carry the value as TValue, so callers
         ' never name the owner type.
         MyBase.New(target, [get], [set])
