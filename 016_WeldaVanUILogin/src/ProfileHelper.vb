@@ -8,16 +8,19 @@ Imports System.Security.Cryptography
 Friend Class ProfileHelper
 
     Private Shared _client As Braberex.IProfileHandler
+    Private Shared ReadOnly _clientLock As New Object()
     ''' <summary>
     ''' Used as a bilateral service. Server will reply with security check via this client, only if required before returning success reply.
     ''' </summary>
     Public Shared ReadOnly Property Client As Braberex.IProfileHandler
         Get
             ' Created on first use and reused until a faulted channel clears it.
-            If _client Is Nothing Then
-                _client = CreateProfileClient()
-            End If
-            Return _client
+            SyncLock _clientLock
+                If _client Is Nothing Then
+                    _client = CreateProfileClient()
+                End If
+                Return _client
+            End SyncLock
         End Get
     End Property
 
@@ -57,7 +60,9 @@ Friend Class ProfileHelper
                 Catch commEx As CommunicationObjectFaultedException
                     ' A faulted channel cannot be reused. Clearing it makes Client build a new one
                     ' for the retry, which queues the same arguments again.
-                    _client = Nothing
+                    SyncLock _clientLock
+                        _client = Nothing
+                    End SyncLock
                     GetProfiles(clientInfo, forceReload, callback, errorHandler)
 
                 Catch ex As Exception
