@@ -96,6 +96,7 @@ Friend NotInheritable Class UacHelper
             End If
 
         Finally
+            childProcess.Dispose()
             File.Delete(tempFile)
         End Try
     End Function
