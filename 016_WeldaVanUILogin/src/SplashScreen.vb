@@ -520,8 +520,8 @@ Friend Class SplashScreen
 
     Protected Overrides Sub OnResize(e As EventArgs)
         MyBase.OnResize(e)
-        ' Runs on every resize, so any window state other than Normal is put back to Normal.
-        WindowState = FormWindowState.Normal
+        ' Runs on every resize, so a maximised window is put back to Normal.
+        If WindowState = FormWindowState.Maximized Then WindowState = FormWindowState.Normal
     End Sub
 
     Private Sub pctClose_Click(sender As Object, e As EventArgs) Handles pctClose.Click
