@@ -31,10 +31,10 @@ Public Class DataPathValidationItem
 		For Each ls_conn In lo_connectionExtension.GetConnectionNames()
 			lo_connectionMgr = Me.AppObject.GetConnectionFactory().GetConnectionManager(ls_conn)
 			If ls_conn = "Opera II Eval" Then 
-				' Lowercasing lets the key match in any case, but the proposed fix is built
-				' from this lowercased string.
-				ls_connStr = Lcase(lo_connectionMgr.GetConnectionString())
-				ls_connList = Split(ls_connStr, "sourcedb=")
+				' The key is matched in any case, and the proposed fix is built from the
+				' original string.
+				ls_connStr = lo_connectionMgr.GetConnectionString()
+				ls_connList = Split(ls_connStr, "sourcedb=", -1, CompareMethod.Text)
 				If ls_connList.Count() < 2 Then
 					' Throwing ends the whole check rather than adding an error item.
 					Throw New WeldaVan.Integration.Validation.SolutionFailedException("The connection parameters do not contain the element 'SourceDB'")
@@ -45,9 +45,9 @@ Public Class DataPathValidationItem
 				ls_sourceDB = ls_connList(0)
 				ls_demoPath = (New WeldaVan.Configuration.Installation()).GetBaseDataPath() & "\WeldaVan\WeldaVan CRM 6\Profiles\demonstration\Opera II Demo\Data\Comp_Z.DBC"
 				' Both sides are lowercase, so a path that differs only in case passes.
-				If ls_demoPath.ToLower() <> ls_sourceDB Then
+				If ls_demoPath.ToLower() <> ls_sourceDB.ToLower() Then
 					' Every occurrence of the old path in the string is replaced.
-					ls_connStr = Replace(ls_connStr, ls_sourceDB, ls_demoPath)
+					ls_connStr = Replace(ls_connStr, ls_sourceDB, ls_demoPath, 1, -1, CompareMethod.Text)
 					lo_validationError = New WeldaVan.Integration.Validation.ValidationErrorItem("Opera II Demo Data Path Invalid", _
 						"The location specified in the connection parameters is pointing to the wrong data.")
 					lo_solution = New MoveDemoDataSolutionItem(AppObject, ls_conn, ls_connStr)
