@@ -47,7 +47,9 @@ Public Class OperaDBConnection
 
         If li_end < 0 Then
             AppObject.GetLogger.WriteLine("the source DB does not have an ; at the end.. look for apostrophe instead.", LOG_SECTION)
-            li_end = ls_connString.IndexOf("'", li_start + 1)
+            Dim li_search As Integer = li_start + 1
+            If li_start >= 0 AndAlso ls_connString.Length > li_start + 9 AndAlso ls_connString.Chars(li_start + 9) = "'"c Then li_search = li_start + 10
+            li_end = ls_connString.IndexOf("'", li_search)
 
             AppObject.GetLogger.WriteLine("End of source DB using an apostrophe :" & li_end, LOG_SECTION)
 
