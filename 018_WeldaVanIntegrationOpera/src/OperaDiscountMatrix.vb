@@ -37,7 +37,7 @@ Public Class OperaDiscountMatrix
     ''' </summary>
     Private Function IsSalesLedger(as_sledgerId As String) As Boolean
 
-        If SalesLedgersReports.FindRow("sledger_sledgerid = '" & as_sledgerId & "'", 0, SalesLedgersReports.RowCount) > 0 Then
+        If SalesLedgersReports.FindRow("sledger_sledgerid = '" & Replace(Replace(as_sledgerId, "~", "~~"), "'", "~'") & "'", 0, SalesLedgersReports.RowCount) > 0 Then
             Return True
         Else
             Return False

@@ -80,6 +80,15 @@ Public Class ProductTests
     End Sub
 
     <Fact>
+    Public Sub Discounts_AGroupWithAnApostropheThatIsASalesLedgerIsTypeS()
+        _manager.ExecuteNonQuery("insert into dba.sledger (opco, sledgerid, name) values (?, ?, 'Customer')", Opco, "O9O'NEIL")
+        _manager.ExecuteNonQuery("insert into opera.cdisc (cd_group, cd_ref, cd_type, cd_desc, cd_qty1, cd_disc1) values (?, 'O9P1', 'G', 'Account', 10, 5)", "O9O'NEIL")
+        Dim errors As List(Of String) = RunItem(New Opera.OperaDiscountMatrix(_app), ConnectionModule.Products)
+        Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        Assert.Equal({"O9O'NEIL O9P1 S"}, Rows(_manager, "select discountgroup, discountmatrix, discounttype from dba.discmatrix where opco = ?"))
+    End Sub
+
+    <Fact>
     Public Sub PriceList_InsertThenUpdateEachListsPriceStampedWithTheImportsCatalogue()
         _manager.ExecuteNonQuery("insert into opera.cprice (cp_list, cp_ref, cp_desc, cp_fcurr, cp_price) values ('RETAIL', 'P95P1', 'Retail', 'GBP', 15), ('TRADE', 'P95P1', 'Trade', 'GBP', 11)")
         Dim errors As List(Of String) = RunItem(New Opera.OperaPriceList(_app), ConnectionModule.Products)
