@@ -37,15 +37,18 @@ Public Class OperaNominal
     Public Overrides Function LoadSource() As Long
 
         Dim connectionString = GetSourceAppObject().GetConnectionFactory().GetConnectionManager(OperatingCompany, ConnectionModule.Nominal).GetConnectionString()
-        Dim remoteConn As New OleDbConnection(connectionString)
-        remoteConn.Open()
-        Dim sql = "select nt_acnt,nt_cntr,nt_type,nt_subt,nt_jrnl,nt_ref,nt_inp,nt_trtype,nt_cmnt,nt_trnref,nt_entr,nt_value,nt_year,nt_period,nt_rvrse,nt_prevyr,nt_consol,nt_fcurr,nt_fvalue,nt_fcrate,nt_fcmult,nt_fcdec,nt_srcco,nt_cdesc,id,nt_project,nt_job,nt_posttyp,nt_pstgrp,nt_pstid,nt_srcnlid,nt_recurr,nt_perpost,nt_rectify,nt_recjrnl,nt_vatanal,nt_distrib from ntran where nt_year >= 2016"
-
-        Dim cmd As OleDbCommand = New OleDbCommand(sql, remoteConn)
         Dim dt As DataTable = New DataTable()
-        Dim oleDA As OleDbDataAdapter = New OleDbDataAdapter(cmd)
-        oleDA.Fill(dt)
-        remoteConn.Close()
+        Using remoteConn As New OleDbConnection(connectionString)
+            remoteConn.Open()
+            Dim sql = "select nt_acnt,nt_cntr,nt_type,nt_subt,nt_jrnl,nt_ref,nt_inp,nt_trtype,nt_cmnt,nt_trnref,nt_entr,nt_value,nt_year,nt_period,nt_rvrse,nt_prevyr,nt_consol,nt_fcurr,nt_fvalue,nt_fcrate,nt_fcmult,nt_fcdec,nt_srcco,nt_cdesc,id,nt_project,nt_job,nt_posttyp,nt_pstgrp,nt_pstid,nt_srcnlid,nt_recurr,nt_perpost,nt_rectify,nt_recjrnl,nt_vatanal,nt_distrib from ntran where nt_year >= 2016"
+
+            Using cmd As OleDbCommand = New OleDbCommand(sql, remoteConn)
+                Using oleDA As OleDbDataAdapter = New OleDbDataAdapter(cmd)
+                    oleDA.Fill(dt)
+                End Using
+            End Using
+            remoteConn.Close()
+        End Using
 
         SourceReport.RetrieveByDataTable(dt)
         Return 1
