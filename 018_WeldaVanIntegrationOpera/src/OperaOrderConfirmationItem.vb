@@ -180,10 +180,16 @@ Public Class OperaOrderConfirmationItem
                 ' length - number length) characters of the format, then append the next number.
                 ' Example: format "SO000000" (8 characters) with next number "1234" gives "SO00" +
                 ' "1234" = "SO001234".
-                sql = "select STRING(LEFT((select ""value"" from dba.""options"" where ""option"" = 'Internal " & numberType & " number format'),(LENGTH((select ""value"" from dba.""options"" where ""option"" = 'Internal " & numberType & " number format'))-LENGTH(getnextprimary('" & primaryKey & "')))),getnextprimary('" & primaryKey & "')) FROM dba.quotehdr WHERE quoteno = ?"
+                sql = "select (select ""value"" from dba.""options"" where ""option"" = 'Internal " & numberType & " number format'), getnextprimary('" & primaryKey & "') FROM dba.quotehdr WHERE quoteno = ?"
                 Using adoReader As IDataReader = adoManager.ExecuteReader(sql, quote)
                     If adoReader.Read Then
-                        newOrderNumber = adoReader.GetString(0)
+                        Dim numberFormat As String = If(adoReader.IsDBNull(0), "", adoReader.GetString(0))
+                        Dim nextNumber As String = Convert.ToString(adoReader.GetValue(1))
+                        Dim prefix As String = ""
+                        If numberFormat.Length > nextNumber.Length Then
+                            prefix = numberFormat.Substring(0, numberFormat.Length - nextNumber.Length)
+                        End If
+                        newOrderNumber = prefix & nextNumber
                     Else
                         Throw New Exception("Unable to generate new Internal " & numberType & " Number for quote " & quote)
                     End If
