@@ -85,17 +85,18 @@ Public MustInherit Class OperaTransactionsImportItem
                         ' The upper bound is pushed 100000 ahead. For example, SIN5001023 has
                         ' numeric part 5001023 and becomes 5101023.
                         tempFrom = GetNumericPart(currentIncrement)
+                        Dim fromWidth As Integer = currentIncrement.Length - GetStartOfNumericPart(currentIncrement)
                         ' If adding would gain a digit, as 9950000 to 10050000 does, the bound is
                         ' capped at all nines of the same width: 9999999.
-                        If (tempFrom + 100000).ToString().Length = tempFrom.ToString().Length Then
+                        If (tempFrom + 100000).ToString().Length <= fromWidth Then
                             tempFrom = tempFrom + 100000
                         Else
-                            tempFrom = CLng("".PadRight(tempFrom.ToString().Length, "9"c))
+                            tempFrom = CLng("".PadRight(fromWidth, "9"c))
                         End If
                         Dim refFrom As String
                         ' The prefix is everything before the first digit.
                         refFrom = Left(currentIncrement, GetStartOfNumericPart(currentIncrement))
-                        refFrom &= tempFrom.ToString()
+                        refFrom &= tempFrom.ToString().PadLeft(fromWidth, "0"c)
                         GetIntegrationItemSettings().From = currentIncrement
                         GetIntegrationItemSettings().To = refFrom
                         CType(GetIntegrationItemSettings(), IntegrationItemSettings).SaveSettings()
