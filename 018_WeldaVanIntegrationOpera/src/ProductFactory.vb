@@ -58,6 +58,7 @@ Public Class ProductFactory
                     ' Zero rows updated means no cname row has this cn_ref, and that case is
                     ' reported by throwing.
                     If returned > 0 Then
+                        Return returned
                     Else
                         Throw New ApplicationException($"Failed to update details for product {product.ProductItemId}. Returned {returned}")
                     End If
@@ -129,6 +130,7 @@ Public Class ProductFactory
                             patchPROD.CatalogueCode = "SYSTEM"
                             Me.AppObject.ODataHelper.PatchRequest(Of ProductItem)("ProductItems", dic, patchPROD)
                         End If
+                        Return rowsCreated
                     Else
                         Throw New ApplicationException($"Failed To create product '{product.ProductItemId}', returned {rowsCreated}")
                     End If
@@ -172,9 +174,9 @@ Public Class ProductFactory
         Dim dlm As String = extendedDescription
         ' A CrLf inside the first 255 characters ends the chunk just after its carriage
         ' return, and the next chunk starts at the line feed. A CrLf at the very start, or
-        ' none at all, forces a hard 255-character cut followed by the separator. For example,
-        ' 600 characters without breaks become 255 + separator + 255 + separator + 90. Each
-        ' pass keeps at most 32000 characters of the remainder.
+        ' none at all, forces a hard 255-character cut. For example, 600 characters without
+        ' breaks become 255 + 255 + 90. Each pass keeps at most 32000 characters of the
+        ' remainder.
         If Len(dlm) > 255 Then
             Dim newmemo As String = ""
             Dim memo As String = dlm
@@ -184,7 +186,7 @@ Public Class ProductFactory
                 Dim k As Integer = Left(memo, 255).IndexOf(ControlChars.CrLf)
 
                 If k < 1 Then
-                    newmemo = newmemo + Left(memo, 255) + "' + '"
+                    newmemo = newmemo + Left(memo, 255)
                     memo = Mid(memo, 256, 32000)
                 Else
                     newmemo = newmemo + Left(memo, (k + 1))
@@ -196,9 +198,9 @@ Public Class ProductFactory
             dlm = newmemo + memo
 
         End If
-        ' Every CrLf pair left in the text is replaced by the char(13)/char(10) concatenation
-        ' fragment.
-        Dim sSql As String = dlm.Replace(ControlChars.CrLf, "' + {fn char(13)} + {fn char(10)} + '")
+        ' Every CrLf pair left in the text is kept as is, since the memo is bound as a
+        ' parameter.
+        Dim sSql As String = dlm
         Return sSql
     End Function
 
