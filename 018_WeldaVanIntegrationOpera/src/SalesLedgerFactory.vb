@@ -126,6 +126,7 @@ Public Class SalesLedgerFactory
                         sl.ModifiedOffline = 0
 
                         AppObject.ODataHelper.PatchRequest(Of SalesLedger)("SalesLedgers", lc_connections, sl)
+                        Return innerreturnValue
                     Else
                         Throw New ApplicationException(String.Format("Failed To create sledger '{0}', returned {1}", sl.SalesLedgerId, innerreturnValue))
                     End If
@@ -260,6 +261,7 @@ Public Class SalesLedgerFactory
                         sl.ModifiedOffline = 0
 
                         AppObject.ODataHelper.PatchRequest(Of SalesLedger)("SalesLedgers", lc_connections, sl)
+                        Return returnValue
                     Else
                         Throw New ApplicationException("Failed to update address details for sledger " & sl.SalesLedgerId & ". Returned " & returnValue)
                     End If
