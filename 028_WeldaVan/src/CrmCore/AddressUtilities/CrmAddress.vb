@@ -72,6 +72,7 @@ Public Class CrmAddress
         ' [#XOR] separates alternatives and the first non-blank one wins. For example,
         ' "[CN][#XOR][DN]" with an empty contact name gives the division name.
         Dim LS_DeliveryName() As String = Split(deliveryName, "[#XOR]")
+        deliveryName = ""
         For LI_Counter As Integer = LBound(LS_DeliveryName) To UBound(LS_DeliveryName)
             If Trim(LS_DeliveryName(LI_Counter)) <> "" Then
                 deliveryName = Trim(LS_DeliveryName(LI_Counter))
@@ -110,6 +111,7 @@ Public Class CrmAddress
             For LI_Counter As Integer = 0 To deliveryAddress.Count - 1
                 Dim LS_Current As String = Trim(deliveryAddress(LI_Counter))
                 Dim xors() As String = Split(LS_Current, "[#XOR]")
+                LS_Current = ""
                 For i As Integer = LBound(xors) To UBound(xors)
                     If Trim(xors(i)) <> "" Then
                         LS_Current = Trim(xors(i))
