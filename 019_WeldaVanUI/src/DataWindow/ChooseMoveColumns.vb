@@ -246,7 +246,7 @@ Public Class ChooseMoveColumns
                 ' Each retrieval argument is replaced with the literal null so the statement runs
                 ' without parameters. For example, ":emp_id" becomes "null".
                 For Each keyValue In arguments
-                    msg = Replace(msg, ":" & keyValue.Key, "null")
+                    msg = System.Text.RegularExpressions.Regex.Replace(msg, System.Text.RegularExpressions.Regex.Escape(":" & keyValue.Key) & "(?!\w)", "null")
                 Next
             End Using
 
