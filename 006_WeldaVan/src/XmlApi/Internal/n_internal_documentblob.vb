@@ -156,17 +156,16 @@ Namespace XmlApi.Internal
             Dim result() As Object = Nothing
             Dim filename As String, fileext As String, exportResult As Integer, cnt As Integer = 0
             Dim targetFile As String
-            Dim dr As IDataReader = Me.AppObject.GetConnectionFactory() _
+            Using dr As IDataReader = Me.AppObject.GetConnectionFactory() _
                                       .GetConnectionManager() _
                                       .ExecuteReader(sqlCommand, Me._documentId)
             If dr.Read Then
                 filename = CStr(IIf(TypeOf (dr(0)) Is DBNull, "", dr(0)))
                 fileext = CStr(IIf(TypeOf (dr(1)) Is DBNull, "", dr(1)))
-                dr.Close()
             Else
-                dr.Close()
                 Return -1
             End If
+            End Using
 
             ' Strips any directory from the stored name so the file is written directly into the
             ' temp directory. The same step is repeated after the fallback name is built, because
@@ -374,17 +373,15 @@ Namespace XmlApi.Internal
         Public Function Load(documentId As Integer) As Integer
             Dim sqlCommand As String = "SELECT document.documentno, storagetype, documentblob.documentno FROM dba.document LEFT OUTER JOIN dba.documentblob on document.documentno = documentblob.documentno WHERE document.documentno = ?"
 
-            Dim reader As IDataReader = Me.AppObject.GetConnectionFactory() _
+            Using reader As IDataReader = Me.AppObject.GetConnectionFactory() _
                                               .GetConnectionManager() _
                                               .ExecuteReader(sqlCommand, documentId)
             If Not reader.Read() Then
-                reader.Close()
                 Return 0
             End If
 
             Dim result As Object = reader(0)
             If TypeOf (result) Is DBNull Then
-                reader.Close()
                 Return 0
             Else
                 Me._documentId = CInt(result)
@@ -403,8 +400,8 @@ Namespace XmlApi.Internal
                 Me._blobExists = True
             End If
 
-            reader.Close()
             Return 1
+            End Using
         End Function
 
         Public Function OpenDocumentFile(filename As String) As Integer
