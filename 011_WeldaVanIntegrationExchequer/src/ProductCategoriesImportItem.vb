@@ -81,9 +81,12 @@ Public Class ProductCategoriesImportItem
         Try
             io_exchstock5 = CType(Me.ExchequerToolkit.Stock, Enterprise04.IStock5)
             ll_rowsprocessed = 0
-            ' May be empty. The fallback name is then used both for matching groups in the loop
+            ' When it is empty, the fallback name is used both for matching groups in the loop
             ' and for the extra row added after the loop.
             ls_defaultProductCode = AppObject.GetPsSystem.GetSystemOption("unassigned product category code", OperatingCompany)
+            If ls_defaultProductCode Is Nothing OrElse Trim(ls_defaultProductCode) = "" Then
+                ls_defaultProductCode = "UNASSIGNED CATEGORY"
+            End If
 
             io_exchstock5.Index = Enterprise04.TStockIndex.stIdxCode
             ll_firstrecpos = io_exchstock5.GetFirst()
@@ -113,7 +116,7 @@ Public Class ProductCategoriesImportItem
 
                             If lb_defaultExists = False Then
                                 ' A case-insensitive comparison against the trimmed code.
-                                If UCase(Trim(SourceReport.GetItem(ll_insertedRow, "prodcateg"))) = UCase(If(ls_defaultProductCode Is Nothing OrElse Trim(ls_defaultProductCode) = "", "UNASSIGNED CATEGORY", ls_defaultProductCode)) Then
+                                If UCase(Trim(SourceReport.GetItem(ll_insertedRow, "prodcateg"))) = UCase(ls_defaultProductCode) Then
                                     lb_defaultExists = True
                                 End If
                             End If
@@ -147,10 +150,6 @@ Public Class ProductCategoriesImportItem
                 If Not lb_defaultExists Then
 
                     Dim ls_operatingCompany As String = OperatingCompany
-
-                    If ls_defaultProductCode Is Nothing OrElse Trim(ls_defaultProductCode) = "" Then
-                        ls_defaultProductCode = "UNASSIGNED CATEGORY"
-                    End If
 
                     Using il_products As New XmlApi.ProductItemList
                         il_products.AddSelectCriteriaSql("proditem.prodcateg = '" & Replace(ls_defaultProductCode, "'", "''") & "' and proditem.opco_code = '" & Replace(ls_operatingCompany, "'", "''") & "'")
