@@ -9,7 +9,7 @@ Public Class ProspectSettings
     ''' Read from the 32-bit registry view once per process, so later registry changes are not seen.
     ''' Falls back to the local application data folder when the key or its BaseDataPath value is missing.
     ''' </summary>
-    Private Shared _baseDataPath As New Lazy(Of String)(Function() If(CStr(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Wow6432Node\WeldaVan", "BaseDataPath", Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData))), Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)))
+    Private Shared _baseDataPath As New Lazy(Of String)(Function() If(CStr(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Wow6432Node\WeldaVan", "BaseDataPath", Nothing)), Environment.GetFolderPath(Environment.SpecialFolder.LocalApplicationData)))
     ''' <summary>
     ''' Configuration key for the base application data path. This path is the root path for the application data, and Prospect data,
     ''' such as the profile data for CRM.
