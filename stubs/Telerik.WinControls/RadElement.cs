@@ -1420,6 +1420,12 @@ namespace Telerik.WinControls
 
         protected override void ClearItems()
         {
+            // Clearing an empty collection changes nothing, so it lays nothing out again.
+            if (this.Count == 0)
+            {
+                return;
+            }
+
             RadElement[] items = this.ToArray();
             base.ClearItems();
             foreach (RadElement item in items)
