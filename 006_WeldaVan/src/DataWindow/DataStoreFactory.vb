@@ -226,12 +226,8 @@ Public Class DataStoreFactory
             If Not newTransaction Is Nothing Then
                 newTransaction.InUse = False
             End If
-            If currentCount = 5 Then
-                Throw ex
-            Else
-                If Not transaction Is Nothing Then
-                    transaction.ConnectionDied = True
-                End If
+            If Not transaction Is Nothing Then
+                transaction.ConnectionDied = True
             End If
         End If
     End Sub
