@@ -38,8 +38,7 @@ Public MustInherit Class ExchequerDivisionImport
             ' Open Exchequer Access
             LoadSource = ConnectExchequerTransaction(lo_transaction)
             If LoadSource <> 1 Then
-                Call OnError(New InvalidOperationException("Unable to open the Exchequer toolkit."))
-                Return -1
+                Throw New InvalidOperationException("Unable to open the Exchequer toolkit.")
             End If
 
             Call LoadSystemSettings()

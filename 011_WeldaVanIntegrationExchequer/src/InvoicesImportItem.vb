@@ -258,10 +258,8 @@ Public Class InvoicesImportItem
 
 								If Len(ls_holdQuoteRef) = 0 Then
 									ls_holdQuoteRef = lo_trans.thMatching.maPayRef
-									ls_SOR = ls_SOR & lo_trans.thMatching.maPayRef & ","
-								Else
-									ls_SOR = ls_SOR & lo_trans.thMatching.maPayRef & ","
 								End If
+								ls_SOR = ls_SOR & lo_trans.thMatching.maPayRef & ","
 
 							End If
 

@@ -195,12 +195,8 @@ Public Class PurchaseInvoiceImportItem
 
                                     If Len(ls_matchsor) = 0 Then
                                         ls_matchsor = .thMatching.maPayRef
-                                        ls_matchdocs = ls_matchdocs + .thMatching.maPayRef + ","
-
-                                    Else
-                                        ls_matchdocs = ls_matchdocs + .thMatching.maPayRef + ","
-
                                     End If
+                                    ls_matchdocs = ls_matchdocs + .thMatching.maPayRef + ","
 
                                 End If
 

@@ -225,11 +225,7 @@ Public Class StockConverter
 				ad_returnCost = (al_cost / (10 ^ ai_costDecimals)) 'this is the same as val(formatfloat etc) as it converts back to the same - 123456 becomes 1234.56 etc.
 				' Method 0 divides by sales units once, whether or not shown as packs. E.g.
 				' 7404 at 2 decimals is 74.04, and / 6 gives 12.34.
-				If mbase.stShowQtyAsPacks = False Then ad_returnCost = ad_returnCost / ldblSalesUnits
-
-				If mbase.stShowQtyAsPacks = True Then
-					ad_returnCost = ad_returnCost / ldblSalesUnits
-				End If
+				ad_returnCost = ad_returnCost / ldblSalesUnits
 
 			Case 1
 				' Methods 1 and 2 undo only the pack size; the purchase units ratio applied in
