@@ -223,17 +223,18 @@ Public Class SalesOrderConfirmation
 
                     Do Until line Is Nothing
                         ' Lines shorter than 255 characters are kept as they are. Longer lines are
-                        ' split at spaces, and a chunk is flushed once the running word length
-                        ' would pass 255. Each word keeps a trailing space.
+                        ' split at spaces, and a chunk is flushed once the running length of the
+                        ' words and their spaces would pass 255. Each word keeps a trailing space.
                         If line.Length < 255 Then
                             descLines.Add(line)
                         Else
                             Dim words = New Queue(Of String)(line.Split(" "c))
                             Dim linetoadd As String = ""
+                            lineindex = 0
 
                             While words.Count > 0
                                 Dim word = words.Dequeue
-                                lineindex += word.Length
+                                lineindex += word.Length + 1
                                 If lineindex > 255 Then
                                     descLines.Add(linetoadd)
                                     linetoadd = ""
@@ -404,7 +405,7 @@ Public Class SalesOrderConfirmation
 
 
         'get tran type
-        If String.IsNullOrEmpty(ledger("sn_vrn")) AndAlso (ledgerType = "R" OrElse ledgerType = "U") Then
+        If String.IsNullOrWhiteSpace(ledger("sn_vrn")) AndAlso (ledgerType = "R" OrElse ledgerType = "U") Then
             tranType = "U"
         Else
             tranType = "S"
@@ -436,8 +437,8 @@ Public Class SalesOrderConfirmation
             orderLine.it_vatpct = 0
         Else
             ' The second rate applies once its start date has passed and is not the placeholder
-            ' empty date; otherwise the first rate applies. When tx_rate2dy is empty, it_vatpct is
-            ' not set here. Date.Parse uses the current culture.
+            ' empty date; otherwise the first rate applies. When tx_rate2dy is empty, the first
+            ' rate applies. Date.Parse uses the current culture.
             If Not String.IsNullOrEmpty(vatinfo("tx_rate2dy")) Then
                 Dim tempDate As Date = Date.Parse(vatinfo("tx_rate2dy"))
                 If Not tempDate = New Date(1899, 12, 30) AndAlso Not tempDate > Today Then
@@ -445,6 +446,8 @@ Public Class SalesOrderConfirmation
                 Else
                     orderLine.it_vatpct = vatinfo("tx_rate1")
                 End If
+            Else
+                orderLine.it_vatpct = vatinfo("tx_rate1")
             End If
         End If
 
@@ -569,6 +572,9 @@ Public Class SalesOrderConfirmation
             End If
             operaConn.Close()
         End Try
+        If Not orderException Is Nothing Then
+            Throw New Exception("Transaction could not be started", orderException)
+        End If
         Return True
 
     End Function
@@ -576,7 +582,7 @@ Public Class SalesOrderConfirmation
     ''' <summary>
     ''' When the quote already has a number and the option is exactly "0", that number is returned
     ''' and iparm is left alone. Otherwise the stored counter is returned and the incremented value
-    ''' is written back in the same transaction.
+    ''' is written back in the same transaction; a counter that cannot be advanced gives "".
     ''' </summary>
     Private Function FetchDocNo(currentDocNo As String, transaction As OleDbTransaction, operatingCompany As String) As String
         ' If currentDocNo is set allow the newdocumentno() function to choose the next available doc no
@@ -601,7 +607,7 @@ Public Class SalesOrderConfirmation
 
         Dim newDocNo As String = IncrementDocNo(currentDocNo)
 
-        If newDocNo.Length > 0 Then
+        If newDocNo.Length > 0 AndAlso newDocNo <> currentDocNo Then
             Using cmd As OleDbCommand = transaction.Connection.CreateCommand()
                 cmd.Transaction = transaction
                 cmd.CommandText = $"UPDATE iparm SET ip_docno = ?"
@@ -921,8 +927,8 @@ Public Class SalesOrderConfirmation
         Using cmd As OleDbCommand = transaction.Connection.CreateCommand()
             cmd.Transaction = transaction
             cmd.CommandText = "UPDATE cname SET cn_alloc = cn_alloc + ?, cn_freest = cn_freest - ? WHERE cn_ref = ?;"
-            cmd.Parameters.Add(New OleDbParameter("qty", line.it_quan))
-            cmd.Parameters.Add(New OleDbParameter("qty", line.it_quan))
+            cmd.Parameters.Add(New OleDbParameter("qty", amountAllocated))
+            cmd.Parameters.Add(New OleDbParameter("qty", amountAllocated))
             cmd.Parameters.Add(New OleDbParameter("ref", line.it_stock))
 
             Dim recordsaffected = cmd.ExecuteNonQuery
@@ -950,7 +956,7 @@ Public Class SalesOrderConfirmation
             cmd.Parameters.Add(New OleDbParameter("ct_sell", Convert.ToDouble(line.it_price) / (10 ^ line.selldecimals)))
             cmd.Parameters.Add(New OleDbParameter("ct_due", line.it_due))
             cmd.Parameters.Add(New OleDbParameter("ct_ref2", line.it_doc))
-            cmd.Parameters.Add(New OleDbParameter("ct_time", Now.ToString("hh:mm:ss")))
+            cmd.Parameters.Add(New OleDbParameter("ct_time", Now.ToString("HH:mm:ss")))
             cmd.Parameters.Add(New OleDbParameter("id", line.id))
 
 
