@@ -139,7 +139,15 @@ Public Class TableJoinHelper
 				Throw New ApplicationException("Unsupported table " & as_toTable)
 		End Select
 
-		Return EvaluatePath(as_opco, path)
+		Dim lo_steps As List(Of TableJoinHelper) = path.ToList()
+		Try
+			Return EvaluatePath(as_opco, lo_steps)
+		Finally
+			' The returned report outlives its step: a step's Dispose leaves its reports open.
+			For Each lo_step As TableJoinHelper In lo_steps
+				lo_step.Dispose()
+			Next
+		End Try
 	End Function
 
 	Protected Overrides Function GetNewInternalObject() As Object
