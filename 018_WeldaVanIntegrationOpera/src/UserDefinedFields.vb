@@ -431,7 +431,7 @@ Public Class SqlArgument
 	Public Sub New(as_name As String, as_value As String, ao_type As System.Type)
 		' Values are placed into SQL without escaping, so quotes and semicolons are refused
 		' outright rather than doubled.
-		If as_value.Contains("'") OrElse as_value.Contains(";") Then
+		If as_value IsNot Nothing AndAlso (as_value.Contains("'") OrElse as_value.Contains(";")) Then
 			Throw New FormatException("Invalid characters detected in SQL")
 		End If
 		Name = as_name
