@@ -61,9 +61,9 @@ Public Class TransactionStore
     Public Function CommitTransactions() As Integer
         'Commits the transactions in the order decided by their sortorder
         Dim li_counter As Integer = 0
-        ' The reported value is counter times Count/100. For example, 50 pending gives a step of
-        ' 0.5 and a last value of 25.
-        Dim ldec_stepSize As Decimal = io_pendingTransactions.Count / 100
+        ' The reported value is counter times 100/Count. For example, 50 pending gives a step of
+        ' 2 and a last value of 100.
+        Dim ldec_stepSize As Decimal = If(io_pendingTransactions.Count = 0, 0D, 100D / io_pendingTransactions.Count)
 
         ' IDs are queue position plus 1, so this follows queue order. IDs restart at 1 after
         ' ClearPending.
@@ -76,7 +76,7 @@ Public Class TransactionStore
         Next
 
         li_counter = 0
-        ldec_stepSize = io_categoriesWithLevelsUppdated.Count / 100
+        ldec_stepSize = If(io_categoriesWithLevelsUppdated.Count = 0, 0D, 100D / io_categoriesWithLevelsUppdated.Count)
         ' Resets progress for the level phase.
         RaiseEvent TransactionsCommiting(0)
 

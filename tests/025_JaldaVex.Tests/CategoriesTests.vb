@@ -137,4 +137,23 @@ Public Class CategoriesTests
         Assert.DoesNotContain(lo_roots, Function(c) c.ID = lo_region.ID OrElse c.ID = lo_industry.ID)
     End Sub
 
+    <Fact>
+    Public Sub CommittingTransactionsReportsProgressUpToAHundred()
+        TestApp.Create()
+        Dim ls_tag As String = Guid.NewGuid.ToString("N").Substring(0, 8)
+        Dim lo_store As New TransactionStore()
+        Dim lo_progress As New List(Of Decimal)
+        AddHandler lo_store.TransactionsCommiting, Sub(ad_percent) lo_progress.Add(ad_percent)
+        Dim lo_first As New Category("First " & ls_tag, Nothing, 10)
+        Dim lo_second As New Category("Second " & ls_tag, Nothing, 20)
+        lo_store.AddNewCategoryTransaction(lo_first, Nothing)
+        lo_store.AddNewCategoryTransaction(lo_second, Nothing)
+        lo_store.CommitTransactions()
+        lo_store.AddDeleteCategoryTransaction(lo_first)
+        lo_store.AddDeleteCategoryTransaction(lo_second)
+        lo_store.CommitTransactions()
+        ' Each commit's two transactions report 50 and 100; the level phase then starts again at 0.
+        Assert.Equal({50D, 100D, 0D, 50D, 100D, 0D}, lo_progress)
+    End Sub
+
 End Class
