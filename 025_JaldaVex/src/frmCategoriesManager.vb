@@ -432,12 +432,14 @@ Public Class frmCategoriesManager
 
             Me.pbUpdating.Show()
 
-            io_transactionStore.CommitTransactions()
+            Try
+                io_transactionStore.CommitTransactions()
+            Finally
+                Me.pbUpdating.Hide()
 
-            Me.pbUpdating.Hide()
 
-
-            Me.Enabled = True
+                Me.Enabled = True
+            End Try
         End If
 
         Return True
@@ -513,15 +515,17 @@ Public Class frmCategoriesManager
 
 
         lo_treeNode = io_ucCategoryTreeView.tvCategories.SelectedNode
-        llo_category = TryCast(lo_treeNode.Tag, Category)
+        If Not lo_treeNode Is Nothing Then
+            llo_category = TryCast(lo_treeNode.Tag, Category)
 
-        ' Valid levels are kept on root categories, so the selected node's root is found and its
-        ' levels are shown for any node in that branch.
-        lo_rootNode = lo_treeNode
-        Do While Not lo_rootNode.Parent Is Nothing
-            lo_rootNode = lo_rootNode.Parent
-        Loop
-        llo_rootCategory = TryCast(lo_rootNode.Tag, Category)
+            ' Valid levels are kept on root categories, so the selected node's root is found and its
+            ' levels are shown for any node in that branch.
+            lo_rootNode = lo_treeNode
+            Do While Not lo_rootNode.Parent Is Nothing
+                lo_rootNode = lo_rootNode.Parent
+            Loop
+            llo_rootCategory = TryCast(lo_rootNode.Tag, Category)
+        End If
 
         If lo_treeNode Is Nothing OrElse llo_category Is Nothing OrElse llo_rootCategory Is Nothing Then
             Me.gbValidLevels.Enabled = False
