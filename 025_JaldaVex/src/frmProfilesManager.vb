@@ -604,9 +604,9 @@ Public Class frmProfilesManager
         Try
             ' Delete and F2 work as shortcuts for the Delete and Rename buttons, both of which
             ' need a selected profile.
-            If e.KeyCode = Keys.Delete AndAlso io_selectedProfile IsNot Nothing Then
+            If e.KeyCode = Keys.Delete AndAlso io_selectedProfile IsNot Nothing AndAlso Globals.CanUpdateSystem() Then
                 deleteSelectedProfile()
-            ElseIf e.KeyCode = Keys.F2 AndAlso io_selectedProfile IsNot Nothing Then
+            ElseIf e.KeyCode = Keys.F2 AndAlso io_selectedProfile IsNot Nothing AndAlso Globals.CanUpdateSystem() Then
                 renameSelectedProfile()
             End If
         Catch ex As Exception

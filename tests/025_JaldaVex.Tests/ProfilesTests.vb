@@ -88,4 +88,43 @@ Public Class ProfilesTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub WithoutUpdateRightsTheDeleteKeyInTheListLeavesTheProfile()
+        TestApp.Create()
+        Dim lo_profile As New Profile("Kept " & Guid.NewGuid.ToString("N").Substring(0, 8))
+        lo_profile.CommitChanges()
+        Dim lb_pressed As Boolean = False
+        Dim lo_asked As New List(Of Boolean)
+        Try
+            Using lo_user As New User()
+                ' Signed in without the administrator role: the manager opens read-only.
+                WeldaVan.App.SharedInstance.SetLoginData(New WeldaVan.STS.ClientInfo With {.Name = "dba", .AccessToken = "", .InsiderRoles = {}})
+                lo_user.Then(Function()
+                                 Dim lo_form = User.Window("frmProfilesManager")
+                                 If lo_form Is Nothing Then Return False
+                                 Dim lo_list = User.Find(Of ListBox)(lo_form, "lstProfiles")
+                                 lo_list.SelectedItem = lo_list.Items.Cast(Of Profile)().Single(Function(p) p.ID = lo_profile.ID)
+                                 lo_form.BeginInvoke(New Action(Sub() GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(lo_list, {New KeyEventArgs(Keys.Delete)})))
+                                 lo_form.BeginInvoke(New Action(Sub() lb_pressed = True))
+                                 Return True
+                             End Function) _
+                       .Then(Function()
+                                 If Not lb_pressed Then Return False
+                                 ' A delete question, if one was asked, is answered No.
+                                 Dim lo_box = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f.Visible AndAlso f.GetType().Name = "MessageBoxForm")
+                                 lo_asked.Add(lo_box IsNot Nothing)
+                                 If lo_box IsNot Nothing Then Return User.Click(lo_box, "No")
+                                 Return True
+                             End Function) _
+                       .Then(Function() User.Click(User.Window("frmProfilesManager"), "Close"))
+                lo_user.Start()
+                Call New JaldaVex.Plugin().processevent("m_master.m_manageprofiles.clicked.before")
+                Assert.Null(lo_user.Failure)
+            End Using
+            Assert.Equal({False}, lo_asked)
+        Finally
+            DataSource.DeleteProfile(lo_profile)
+        End Try
+    End Sub
+
 End Class
