@@ -946,7 +946,7 @@ Public Class SalesOrderConfirmation
             cmd.Parameters.Add(New OleDbParameter("ct_type", "A"))
             cmd.Parameters.Add(New OleDbParameter("ct_date", Today))
             cmd.Parameters.Add(New OleDbParameter("ct_crdate", Today))
-            cmd.Parameters.Add(New OleDbParameter("ct_quan", line.it_quan))
+            cmd.Parameters.Add(New OleDbParameter("ct_quan", line.it_qtyallc))
             cmd.Parameters.Add(New OleDbParameter("ct_moved", 0))
             cmd.Parameters.Add(New OleDbParameter("ct_referen", order.ih_sorder))
             cmd.Parameters.Add(New OleDbParameter("ct_account", order.ih_account))
