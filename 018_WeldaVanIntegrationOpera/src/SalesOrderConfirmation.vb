@@ -496,8 +496,8 @@ Public Class SalesOrderConfirmation
             Else
                 FULLORDNO = operaOrder.ih_doc
             End If
-            ' An empty document number means the counter could not be read or advanced.
-            If operaOrder.ih_doc > "" Then
+            ' An empty document or order number means its counter could not be read or advanced.
+            If operaOrder.ih_doc > "" AndAlso (Not actualOrder OrElse operaOrder.ih_sorder > "") Then
                 Using cmd As OleDbCommand = headTran.Connection.CreateCommand()
                     cmd.Transaction = headTran
                     ' This is a session setting. SET NULL OFF makes INSERT fill unlisted columns
@@ -647,7 +647,7 @@ Public Class SalesOrderConfirmation
 
         Dim newDocNo As String = IncrementDocNo(currentOrderNo)
 
-        If newDocNo.Length > 0 Then
+        If newDocNo.Length > 0 AndAlso newDocNo <> currentOrderNo Then
             Using cmd As OleDbCommand = transaction.Connection.CreateCommand()
                 cmd.Transaction = transaction
                 cmd.CommandText = $"UPDATE iparm SET ip_orderno = ?"
