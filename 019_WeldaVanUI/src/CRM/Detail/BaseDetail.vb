@@ -318,14 +318,20 @@ Namespace CRM.Detail
         Private Sub FireRecordCreatedAfterEvent(detail As DataStore)
             Dim eventManager = Config.GetCrmEventManager().GetCrmEventManager()
             ' The event is only raised when a handler is registered. Invoke runs it on the thread
-            ' that owns the host form's control and blocks until it returns.
+            ' that owns the host form's control and blocks until it returns; without a host form
+            ' it runs on this thread.
             If (eventManager.IsRegisteredEvent(EVENT_RECORD_CREATED_AFTER)) Then
 
                 Dim window = FindRootWindow()
-                Control.FromChildHandle(window).Invoke(
-                    Sub()
-                        _FireRecordCreatedAfterEvent(detail)
-                    End Sub)
+                Dim hostControl = Control.FromChildHandle(window)
+                If hostControl Is Nothing Then
+                    _FireRecordCreatedAfterEvent(detail)
+                Else
+                    hostControl.Invoke(
+                        Sub()
+                            _FireRecordCreatedAfterEvent(detail)
+                        End Sub)
+                End If
             End If
         End Sub
 
@@ -415,7 +421,7 @@ Namespace CRM.Detail
             SetObjectId(objectId, True)
         End Sub
         ''' <summary>
-        ''' Order matters here. _isValidBits is cleared before loading so a failed tab-item query
+        ''' Order matters here. Both bit strings are cleared before loading so a failed tab-item query
         ''' does not leave the previous record's flags. OnObjectIdChanged runs only after all
         ''' loaders have finished. Zero rows gives KeyNotFoundException and NoAccess gives
         ''' UnauthorizedAccessException. When the main report was never created no exception is
@@ -426,6 +432,7 @@ Namespace CRM.Detail
             AppObject.GetLogger().WriteLine("Object ID Set: " & _objectId & ", Load Record: " & loadRecord, LOG_SECTION)
             If loadRecord Then
                 _isValidBits = ""
+                _recordsExistBits = ""
                 LoadDetail()
                 OnObjectIdChanged()
                 If Not _detailReport Is Nothing Then
