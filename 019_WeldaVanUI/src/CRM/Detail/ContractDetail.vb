@@ -91,7 +91,7 @@ Public Class ContractScheduleDetail
         addressDwds.SetFullState(fullStates(1))
         Dim addrno As String
         If addressDwds.GetRowStatus(1, Sybase.DataWindow.DataBuffer.Primary) = Sybase.DataWindow.RowStatus.NewModified Then
-            addrno = GetDetailReport.GetItem(1, "address_addrno")
+            addrno = addressDwds.GetItem(1, "address_addrno")
             AppObject.GetLogger.WriteLine("Address: " & addrno, LOG_SECTION)
             If Not IsNumeric(addrno) OrElse CInt(addrno) < 1 Then
                 addrno = AppObject.GetPsSystem.GetNextPrimary("Address")
