@@ -172,7 +172,7 @@ Public MustInherit Class CrmDetail(Of TDataSource)
         AppObject.GetLogger.WriteLineIf(control Is Nothing, "Control is nothing", LOG_SECTION)
         If control IsNot Nothing Then
             AppObject.GetLogger.WriteLine("Control Name: " & control.Name, LOG_SECTION)
-            Dim tag = control.Tag.ToString
+            Dim tag As String = If(control.Tag Is Nothing, "", control.Tag.ToString)
             Dim sections = Split(tag, ":", 2)
             If sections.Count < 2 Then
                 'failed to split the tags into defined sections
