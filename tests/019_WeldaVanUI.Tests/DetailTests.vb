@@ -231,4 +231,29 @@ Public Class DetailTests
             _manager.ExecuteNonQuery("delete from dba.lead where leadno = ?", CInt(detail.GetObjectId()))
         End Using
     End Sub
+    ''' <summary>
+    ''' The product search's detail pane (quote lines): a tab that the user's dictionary shows and the
+    ''' default one hides is shown, and a user tab that both dictionaries define is shown once.
+    ''' </summary>
+    <Fact>
+    Public Sub ProductSearchDetail_TakesTheUsersDictionaryBeforeTheDefaultOne()
+        Dim user = _app.GetCurrentUser()
+        Dim dictionary = user.GetItem(1, "user_dictionary")
+        _manager.ExecuteNonQuery("insert into dba.reqd_fields (datawindow, field, objecttype, dictionary, visible, obsolete) values " &
+                                 "('w_response_select_proditem_forquote', 'tabpage_catalog', 'windowobject', 'UI019', 1, 0), ('w_response_select_proditem_forquote', 'tabpage_catalog', 'windowobject', 'default', 0, 0)")
+        _manager.ExecuteNonQuery("insert into dba.system_usertabs (windowname, tabname, tabposition, reportid, obsolete, dictionary) values " &
+                                 "('proditem_forquote_xtra', 'UI019 lines', 9, 'd_list_quotelne', 0, 'UI019'), ('proditem_forquote_xtra', 'UI019 lines', 9, 'd_list_quotelne', 0, 'default')")
+        Try
+            user.SetItem(1, "user_dictionary", "UI019")
+            Using detail As New ProditemForSearchDetail()
+                Dim tabs = detail.GetTabItems().Select(Function(t) t.PbName).ToList()
+                Assert.Contains("tabpage_catalog", tabs)
+                Assert.Single(tabs.Where(Function(t) t = "tabpage_d_list_quotelne"))
+            End Using
+        Finally
+            user.SetItem(1, "user_dictionary", dictionary)
+            _manager.ExecuteNonQuery("delete from dba.reqd_fields where datawindow = 'w_response_select_proditem_forquote' and field = 'tabpage_catalog'")
+            _manager.ExecuteNonQuery("delete from dba.system_usertabs where windowname = 'proditem_forquote_xtra' and tabname = 'UI019 lines'")
+        End Try
+    End Sub
 End Class

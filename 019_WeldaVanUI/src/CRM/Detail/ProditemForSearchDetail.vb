@@ -80,20 +80,19 @@ Public Class ProditemForSearchDetail
         If _hideTabs Is Nothing Then
             _hideTabs = New Dictionary(Of String, Boolean)
             ' Per field, rank puts the user's dictionary row before the 'default' row, and r = 1
-            ' keeps that one. Only rows with visible = 0 take part.
+            ' keeps that one. The field is hidden when that row has visible = 0.
             Using ir As System.Data.IDataReader = AppObject.GetConnectionFactory.GetConnectionManager().ExecuteReader(
                     "
                 select field from
                 (
-                    select field, rank() over (partition by datawindow, field order by (if dictionary = 'default' then 1 else 0 endif), dictionary) r
+                    select field, visible, rank() over (partition by datawindow, field order by (if dictionary = 'default' then 1 else 0 endif), dictionary) r
                     from dba.reqd_fields
                     where (dictionary = ? or dictionary = 'default')
                     and datawindow = ?
                     and obsolete = 0
                     and objecttype = 'windowobject'
-                    and visible = 0
                 ) T
-                where r = 1;", AppObject.GetCurrentUser().GetItem(1, "user_dictionary"), "w_response_select_proditem_forquote")
+                where r = 1 and visible = 0;", AppObject.GetCurrentUser().GetItem(1, "user_dictionary"), "w_response_select_proditem_forquote")
                 While ir.Read()
                     _hideTabs.Add("w_response_select_proditem_forquote." & ir("field").ToString, True)
                 End While
@@ -113,11 +112,16 @@ Public Class ProditemForSearchDetail
             'Retrieve list of tabs and report names from DB.
             Using ir As System.Data.IDataReader = AppObject.GetConnectionFactory.GetConnectionManager().ExecuteReader(
                     "
-                    SELECT tabname, tabposition, reportid 
+                    SELECT tabname, tabposition, reportid FROM
+                    (
+                    SELECT tabname, tabposition, reportid,
+                    rank() over (partition by reportid order by (if dictionary = 'default' then 1 else 0 endif)) r
                     FROM dba.system_usertabs
                     WHERE windowname = ? 
                     AND obsolete = 0 
-                    AND (dictionary = ? OR dictionary = 'default')", "proditem_forquote_xtra", AppObject.GetCurrentUser().GetItem(1, "user_dictionary"))
+                    AND (dictionary = ? OR dictionary = 'default')
+                    ) T
+                    WHERE r = 1", "proditem_forquote_xtra", AppObject.GetCurrentUser().GetItem(1, "user_dictionary"))
                 Dim i As UserDefinedTab
                 While ir.Read()
                     i = New UserDefinedTab With {
