@@ -1,7 +1,7 @@
 Namespace CRM.Detail
 ''' <summary>
 ''' Tab that fills row 1 of rvMain with a product's special price, line value, discount and line
-''' total for one quote quantity. Results are cached per product and quantity.
+''' total for one quote quantity. Results are cached per quote, company, product and quantity.
 ''' </summary>
 Public Class ProductsSpecialPricingTabItemControl
     Inherits DetailTabPageReportControl
@@ -19,7 +19,7 @@ Public Class ProductsSpecialPricingTabItemControl
 
     ''' <summary>
     ''' Arguments of the last quantity change that was handled. The currency code and mask below are
-    ''' fetched only while empty, then kept for the life of the control.
+    ''' fetched while empty, and cleared when the quote number changes.
     ''' </summary>
     Private _lastQuoteNo As Integer
     Private _lastQuoteFcurr As String
@@ -29,7 +29,8 @@ Public Class ProductsSpecialPricingTabItemControl
     Private _lastQuantity As Decimal
 
     ''' <summary>
-    ''' Key is product code followed by quantity, e.g. "ABC" and 12 gives "ABC12". Value layout: 0
+    ''' Key is quote number, operating company, product code and quantity, joined by a null
+    ''' character. Value layout: 0
     ''' home price, 1 home line value, 2 discount, 3 home line total, 4 foreign price, 5 foreign
     ''' line value, 6 foreign line total.
     ''' </summary>
@@ -90,6 +91,10 @@ Public Class ProductsSpecialPricingTabItemControl
             ' alone changes.
             If Not (_lastQuoteNo = e.QuoteNo AndAlso _lastOperatingCompany = e.OperatingCompany AndAlso _lastProductCode = e.ProductCode) OrElse _lastQuantity <> e.Quantity Then
 
+                If _lastQuoteNo <> e.QuoteNo Then
+                    _lastQuoteFcurr = Nothing
+                    _lastQuoteCurrMask = Nothing
+                End If
                 _lastQuoteNo = e.QuoteNo
                 _lastOperatingCompany = e.OperatingCompany
                 _lastProductCode = e.ProductCode
@@ -128,10 +133,11 @@ Public Class ProductsSpecialPricingTabItemControl
                 _specialPriceCache = New Dictionary(Of String, Decimal())
             End If
 
-            If _specialPriceCache.ContainsKey(_lastProductCode & _lastQuantity) Then
+            Dim ls_cacheKey As String = _lastQuoteNo.ToString() & ChrW(0) & _lastOperatingCompany & ChrW(0) & _lastProductCode & ChrW(0) & _lastQuantity.ToString()
+            If _specialPriceCache.ContainsKey(ls_cacheKey) Then
 
                 ' Cached data found, retrieve it from the cache and use it to populate the report
-                Dim la_cacheData() As Decimal = _specialPriceCache.Item(_lastProductCode & _lastQuantity)
+                Dim la_cacheData() As Decimal = _specialPriceCache.Item(ls_cacheKey)
                 ' An empty currency code means home currency, which reads slots 0, 1 and 3;
                 ' otherwise slots 4, 5 and 6 are read. Discount is slot 2 in both cases.
                 If String.IsNullOrEmpty(_lastQuoteFcurr) Then
@@ -174,7 +180,7 @@ Public Class ProductsSpecialPricingTabItemControl
                         End If
 
                         ' Save to cache
-                        _specialPriceCache.Add(_lastProductCode & _lastQuantity,
+                        _specialPriceCache.Add(ls_cacheKey,
                                            New Decimal() {
                                            SafeConvert(dr("home_price_decimal")),
                                            SafeConvert(dr("home_linevalue_decimal")),
