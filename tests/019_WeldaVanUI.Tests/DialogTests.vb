@@ -75,6 +75,30 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub DocumentTypeSelection_NarrowsTheListToTheGroupPicked_WhoseNameHoldsAnApostrophe()
+        Dim app = TestApp.LoggedIn()
+        Dim manager = app.GetConnectionFactory().GetConnectionManager()
+        manager.ExecuteNonQuery("insert into dba.doctypegroup (docgroupcd, docgroupdesc) values ('UI019G', 'UI019 customer''s letters') on conflict do nothing")
+        manager.ExecuteNonQuery("insert into dba.doctype (doctypecd, typedesc, docgroupcd) values ('UI019LET', 'Welcome letter', 'UI019G'), ('UI019FAX', 'Welcome fax', null) on conflict do nothing")
+        Try
+            Using dialog As New DocumentTypeSelection(app)
+                Dim offered As String() = Nothing
+                TestApp.ShowDialogAndClick(dialog, "btnCancel", Sub()
+                                                                    Dim groups = TestApp.Find(Of System.Windows.Forms.ComboBox)(dialog, "cboGroups")
+                                                                    Dim viewer = TestApp.Find(Of WeldaVan.UI.DataWindow.ReportViewer)(dialog, "rvDocType")
+                                                                    groups.SelectedItem = "UI019 customer's letters"
+                                                                    offered = Enumerable.Range(1, viewer.RowCount).Select(Function(r) CStr(viewer.GetItem(r, "doctypecd"))).ToArray()
+                                                                    groups.SelectedItem = "All Documents"
+                                                                End Sub)
+                Assert.Equal({"UI019LET"}, offered)
+            End Using
+        Finally
+            manager.ExecuteNonQuery("delete from dba.doctype where doctypecd like 'UI019%'")
+            manager.ExecuteNonQuery("delete from dba.doctypegroup where docgroupcd = 'UI019G'")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ProgressForm_RunsTheActionAndCloses()
         Dim ranOn As Integer = -1
         ProgressForm.Run(Sub() ranOn = Threading.Thread.CurrentThread.ManagedThreadId, "Working", CType(Nothing, IWin32Window))

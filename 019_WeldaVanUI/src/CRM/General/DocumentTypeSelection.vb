@@ -105,6 +105,8 @@ Public Class DocumentTypeSelection
                 cboGroups.Items.Add(rowDesc)
             Next
 
+            dg.Dispose()
+
             If filterBy <> "" Then
                 ' Changing SelectedItem raises SelectedIndexChanged, which applies the group
                 ' filter and saves the choice again.
@@ -143,7 +145,7 @@ Public Class DocumentTypeSelection
 
             Else
 
-                filterString = "docgroupdesc  = '" + selection + "'"
+                filterString = "docgroupdesc  = '" + CStr(selection).Replace("~", "~~").Replace("'", "~'") + "'"
 
                 Using p As New AppProfile(_appObject)
                     p.SetProfileSetting("w_response_select_doctype", "filterby", selection)
