@@ -17,7 +17,7 @@ Public Class ProblemSearch
     End Sub
 
     Public Overrides Function GetCrmClientSelectName() As String
-        Return "w_response_sheet_problem"
+        Return "w_response_select_problem"
     End Function
 
     Public Overrides Function GetCrmClientSheetName() As String
