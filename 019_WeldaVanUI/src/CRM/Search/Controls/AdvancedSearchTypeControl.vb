@@ -157,6 +157,9 @@ Public Class AdvancedSearchTypeControl
 
     Protected Overrides Sub OnSearchTriggered(ByVal e As System.EventArgs)
 
+        If Not rvResults.DataWindowControl.AcceptText Then
+            Return
+        End If
         SwitchFromQueryEditor(rvResults)
         MyBase.OnSearchTriggered(e)
 
@@ -346,10 +349,11 @@ Public Class AdvancedSearchTypeControl
                 autoPopupMoveColumns = appInst.GetProfileSetting("ChooseMoveColumns", "AlwaysPopupOnAdvancedSearch", "1")
             End Using
             If autoPopupMoveColumns = "1" Then
-                Dim frmMove As New ChooseMoveColumns
-                frmMove.SetDataWindow(rvResults, rvResults.DataWindowControl.GetDataWindowName, "", "")
-                frmMove.SetAdvancedSearch()
-                frmMove.ShowDialog(Me)
+                Using frmMove As New ChooseMoveColumns
+                    frmMove.SetDataWindow(rvResults, rvResults.DataWindowControl.GetDataWindowName, "", "")
+                    frmMove.SetAdvancedSearch()
+                    frmMove.ShowDialog(Me)
+                End Using
             End If
 
         Catch ex As Exception
