@@ -123,4 +123,45 @@ Public Class SearchTests
         Assert.Equal({"lead=1", "problem=1", "quote=1", "campaign=1", "contract=1", "document=1", "job=1", "mailmerge=1", "prodcatg=1", "sledger=1", "pledger=1", "campaignactivity=1"},
                      found.Select(Function(f) f.Key & "=" & f.Value).ToArray())
     End Sub
+    ''' <summary>A quick search for all operating companies after one for a single company finds the rows of every company.</summary>
+    <Fact>
+    Public Sub QuickSearch_ForAllCompanies_AfterOneCompany_FindsTheRowsOfEach()
+        Dim manager = _app.GetConnectionFactory().GetConnectionManager()
+        For Each opco In {"UK", "UI"}
+            manager.ExecuteNonQuery("insert into dba.sledger (opco, sledgerid, name) values (?, ?, ?)", opco, _prefix, _prefix & " ledger")
+        Next
+        Dim found As New List(Of Integer)
+        Dim stage = 0
+        Try
+            Using driver As New Timer() With {.Interval = 200}
+                Dim deadline = Stopwatch.StartNew()
+                AddHandler driver.Tick, Sub()
+                                            Dim form = Application.OpenForms.OfType(Of SearchForm).FirstOrDefault()
+                                            If form Is Nothing OrElse Not form.Visible Then Return
+                                            Dim search = TestApp.Find(Of SearchControl)(form, "MainSearchControl")
+                                            Dim opcos = TestApp.Find(Of System.Windows.Forms.ComboBox)(form, "cmbOpCode")
+                                            If stage = 3 OrElse deadline.Elapsed > TimeSpan.FromSeconds(60) Then
+                                                driver.Stop()
+                                                form.Close()
+                                            ElseIf stage = 0 OrElse (stage = 1 AndAlso search.Text.EndsWith(")")) Then
+                                                If stage = 1 Then found.Add(search.GetRowCount())
+                                                search.Text = ""
+                                                ' The company UK first, then "All Operating Companies" (code "").
+                                                opcos.SelectedItem = opcos.Items.Cast(Of WeldaVan.Configuration.OperatingCompany).Single(Function(o) o.Code = If(stage = 0, "UK", ""))
+                                                search.SetSearchText(_prefix)
+                                                search.PerformSearch()
+                                                stage += 1
+                                            ElseIf stage = 2 AndAlso search.Text.EndsWith(")") Then
+                                                found.Add(search.GetRowCount())
+                                                stage = 3
+                                            End If
+                                        End Sub
+                driver.Start()
+                SearchFactory.LoadSearchDialog("sledger", Nothing)
+            End Using
+        Finally
+            manager.ExecuteNonQuery("delete from dba.sledger where sledgerid = ?", _prefix)
+        End Try
+        Assert.Equal({1, 2}, found.ToArray())
+    End Sub
 End Class

@@ -66,6 +66,8 @@ Public Class BasicReportSearchType
                 Else
                     _showSearchTextbox = False
                 End If
+            Else
+                _showSearchTextbox = False
             End If
 
             ' Quick search overrides the argument check.
@@ -85,13 +87,13 @@ Public Class BasicReportSearchType
         Else
             If GetCustomSearch.QuickSearch Then 'If its a quick search I need to manually set the reports adaptive SQL.
                 'The reason this is done manually and not with where clauses is due to performance issue.
+                ' Criteria are reset first so that the company filter from an earlier search
+                ' does not pile up with the new one.
+                GetSearchTypeControl(True).rvResults.ResetOriginalSqlSelectCriteria()
                 If Trim(operatingCompany) <> "" Then
                     Dim ocColumnName As String = GetDrilldownService.GetOperatingCompanyField(New List(Of String)(_report.GetControls)) 'Get the operating company field
                     Dim ocColumn As WeldaVan.DataWindow.DWColumn = _report.GetControlObject(Of WeldaVan.DataWindow.DWColumn)(ocColumnName) 'Get the oc column object
 
-                    ' Criteria are reset first so that the company filter from an earlier search
-                    ' does not pile up with the new one.
-                    GetSearchTypeControl(True).rvResults.ResetOriginalSqlSelectCriteria()
                     ' Matches rows whose company column starts with the given code, for example
                     ' "AB" matches "AB01".
                     GetSearchTypeControl(True).rvResults.AddSelectCriteria(New Database.WhereClause(ocColumn.DBName, Database.CriteriaMatchType.StartsWith, New Database.WhereClause(operatingCompany, True)))
