@@ -7,8 +7,8 @@ Partial Class SearchControl
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Try
-            If disposing AndAlso components IsNot Nothing Then
-                components.Dispose()
+            If disposing Then
+                If components IsNot Nothing Then components.Dispose()
                 If Not _customSearchFactory Is Nothing Then
                     _customSearchFactory.Dispose()
                     _customSearchFactory = Nothing
