@@ -203,7 +203,7 @@ Public Class SearchControl
     Protected Overrides Sub OnParentChanged(e As EventArgs)
         If Not Me.DesignMode Then
             MyBase.OnParentChanged(e)
-            If Not FindForm() Is Nothing Then
+            If TypeOf FindForm() Is ReportDialog Then
                 If Not _selectedSearchType Is Nothing Then
                     _selectedSearchType.SearchService.Initialise(CType(FindForm(), WeldaVan.UI.CRM.Search.ReportDialog))
                 End If
@@ -602,13 +602,16 @@ Public Class SearchControl
 
                 ' The selected company is captured on the UI thread before the worker starts.
                 Dim opco As Object = cmbOpCode.SelectedItem
+                Dim searchText As String = txtSearch.Text
                 Dim t As New Thread(Sub()
                                         Try
                                             ' Cleared before every run, so SearchFinished only
                                             ' sees an error from the current search.
                                             _loadingError = Nothing
-                                            _selectedSearchType.PerformSearch(txtSearch.Text, CType(opco, OperatingCompany).Code)
-                                            _selectedSearchType.SetFocusOnResults()
+                                            _selectedSearchType.PerformSearch(searchText, CType(opco, OperatingCompany).Code)
+                                            Me.Invoke(Sub()
+                                                          _selectedSearchType.SetFocusOnResults()
+                                                      End Sub)
                                         Catch exc As Exception
 
                                             Config.GetDataWindowFactory().AppObject.GetLogger().WriteLine(exc.ToString())
