@@ -332,8 +332,9 @@ Public Class SearchDropDown
 
         SyncLock _dropDown
             Try
-                _dropDown.Close()
-                _dropDown.Dispose()
+                Dim form As SearchDropDownForm = _dropDown
+                form.Close()
+                form.Dispose()
                 _dropDown = Nothing
             Catch ex As Exception
             End Try
@@ -341,8 +342,8 @@ Public Class SearchDropDown
     End Sub
 
     ''' <summary>
-    ''' The drop-down stays closed and disabled while searching; the term is recorded and written to
-    ''' the registry as the search starts.
+    ''' The drop-down stays closed and disabled while searching; when free text is allowed, the term
+    ''' is recorded and written to the registry as the search starts.
     ''' </summary>
     Public Sub StartSearch()
         If _searching Then Exit Sub
@@ -350,8 +351,10 @@ Public Class SearchDropDown
         pctSearchStop.Image = WeldaVan.UI.Resources.PSCRM16.icons_dialog_stop_16_stop_png
         pctDropDown.Enabled = False
         _searching = True
-        SetSearchHistoryItem(txtSearch.Text)
-        SaveSearchHistory()
+        If _autoCompleteSource IsNot Nothing Then
+            SetSearchHistoryItem(txtSearch.Text)
+            SaveSearchHistory()
+        End If
     End Sub
 
     Public Sub StopSearch()
@@ -374,7 +377,7 @@ Public Class SearchDropDown
 
         Dim result As Boolean = False
 
-        If Not SelectedSearch.QueryMode AndAlso
+        If index >= 0 AndAlso Not SelectedSearch.QueryMode AndAlso
            String.IsNullOrWhiteSpace(SelectedSearch.RetrievalArgumentsReport) Then
 
             ' Check if QuickSearch
@@ -395,6 +398,8 @@ Public Class SearchDropDown
         If result Then
             LoadSearchHistory()
             txtSearch.Text = _lastSearch
+        Else
+            _autoCompleteSource = Nothing
         End If
 
         ' The choice is stored per object type even when the text box ends up hidden.
