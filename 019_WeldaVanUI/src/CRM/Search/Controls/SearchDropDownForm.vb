@@ -136,6 +136,13 @@ Public Class SearchDropDownForm
             RemoveHandler _parent.KeyDown, AddressOf Parent_KeyDown
             RemoveHandler _parent.KeyPress, AddressOf Parent_KeyPress
 
+            If _parentWindow IsNot Nothing Then
+                _parentWindow.ReleaseHandle()
+            End If
+            If _rootWindow IsNot Nothing Then
+                _rootWindow.ReleaseHandle()
+            End If
+
             MyBase.OnClosed(e)
         Catch ex As Exception
             ExceptionManager.HandleError(ex)
@@ -146,9 +153,9 @@ Public Class SearchDropDownForm
         Try
             MyBase.OnMouseMove(e)
 
-            ' Maps the mouse Y to a row. With an item height of 16, Y = 1..16 gives 0, Y = 17..32
-            ' gives 1, and Y = 0 gives -1.
-            _selectedIndex = CInt(Math.Ceiling(e.Y / GetItemHeight()) - 1)
+            ' Maps the mouse Y to a row. With an item height of 16, Y = 0..15 gives 0, Y = 16..31
+            ' gives 1.
+            _selectedIndex = CInt(Math.Floor(e.Y / GetItemHeight()))
 
             If _selectedIndex >= _parent.SearchItems.Count OrElse _selectedIndex < 0 Then
                 _selectedIndex = -1
@@ -278,7 +285,9 @@ Public Class SearchDropDownForm
     Private Sub Parent_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs)
         Try
             OnKeyPress(e)
-            e.Handled = True
+            If e.KeyChar = ChrW(13) Then
+                e.Handled = True
+            End If
         Catch ex As Exception
             ExceptionManager.HandleError(ex)
         End Try
