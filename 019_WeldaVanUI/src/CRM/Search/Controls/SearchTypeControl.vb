@@ -108,6 +108,7 @@ Partial Public Class SearchTypeControl
 
     Private Sub SearchTypeControl_Load(sender As Object, e As EventArgs) Handles Me.Load
         Try
+            _loaded = True
             If Not _initialised AndAlso _initialiseRequested Then
                 Initialise()
             End If
