@@ -62,7 +62,14 @@ Public Class ReportDialog
         Text = _search.GetTitleText
 
         Dim bmpImage = DirectCast(Resources.ResourceManager.GetImage(_search.GetMainImage, Resources.ResourceManager.ImageSize.Size16), Bitmap)
-        Icon = System.Drawing.Icon.FromHandle(bmpImage.GetHicon)
+        Dim hIcon = bmpImage.GetHicon
+        Try
+            Using tmpIcon = System.Drawing.Icon.FromHandle(hIcon)
+                Icon = DirectCast(tmpIcon.Clone, System.Drawing.Icon)
+            End Using
+        Finally
+            UI.Native.NativeMethods.DestroyIcon(hIcon)
+        End Try
     End Sub
 
     Public Function GetDrillDownValues() As DrillDownValue()
