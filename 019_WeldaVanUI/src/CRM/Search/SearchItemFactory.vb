@@ -233,10 +233,11 @@ Public Class SearchItemFactory
 
     Public Function GetCustomReportSearchItem(ByVal reportId As String) As SearchItem
 
-        With GetCacheManager().GetDataStoreLite(New WeldaVan.Configuration.CacheManager.LoadCachedDataStoreLiteParameters With {
+        Using reportsMenu As DataStoreLite = GetCacheManager().GetDataStoreLite(New WeldaVan.Configuration.CacheManager.LoadCachedDataStoreLiteParameters With {
                 .Name = "d_cache_reportsmenu",
                 .DependantSections = {"datavalues\system_reportsmenu"}
             })
+        With reportsMenu
 
             .SetFilter("(reportid = '" & LCase(reportId) & "') AND " & GetDictionaryFilterString())
 
@@ -253,6 +254,7 @@ Public Class SearchItemFactory
                                              .GetItem(1, "querymode") = "1")
 
         End With
+        End Using
 
     End Function
 
