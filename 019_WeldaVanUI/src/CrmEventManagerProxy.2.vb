@@ -50,6 +50,8 @@ Friend Class CrmEventManagerProxy
    If control IsNot Nothing Then
     control.HandleGeneralEventFeedback()
    End If
+
+   Return iRes
   End If
 
   Return -2
