@@ -5,12 +5,14 @@ Friend Class CrmEventManagerProxy
     Implements WeldaVan.Extensibility.CrmEventManager
 
     Private _manager As CrmEventManager
+    Private ReadOnly _queueLock As New Object()
+    Private _pending As Task = Task.FromResult(0)
     Friend Sub SetCrmEventManager(manager As CrmEventManager)
         _manager = manager
     End Sub
 
     Private Sub FireEventAsync(e As CrmEventArgs)
-        Task.Run(Sub()
+        _pending = _pending.ContinueWith(Sub(t)
                      SyncLock Me
                          Try
                              If _manager Is Nothing Then
@@ -23,7 +25,7 @@ Friend Class CrmEventManagerProxy
                              Telemetry.Value.TrackException(ex)
                          End Try
                      End SyncLock
-                 End Sub)
+                 End Sub, TaskScheduler.Default)
     End Sub
 
     Private Sub RegisterEventProcessor(evtProcType As Type, internalName As String) Implements CrmEventManager.RegisterEventProcessor
@@ -39,8 +41,14 @@ Friend Class CrmEventManagerProxy
     End Sub
 
     Public Sub FireEvent(e As CrmEventArgs, enable_freeze As Boolean) Implements CrmEventManager.FireEvent
-        ToggleFreeze(enable_freeze)
-        FireEventAsync(e)
+        SyncLock _queueLock
+            _pending = _pending.ContinueWith(Sub(t)
+                                                 SyncLock Me
+                                                     ToggleFreeze(enable_freeze)
+                                                 End SyncLock
+                                             End Sub, TaskScheduler.Default)
+            FireEventAsync(e)
+        End SyncLock
     End Sub
 
     Public Sub FreezeEventProcessor(eventProcessorType As Type) Implements CrmEventManager.FreezeEventProcessor
