@@ -84,21 +84,26 @@ Namespace DataWindow.Actions
           ' first, and -1 means the user cancelled and nothing runs. With no existing contacts it
           ' stays 1.
           Dim keepExisting As Integer = 1
-          Dim existingCount = App.SharedInstance.GetConnectionFactory.GetConnectionManager.ExecuteScalar("select count() from dba.campaignactivitycontact where campaignactivityid = ?;", objectId)
-          If existingCount > 0 Then
-            Dim whatToDoDialog As New ExistingContactDialog()
-            If whatToDoDialog.ShowDialog() <> DialogResult.Cancel Then
-              Select Case whatToDoDialog.result
-                Case "DELETE"
-                  keepExisting = 0
-                Case "KEEP"
-                  keepExisting = 1
-                Case Else
-                  keepExisting = -1
-              End Select
-            Else
-              keepExisting = -1
-            End If
+          Dim hasExisting As Boolean
+          Using countCm As Database.ConnectionManager = App.SharedInstance.GetConnectionFactory.GetConnectionManager()
+            Dim existingCount = countCm.ExecuteScalar("select count() from dba.campaignactivitycontact where campaignactivityid = ?;", objectId)
+            hasExisting = existingCount > 0
+          End Using
+          If hasExisting Then
+            Using whatToDoDialog As New ExistingContactDialog()
+              If whatToDoDialog.ShowDialog() <> DialogResult.Cancel Then
+                Select Case whatToDoDialog.result
+                  Case "DELETE"
+                    keepExisting = 0
+                  Case "KEEP"
+                    keepExisting = 1
+                  Case Else
+                    keepExisting = -1
+                End Select
+              Else
+                keepExisting = -1
+              End If
+            End Using
           End If
 
           If keepExisting >= 0 Then
@@ -208,13 +213,19 @@ Namespace DataWindow.Actions
       Using cm As Database.ConnectionManager = App.SharedInstance.GetConnectionFactory().GetConnectionManager()
         Dim args = New Object() {activityId, reportXML, xpath, keepFlag}
         Dim rdr As IDataReader = cm.ExecuteReader("call dba.campaign_add_contacts_to_activity_xml(?,?,?,?);", args)
-        If rdr.Read() Then
+        Dim found As Boolean = rdr.Read()
+        rdr.Close()
+        If found Then
           args = New Object() {activityId}
           rdr = cm.ExecuteReader("call dba.campaign_filter_contacts_on_activity(?);", args)
-          If rdr.Read() Then
+          found = rdr.Read()
+          rdr.Close()
+          If found Then
             args = New Object() {activityId}
             rdr = cm.ExecuteReader("call dba.campaign_update_campaign_activity_contacts(?);", args)
-            If rdr.Read() Then
+            found = rdr.Read()
+            rdr.Close()
+            If found Then
               Return True
             End If
           End If
