@@ -493,11 +493,12 @@ Public Class ChooseMoveColumns
     End Sub
 
     ''' <summary>
-    ''' Runs on every close, OK or Cancel. It also runs when the checkbox was never shown, in which
-    ''' case it writes "0".
+    ''' Runs on every close, OK or Cancel. When the checkbox was never shown, nothing is
+    ''' written.
     ''' </summary>
     Private Sub ChooseMoveColumns_Closing(sender As System.Object, e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Try
+            If Not _isAdvancedSearch Then Return
 
             Dim as_alwaysPopup As String
             If chkAlwaysPopup.Checked Then
