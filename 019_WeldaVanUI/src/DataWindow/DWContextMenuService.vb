@@ -147,9 +147,10 @@ Namespace DataWindow
 
 		Private Sub io_mainContextMenu_ChooseMoveColumnMenuItemClicked(ByVal sender As Object, ByVal e As EventArgs) Handles io_dwContextMenu.ChooseMoveColumnMenuItemClicked
 			Try
-				Dim lo_moveColumnDialog As New ChooseMoveColumns
-				lo_moveColumnDialog.SetDataWindow(io_dataWindowControl, io_dataWindowControl.GetDataWindowName, "", "")
-				lo_moveColumnDialog.ShowDialog(io_dataWindowControl)
+				Using lo_moveColumnDialog As New ChooseMoveColumns
+					lo_moveColumnDialog.SetDataWindow(io_dataWindowControl, io_dataWindowControl.GetDataWindowName, "", "")
+					lo_moveColumnDialog.ShowDialog(io_dataWindowControl)
+				End Using
 			Catch ex As Exception
 				ExceptionManager.HandleError(ex)
 			End Try
