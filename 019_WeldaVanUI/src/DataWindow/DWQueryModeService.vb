@@ -115,9 +115,9 @@ Friend Class DWQueryModeService
                 ' Order By Location & Visible
                 For Each col As KeyValuePair(Of String, BaseDataWindowChild) In (From Col1 In io_dataWindow.GetControlObjects(ControlType.Column Or ControlType.ComputedColumn) Order By Col1.Value.Location.X Where Col1.Value.Visible = True)
                     l_tabct += 10
-                    ' A tab value of 0 takes the visible columns out of the tab order once query
+                    ' The visible columns get a left-to-right tab order once query
                     ' mode ends.
-                    io_dataWindow.Modify(col.Key + ".TabSequence=0")
+                    io_dataWindow.Modify(col.Key + ".TabSequence=" & l_tabct)
                 Next
 
             Case lb_enable
