@@ -48,7 +48,7 @@ Public Class DataWindowSortForm
                 ' A column's header text control has the column's name plus a "_t" suffix. Without
                 ' one, the column name itself is shown.
                 If io_sourceDataWindow.GetControls().Contains(lstVisibleColumns(i) & "_t") Then
-                    ls_displayName = dwMain.GetControlObject(Of DWText)(lstVisibleColumns(i) & "_t").Text
+                    ls_displayName = io_sourceDataWindow.GetControlObject(Of DWText)(lstVisibleColumns(i) & "_t").Text
                 Else
                     ls_displayName = lstVisibleColumns(i)
                 End If
