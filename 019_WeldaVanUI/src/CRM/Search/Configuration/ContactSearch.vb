@@ -17,11 +17,11 @@ Public Class ContactSearch
     End Sub
 
     Public Overrides Function GetCrmClientSelectName() As String
-        Return "w_sheet_list_contact"
+        Return "w_response_select_contact"
     End Function
 
     Public Overrides Function GetCrmClientSheetName() As String
-        Return "w_response_select_contact"
+        Return "w_sheet_list_contact"
     End Function
 
     Public Overrides Function GetNewListObject() As ListObject
