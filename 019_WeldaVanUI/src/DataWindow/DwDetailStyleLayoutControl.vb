@@ -211,7 +211,7 @@ Public Class DwDetailStyleLayoutControl
                     End If
 
                     If GetPropertyValue(KEYWORD_STARTNEXTBLOCK, value) AndAlso IsNumeric(value) Then
-                        StartNewLine = (value = "1")
+                        StartNextBlock = (value = "1")
                     End If
 
                     If GetPropertyValue(KEYWORD_REQUIRED, value) AndAlso IsNumeric(value) Then
