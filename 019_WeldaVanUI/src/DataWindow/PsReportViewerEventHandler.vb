@@ -74,7 +74,7 @@ Public Class PsReportViewerEventHandler
                 ' There is no feedback callback, so a click cannot be cancelled.
                 Config.GetCrmEventManager().ProcessEvent(eventID, GetControl, Nothing, e)
             ElseIf Config.GetCrmEventManager().Initialised Then
-                RemoveHandler _reportViewer.ClickedBefore, AddressOf _control_ClickedBefore
+                RemoveHandler _dataWindowControl.MouseClick, AddressOf _dataWindowControl_ClickedBefore
             End If
         Catch ex As Exception
             WeldaVan.UI.ErrorHandler.ExceptionManager.ProcessException(ex)
