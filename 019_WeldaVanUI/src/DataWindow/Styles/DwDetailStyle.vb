@@ -34,11 +34,11 @@ Namespace DataWindow.Styles
                 End If
 
 
-                Dim multi As UpdateCharacteristics = detailUpdates.FirstOrDefault(Function(x) x.Table = "dba." & detailTable)
+                Dim multi As UpdateCharacteristics = detailUpdates.FirstOrDefault(Function(x) x.Table = detailSchema & "." & detailTable)
 
                 If multi Is Nothing Then
                     multi = New UpdateCharacteristics
-                    multi.Table = "dba." & detailTable
+                    multi.Table = detailSchema & "." & detailTable
                     multi.KeyColumns = New List(Of String)
                     multi.UpdateableColumns = New List(Of String)
                     multi.UpdateKeyInPlace = False
@@ -71,8 +71,8 @@ Namespace DataWindow.Styles
                     column = parts(1)
 
                     ' Columns bound to a table that is not an update table are not saved by this
-                    ' service.
-                    Dim multi As UpdateCharacteristics = detailUpdates.FirstOrDefault(Function(x) x.Table = detailSchema & "." & masterTable)
+                    ' service. DBName holds no schema, so the entry is found by its bare table name.
+                    Dim multi As UpdateCharacteristics = detailUpdates.FirstOrDefault(Function(x) Split(x.Table, ".")(1) = masterTable)
 
                     If multi Is Nothing Then
                         Continue For
@@ -114,10 +114,10 @@ Namespace DataWindow.Styles
 
                     rowCount = rc_list.Retrieve(detailSchema, detailTable)
 
-                    ' An empty key lookup ends the scan for all later tables as well. They keep
-                    ' empty key lists and no masters.
+                    ' An empty key lookup skips only this table. It keeps an empty key list and
+                    ' no masters.
                     If rc_list.RowCount < 1 Then
-                        Exit For
+                        Continue For
                     End If
 
                     For Each col As String In kvp.UpdateableColumns
