@@ -218,7 +218,7 @@ Public Class DwGridStyle
         If Trim(dcolor).Contains(vbTab) Or Trim(dcolor).Contains("~t") Then
             'Do nothing
         Else
-            If IsNumeric(dcolor) AndAlso Color.FromArgb(CInt(dcolor)).ToKnownColor = KnownColor.Black Then
+            If IsNumeric(dcolor) AndAlso CInt(dcolor) = RGB(0, 0, 0) Then
                 varString.Append(colName + ".color='" & RGB(80, 80, 80) & "' ")
             End If
         End If
@@ -244,8 +244,8 @@ Public Class DwGridStyle
         ' In a background expression, the text RGB(255,255,255) is swapped for the transparent
         ' value. A plain numeric white becomes transparent as well.
         If strTrans.Contains(vbTab) Then
-            varString.Append(colName + ".background.color=" & UCase(Trim(strTrans)).Replace("RGB(255,255,255)", TRANSPARENT) + " ")
-        ElseIf IsNumeric(strTrans) AndAlso Color.FromArgb(CInt(strTrans)).ToKnownColor = KnownColor.White Then
+            varString.Append(colName + ".background.color=" & Replace(Trim(strTrans), "RGB(255,255,255)", TRANSPARENT, 1, -1, CompareMethod.Text) + " ")
+        ElseIf IsNumeric(strTrans) AndAlso CInt(strTrans) = RGB(255, 255, 255) Then
             varString.Append(colName + ".background.color=" + TRANSPARENT + " ")
         End If
         ' All collected settings are applied in a single Modify.
