@@ -60,6 +60,21 @@ Public Class ReportViewerTests
     End Sub
 
     <Fact>
+    Public Sub Filter_ExcludingAnEmptyCell_ThenBySelectionOfAQuotedText_KeepsTheRowWithThatText()
+        Dim manager = _app.GetConnectionFactory().GetConnectionManager()
+        manager.ExecuteNonQuery("update dba.contact set email = null where surname = ?", _prefix & "Brown")
+        manager.ExecuteNonQuery("update dba.contact set forename = ? where surname = ?", "Ann ""Jo""", _prefix & "Clark")
+        Assert.Equal(3, _viewer.Retrieve(_prefix & "%"))
+        Dim styles = _viewer.DataWindowControl.GetStyleService()
+
+        styles.FilterExcludingSelection(Array.IndexOf(Surnames(), "Brown") + 1, "email")
+        Assert.Equal({"Adams", "Clark"}, Surnames().OrderBy(Function(n) n))
+
+        styles.FilterBySelection(Array.IndexOf(Surnames(), "Clark") + 1, "forename")
+        Assert.Equal({"Clark"}, Surnames())
+    End Sub
+
+    <Fact>
     Public Sub ChooseColumns_HidesTheColumnsMovedOut()
         Using dialog As New ChooseMoveColumns()
             dialog.SetDataWindow(_viewer.DataWindowControl, "d_list_contacts_bysurname", "", "")

@@ -37,7 +37,7 @@ Public Class DwGridStyleService
             ' is_sort keeps the string.
             Try
                 _dw.ClearSort()
-                _dw.GetSort(is_sort)
+                _dw.SetSortString(is_sort)
                 _dw.ApplySort()
             Catch ex As Exception
                 'Continuing, but not applying a sort this time !!
@@ -104,7 +104,7 @@ Public Class DwGridStyleService
             ' The click position is in pixels relative to the control. It is converted to
             ' DataWindow units and shifted by the horizontal scroll offset so it can be compared
             ' with the heading's x.
-            li_upos = Sybase.DataWindow.Utility.PixelsToUnits(ao_location.X + _dw.PointToClient(_dw.Location).X, Sybase.DataWindow.Axis.X_Axis)
+            li_upos = Sybase.DataWindow.Utility.PixelsToUnits(ao_location.X, Sybase.DataWindow.Axis.X_Axis)
             li_upos = li_upos + _dw.ScrollOffset
             li_uorgpos = CType(_dw.Describe(ls_colname + ".x"), Int32)
             li_uorgwidth = CType(_dw.Describe(ls_colname + ".width"), Int32)
@@ -205,7 +205,7 @@ Public Class DwGridStyleService
                 led_sortdir = ao_sortDirection
             End If
         Else
-            led_sortdir = Database.SortDirection.Ascending
+            led_sortdir = ao_sortDirection
         End If
 
         Me.DeleteVisuals()
@@ -563,9 +563,14 @@ Public Class DwGridStyleService
 
         End SyncLock
 
-        ' The ByRef assignment makes the caller's dictionary the same instance as columns, so the
-        ' next comparison runs against the widths just saved.
-        originalwidths = columns
+        ' The ByRef assignment gives the caller a copy of its widths with the saved ones merged in,
+        ' so the next comparison runs against every known width.
+        Dim merged As New Dictionary(Of String, Integer)
+        If originalwidths IsNot Nothing Then merged = New Dictionary(Of String, Integer)(originalwidths)
+        For Each col In columns
+            merged(col.Key) = col.Value
+        Next
+        originalwidths = merged
 
         appObject.GetCacheManager().ForceReportRefresh(dwName, "", context)
         appObject.GetCacheManager().ForceReportRefresh("d_cache_dwlayout", "", "")
@@ -603,7 +608,8 @@ Public Class DwGridStyleService
     Public Overrides Sub ResetToOriginalSort()
         MyBase.ResetToOriginalSort()
 
-        _dw.SetSortString(ResetDwSortAndGetOriginalSort(AppObject, DwName, Context))
+        is_original_sort = ResetDwSortAndGetOriginalSort(AppObject, DwName, Context)
+        _dw.SetSortString(is_original_sort)
 
     End Sub
 
@@ -861,7 +867,7 @@ Public Class DwGridStyleService
             OrElse ls_coltype = "real" Then
                 ls_filterExpression = as_columnName & " = " & ls_value
             Else
-                ls_filterExpression = "string(" & as_columnName & ") = """ & ls_value & """"
+                ls_filterExpression = "string(" & as_columnName & ") = """ & Replace(Replace(ls_value, "~", "~~"), """", "~""") & """"
             End If
         End If
 
@@ -920,7 +926,7 @@ Public Class DwGridStyleService
         End If
 
         If _dw.IsItemNull(ai_row, as_columnName) Then
-            ls_filterExpression = "isnull(" & as_columnName & ")"
+            ls_filterExpression = "not isnull(" & as_columnName & ")"
         Else
             ls_value = _dw.GetItem(ai_row, as_columnName)
 
