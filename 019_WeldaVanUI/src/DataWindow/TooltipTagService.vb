@@ -186,6 +186,7 @@ Namespace DataWindow
                 lo_loadReportAction.SetParameter("title", title)
                 lo_loadReportAction.DoAction()
             Catch ex As Exception
+                ErrorHandler.ExceptionManager.HandleError(ex)
                 Return
             End Try
         End Sub
@@ -253,8 +254,8 @@ Namespace DataWindow
                 ls_tagDef = Split(ls_tagDefText, "=", 2)
 
                 If ls_tagDef.Count > 1 Then
-                    If tags.ContainsKey(ls_tagDef(0)) Then
-                        tags(LCase(ls_tagDef(0))) = ls_tagDef(1)
+                    If tags.ContainsKey(Trim(LCase(ls_tagDef(0)))) Then
+                        tags(Trim(LCase(ls_tagDef(0)))) = ls_tagDef(1)
                     Else
                         tags.Add(Trim(LCase(ls_tagDef(0))), ls_tagDef(1))
                     End If
@@ -294,14 +295,15 @@ Namespace DataWindow
                 lo_childdw = DataWindow.GetChild(ls_targetColumn)
                 If lo_childdw IsNot Nothing Then
 
-                    ' The connection manager marks this transaction in use. If binding or
-                    ' retrieval fails, it is handed back by clearing InUse. The error is
+                    ' The connection manager marks this transaction in use. After binding and
+                    ' retrieval it is handed back by clearing InUse. Any error is
                     ' swallowed, so the ArgClearTargetColumn step still runs.
                     Dim ao_trans = DataWindow.GetConnectionManager.GetAvailableTransactionAndSetInUse
                     Try
                         lo_childdw.SetTransaction(ao_trans)
                         lo_childdw.Retrieve(ls_value)
                     Catch ex As Exception
+                    Finally
                         If ao_trans IsNot Nothing Then ao_trans.InUse = False
                     End Try
                 Else
@@ -369,10 +371,10 @@ Namespace DataWindow
 
             If tags.ContainsKey("url") = False Then Return
 
-            ' The tag value is lowercased, so a {column} name is looked up in lowercase.
-            Dim value As String = LCase(GetTagValue(tags, "url"))
+            ' A {column} name is looked up in lowercase.
+            Dim value As String = GetTagValue(tags, "url")
 
-            If value = "auto" Then
+            If LCase(value) = "auto" Then
                 ' Automatic use of value in associated dw column(table.column).  
                 ' Used when the tooltip table.column is not written to by the dw
                 ' and the column should be directly associated with the tooltip text value.
@@ -382,7 +384,7 @@ Namespace DataWindow
                 If Not IsWebLink(ls_url) Then ls_url = ""
             ElseIf Left(value, 1) = "{" And Right(value, 1) = "}" Then
                 ' Get the column name by trimming off {}.
-                Dim ls_urlColumn As String = Mid(value, 2, Len(value) - 2)
+                Dim ls_urlColumn As String = Mid(LCase(value), 2, Len(value) - 2)
 
                 Try
                     ' Get the value of the dw column.
@@ -548,8 +550,10 @@ Namespace DataWindow
                             drillDownType = searchForm.GetDrillDownType
 
                         Case Else
+                            searchForm.Dispose()
                             Return
                     End Select
+                    searchForm.Dispose()
                 End If
 
                 ' Append mode keeps the existing value in front, so an existing "7" and a new "9"
@@ -581,7 +585,7 @@ Namespace DataWindow
                         DataWindow.Modify(lookupTarget & ".Edit.CodeTable='yes'")
 
                         Dim valuesText As String = drillDownValueText & vbTab & valuesList & "/"
-                        DataWindow.Modify(lookupTarget & ".Values='" & valuesText & "'")
+                        DataWindow.Modify(lookupTarget & ".Values='" & valuesText.Replace("~", "~~").Replace("'", "~'") & "'")
                     End If
                 End If
             End If
