@@ -204,6 +204,7 @@ Namespace ErrorHandler
      errorForm.SetErrorObject(ao_errorObject)
      App.SharedInstance.GetLogger().WriteLine("Before Show Dialog", LOG_SECTION)
      errorForm.ShowDialog(Config.ParentForm)
+     errorForm.Dispose()
      Return 1
     Case ExceptionOutputMode.LogFileOnly
      so_logger.GetLogger().WriteLine(ao_errorObject.ToString())
@@ -348,8 +349,8 @@ Namespace ErrorHandler
    Try
     If errorObj Is Nothing OrElse errorObj?.ExceptionObject Is Nothing Then Exit Sub
 
-    Dim properties As Dictionary(Of String, String) = errorObj.ExceptionDetails
-    properties.Add("ToString", errorObj.ExceptionObject.ToString)
+    Dim properties As Dictionary(Of String, String) = New Dictionary(Of String, String)(errorObj.ExceptionDetails)
+    properties("ToString") = errorObj.ExceptionObject.ToString
     Telemetry.Value.TrackException(errorObj.ExceptionObject, properties)
    Catch ex As Exception
     'Log the exception to the log file. And continue.
@@ -408,6 +409,10 @@ Namespace ErrorHandler
     NotifyError(ao_errorObject)
    Catch ex As Exception
    End Try
+
+   If SendErrorReports Then
+    SendError(sb.ToString())
+   End If
 
   End Sub
 
