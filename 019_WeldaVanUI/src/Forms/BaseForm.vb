@@ -89,6 +89,8 @@ Public Class BaseForm
             Native.NativeMethods.SendMessage(Handle, Native.NativeMethods.WM_SETREDRAW, New IntPtr(1), IntPtr.Zero)
             Refresh()
         Catch ex As Exception
+            Native.NativeMethods.SendMessage(Handle, Native.NativeMethods.WM_SETREDRAW, New IntPtr(1), IntPtr.Zero)
+            Refresh()
             WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
@@ -183,7 +185,7 @@ Public Class BaseForm
             End If
 
             ls_settings = GetSetting(ls_appName, UI_CONST, Name & ".WindowState", "")
-            If IsNumeric(ls_settings) Then
+            If IsNumeric(ls_settings) AndAlso CInt(ls_settings) <> CInt(FormWindowState.Minimized) Then
                 ' The stored value is the integer written on closing, for example 2 for Maximized.
                 WindowState = CType(ls_settings, FormWindowState)
             End If
