@@ -16,9 +16,9 @@ Namespace Forms
         Private _eventHandler As PsControlEventHandler = New PsControlEventHandler(Me)
         Private _customisationVisible As Boolean = True
         ''' <summary>
-        ''' Requested visibility. It is False until SetVisibleCore is first called.
+        ''' Requested visibility. It is True, like the default Visible, until SetVisibleCore is first called.
         ''' </summary>
-        Private _visible As Boolean
+        Private _visible As Boolean = True
 
 #Region "Click events"
 #Region "Click before event"
