@@ -17,10 +17,10 @@ Namespace Forms
         Private _eventHandler As PsControlEventHandler = New PsControlEventHandler(Me)
         Private _customisationVisible As Boolean = True
         ''' <summary>
-        ''' Last visibility requested through Visible. It stays False until SetVisibleCore first
-        ''' runs.
+        ''' Last visibility requested through Visible. It starts True, matching a new control,
+        ''' until SetVisibleCore first runs.
         ''' </summary>
-        Private _visible As Boolean
+        Private _visible As Boolean = True
 
 #Region "Click events"
 #Region "Click before event"
