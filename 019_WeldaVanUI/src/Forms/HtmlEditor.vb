@@ -95,10 +95,11 @@ Public Class HtmlEditor
                 For j As Integer = tab.Items.Count - 1 To 0 Step -1
                     Dim group As RadRibbonBarGroup = DirectCast(tab.Items(j), RadRibbonBarGroup)
                     Dim hasThisGroupKey As Boolean = False
+                    Dim groupKey As String = group.Text.Replace("&amp;", "&")
                     If hasTabKey Then
-                        hasThisGroupKey = allowedTabs(tab.Text).ContainsKey(group.Text)
+                        hasThisGroupKey = allowedTabs(tab.Text).ContainsKey(groupKey)
                         If hasThisGroupKey Then
-                            If allowedTabs(tab.Text)(group.Text) Is Nothing Then
+                            If allowedTabs(tab.Text)(groupKey) Is Nothing Then
                                 tab.Items.Remove(group)
                                 Continue For
                             End If
@@ -109,7 +110,7 @@ Public Class HtmlEditor
                         Dim item As RadItem = group.Items(k)
                         If hasTabKey Then
                             If hasThisGroupKey Then
-                                If allowedTabs(tab.Text)(group.Text).Contains(item.Text) Then
+                                If allowedTabs(tab.Text)(groupKey).Contains(item.Text) Then
                                     group.Items.Remove(item)
                                     Continue For
                                 End If
