@@ -106,6 +106,23 @@ Public Class DialogTests
         Assert.NotEqual(-1, ranOn)
         Assert.Empty(Application.OpenForms.OfType(Of ProgressForm))
     End Sub
+
+    <Fact>
+    Public Sub MessageDialog_WithAnEmptyText_OpensAndReturnsTheButtonClicked()
+        Dim user As New Timer() With {.Interval = 200}
+        AddHandler user.Tick, Sub()
+                                  Dim dialog = Application.OpenForms.OfType(Of MessageDialog)().FirstOrDefault(Function(f) f.Visible)
+                                  If dialog Is Nothing Then Return
+                                  user.Stop()
+                                  TestApp.Find(Of FlowLayoutPanel)(dialog, "flpButtons").Controls.OfType(Of System.Windows.Forms.Button)().Single(Function(b) b.Text = "No").PerformClick()
+                              End Sub
+        Try
+            user.Start()
+            Assert.Equal(1, MessageDialog.Show(CType(Nothing, IWin32Window), "", "Empty", {"Yes", "No"}))
+        Finally
+            user.Dispose()
+        End Try
+    End Sub
 End Class
 
 ''' <summary>The wizard steps from page to page with Next and ends with Finish.</summary>

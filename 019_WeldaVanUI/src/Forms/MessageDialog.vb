@@ -119,8 +119,8 @@ Public Class MessageDialog
             Dim for57Chars As SizeF = ComputeRect(message, currentScreen.WorkingArea.Width * 0.75, g)
             Dim for71Chars As SizeF = ComputeRect(message, currentScreen.WorkingArea.Width * 0.75, g)
             ' These cut the text every 60 or 140 characters regardless of word boundaries.
-            Dim splitLineAt60Chars As SizeF = ComputeRect(String.Join(ControlChars.CrLf, SplitChunks(message, 60)), currentScreen.WorkingArea.Width * 0.625, g)
-            Dim splitLineAt140Chars As SizeF = ComputeRect(String.Join(ControlChars.CrLf, SplitChunks(message, 140)), currentScreen.WorkingArea.Width * 0.625, g)
+            Dim splitLineAt60Chars As SizeF = ComputeRect(If(message.Length = 0, message, String.Join(ControlChars.CrLf, SplitChunks(message, 60))), currentScreen.WorkingArea.Width * 0.625, g)
+            Dim splitLineAt140Chars As SizeF = ComputeRect(If(message.Length = 0, message, String.Join(ControlChars.CrLf, SplitChunks(message, 140))), currentScreen.WorkingArea.Width * 0.625, g)
 
             Dim fit As SizeF = GetBestFit(currentScreen, maxSize,
                                           for278DLU,
@@ -206,11 +206,12 @@ Public Class MessageDialog
                 owner = window
             End If
 
-            Dim dlg As New MessageDialog()
-            dlg.Initialise(text, caption, buttons, icon)
-            dlg.ShowDialog(owner)
+            Using dlg As New MessageDialog()
+                dlg.Initialise(text, caption, buttons, icon)
+                dlg.ShowDialog(owner)
 
-            Return dlg.ClickedButtonIndex
+                Return dlg.ClickedButtonIndex
+            End Using
         Finally
             If window IsNot Nothing Then window.ReleaseHandle()
         End Try
