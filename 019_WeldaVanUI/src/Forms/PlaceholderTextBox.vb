@@ -56,6 +56,15 @@ Namespace Forms
 #Region "Private Methods"
 
 		''' <summary>
+		''' Applies the placeholder text whenever the window handle is created.
+		''' </summary>
+		''' <param name="e">The event data.</param>
+		Protected Overrides Sub OnHandleCreated(e As EventArgs)
+			MyBase.OnHandleCreated(e)
+			SendMessage(Handle, EM_SETCUEBANNER, 0, If(_placeholder, String.Empty))
+		End Sub
+
+		''' <summary>
 		''' Sends a message to the control's underlying window.
 		''' </summary>
 		''' <param name="hWnd">The handle of the window.</param>
