@@ -175,8 +175,7 @@ Public Class ReportViewerTests
             manager.ExecuteNonQuery("delete from dba.campaignactivitycontact where campaignactivityid = 8102")
             manager.ExecuteNonQuery("delete from dba.campaignactivity where campaignactivityid = 8102")
             TestApp.ExpectedDialogs.TryRemove("Action Completed", Nothing)
-            ' The action's progress window made itself the owner of later windows and, with no owner before it, leaves
-            ' itself there once closed: the next test starts as the program does, with no owner set.
+            ' The next test starts as the program does, with no owner set.
             Config.SetParentForm(CType(Nothing, System.Windows.Forms.IWin32Window))
         End Try
     End Sub

@@ -36,11 +36,12 @@ Public Class ProgressForm
     End Sub
 
     Public Shared Sub Run(action As Action(Of Object), text As String, arg As Object, parentForm As IWin32Window)
-        Dim frm As New ProgressForm
-        frm.SetAction(action, text, arg)
-        ' ShowDialog blocks the caller until the worker has emptied the queue and CloseForm has
-        ' closed the dialog.
-        frm.ShowDialog(parentForm)
+        Using frm As New ProgressForm
+            frm.SetAction(action, text, arg)
+            ' ShowDialog blocks the caller until the worker has emptied the queue and CloseForm has
+            ' closed the dialog.
+            frm.ShowDialog(parentForm)
+        End Using
     End Sub
 
 #End Region
@@ -85,10 +86,11 @@ Public Class ProgressForm
                 SetTitle(item.Text)
                 item.Action(item.Arg)
             End While
-            ' If an action throws, the rest of the queue is skipped and this call is not reached.
-            CloseForm()
+            ' If an action throws, the rest of the queue is skipped.
         Catch ex As Exception
             ErrorHandler.ExceptionManager.HandleError(ex, Me.Parent)
+        Finally
+            CloseForm()
         End Try
     End Sub
 
@@ -114,10 +116,8 @@ Public Class ProgressForm
 
     Private Sub ProgressForm_Closed(sender As Object, e As EventArgs) Handles Me.Closed
         Try
-            ' The parent is restored only if one was set when the dialog loaded.
-            If _parentForm IsNot Nothing Then
-                Config.SetParentForm(_parentForm)
-            End If
+            ' The parent that was set when the dialog loaded is restored, even if it was none.
+            Config.SetParentForm(_parentForm)
         Catch ex As Exception
             ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
