@@ -165,4 +165,22 @@ Public Class WizardTests
             Assert.Equal("Acme", first.Box.Text)
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Wizard_FinishThatThePageRefuses_KeepsTheWizardOpen()
+        Dim page As New DonePage()
+        Dim refuse As Boolean = True
+        AddHandler page.FinishClicked, Sub(sender, e) e.Cancel = refuse
+        Using wizard As New WizardForm()
+            wizard.Controls.Add(page)
+            Dim afterRefusal As DialogResult = DialogResult.Abort
+            Dim result = TestApp.ShowDialogAndClick(wizard, "m_finishButton", Sub()
+                                                                                   TestApp.Find(Of System.Windows.Forms.Button)(wizard, "m_finishButton").PerformClick()
+                                                                                   afterRefusal = wizard.DialogResult
+                                                                                   refuse = False
+                                                                               End Sub)
+            Assert.Equal(DialogResult.None, afterRefusal)
+            Assert.Equal(DialogResult.OK, result)
+        End Using
+    End Sub
 End Class

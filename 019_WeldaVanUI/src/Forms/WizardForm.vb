@@ -194,14 +194,18 @@ Public Class WizardForm
                 If (lo_page.OnWizardFinish) Then
                     If (lo_page.OnKillActive) Then
                         Me.DialogResult = DialogResult.OK
-
+                    Else
+                        Me.DialogResult = DialogResult.None
+                        Return
                     End If
-
+                Else
+                    Me.DialogResult = DialogResult.None
+                    Return
                 End If
 
             End If
 
-            ' The dialog closes even when the page refuses. The result is OK only when both
+            ' The dialog stays open when the page refuses. It closes with OK only when both
             ' OnWizardFinish and OnKillActive return True.
             Me.Close()
 
