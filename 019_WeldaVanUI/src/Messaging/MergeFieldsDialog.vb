@@ -77,7 +77,7 @@ Public Class MergeFieldsDialog
             rvMergeFields.DataWindowControl.SetFilter(String.Empty)
         Else
             ' Perform filtering
-            Dim escapedText As String = txtFilter.Text.Replace("~", "~~").Replace("""", "~""")
+            Dim escapedText As String = filter.Replace("~", "~~").Replace("""", "~""")
             ' Tilde is the DataWindow escape character, so each ~ is doubled and each quote
             ' becomes ~" to keep the typed text inside the quoted literal; a"b becomes a~"b.
             rvMergeFields.DataWindowControl.SetFilter("lower(field) like lower(""%" & escapedText & "%"")")
