@@ -71,8 +71,8 @@ Public Class MissingContactDetailsDialog : Inherits Forms.BaseForm
         Me.Close()
     End Sub
     Private Sub btnUpdate_Click(sender As System.Object, e As System.EventArgs) Handles btnUpdate.Click
-        UpdateRowIsValid(rvContacts.CurrentRow)
         rvContacts.AcceptText()
+        UpdateRowIsValid(rvContacts.CurrentRow)
         ' Taken before saving because the list is reloaded only while a row is still invalid;
         ' otherwise the dialog closes with Yes.
         Dim validate = (From r In Enumerable.Range(1, rvContacts.RowCount) Select rvContacts.GetItem(r, "valid")).Any(Function(v) v <> "1")
