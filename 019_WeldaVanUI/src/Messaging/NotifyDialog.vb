@@ -676,38 +676,38 @@ Public Class NotifyDialog
     End Sub
 
     Private Sub pnlMessageHeader_Paint(sender As Object, e As PaintEventArgs) Handles pnlMessageHeader.Paint
-        DrawBorder(e.Graphics, e.ClipRectangle, False, False, True, True)
+        DrawBorder(e.Graphics, pnlMessageHeader.ClientRectangle, False, False, True, True)
     End Sub
 
     Private Sub pnlMessageButtons_Paint(sender As Object, e As PaintEventArgs) Handles pnlMessageButtons.Paint
-        DrawBorder(e.Graphics, e.ClipRectangle, True, False, False, True)
+        DrawBorder(e.Graphics, pnlMessageButtons.ClientRectangle, True, False, False, True)
     End Sub
 
     Private Sub pnlRecipientsButtons_Paint(sender As Object, e As PaintEventArgs) Handles pnlRecipientsButtons.Paint
-        DrawBorder(e.Graphics, e.ClipRectangle, True, True, False, False)
+        DrawBorder(e.Graphics, pnlRecipientsButtons.ClientRectangle, True, True, False, False)
     End Sub
 
     Private Sub pnlRecipientsHeader_Paint(sender As Object, e As PaintEventArgs) Handles pnlRecipientsHeader.Paint
-        DrawBorder(e.Graphics, e.ClipRectangle, False, True, True, False)
+        DrawBorder(e.Graphics, pnlRecipientsHeader.ClientRectangle, False, True, True, False)
     End Sub
 
     Private Sub pnlSms_Paint(sender As Object, e As PaintEventArgs) Handles pnlSms.Paint
-        DrawBorder(e.Graphics, e.ClipRectangle, False, False, False, True)
+        DrawBorder(e.Graphics, pnlSms.ClientRectangle, False, False, False, True)
     End Sub
 
     Private Sub pnlEmail_Paint(sender As Object, e As PaintEventArgs) Handles pnlEmail.Paint
-        DrawBorder(e.Graphics, e.ClipRectangle, False, False, False, True)
+        DrawBorder(e.Graphics, pnlEmail.ClientRectangle, False, False, False, True)
     End Sub
 
     Private Sub pnlSubject_Paint(sender As Object, e As PaintEventArgs) Handles pnlSubject.Paint
         ' A new pen is made on each paint and disposed by the Using block.
         Using pen As New Pen(Color.FromArgb(&HCC, &HCC, &HCC))
-            DrawBorder(e.Graphics, pen, e.ClipRectangle, False, False, True, False)
+            DrawBorder(e.Graphics, pen, pnlSubject.ClientRectangle, False, False, True, False)
         End Using
     End Sub
 
     Private Sub pnlRecipients_Paint(sender As Object, e As PaintEventArgs) Handles pnlRecipients.Paint
-        DrawBorder(e.Graphics, e.ClipRectangle, False, True, False, False)
+        DrawBorder(e.Graphics, pnlRecipients.ClientRectangle, False, True, False, False)
     End Sub
 #End Region
 
