@@ -90,8 +90,12 @@ Public Class PreviewMessageDialog
                               ' Reload the browser document body
                               webBrowser.Document.Write(String.Empty)
 
-                              ' Send the replaced data to the browser
-                              webBrowser.Document.Write(mergedMessage("message"))
+                              ' Send the replaced data to the browser; SMS text is encoded and kept in pre as in OnShown
+                              Dim merged = mergedMessage("message")
+                              If _messageType = MessageType.SMS Then
+                                  merged = "<pre>" & WebUtility.HtmlEncode(merged) & "</pre>"
+                              End If
+                              webBrowser.Document.Write(merged)
                           End Sub)
             End Using
         End Using
