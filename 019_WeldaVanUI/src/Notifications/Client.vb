@@ -56,16 +56,27 @@ Namespace Notifications
                 End Try
 
             Finally
-                Try
-                    If client IsNot Nothing Then
-                        DirectCast(client, IClientChannel).Dispose()
-                    End If
-                    If proxy IsNot Nothing Then
+                If client IsNot Nothing Then
+                    Dim channel = DirectCast(client, IClientChannel)
+                    Try
+                        If channel.State = CommunicationState.Faulted Then
+                            channel.Abort()
+                        Else
+                            channel.Dispose()
+                        End If
+                    Catch
+                        'channel could not be closed - abort it
+                        channel.Abort()
+                    End Try
+                End If
+                If proxy IsNot Nothing Then
+                    Try
                         proxy.Close()
-                    End If
-                Catch
-                    'nothing to do - attempt to close the channel
-                End Try
+                    Catch
+                        'factory could not be closed - abort it
+                        proxy.Abort()
+                    End Try
+                End If
             End Try
         End Function
 
