@@ -10,6 +10,7 @@ Partial Friend Class SpellCheckDialog
     Private _error As SpellCheckError
 
     Private _lastText As String
+    Private _boldFont As Font
     Private _updatingText As Boolean = False
     Private _editingText As Boolean = False
     Private Const WM_USER As Integer = &H400
@@ -200,11 +201,14 @@ Partial Friend Class SpellCheckDialog
         rtbText.SelectionFont = rtbText.Font
         rtbText.SelectionColor = rtbText.ForeColor
 
+        ' One bold font serves every pass. The text box keeps using it, so it is released only
+        ' with the dialog.
+        If _boldFont Is Nothing Then _boldFont = New Font(rtbText.Font, FontStyle.Bold)
         For Each [error] As SpellCheckError In GetErrors(startPosition)
             rtbText.SelectionStart = [error].Position
             rtbText.SelectionLength = [error].Length
             rtbText.SelectionColor = Color.Red
-            rtbText.SelectionFont = New Font(rtbText.Font, FontStyle.Bold)
+            rtbText.SelectionFont = _boldFont
         Next
 
         rtbText.SelectionLength = 0
@@ -249,6 +253,7 @@ Partial Friend Class SpellCheckDialog
             UpdateSpelling(err, replacement)
         Next
         EndUpdate()
+        _lastText = rtbText.Text
         CheckNextWord()
     End Sub
 
@@ -279,6 +284,10 @@ Partial Friend Class SpellCheckDialog
         SendMessage(rtbText.Handle, EM_SETEVENTMASK, IntPtr.Zero, OldEventMask)
         _eventMaskSet = False
         rtbText.Refresh()
+    End Sub
+
+    Private Sub SpellCheckDialog_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        If _boldFont IsNot Nothing Then _boldFont.Dispose()
     End Sub
 
     Private Sub btnCancel_Click(sender As Object, e As System.EventArgs) Handles btnCancel.Click
