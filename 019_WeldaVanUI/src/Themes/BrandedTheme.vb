@@ -11,7 +11,7 @@ Public Class BrandedTheme
         ii_StatusBarText = &H2A2623
         ' Follows the user's Windows colour scheme, but only as it stands when this runs. A later
         ' scheme change is not picked up.
-        ii_WindowBackgroud = System.Drawing.SystemColors.Control.ToArgb()
+        ii_WindowBackgroud = System.Drawing.ColorTranslator.ToWin32(System.Drawing.SystemColors.Control)
         ii_SheetBackground = ii_WindowBackgroud
         ii_WindowSubAreaBackgroud = &HF2F1F0
         ii_BorderInner = RGB(255, 255, 255)
