@@ -164,8 +164,8 @@ Partial Public Class RibbonThemer
             CType(item, RadMenuItem).FillPrimitive.BackColor = _currentTheme.BackgroundColour
         End If
 
-        ' Every child is cast to RadMenuItem, so children must be of that type.
-        For Each child As RadMenuItem In item.Items
+        ' Only RadMenuItem children are styled; separators and other sub-items are skipped.
+        For Each child As RadMenuItem In item.Items.OfType(Of RadMenuItem)()
             StyleMenuItem(child)
         Next
 
@@ -444,8 +444,10 @@ Partial Public Class RibbonThemer
 
     Private Sub RibbonBar_TabCollectionChanged(sender As System.Collections.CollectionBase, args As CollectionChangedEventArgs)
         Try
-            ' Runs for any collection change, not only inserts, and treats Target as a RibbonTab.
-            StyleTab(args.Target)
+            ' Only inserted tabs are styled, and Target is treated as a RibbonTab.
+            If args.Operation = ItemsChangeOperation.Inserted Then
+                StyleTab(args.Target)
+            End If
         Catch ex As Exception
             ExceptionManager.HandleError(ex)
         End Try
