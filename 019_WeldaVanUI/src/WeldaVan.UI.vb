@@ -58,7 +58,7 @@ Public Class RibbonButtonConfiguration
                     Dim optionKey As String = detail.WhenProperty.Substring(detail.WhenProperty.IndexOf(":") + 1)
                     Dim opcoCode As String = CStr(Await propertyGetter(dataSource, "opco"))
 
-                    If String.IsNullOrEmpty(optionKey) Then
+                    If String.IsNullOrEmpty(opcoCode) Then
                         opcoCode = CStr(Await propertyGetter(dataSource, "opco_code"))
                     End If
 
@@ -68,7 +68,7 @@ Public Class RibbonButtonConfiguration
 
                     ' "$get:name" compares against the value of another property instead of a
                     ' literal.
-                    If strWhenValue.StartsWith("$get") Then
+                    If strWhenValue IsNot Nothing AndAlso strWhenValue.StartsWith("$get") Then
                         Dim property2 = strWhenValue.Split(":"c)(1)
                         strWhenValue = CStr(Await propertyGetter(dataSource, property2))
                     End If
