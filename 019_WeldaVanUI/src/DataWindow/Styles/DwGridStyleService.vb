@@ -940,7 +940,7 @@ Public Class DwGridStyleService
                 ls_filterExpression = as_columnName & " <> " & ls_value
             Else
                 ' For text columns the exclusion also keeps rows where the column is null.
-                ls_filterExpression = "string(" & as_columnName & ") <> """ & ls_value & """ or isnull(" & as_columnName & ")"
+                ls_filterExpression = "string(" & as_columnName & ") <> """ & Replace(Replace(ls_value, "~", "~~"), """", "~""") & """ or isnull(" & as_columnName & ")"
             End If
 
         End If
