@@ -17,9 +17,10 @@ Namespace Forms
         Private _eventHandler As PsTextBoxEventHandler = New PsTextBoxEventHandler(Me)
         Private _customisationVisible As Boolean = True
         ''' <summary>
-        ''' Last requested Visible value. It stays False until SetVisibleCore first runs.
+        ''' Last requested Visible value. It starts True, like a new text box, until
+        ''' SetVisibleCore first runs.
         ''' </summary>
-        Private _visible As Boolean
+        Private _visible As Boolean = True
 
 #Region "Click events"
 #Region "Click before event"
