@@ -21,7 +21,7 @@ Public Partial Class UserControl
 #Region "BaseControl class members"
     Private _eventHandler As PsControlEventHandler
     Private _customisationVisible As Boolean = True
-    Private _visible As Boolean
+    Private _visible As Boolean = True
 
     Private _fullName As String
     Private _compatibilityName As String
