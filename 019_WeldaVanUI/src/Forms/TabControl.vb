@@ -9,7 +9,7 @@ Public Class TabControl
 
     Private _eventHandler As PsControlEventHandler
     Private _customisationVisible As Boolean = True
-    Private _visible As Boolean
+    Private _visible As Boolean = True
     Private _fullName As String
     Private _compatibilityName As String
 
