@@ -58,7 +58,7 @@ Namespace DataWindow
 
 
         Private _customisationVisible As Boolean = True
-        Private _visible As Boolean
+        Private _visible As Boolean = True
 
         ''' <summary>
         ''' The control is shown only when both the caller's requested visibility and the
