@@ -613,18 +613,20 @@ Namespace DataWindow
 
                 t = New TextEditDialog
 
-                t.Notepad = text
+                Using t
+                    t.Notepad = text
 
-                t.SetReadOnly(LCase([readOnly]) = "true")
+                    t.SetReadOnly(LCase([readOnly]) = "true")
 
-                If t.ShowDialog(Config.ParentForm) = DialogResult.OK Then
-                    Dim ls_value As String = t.Notepad
-                    ' Unchanged text is not written back, so the row is left as it was.
-                    If text = ls_value Then Return
-                    Me.DataWindow.SetItem(row, ls_textTargetColumn, ls_value)
-                Else
-                    Return 'cancelled, do nothing
-                End If
+                    If t.ShowDialog(Config.ParentForm) = DialogResult.OK Then
+                        Dim ls_value As String = t.Notepad
+                        ' Unchanged text is not written back, so the row is left as it was.
+                        If text = ls_value Then Return
+                        Me.DataWindow.SetItem(row, ls_textTargetColumn, ls_value)
+                    Else
+                        Return 'cancelled, do nothing
+                    End If
+                End Using
             Else
                 Return    'no dataColumn set up
             End If
@@ -648,16 +650,18 @@ Namespace DataWindow
 
                 t = New HtmlEditor
 
-                t.Html = text
+                Using t
+                    t.Html = text
 
-                If t.ShowDialog(Config.ParentForm) = DialogResult.OK Then
-                    Dim ls_value As String = t.Html
-                    ' Unchanged HTML is not written back, so the row is left as it was.
-                    If text = ls_value Then Return
-                    Me.DataWindow.SetItem(row, ls_HTMLTargetColumn, ls_value)
-                Else
-                    Return 'cancelled, do nothing
-                End If
+                    If t.ShowDialog(Config.ParentForm) = DialogResult.OK Then
+                        Dim ls_value As String = t.Html
+                        ' Unchanged HTML is not written back, so the row is left as it was.
+                        If text = ls_value Then Return
+                        Me.DataWindow.SetItem(row, ls_HTMLTargetColumn, ls_value)
+                    Else
+                        Return 'cancelled, do nothing
+                    End If
+                End Using
             Else
                 Return    'no dataColumn set up
             End If
