@@ -188,8 +188,9 @@ Public Class EventSpyForm
 
     Private Sub cbOptions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbOptions.Click
         Try
-            Dim optionsForm As New OptionsForm
-            optionsForm.ShowDialog(Me)
+            Using optionsForm As New OptionsForm
+                optionsForm.ShowDialog(Me)
+            End Using
         Catch ex As Exception
             WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
