@@ -79,7 +79,7 @@ Public MustInherit Class AbstractHelper(Of T)
                         command.Parameters.Add(New OdbcParameter("", If(pair.Value, DBNull.Value)))
                     Next
 
-                    Dim llRet = New OdbcParameter("@LS_Return_Status", SqlDbType.Int)
+                    Dim llRet = New OdbcParameter("@LS_Return_Status", OdbcType.Int)
                     llRet.Direction = ParameterDirection.Output
                     command.Parameters.Add(llRet)
 
@@ -87,6 +87,7 @@ Public MustInherit Class AbstractHelper(Of T)
 BEGIN TRY
     DECLARE @LS_Return_Status tinyint;
     EXEC @LS_Return_Status = {ProcedureName} {String.Join(", ", list)}; 
+    SET ? = @LS_Return_Status;
 END TRY 
 BEGIN CATCH 
     SELECT ERROR_NUMBER() as ""error_number"", ERROR_MESSAGE() as ""error_message"" 
@@ -106,7 +107,7 @@ END CATCH"
                     End Using
 
 
-                    ll_ret_val = command.Parameters("@LS_Return_Status")
+                    ll_ret_val = llRet.Value
                 End Using
             End Using
         Catch ex As Exception
