@@ -17,9 +17,9 @@ Public Class AccessFunctions
 
     Public Shared Function ConvertAccessQtyToMibelor(al_access_qty As Double, al_access_unit As Double, al_decimals As Integer) As Long
         If al_access_unit > 1 Then
-            ' With a unit above 1 the quantity passes through; otherwise it is scaled up, e.g.
-            ' 1.25 with 2 decimals gives 125.
-            Return CLng(al_access_qty)
+            ' With a unit above 1 the quantity is multiplied by the unit, e.g. 2 with unit 12
+            ' gives 24; otherwise it is scaled up, e.g. 1.25 with 2 decimals gives 125.
+            Return CLng(al_access_qty * al_access_unit)
         Else
             Return CLng(al_access_qty * (10 ^ al_decimals))
         End If

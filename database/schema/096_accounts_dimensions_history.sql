@@ -1,6 +1,7 @@
 -- Access Dimensions stand-in (schema dbo): sales orders (ord_header, ord_detail) and the ledger's transaction lines
 -- (sl_pl_nl_detail: det_type INV or CRN, linked to the order line they invoice), the stock record's quantity factor
--- (pack size: above 1 the quantities are whole units) and the system's quantity decimals (024's sales history).
+-- (pack size: above 1 the CRM counts a quantity of packs as that many times the pack size) and the system's quantity
+-- decimals (024's sales history).
 create table if not exists dbo.ord_header (
   oh_primary serial primary key,
   oh_order_number varchar(20) not null,

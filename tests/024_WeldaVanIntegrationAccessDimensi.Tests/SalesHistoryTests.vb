@@ -66,8 +66,8 @@ Public Class SalesHistoryTests
                 Assert.True(errors.Count = 0, item.GetTitle() & ": " & String.Join(vbLf, errors))
             End Using
         Next
-        ' 3.5 ordered with two quantity decimals is 350; a box of 12 counts whole units; Word returns become Windows ones.
-        Assert.Equal({"0000924001 I T24HC 20/11/2026 T24HO1 T24H1 350 350 350 2 200 700 840 Blue\r\ncable", "0000924001 I T24HC 01/12/2026  T24H2 24 24 24 2 100 2400 2880 ", "0000924002 C T24HC   T24H1 100 100 100 2 200 200 240 ", "T24HX1 I T24HC 02/12/2026  T24H1 100 100 100 2 200 200 240 "},
+        ' 3.5 ordered with two quantity decimals is 350; 24 boxes of 12 are 288 units; Word returns become Windows ones.
+        Assert.Equal({"0000924001 I T24HC 20/11/2026 T24HO1 T24H1 350 350 350 2 200 700 840 Blue\r\ncable", "0000924001 I T24HC 01/12/2026  T24H2 288 288 288 2 100 2400 2880 ", "0000924002 C T24HC   T24H1 100 100 100 2 200 200 240 ", "T24HX1 I T24HC 02/12/2026  T24H1 100 100 100 2 200 200 240 "},
                      Rows("select invoiceno, inv_document, inv_account, orderdate, inv_orderno, prodref, inv_orderqty, inv_invoiceqty, qtydelivered, qtydecimals, inv_price, inv_linevalue, valuegross, inv_extendeddesc from dba.salestrans where opco = ? order by invoiceno, customsort"))
     End Sub
 
