@@ -101,7 +101,7 @@ Public MustInherit Class AccessUDFImportItem
             If asIndex > 0 Then
                 tatgetSortColumn = CrmCustomSortColumn.Substring(asIndex + 4).Trim
             Else
-                tatgetSortColumn = CrmCustomSortColumn
+                tatgetSortColumn = If(AccCustomSortColumn, CrmCustomSortColumn)
             End If
         Else
             tatgetSortColumn = CrmPrimaryKeyColumn
@@ -173,7 +173,7 @@ Public MustInherit Class AccessUDFImportItem
     End Property
 
     Public Overrides Function GetSourceArgs() As Object()
-        Return DataTableArgs.Select(Function(a) a.Value).ToArray
+        Return If(DataTableArgs, New List(Of SqlArgument)).Select(Function(a) a.Value).ToArray
     End Function
 
     Protected Overrides Function LoadData() As Long
