@@ -36,7 +36,7 @@ Public Class PushTests
         _manager.ExecuteNonQuery("delete from dba.proditem where opco_code = ?", Opco)
         _manager.ExecuteNonQuery("delete from dbo.sl_accounts where cucode like 'T24%'")
         _manager.ExecuteNonQuery("delete from dbo.sys_datainfo")
-        _manager.ExecuteNonQuery("delete from dbo.sys_country where co_code = 'T4F'")
+        _manager.ExecuteNonQuery("delete from dbo.sys_country where co_code in ('T4F', 'T4N')")
         _manager.ExecuteNonQuery("delete from dbo.sys_currency_rec where currec_symbol = 'T24R'")
         _manager.ExecuteNonQuery("delete from dba.sledger where opco = ?", Opco)
     End Sub
@@ -97,5 +97,15 @@ Public Class PushTests
             Assert.True(reader.Read())
             Assert.Equal({"0", "0"}, {reader.GetString(0), reader.GetString(1)})
         End Using
+    End Sub
+
+    <Fact>
+    Public Sub SalesLedgerPush_AForeignCountryWithoutAnEcFlagGivesExportCodeO()
+        _manager.ExecuteNonQuery("insert into dbo.sys_country (co_code, co_name, co_ec_flag) values ('T4N', 'Norway', null)")
+        _manager.ExecuteNonQuery("update dba.sledger set countrycode = 'T4N' where opco = ? and sledgerid = 'T24C02'", Opco)
+        Using factory As SalesLedgerFactory = New AccessDimensions.IntegrationExtension(_app).GetSalesLedgerFactory()
+            Assert.Equal(1, factory.CreateSalesLedger(Opco, "T24C02"))
+        End Using
+        Assert.Equal("O T4N", _manager.ExecuteScalar("select cu_export_code || ' ' || cu_country_code from dbo.sl_accounts where cucode = 'T24C02'"))
     End Sub
 End Class

@@ -78,7 +78,7 @@ Namespace Common.Helper
             ' match, the last one wins.
             If exportCountryData.IsEUState Then
                 Dim sql As String = "SELECT [CO_DEL_TERMS], [CO_TRN_NATURE], [CO_TRNSPRT_MODE] FROM [dbo].[SYS_COUNTRY] WHERE [CO_CODE] = ?"
-                Using dr As IDataReader = connection.ExecuteReader(sql, ledger.CountryCode)
+                Using dr As IDataReader = connection.ExecuteReader(sql, exportCountryData.CountryCode)
                     While dr.Read()
                         If Not dr.IsDBNull(dr.GetOrdinal("CO_DEL_TERMS")) Then Ec_Delivery = dr.GetString(dr.GetOrdinal("CO_DEL_TERMS"))
                         If Not dr.IsDBNull(dr.GetOrdinal("CO_TRN_NATURE")) Then Ec_Trn_Nature = dr.GetString(dr.GetOrdinal("CO_TRN_NATURE"))
@@ -155,7 +155,7 @@ Namespace Common.Helper
 
             ' IsEUState is true only when the flag equals 1. Any other value, or no matching row,
             ' gives false.
-            Dim countryData As New ExportCountryCodeData With {.IsEUState = (recordECFlag = 1)}
+            Dim countryData As New ExportCountryCodeData With {.IsEUState = (recordECFlag IsNot DBNull.Value AndAlso recordECFlag = 1)}
             ' A blank ledger country is handled the same way as the home country.
             If ledgerCountryCode = "" OrElse ledgerCountryCode = homeCountryCode Then
                 ' country_code is null when same as homeCountryCode.
