@@ -141,6 +141,7 @@ Public Class ConfirmOfflineOrdersItem
             Dim newOrderNumber = CreateOrder(quote)
             If newOrderNumber = "-1" Then
                 OnMessage(String.Format("Quote {0} was not confirmed", ls_quoteno))
+                MyBase.ScheduleItem.HandleOrderConfirmationFailure(CInt(ls_quoteno), New Exception(String.Format("Quote {0} was not confirmed", ls_quoteno)))
             Else
                 OnMessage("Confirmed quote " & ls_quoteno & " to order " & newOrderNumber)
             End If
@@ -378,7 +379,7 @@ Public Class ConfirmOfflineOrdersItem
                     End Select
                 End If
                 ' An inactive ledger returns "-1" instead of throwing. ProcessRow logs it as a
-                ' message, and nothing has been staged yet.
+                ' message and puts the quote on hold, and nothing has been staged yet.
                 If li_do_not_use = 1 Then
                     OnMessage($"Ledger {ls_account} is inactive (CU_DO_NOT_USE). Order confirmation cancelled.")
                     Return -1
@@ -1217,7 +1218,7 @@ Public Class ConfirmOfflineOrdersItem
                     ' A new number below the last recorded one means order numbers are being
                     ' reused. The option set here makes ProcessRow reject every later row until
                     ' someone resets it.
-                    If ls_new_order_no < as_last_order_number Then
+                    If ll_new_order_no < Val(as_last_order_number) Then
                         OnError(New Exception($"Access order numbers are out of sync, disabling order confirmation. Confirmed order number: {ls_new_order_no}, last order number: {as_last_order_number}, quote no: {ls_quoteno}"))
                         ' This posts an operating-company value of 1 and does not change the
                         ' global default that CreateSystemOptions creates.
