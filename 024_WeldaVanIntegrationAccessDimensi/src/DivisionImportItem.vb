@@ -172,9 +172,9 @@ Public MustInherit Class DivisionImportItem
                     Contact.SetItem(li_cont, "contact_jobtitle", AccessReport.GetItem(rowIndex, "jobtitle"))
 
                     If GetIntegrationItemSettings().MarkAsQuarantine() Then
-                        Contact.SetItem(1, "statusflag", "Q")
+                        Contact.SetItem(li_cont, "statusflag", "Q")
                     Else
-                        Contact.SetItem(1, "statusflag", "A")
+                        Contact.SetItem(li_cont, "statusflag", "A")
                     End If
 
                     'Email flag
@@ -232,6 +232,8 @@ Public MustInherit Class DivisionImportItem
                 End If
 
             Next
+
+            Return 1
 
         Catch ex As Exception
             OnError(ex)
