@@ -78,18 +78,19 @@ Public Class ProductItemHelper
                 While reader.Read
                     ' Whitespace counts as blank, so a product key made only of spaces is replaced
                     ' by the template value.
-                    If String.IsNullOrWhiteSpace(Sort) Then
+                    If String.IsNullOrWhiteSpace(Sort) AndAlso Not reader.IsDBNull(reader.GetOrdinal("STK_SORT_KEY")) Then
                         ' The template's key columns are read with GetString, which does not turn
-                        ' a database NULL into Nothing, so they are expected to hold text.
+                        ' a database NULL into Nothing, so a NULL column is skipped and the key
+                        ' keeps its current value.
                         Sort = reader.GetString(reader.GetOrdinal("STK_SORT_KEY"))
                     End If
-                    If String.IsNullOrWhiteSpace(User1) Then
+                    If String.IsNullOrWhiteSpace(User1) AndAlso Not reader.IsDBNull(reader.GetOrdinal("STK_SORT_KEY1")) Then
                         User1 = reader.GetString(reader.GetOrdinal("STK_SORT_KEY1"))
                     End If
-                    If String.IsNullOrWhiteSpace(User2) Then
+                    If String.IsNullOrWhiteSpace(User2) AndAlso Not reader.IsDBNull(reader.GetOrdinal("STK_SORT_KEY2")) Then
                         User2 = reader.GetString(reader.GetOrdinal("STK_SORT_KEY2"))
                     End If
-                    If String.IsNullOrWhiteSpace(User3) Then
+                    If String.IsNullOrWhiteSpace(User3) AndAlso Not reader.IsDBNull(reader.GetOrdinal("STK_SORT_KEY3")) Then
                         User3 = reader.GetString(reader.GetOrdinal("STK_SORT_KEY3"))
                     End If
                 End While

@@ -76,6 +76,15 @@ Public Class PushTests
     End Sub
 
     <Fact>
+    Public Sub ProductPush_ATemplateKeyThatIsNullLeavesTheProductsBlankKey()
+        _manager.ExecuteNonQuery("update dbo.stk_stock set stk_sort_key1 = null where stkcode = 'T24TMPL'")
+        Using factory As ProductFactory = New AccessDimensions.IntegrationExtension(_app).GetProductFactory()
+            Assert.Equal(1, factory.CreateProduct(Opco, "T24PROD"))
+        End Using
+        Assert.Equal("A1||T2", _manager.ExecuteScalar("select concat_ws('|', stk_sort_key, coalesce(stk_sort_key1, ''), stk_sort_key2) from dbo.stk_stock where stkcode = 'T24PROD'"))
+    End Sub
+
+    <Fact>
     Public Sub SalesLedgerPush_CreatesTheAccountWithTheModelsDefaultsAndEcTermsAndClearsTheOfflineFlags()
         Dim errors As New List(Of String)
         Using factory As SalesLedgerFactory = New AccessDimensions.IntegrationExtension(_app).GetSalesLedgerFactory()
