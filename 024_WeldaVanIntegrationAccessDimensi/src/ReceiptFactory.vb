@@ -91,8 +91,10 @@ Public Class ReceiptFactory
        ''' </summary>
        Public Function GetAccessUser() As String
            'Determine Logged In User from Access Connection
-           Dim connParams() = AppObject.GetConnectionFactory().GetConnectionManager(OperatingCompany, Database.ConnectionModule.Payments).GetConnectionString().Split(";"c)
-           Return connParams.Where(Function(x) x.StartsWith("UID=", StringComparison.OrdinalIgnoreCase)).First().Split("="c)(1)
+           Using cm = AppObject.GetConnectionFactory().GetConnectionManager(OperatingCompany, Database.ConnectionModule.Payments)
+               Dim connParams() = cm.GetConnectionString().Split(";"c)
+               Return connParams.Where(Function(x) x.StartsWith("UID=", StringComparison.OrdinalIgnoreCase)).First().Split("="c)(1)
+           End Using
        End Function
        Public Function InsertPaymentReceiptData(paymentId As String, userId As String, sledgerId As String, receiptRef As String,
                                                  transactionDesc As String, paymentValue As Decimal, lineDetail As String, transDate As Date,
