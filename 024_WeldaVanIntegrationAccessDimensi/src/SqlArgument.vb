@@ -23,7 +23,7 @@ Public Class SqlArgument
 
     Public Sub New(as_name As String, as_value As String, ao_type As System.Type)
         ' Values go into the SQL text verbatim, so quotes and semicolons are rejected here.
-        If as_value.Contains("'") OrElse as_value.Contains(";") Then
+        If as_value IsNot Nothing AndAlso (as_value.Contains("'") OrElse as_value.Contains(";")) Then
             Throw New FormatException("Invalid characters detected in SQL")
         End If
         Name = as_name
