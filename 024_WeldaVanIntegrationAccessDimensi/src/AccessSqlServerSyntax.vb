@@ -6,7 +6,8 @@ Imports System.Text.RegularExpressions
 ''' SQL Server syntax that 024 sends through an AccessConnection is rewritten into what PostgreSQL takes: names in
 ''' brackets, EXEC of a procedure (the stand-in's procedures are functions of text arguments: positional ones in one
 ''' array, named ones by name), SET XACT_ABORT, and a TRY/CATCH batch around an EXEC (its CATCH select becomes the
-''' rows AccessCommand returns when the call fails). String literals are left as they are.
+''' rows AccessCommand returns when the call fails; its SET of the output parameter to the return status is dropped).
+''' String literals are left as they are.
 ''' </summary>
 Friend Module AccessSqlServerSyntax
 
@@ -22,7 +23,7 @@ Friend Module AccessSqlServerSyntax
         s = Regex.Replace(s, "\[(\w+)\]", "$1")
         Dim tryCatch As Match = Regex.Match(s, "^\s*BEGIN\s+TRY\b(.*?)\bEND\s+TRY\s+BEGIN\s+CATCH\b.*?\bEND\s+CATCH\s*;?\s*$", Opt)
         If tryCatch.Success Then
-            s = Regex.Replace(tryCatch.Groups(1).Value, "\bDECLARE\s+@\w+\s+\w+(\s*\(\s*\d+\s*\))?\s*;", "", Opt)
+            s = Regex.Replace(tryCatch.Groups(1).Value, "\bDECLARE\s+@\w+\s+\w+(\s*\(\s*\d+\s*\))?\s*;|\bSET\s+\?\s*=\s*@\w+\s*;", "", Opt)
         End If
         s = Regex.Replace(s, "^\s*SET\s+XACT_ABORT\s+(ON|OFF)\s*;?\s*$", "select 1 where false", Opt)
         Dim exec As Match = Regex.Match(s, "^\s*EXEC(?:UTE)?\s+(?:@\w+\s*=\s*)?([\w.]+)\s*(.*?)\s*;?\s*$", Opt)
