@@ -12,6 +12,10 @@ Public Class DivisionSearch
     Public divno As String = ""
     Dim _search As SearchBase
 
+    ' The icon made from the search's main image; the handle behind it is never released, so it is
+    ' made once and shared by every division search form.
+    Private Shared s_icon As System.Drawing.Icon
+
     Sub New()
         InitializeComponent()
         _search = New WeldaVan.UI.CRM.Search.Configuration.DivisionSearch()
@@ -24,8 +28,11 @@ Public Class DivisionSearch
         Me.Text = _search.GetTitleText()
 
         ' SET THE FORM ICON BASED ON THE SEARCH'S MAIN IMAGE
-        Dim bitmapImage As Bitmap = ResourceManager.GetImage(_search.GetMainImage(), ResourceManager.ImageSize.Small16)
-        Me.Icon = System.Drawing.Icon.FromHandle(bitmapImage.GetHicon())
+        If s_icon Is Nothing Then
+            Dim bitmapImage As Bitmap = ResourceManager.GetImage(_search.GetMainImage(), ResourceManager.ImageSize.Small16)
+            s_icon = System.Drawing.Icon.FromHandle(bitmapImage.GetHicon())
+        End If
+        Me.Icon = s_icon
     End Sub
 
     Private Sub RdoExistingCompany_CheckedChanged(sender As Object, e As EventArgs) Handles RdoExistingCompany.CheckedChanged
