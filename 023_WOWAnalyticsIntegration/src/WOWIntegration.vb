@@ -29,6 +29,11 @@ Public Class WOWIntegration
     ''' updateLoggedPermalinks.
     ''' </summary>
     Private loggedlinks As Hashtable = New Hashtable()
+    ''' <summary>
+    ''' True while loggedlinks has been cleared but not yet refilled, so the next timer pass
+    ''' rebuilds it.
+    ''' </summary>
+    Private loggedlinksstale As Boolean = False
     Private _provider As LoginProvider = New WeldaVan.UI.Login.LoginProvider
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -185,8 +190,9 @@ Public Class WOWIntegration
     End Sub
 
     ''' <summary>
-    ''' Runs every 500 ms from the timer. It queries the database only when new permalinks appear,
-    ''' but reapplies ticks on every pass. Every exception is ignored, so the timer keeps running.
+    ''' Runs every 500 ms from the timer. It queries the database only when new permalinks appear
+    ''' or the last query did not finish, but reapplies ticks on every pass. Every exception is
+    ''' ignored, so the timer keeps running.
     ''' </summary>
     Public Sub maintainTickImages()
 
@@ -208,7 +214,7 @@ Public Class WOWIntegration
                 Next
 
                 ' Update logged links
-                If needtoupdate Then
+                If needtoupdate OrElse loggedlinksstale Then
                     updateLoggedPermalinks()
                 End If
 
@@ -238,6 +244,7 @@ Public Class WOWIntegration
     ''' permalinklist leaves it empty.
     ''' </summary>
     Private Sub updateLoggedPermalinks()
+        loggedlinksstale = True
         loggedlinks.Clear()
         Dim stringToFind As String = ""
 
@@ -279,6 +286,7 @@ Public Class WOWIntegration
                 End If
             Next
         End If
+        loggedlinksstale = False
     End Sub
 
 
