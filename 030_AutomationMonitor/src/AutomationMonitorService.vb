@@ -68,9 +68,11 @@ Public Class AutomationMonitorService
         Dim lastErrorLog As String = "No error log entry found"
 
         ' Get last error message in log
-        For Each logEntry As EventLogEntry In EventLog.Entries
-            ' Matches on the source prefix, and Exit For keeps only the first error entry in the
-            ' order Entries returns them.
+        Dim entries As EventLogEntryCollection = EventLog.Entries
+        For i As Integer = entries.Count - 1 To 0 Step -1
+            Dim logEntry As EventLogEntry = entries(i)
+            ' Matches on the source prefix, and Exit For keeps only the newest error entry, as the
+            ' entries are read from the end.
             If logEntry.Source.StartsWith("WeldaVan Automation Monitor") AndAlso
                     logEntry.EntryType = EventLogEntryType.Error Then
 
