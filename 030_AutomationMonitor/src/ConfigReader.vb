@@ -34,25 +34,25 @@ Public Class ConfigReader
 
                 If ls_line.StartsWith("#") OrElse ls_line.Trim.Length = 0 Then
                     'Ignore comments and blank lines
-                ElseIf ls_line.StartsWith("[") AndAlso ls_line.EndsWith("]") Then 'Section
-                    If currentSection IsNot Nothing Then _sections.Add(sectionName, currentSection)
+                ElseIf ls_line.Trim.StartsWith("[") AndAlso ls_line.Trim.EndsWith("]") Then 'Section
+                    If currentSection IsNot Nothing Then _sections(sectionName) = currentSection
 
-                    currentSection = New Dictionary(Of String, String)
-                    sectionName = ls_line.Substring(1, ls_line.Length - 2).ToLower
+                    sectionName = ls_line.Trim.Substring(1, ls_line.Trim.Length - 2).ToLower
+                    If Not _sections.TryGetValue(sectionName, currentSection) Then currentSection = New Dictionary(Of String, String)
                 Else
                     'Parse key/value pair
                     If currentSection Is Nothing Then currentSection = New Dictionary(Of String, String)
                     Dim ls_tokens = ls_line.Split(New Char() {"="c}, 2)
 
                     If ls_tokens.Length = 2 Then
-                        currentSection.Add(ls_tokens(0).Trim.ToLower, ls_tokens(1).Trim)
+                        currentSection(ls_tokens(0).Trim.ToLower) = ls_tokens(1).Trim
                     Else
                         currentSection.Add(currentSection.Count.ToString, ls_tokens(0))
                     End If
                 End If
             End While
 
-            If currentSection IsNot Nothing Then _sections.Add(sectionName, currentSection)
+            If currentSection IsNot Nothing Then _sections(sectionName) = currentSection
         End Using
     End Sub
 

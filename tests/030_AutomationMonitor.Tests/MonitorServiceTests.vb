@@ -60,6 +60,22 @@ Public Class MonitorServiceTests
         Assert.False(ServiceRobustness.IsWarning)
     End Sub
 
+    <Fact>
+    Public Sub ConfigReader_ReadsPaddedHeadersRepeatedSectionsAndRepeatedKeys()
+        Dim file = Path.GetTempFileName()
+        IO.File.WriteAllText(file, " [1-Settings] " & vbLf & "publisher=one" & vbLf & "Publisher=two" & vbLf & "[1-emails]" & vbLf & "ops@example.com" & vbLf & "[1-settings]" & vbLf & "username=dba")
+        Try
+            Dim config As New ConfigReader(file)
+            config.Read()
+
+            Assert.Equal("two", config.GetValue("1-settings", "publisher", ""))
+            Assert.Equal("dba", config.GetValue("1-settings", "username", ""))
+            Assert.Equal("ops@example.com", config.GetValue("1-emails", "0", ""))
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
     ''' <summary>One run of the service under mono-service; puts the registry values it changed back.</summary>
     Private Class ServiceRun
         Implements IDisposable
