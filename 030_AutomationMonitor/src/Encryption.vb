@@ -55,7 +55,12 @@ Public Class Encryption
         Dim cryptoStream As New CryptoStream(memStream, decryptor, CryptoStreamMode.Read)
 
         Dim plainTextBytes As Byte() = New Byte(cipherTextBytes.Length - 1) {}
-        Dim decryptedByteCount As Integer = cryptoStream.Read(plainTextBytes, 0, plainTextBytes.Length)
+        Dim decryptedByteCount As Integer = 0
+        Dim bytesRead As Integer = cryptoStream.Read(plainTextBytes, 0, plainTextBytes.Length)
+        While bytesRead > 0
+            decryptedByteCount += bytesRead
+            bytesRead = cryptoStream.Read(plainTextBytes, decryptedByteCount, plainTextBytes.Length - decryptedByteCount)
+        End While
         memStream.Close()
         cryptoStream.Close()
 
