@@ -91,9 +91,9 @@ Public Class Logger
         Try
             If IsSectionEnabled(as_section) Then
                 SyncLock so_lock
-                    Dim foutput As StreamWriter = New StreamWriter(ss_filePath, ab_append)
-                    foutput.WriteLine(as_text)
-                    foutput.Close()
+                    Using foutput As StreamWriter = New StreamWriter(ss_filePath, ab_append)
+                        foutput.WriteLine(as_text)
+                    End Using
                 End SyncLock
             End If
         Catch ex As Exception
