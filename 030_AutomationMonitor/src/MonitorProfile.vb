@@ -82,7 +82,7 @@ Public Class MonitorProfile
     End Function
 
     Public Sub SetSetting(as_settingName As String, as_value As String)
-        Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan\Integration", as_settingName & " " & ToString(), LastEmailSent.ToString())
+        Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan\Integration", as_settingName & " " & ToString(), as_value)
     End Sub
 
     Public Sub SendEmailReport()
@@ -122,7 +122,7 @@ Public Class MonitorProfile
             Dim lx_header = New XElement(XName.Get("div", ""))
             lx_header.Add(New XElement(XName.Get("span", ""), "Machine: ", Environment.ExpandEnvironmentVariables("%USERDOMAIN%\%USERNAME%")))
 
-            Dim ls_content As String = lx_header
+            Dim ls_content As String = lx_header.ToString()
             If ServiceRobustness.IsCritical OrElse ServiceRobustness.IsWarning Then ls_content &= ls_mem
             ls_content &= as_message
             ls_content &= ls_comp

@@ -37,6 +37,7 @@ Public Class EmailReportTests
             Dim text = File.ReadAllText(mail).Replace("=" & vbCrLf, "").Replace("=3D", "=")
 
             Assert.Contains("To: ops@example.com", text)
+            Assert.Contains("<span>Machine: ", text)
             Assert.Contains("Automation Monitor Run Report", text)
             Assert.Contains("Schedule Monitor Test (9301) Monitor Test Extension", text)
             Assert.Contains("Current run is taking longer than expected", text)
