@@ -25,7 +25,7 @@ Public Class Threshold
             End If
         Next
 
-        ls_denomination = ls_denomination.ToUpper()
+        ls_denomination = ls_denomination.Trim().ToUpper()
         If ls_denomination.EndsWith("B") Then ls_denomination = ls_denomination.Substring(0, ls_denomination.Length - 1)
 
         If ls_denomination <> "" Then
@@ -36,8 +36,10 @@ Public Class Threshold
                     Return CDbl(ls_numeric) * 1024 * 1024
                 Case "G"
                     Return CDbl(ls_numeric) * 1024 * 1024 * 1024
+                Case "T"
+                    Return CDbl(ls_numeric) * 1024 * 1024 * 1024 * 1024
             End Select
-        Else : Return CInt(ls_numeric)
+        Else : Return CDbl(ls_numeric)
         End If
     End Function
 

@@ -76,6 +76,14 @@ Public Class MonitorServiceTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub Threshold_ReadsAUnitAfterASpaceTerabytesAndLargeByteCounts()
+        Assert.False(New Threshold("8 GB").IsOverThreshold(1L << 30, 16L << 30))
+        Assert.True(New Threshold("8 GB").IsOverThreshold(9L << 30, 16L << 30))
+        Assert.False(New Threshold("1TB").IsOverThreshold(9L << 30, 16L << 30))
+        Assert.False(New Threshold("3000000000").IsOverThreshold(2999999999L, 16L << 30))
+    End Sub
+
     ''' <summary>One run of the service under mono-service; puts the registry values it changed back.</summary>
     Private Class ServiceRun
         Implements IDisposable
