@@ -18,7 +18,7 @@ Public NotInheritable Class VersionInfo
         Dim ls_value As String
         Dim ls_path As String
         ' If the key's default value is missing, the bare component name is used as the path.
-        ls_value = Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\" & as_component, "", as_component).ToString()
+        ls_value = If(Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\" & as_component, "", as_component), as_component).ToString()
 
         ' Strips surrounding double quotes, so a quoted C:\x\a.exe becomes C:\x\a.exe.
         ls_path = ls_value.Trim(Chr(34))
