@@ -21,9 +21,10 @@ Public Class CrmAddressHelper
     ''' </summary>
     ''' <returns>Dialog Results</returns>
     Public Function ShowAddressChangeDialog() As Object
-        Dim AddressChangeWindow As New AddressChangeForm
-        ' ShowDialog is modal, so this returns only after the form closes.
-        Return AddressChangeWindow.ShowDialog
+        Using AddressChangeWindow As New AddressChangeForm
+            ' ShowDialog is modal, so this returns only after the form closes.
+            Return AddressChangeWindow.ShowDialog
+        End Using
     End Function
 
     ''' <summary>
