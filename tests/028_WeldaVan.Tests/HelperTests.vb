@@ -78,13 +78,17 @@ Public Class HelperTests
     End Sub
 
     <Fact>
-    Public Sub HomeCurrency_CreatedAndUpdated()
+    Public Sub HomeCurrency_CreatedUpdatedAndCounted()
         Dim opco = "H" & (_id Mod 100000).ToString()
         Dim handler As New SqlExecutionHandler()
 
         Assert.Equal(1, handler.CreateHomeCurrency(opco, "Helper Ltd", "GBP", "Pound", "£#,##0.00"))
         Assert.Equal(1, handler.UpdateHomeCurrency("Helper plc", "EUR", "Euro", "€#,##0.00", opco))
         Assert.Equal("Helper plc|EUR|1", CStr(_manager.ExecuteScalar("select opco_desc || '|' || currcode || '|' || cast(consolidationrate as integer) from dba.homecurrency where opco_code = ?", opco)))
+        ' The installation's count of home currencies takes in the one just made.
+        Dim count As Integer = -1
+        Assert.Equal(1, handler.GetHomeCurrencyCount(count))
+        Assert.True(count >= 1)
     End Sub
 
     <Fact>

@@ -69,7 +69,7 @@ Public Class SqlExecutionHandler
 
     Public Function GetHomeCurrencyCount(ByRef count As Integer) As Integer
         Try
-            Dim str As String = "select count(*) from dba.homecurrency where opco_code = ?"
+            Dim str As String = "select count(*) from dba.homecurrency"
             count = AppObject.GetConnectionFactory().GetConnectionManager().ExecuteScalar(str, New Object() {})
 
             Return 1
