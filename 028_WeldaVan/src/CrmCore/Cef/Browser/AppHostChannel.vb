@@ -20,6 +20,7 @@ Public Class AppHostChannel
 
     Private completedCallbacks As New Dictionary(Of Integer, Tuple(Of Object, Object))()
     Private waitingCallbacks As New Dictionary(Of Integer, List(Of ManualResetEvent))()
+    Private ReadOnly callbackLock As New Object()
     Private browser As ChromiumWebBrowser
 
     Public Sub New(ByVal manager As WebWindowManager, ByVal browser As ChromiumWebBrowser)
@@ -41,16 +42,24 @@ Public Class AppHostChannel
     ''' waiters are signalled, so a woken waiter always finds it.
     ''' </summary>
     Public Sub ResolveCallback(ByVal id As Integer, Optional ByVal [error] As Object = Nothing, Optional ByVal result As Object = Nothing)
-        completedCallbacks.Add(id, New Tuple(Of Object, Object)([error], result))
+        SyncLock callbackLock
+            completedCallbacks.Add(id, New Tuple(Of Object, Object)([error], result))
 
-        If waitingCallbacks.ContainsKey(id) Then
-            ' A ManualResetEvent stays set, so a waiter that registered but has not reached
-            ' WaitOne yet still gets through.
-            For Each resetEvent In waitingCallbacks(id)
-                resetEvent.[Set]()
-            Next
-        End If
+            If waitingCallbacks.ContainsKey(id) Then
+                ' A ManualResetEvent stays set, so a waiter that registered but has not reached
+                ' WaitOne yet still gets through.
+                For Each resetEvent In waitingCallbacks(id)
+                    resetEvent.[Set]()
+                Next
+            End If
+        End SyncLock
     End Sub
+
+    Private Function IsCompleted(ByVal id As Integer) As Boolean
+        SyncLock callbackLock
+            Return completedCallbacks.ContainsKey(id)
+        End SyncLock
+    End Function
 
     Public Sub WindowTitleChanged(ByVal id As Integer, ByVal title As String)
         Manager.GetWindowById(id).Title = title
@@ -100,27 +109,34 @@ Public Class AppHostChannel
     Public Async Function AwaitCallback(ByVal id As Integer) As Task(Of Object)
         ' Entries in completedCallbacks are never removed, so a later call for an id that is
         ' already resolved returns at once.
-        If Not completedCallbacks.ContainsKey(id) Then
-            If Not waitingCallbacks.ContainsKey(id) Then
-                waitingCallbacks.Add(id, New List(Of ManualResetEvent)())
-            End If
+        If Not IsCompleted(id) Then
             Using resetEvent = New ManualResetEvent(False)
-                waitingCallbacks(id).Add(resetEvent)
+                SyncLock callbackLock
+                    If Not waitingCallbacks.ContainsKey(id) Then
+                        waitingCallbacks.Add(id, New List(Of ManualResetEvent)())
+                    End If
+                    waitingCallbacks(id).Add(resetEvent)
+                End SyncLock
                 ' The blocking wait runs on a pool thread so the awaiting thread is not blocked.
                 Await Task.Run(Sub()
-                                   If Not completedCallbacks.ContainsKey(id) Then
+                                   If Not IsCompleted(id) Then
                                        resetEvent.WaitOne()
                                    End If
                                End Sub)
-                waitingCallbacks(id).Remove(resetEvent)
-            End Using
+                SyncLock callbackLock
+                    waitingCallbacks(id).Remove(resetEvent)
 
-            If waitingCallbacks(id).Count = 0 Then
-                waitingCallbacks.Remove(id)
-            End If
+                    If waitingCallbacks(id).Count = 0 Then
+                        waitingCallbacks.Remove(id)
+                    End If
+                End SyncLock
+            End Using
         End If
 
-        Dim callback As Tuple(Of Object, Object) = completedCallbacks(id)
+        Dim callback As Tuple(Of Object, Object)
+        SyncLock callbackLock
+            callback = completedCallbacks(id)
+        End SyncLock
 
         If Not callback.Item1 Is Nothing Then
             ' If an error was reported, it is raised as a JavascriptException and any result is
