@@ -41,7 +41,7 @@ Namespace CrmCore.Cef.Browser
             ElseIf obj.GetType() = GetType(String) Then
                 result = JsonConvert.SerializeObject(obj.ToString())
             ElseIf obj.GetType().IsPrimitive Then
-                result = obj.ToString()
+                result = JsonConvert.SerializeObject(obj)
             Else
                 result = JsonConvert.SerializeObject(obj)
             End If
@@ -67,6 +67,9 @@ Namespace CrmCore.Cef.Browser
             ' Arguments are written into the script as JSON. For example, id 7 and field "Name"
             ' give window.app.GetValueFromWindow(7, "Name");
             Dim response = Await Browser.EvaluateScriptAsync(String.Format("window.app.{0}({1});", method, String.Join(", ", args.Select(AddressOf ObjectToJson))))
+            If Not response.Success OrElse response.Result Is Nothing Then
+                Throw New System.InvalidOperationException(String.Format("window.app.{0} did not return a callback number: {1}", method, response.Message))
+            End If
             ' The script returns a callback number at once, and the page's actual reply arrives
             ' later through the channel under that number.
             Return Await Channel.AwaitCallback(CInt(response.Result))
@@ -81,7 +84,11 @@ Namespace CrmCore.Cef.Browser
         End Function
 
         Public Async Sub SelectWindow(id As Integer)
-            Await Invoke(New Object() {id})
+            Try
+                Await Invoke(New Object() {id})
+            Catch ex As System.Exception
+                ' Nothing awaits this call, so a failed select is not passed on.
+            End Try
         End Sub
 
         Public Async Function CreateDetail(config As WebDetailWindowConfig) As Task(Of Integer)
