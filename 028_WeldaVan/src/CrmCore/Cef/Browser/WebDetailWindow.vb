@@ -68,8 +68,8 @@ Public Class WebDetailWindow
 
     Friend  Sub New(ByVal config As WebDetailWindowConfig, ByVal host As AppHostInterface)
         ' Interlocked.Increment returns the new counter value, so with the counter starting at 1
-        ' the first window gets Id 2 (Increment gives 2, WindowUID - 1 gives 1).
-        _id = Math.Max(System.Threading.Interlocked.Increment(WindowUID), WindowUID - 1)
+        ' the first window gets Id 2.
+        _id = System.Threading.Interlocked.Increment(WindowUID)
         Me.Config = config
         Me.Host = host
 
