@@ -135,11 +135,11 @@ Public Class WebWindowManager
 
         ' Wrap with convenience class and set environment
         Dim appHost As New AppHostInterface(channel, chromiumWebBrowser)
-        ' Added only after AppReady, so the pool never holds an instance whose app is not up.
-        _browserInstances.Add(appHost, New List(Of WebDetailWindow))
-
         Await appHost.WaitForLoad()
         Await appHost.Initialise(Config)
+
+        ' Added only after AppReady, so the pool never holds an instance whose app is not up.
+        _browserInstances.Add(appHost, New List(Of WebDetailWindow))
 
         Return appHost
 
