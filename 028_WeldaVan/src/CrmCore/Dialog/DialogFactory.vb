@@ -27,7 +27,7 @@ Public Class DialogFactory
 
         Try
 
-            Dim addressChangeForm As New AddressChangeForm
+            Using addressChangeForm As New AddressChangeForm
 
             Select Case objectType
                 Case "division"
@@ -80,6 +80,8 @@ Public Class DialogFactory
             Else
                 Return -1
             End If
+
+            End Using
 
         Catch ex As Exception
             ' Errors are reported here, so the COM caller sees the same -1 as a cancel.
