@@ -163,6 +163,8 @@ Public Class EventManager
                 o_Plugin = InitialiseCOMPlugin(ao_plugin)
             End Try
 
+            ' The instance only shows that the plugin loads; InitialisePlugin creates the one that is kept.
+            TryCast(o_Plugin, IDisposable)?.Dispose()
             Return o_Plugin IsNot Nothing
         Catch e As System.Exception
             AppObject.GetLogger.WriteLine("Unable to initialise Plugin: " & ao_plugin.InitialisationObject & vbCrLf & e.ToString, LOG_SECTION)
@@ -293,6 +295,7 @@ Public Class EventManager
         ' Re-registration keeps the entry's Enabled flag and Sequence and replaces only the object
         ' and its details.
         If pluginAlreadyRegistered Then
+            If Plugins(initialisationObject).PluginObj IsNot plugin Then TryCast(Plugins(initialisationObject).PluginObj, IDisposable)?.Dispose()
             Plugins(initialisationObject).PluginObj = plugin
             Plugins(initialisationObject).Version = version
             Plugins(initialisationObject).Name = name
