@@ -51,8 +51,9 @@ Public Class LoadedPluginsForm
 
     Private Sub llViewPluginEvents_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles llViewPluginEvents.LinkClicked
         Try
-            Dim loadedEvents As PluginEventsForm = New PluginEventsForm()
-            loadedEvents.ShowDialog(Me)
+            Using loadedEvents As PluginEventsForm = New PluginEventsForm()
+                loadedEvents.ShowDialog(Me)
+            End Using
 
         Catch ex As Exception
             WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
