@@ -294,7 +294,9 @@ Public Class Outlook
                 If file Is Nothing Then Return ""
 
                 ' Encoding.Default is the system ANSI code page.
-                template = New StreamReader(file.FullName, System.Text.Encoding.Default).ReadToEnd()
+                Using reader As New StreamReader(file.FullName, System.Text.Encoding.Default)
+                    template = reader.ReadToEnd()
+                End Using
 
                 If Not String.IsNullOrEmpty(template) Then
                     Dim FileName As String = Path.GetFileNameWithoutExtension(file.Name)
