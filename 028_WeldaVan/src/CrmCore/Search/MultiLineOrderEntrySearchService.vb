@@ -4,6 +4,7 @@ Imports Sybase.DataWindow
 Imports System.Drawing
 Imports System.Threading
 Imports System.Collections.Concurrent
+Imports System.Threading.Tasks
 
 Namespace CrmCore.Search
 ''' <summary>
@@ -592,12 +593,12 @@ Public Class MultiLineOrderEntrySearchService
                         colTabPos += 10
                         priceColumn.Visible = True
                     End If
-                Case CInt(c.Key = MLOE_DESC_COLNAME And Not hideDesc)
+                Case If(c.Key = MLOE_DESC_COLNAME And Not hideDesc, colCount, 0)
                     Dim descColumn As WeldaVan.DataWindow.DWColumn = reportViewer.GetControlObject(Of WeldaVan.DataWindow.DWColumn)(MLOE_DESC_COLNAME)
                     App.SharedInstance.GetLogger.WriteLine("Desc Tab Sequence: " & colTabPos, LOG_SECTION)
                     descColumn.TabSequence = colTabPos
                     colTabPos += 10
-                Case CInt(c.Key = MLOE_EXTDESC_COLNAME And Not hideExtDesc)
+                Case If(c.Key = MLOE_EXTDESC_COLNAME And Not hideExtDesc, colCount, 0)
                     Dim extDescColumn As WeldaVan.DataWindow.DWColumn = reportViewer.GetControlObject(Of WeldaVan.DataWindow.DWColumn)(MLOE_EXTDESC_COLNAME)
                     App.SharedInstance.GetLogger.WriteLine("Extended Desc Tab Sequence: " & colTabPos, LOG_SECTION)
                     extDescColumn.TabSequence = colTabPos
@@ -631,6 +632,7 @@ Public Class MultiLineOrderEntrySearchService
 
         ' Check if report can do MLOE
         If ValidateIfReportCanDoMloe() Then
+            RemoveHandler reportViewer.KeyPress, AddressOf ReportViewerKeyPress
             AddHandler reportViewer.KeyPress, AddressOf ReportViewerKeyPress
 
             ' Check allowed to enter descriptions
@@ -662,6 +664,7 @@ Public Class MultiLineOrderEntrySearchService
     Private Sub DisableMLOE(reportViewer As WeldaVan.UI.DataWindow.ReportViewer)
         ' Restores Enter drill-down for single selection.
         reportViewer.DataWindowControl.DrillDownOnEnterKeyPress = True
+        RemoveHandler reportViewer.KeyPress, AddressOf ReportViewerKeyPress
 
         App.SharedInstance.GetLogger.WriteLine("DisableMLOE", LOG_SECTION)
         _mloeEnabled = False
@@ -694,7 +697,7 @@ Public Class MultiLineOrderEntrySearchService
     ''' </summary>
     Private Sub HandleItemAddedToQueue(sender As System.Object, e As System.EventArgs) Handles Me.ItemsAddedToQueue
         Try
-            Task.Run(AddressOf _AddItemsToQuote)
+            Task.Run(AddressOf _AddItemsToQuote).ContinueWith(Sub(t) WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(t.Exception.GetBaseException()), CancellationToken.None, TaskContinuationOptions.OnlyOnFaulted, TaskScheduler.FromCurrentSynchronizationContext())
         Catch ex As Exception
             WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
@@ -722,7 +725,7 @@ Public Class MultiLineOrderEntrySearchService
 
                 ' A price of 0 means no override was entered, so the element is left out.
                 If itemToAdd.Price > 0 Then
-                    lineNode.AppendChild(doc.CreateElement("price")).InnerText = itemToAdd.Price
+                    lineNode.AppendChild(doc.CreateElement("price")).InnerText = itemToAdd.Price.ToString(System.Globalization.CultureInfo.InvariantCulture)
                 End If
 
                 If _editableDescriptions Then
@@ -740,7 +743,7 @@ Public Class MultiLineOrderEntrySearchService
                     lineNode.AppendChild(doc.CreateElement("extendeddesc")).InnerText = extendedDescrition
                 End If
 
-                lineNode.AppendChild(doc.CreateElement("qty")).InnerText = itemToAdd.Qty
+                lineNode.AppendChild(doc.CreateElement("qty")).InnerText = itemToAdd.Qty.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Loop
 
             ' One call adds every drained line to _quoteNo.
@@ -1012,10 +1015,7 @@ Public Class MultiLineOrderEntrySearchService
             Catch ex As Exception
                 WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
             Finally
-                ThreadPool.QueueUserWorkItem(Sub()
-                                                 Thread.Sleep(1000)
-                                                 btnAddItems.Enabled = True
-                                             End Sub)
+                Task.Delay(1000).ContinueWith(Sub(t) btnAddItems.Enabled = True, TaskScheduler.FromCurrentSynchronizationContext())
             End Try
         End If
     End Sub
