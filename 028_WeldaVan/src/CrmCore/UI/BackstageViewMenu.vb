@@ -124,6 +124,8 @@ Friend Class BackstageViewMenu
 
     Dim _loaded As Boolean
 
+    Private ReadOnly _opcoCodeFont As Font = New Font("Segoe UI Semibold", 9.75F, System.Drawing.FontStyle.Bold)
+
     ''' <summary>
     ''' At design time this returns before the base call, so VisibleChanged is not raised there.
     ''' </summary>
@@ -159,6 +161,9 @@ Friend Class BackstageViewMenu
 
                 ' The company list is rebuilt every time the menu is shown, so it follows the
                 ' current GetOperatingCompanies result.
+                Do While Me.pnlOpcos.Controls.Count > 0
+                    Me.pnlOpcos.Controls(0).Dispose()
+                Loop
                 Me.pnlOpcos.Controls.Clear()
 
                 For Each opco As OperatingCompany In App.SharedInstance.GetPsSystem().GetOperatingCompanies()
@@ -174,7 +179,7 @@ Friend Class BackstageViewMenu
                     ' code.
                     mylabel.Width = 31
                     mylabel.Text = opco.Code
-                    mylabel.Font = New Font("Segoe UI Semibold", 9.75F, System.Drawing.FontStyle.Bold)
+                    mylabel.Font = _opcoCodeFont
 
                     Dim mylabel2 As Label = New Label()
                     mylabel2.Dock = DockStyle.Fill
@@ -240,8 +245,9 @@ Friend Class BackstageViewMenu
     End Sub
 
     Private Sub btnAboutCRM_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnAboutCRM.Click
-        Dim d = New AboutDialog
-        d.ShowDialog(Me.FindForm())
+        Using d = New AboutDialog
+            d.ShowDialog(Me.FindForm())
+        End Using
     End Sub
 
     Private Sub llblChangePhoto_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles llblChangePhoto.LinkClicked
@@ -350,7 +356,7 @@ Friend Class BackstageViewMenu
 
     Private Sub lstShare_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstShare.SelectedIndexChanged
         If lstShare.SelectedIndex = 0 Then
-            CRM.SelectedWindow.Share()
+            If CRM.SelectedWindow IsNot Nothing Then CRM.SelectedWindow.Share()
             Me.Visible = False
             Me.pnlGetALink.Visible = False
         ElseIf lstShare.SelectedIndex = 1 Then
@@ -433,6 +439,7 @@ Friend Class BackstageViewMenu
                 dialog.ShowDialog()
             End Using
         Catch ex As Exception
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
@@ -452,14 +459,15 @@ Friend Class BackstageViewMenu
     End Sub
 
     Private Sub llblChoosePlugins_Click(sender As Object, e As EventArgs) Handles llblChoosePlugins.Click
-        Dim d As PluginListDialog = New PluginListDialog()
-        ' Only optional plugins are offered. Required plugins cannot be switched from here.
-        Dim plugins As IEnumerable(Of PluginManager.Plugin) = PluginManager.Plugins.Where(Function(p) p.RequiredType = PluginManager.LoadPluginType.Optional OrElse p.RequiredType = PluginManager.LoadPluginType.OptionalDisplayWarning)
-        d.SetPlugins(plugins)
-        ' Any result other than Cancel is treated as a change and asks for a restart.
-        If d.ShowDialog() <> DialogResult.Cancel Then
-            MessageBox.Show("You must restart the application for this to take effect.", "Plugin configuration updated", MessageBoxButtons.OK, MessageBoxIcon.Information)
-        End If
+        Using d As PluginListDialog = New PluginListDialog()
+            ' Only optional plugins are offered. Required plugins cannot be switched from here.
+            Dim plugins As IEnumerable(Of PluginManager.Plugin) = PluginManager.Plugins.Where(Function(p) p.RequiredType = PluginManager.LoadPluginType.Optional OrElse p.RequiredType = PluginManager.LoadPluginType.OptionalDisplayWarning)
+            d.SetPlugins(plugins)
+            ' Any result other than Cancel is treated as a change and asks for a restart.
+            If d.ShowDialog() <> DialogResult.Cancel Then
+                MessageBox.Show("You must restart the application for this to take effect.", "Plugin configuration updated", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            End If
+        End Using
     End Sub
 End Class
 End Namespace
