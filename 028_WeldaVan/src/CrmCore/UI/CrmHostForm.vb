@@ -455,9 +455,10 @@ Partial Public Class CrmHostForm
 
             Case WM_PARENTNOTIFY, WM_CRMFRAMENOTIFY
                 Try
+                    ' WM_PARENTNOTIFY carries the child's handle in lParam, the frame notify in wParam.
                     ' If the control found is not a CrmDotNetFrame, the cast throws and the
                     ' notification is ignored.
-                    Dim parent As Control = Control.FromChildHandle(m.WParam)
+                    Dim parent As Control = Control.FromChildHandle(If(m.Msg = WM_PARENTNOTIFY, m.LParam, m.WParam))
 
                     If parent IsNot Nothing Then
                         CRM.HandleFrameNotify(CType(parent, WeldaVan.UI.CRM.Controls.CrmDotNetFrame))
