@@ -34,6 +34,7 @@ Partial Public Class ASyncIntegrationItemControl
                 Me.lblItemsInQueue.Text = io_fileDownloadIntegrationItem.QueueCount
                 ' Displays, for example, "3 of 10".
                 Me.lblLoadedCount.Text = io_fileDownloadIntegrationItem.ItemsLoaded & " of " & io_fileDownloadIntegrationItem.TotalItemsToLoad
+                Me.pbItemsLoaded.Value = io_fileDownloadIntegrationItem.ItemsLoaded
             End If
         Catch ex As Exception
             ' Errors are reported as a message, not thrown back to whatever raised the event.
@@ -66,6 +67,7 @@ Partial Public Class ASyncIntegrationItemControl
             Else
                 Me.lblItemsInQueue.Text = io_fileDownloadIntegrationItem.QueueCount
                 Me.lblLoadedCount.Text = io_fileDownloadIntegrationItem.ItemsLoaded & " of " & io_fileDownloadIntegrationItem.TotalItemsToLoad
+                Me.pbItemsLoaded.Value = io_fileDownloadIntegrationItem.ItemsLoaded
             End If
         Catch ex As Exception
             OnMessage(New ErrorHandler.ErrorObject(ex).ToString())
