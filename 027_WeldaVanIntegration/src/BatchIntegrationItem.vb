@@ -118,13 +118,18 @@ Public MustInherit Class BatchIntegrationItem
         End Set
     End Property
 
-    Public Sub PreStart()
+    ''' <summary>
+    ''' Returns False when a Starting handler cancelled, so the caller does not start the item.
+    ''' </summary>
+    Public Function PreStart() As Boolean
         ' Counters are cleared before Starting is raised, so handlers and the run both start
         ' from zero.
         ErrorCount = 0
         MessageCount = 0
-        OnStarting(New CancelEventArgs())
-    End Sub
+        Dim lo_startingArgs As New CancelEventArgs()
+        OnStarting(lo_startingArgs)
+        Return Not lo_startingArgs.Cancel
+    End Function
 
     Public Sub PostFinish()
         OnFinished(New EventArgs())

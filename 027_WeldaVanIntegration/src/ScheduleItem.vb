@@ -835,7 +835,8 @@ Public MustInherit Class ScheduleItem
 
             AppObject().GetLogger().WriteLine("StartScheduleItem: calling PreStart", LOG_SECTION)
 
-            ao_batchIntegrationItem.PreStart()
+            ' An item whose Starting handler cancels is skipped; the run goes on with the next.
+            If Not ao_batchIntegrationItem.PreStart() Then Return
 
             AppObject().GetLogger().WriteLine("StartScheduleItem: calling Start", LOG_SECTION)
 
