@@ -102,12 +102,18 @@ Public Class Compression
                 Using lo_archive As Package = Package.Open(as_zipFileName, FileMode.Open, FileAccess.Read)
                     Dim lo_part As PackagePart = lo_archive.GetPart(PackUriHelper.CreatePartUri(New Uri(".\" & as_fileName, UriKind.Relative)))
                     Using lo_stream = lo_part.GetStream()
-                        ' The part is read in a single call into an array sized from Length,
+                        ' The part is read into an array sized from Length,
                         ' so the length must fit in an Integer. There is no retry here: a
                         ' missing part or a locked file fails at once and is logged and
                         ' rethrown.
                         Dim lr_bytes(CInt(lo_stream.Length) - 1) As Byte
-                        lo_stream.Read(lr_bytes, 0, lr_bytes.Length)
+                        Dim li_total As Integer = 0
+                        Dim li_read As Integer
+                        Do While li_total < lr_bytes.Length
+                            li_read = lo_stream.Read(lr_bytes, li_total, lr_bytes.Length - li_total)
+                            If li_read = 0 Then Exit Do
+                            li_total += li_read
+                        Loop
                         Return lr_bytes
                     End Using
                 End Using
