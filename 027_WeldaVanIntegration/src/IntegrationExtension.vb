@@ -64,6 +64,9 @@ Partial Public MustInherit Class IntegrationExtension
 
                     ll_ret = prodItem.Load(ls_opco, ls_templateProdRef)
                     GetLogger().WriteLine("Loading product: opco=" & ls_opco & ", prodref=" & ls_templateProdRef & ", Retrieve=" & ll_ret, LOG_SECTION)
+                    If ll_ret < 1 Then
+                        Throw New ApplicationException("Unable to load product in CRM. Opco:" & ls_opco & ", prodref:" & ls_templateProdRef)
+                    End If
 
                     ' The template reference is replaced by the product's own template reference,
                     ' so creation is based on the product's template rather than the quote line
@@ -83,7 +86,7 @@ Partial Public MustInherit Class IntegrationExtension
                     If FileLogger.SystemEnabledLogSections.Contains(LOG_SECTION) Then
                         GetLogger.WriteLine("Items in product dictionary:", LOG_SECTION)
                         For Each li In ltsv_updateFields
-                            GetLogger.WriteLine("Key: " & li.Key & ", Value: " & li.Value.ToString(), LOG_SECTION)
+                            GetLogger.WriteLine("Key: " & li.Key & ", Value: " & Convert.ToString(li.Value), LOG_SECTION)
                         Next
                     End If
                     ' Hands the opco, template reference and copied fields to the three-argument
@@ -275,6 +278,7 @@ Partial Public MustInherit Class IntegrationExtension
         Dim ls_catalogueCode As String
         Using lo_quoteLine As New XmlApi.QuoteLine
             lo_quote = New XmlApi.Quote
+            Try
             li_ret = lo_quoteLine.Load(ai_quoteLineId)
             If li_ret < 1 OrElse lo_quote Is Nothing Then
                 Throw New ApplicationException("Unable to load the quote line record. Quote No:" & ai_quoteNo & ", Line ID:" & ai_quoteLineId)
@@ -316,9 +320,11 @@ Partial Public MustInherit Class IntegrationExtension
                 Next
             End If
             UpdateProduct(ls_opco, ls_prodRef, ltsv_updateFields)
+            Finally
             If TypeOf lo_quote Is IDisposable Then
                 lo_quote.Dispose()
             End If
+            End Try
         End Using
 
     End Sub
