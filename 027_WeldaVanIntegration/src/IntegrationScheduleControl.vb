@@ -114,6 +114,9 @@ Public Class IntegrationScheduleControl
     Public Sub LoadTabs()
         If Me.HasLoaded AndAlso Not Me.IsDisposed AndAlso Not Me.Disposing AndAlso Not Me.DesignMode AndAlso Not io_scheduleItem Is Nothing AndAlso Not io_scheduleItem.BatchIntegrationItems Is Nothing Then
 
+            io_nodes.Clear()
+            Me.Invoke(New Action(AddressOf lvMain.Items.Clear))
+
             For Each batchItem In io_scheduleItem.BatchIntegrationItems
                 Try
 
@@ -243,6 +246,17 @@ Public Class IntegrationScheduleControl
                 ' Bindings are added to the current io_scheduleItem. Time, interval and day
                 ' controls write back on every change, while ScheduleType writes back only on
                 ' validation.
+                Me.DataBindings.Clear()
+                Me.dtpFrom.DataBindings.Clear()
+                Me.dtpTo.DataBindings.Clear()
+                Me.dtpEvery.DataBindings.Clear()
+                Me.chkMonday.DataBindings.Clear()
+                Me.chkTuesday.DataBindings.Clear()
+                Me.chkWednesday.DataBindings.Clear()
+                Me.chkThursday.DataBindings.Clear()
+                Me.chkFriday.DataBindings.Clear()
+                Me.chkSaturday.DataBindings.Clear()
+                Me.chkSunday.DataBindings.Clear()
                 Me.DataBindings.Add("ScheduleType", io_scheduleItem, "ScheduleType", False, DataSourceUpdateMode.OnValidation)
                 Me.dtpFrom.DataBindings.Add("Value", io_scheduleItem, "StartTime", False, DataSourceUpdateMode.OnPropertyChanged)
                 Me.dtpTo.DataBindings.Add("Value", io_scheduleItem, "EndTime", False, DataSourceUpdateMode.OnPropertyChanged)
@@ -363,7 +377,12 @@ Public Class IntegrationScheduleControl
     End Sub
 
     Private Sub _StartScheduleItem()
-        Me.io_scheduleItem.Start()
+        Try
+            Me.io_scheduleItem.Start()
+        Catch ex As Exception
+            ExceptionManager.HandleError(ex)
+            io_scheduleItem_StopRequestedByUser(Me, EventArgs.Empty)
+        End Try
 
     End Sub
 
@@ -528,6 +547,7 @@ Public Class IntegrationScheduleControl
         Dim f As New ProgressForm
         f.SetAction(AddressOf Me.ScheduleItem.SaveSettings, "Saving Schedule Settings...", Nothing)
         f.ShowDialog()
+        f.Dispose()
     End Sub
 
     Private Sub cbSaveSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cbSaveSettings.Click
