@@ -94,10 +94,10 @@ Public Class ProductFactory : Inherits AbstractFactory
             ' With creation disabled, an existing product returns 0. A missing one raises an
             ' exception further down instead.
             If AppObject.GetPsSystem().GetSystemOption("enable product creation", opco) = "1" Then
-                ' Updated only when the updateable set includes "system" and the product's own
-                ' catalogue is not "system". Otherwise it returns 1 without calling
-                ' UpdateProduct.
-                If Me.GetListOfUpdateableCatalogueCodes(ao_product.CatalogueCode).Contains("system") And (LCase(ao_product.CatalogueCode) <> "system") Then
+                ' Updated only when the CRM has the product, the updateable set includes "system"
+                ' and the product's own catalogue is not "system". Otherwise it returns 1 without
+                ' calling UpdateProduct.
+                If ao_product IsNot Nothing AndAlso (Me.GetListOfUpdateableCatalogueCodes(ao_product.CatalogueCode).Contains("system") And (LCase(ao_product.CatalogueCode) <> "system")) Then
                     Return Me.UpdateProduct(opco, prodref)
                 Else
                     Return 1

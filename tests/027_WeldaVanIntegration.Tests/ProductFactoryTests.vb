@@ -33,6 +33,9 @@ Public Class ProductFactoryTests
             factory.Accounts.UnionWith({"T27A", "T27B"})
             Assert.Equal({1, 1, 1}, {"T27A", "T27B", "T27C"}.Select(Function(p) factory.UpsertProduct("T27", p)).ToArray())
             Assert.Equal({"update T27A", "create T27C"}, factory.Pushed)
+            ' One the accounts system has and the CRM lacks is left as it is.
+            factory.Accounts.Add("T27Z")
+            Assert.Equal(1, factory.UpsertProduct("T27", "T27Z"))
             ' A company without the option refuses a product its accounts system lacks.
             Assert.Throws(Of InvalidOperationException)(Sub() factory.UpsertProduct("T2X", "T27C"))
         End Using
