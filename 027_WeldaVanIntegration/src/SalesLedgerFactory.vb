@@ -182,8 +182,8 @@ Public Class SalesLedgerFactory : Inherits AbstractFactory
         ' the same units as the ledger balance.
         Dim ls_sql = "select cast(value as decimal) / 100 from dba.quotehdr where quoteno = ?"
         Dim lo_value As Object = AppObject.GetConnectionFactory().GetConnectionManager().ExecuteScalar(ls_sql, quoteNo)
-        ' DBNull is the only value treated as a missing quote.
-        If TypeOf lo_value Is DBNull Then
+        ' Nothing (no row) or DBNull is treated as a missing quote.
+        If lo_value Is Nothing OrElse TypeOf lo_value Is DBNull Then
             Throw New ArgumentException("The quote " & quoteNo & " cannot be found.")
         End If
         Dim ld_value = CDec(lo_value)

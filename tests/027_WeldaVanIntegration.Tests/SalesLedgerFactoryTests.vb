@@ -34,6 +34,7 @@ Public Class SalesLedgerFactoryTests
             Assert.Contains("is on stop", refused.Message)
             factory.EnsureSalesOrderConfirmationAllowed("UK", "T27SHUT", 92701)
             Assert.Throws(Of ArgumentException)(Sub() factory.EnsureSalesOrderConfirmationAllowed("UK", "T27NONE", 92701))
+            Assert.Throws(Of ArgumentException)(Sub() factory.EnsureSalesOrderConfirmationAllowed("UK", "T27SHUT", 92799))
         End Using
     End Sub
 
