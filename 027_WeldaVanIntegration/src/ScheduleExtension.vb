@@ -71,6 +71,7 @@ Public MustInherit Class ScheduleExtension
         lo_automationSchedule = _appObject.ODataHelper.PostRequest(Of Integration.Models.AutomationSchedule)("AutomationSchedules", lo_automationSchedule)
         Dim lo_newSchedule As ScheduleItem = GetNewScheduleItemInstance()
         lo_newSchedule.LoadSchedule(lo_automationSchedule.ScheduleId.Value)
+        lo_newSchedule.SetIntegrationExtensionManager(Me.IntegrationExtensionManager)
         ' Rebuilds the cache so GetAllSchedules includes the new schedule. The returned item is a
         ' separate instance from the one held in the cache.
         LoadConfigurations()
