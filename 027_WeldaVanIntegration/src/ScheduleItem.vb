@@ -119,8 +119,8 @@ Public MustInherit Class ScheduleItem
         Dim lo_list As New List(Of String)
 
         Try
-            ' Any failure, including no schedule being loaded yet, is swallowed and returns an
-            ' empty list, so nothing is excluded.
+            ' Any failure, including no schedule being loaded yet, is logged and passed on to the
+            ' caller.
             Using lo_dataStore As New DataWindow.DataStore("d_list_int_excludedbatchitems")
                 lo_dataStore.Retrieve(_schedule.ScheduleId)
                 ' DataStore rows are numbered from 1.
@@ -129,7 +129,8 @@ Public MustInherit Class ScheduleItem
                 Next
             End Using
         Catch ex As Exception
-
+            AppObject().GetLogger().WriteLine("GetExcludedBatchItems: " & ex.Message, LOG_SECTION)
+            Throw
         End Try
 
         Return lo_list
@@ -507,7 +508,7 @@ Public MustInherit Class ScheduleItem
                     Select Case ScheduleType()
                         Case ScheduleType.Daily
                             AppObject().GetLogger().WriteLine("ScheduleType: Daily", LOG_SECTION)
-                            If IsExactStartTime() And ScheduleType() = ScheduleType.Daily Then
+                            If IsExactStartTime() And ScheduleType() = ScheduleType.Daily And il_waited >= 12 Then
                                 ' If the start time is right now, then...
                                 il_waited = 0
                                 StartSchedule()
@@ -941,17 +942,16 @@ Public MustInherit Class ScheduleItem
         ' 08:30 and 17:15 are true, and 17:16 is false. A start later than the end never matches,
         ' because nothing wraps past midnight.
         If IsRunningToday() And
-            ((Now.Hour = _schedule.StartTime.Value.Hour And
-              Now.Minute >= _schedule.StartTime.Value.Minute) Or
-             Now.Hour > _schedule.StartTime.Value.Hour Or
-             _schedule.StartTime.Value.TimeOfDay = TimeSpan.Zero) Then
-            ' This reads _schedule.StartTime and EndTime directly. If either has no value, .Value
-            ' throws here instead of using the 08:00/18:00 defaults of the StartTime and EndTime
-            ' properties.
-            If (Now.Hour = _schedule.EndTime.Value.Hour And
-                Now.Minute <= _schedule.EndTime.Value.Minute) Or
-               (Now.Hour < _schedule.EndTime.Value.Hour) Or
-                    _schedule.EndTime.Value.TimeOfDay = TimeSpan.Zero Then
+            ((Now.Hour = StartTime.Hour And
+              Now.Minute >= StartTime.Minute) Or
+             Now.Hour > StartTime.Hour Or
+             StartTime.TimeOfDay = TimeSpan.Zero) Then
+            ' This uses the StartTime and EndTime properties, so an unset time falls back to
+            ' their 08:00/18:00 defaults.
+            If (Now.Hour = EndTime.Hour And
+                Now.Minute <= EndTime.Minute) Or
+               (Now.Hour < EndTime.Hour) Or
+                    EndTime.TimeOfDay = TimeSpan.Zero Then
                 AppObject().GetLogger().WriteLine("IsWithinDateTimeRange() - Returning True", LOG_SECTION)
                 Return True
             Else
@@ -1205,8 +1205,8 @@ Public MustInherit Class ScheduleItem
             ' as the return value may change depending on which of the objects are
             ' in use - for example when sending quotes we need to return things
             ' depending on the available modules - and SQL is called to work this out.
-            io_batchIntegrationItems = GetAvailableBatchItems()
             lo_excludedBatchItems = GetExcludedBatchItems()
+            io_batchIntegrationItems = GetAvailableBatchItems()
 
             ' Exclude the excluded items
             Dim lo_removeItems As New List(Of BatchIntegrationItem)

@@ -45,6 +45,8 @@ Public Class ScheduleTests
 
             Dim schedule As ScheduleItem = extension.GetSchedule(id)
             Assert.Equal("Nightly import", schedule.DisplayName)
+            ' Without times or days yet, the range check reads the default times and answers no.
+            Assert.False(schedule.IsWithinDateTimeRange())
             schedule.StartTime = New Date(2026, 1, 1, 7, 30, 0)
             schedule.EndTime = New Date(2026, 1, 1, 19, 0, 0)
             schedule.BatchIntegrationItems.Single(Function(i) i.GetTitle() = "Stock").GetIntegrationItemSettings().Active = False
