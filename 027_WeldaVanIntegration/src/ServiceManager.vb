@@ -108,10 +108,11 @@ Public Class ServiceManager
         ' InstallUtil uninstall.
         install_proc.StartInfo.Arguments = as_proc & """" & as_servicelocation & """"
         install_proc.Start()
-        install_proc.WaitForExit()
         as_output = install_proc.StandardOutput.ReadToEnd()
+        install_proc.WaitForExit()
         GetLogger().WriteLine("Install Schedule Service: " & vbNewLine & as_output, LOG_SECTION)
         install_proc.WaitForExit()
+        install_proc.Dispose()
 
         ' Failure is detected by looking for "Rollback" in the InstallUtil output. The uninstall
         ' output is checked the same way.
@@ -122,9 +123,9 @@ Public Class ServiceManager
         If Not ab_uninstall Then
             SetServiceUserLogin(ai_scheduleId, as_username, as_password)
 
-            ' The profile-based name uses the current profile. When that service has no ImagePath,
+            ' The profile-based name uses the given profile. When that service has no ImagePath,
             ' the legacy name is tried instead.
-            Dim scheduleKey = "HKEY_LOCAL_MACHINE\SYSTEM\CurrentControlSet\Services\" & GetScheduleServiceName(ai_scheduleId)
+            Dim scheduleKey = "HKEY_LOCAL_MACHINE\SYSTEM\CurrentControlSet\Services\" & GetScheduleServiceName(ai_scheduleId, ai_profileId)
             Dim ps_Location As String = Registry.GetValue(scheduleKey, "ImagePath", "")
 
             If ps_Location = "" Then
@@ -174,7 +175,7 @@ Public Class ServiceManager
             update_proc.StartInfo.FileName = "sc.exe"
             ' sc.exe requires a space after "obj=" and "password=". Each value is quoted
             ' separately.
-            update_proc.StartInfo.Arguments = "config " & QuoteArgument(GetScheduleServiceName(ai_scheduleId, AppObject.GetProfile())) & " obj= " & QuoteArgument(as_username) & " password= " & QuoteArgument(as_password)
+            update_proc.StartInfo.Arguments = "config " & QuoteArgument(GetSetting("PS Integration", "Install", "ServiceName")) & " obj= " & QuoteArgument(as_username) & " password= " & QuoteArgument(as_password)
             update_proc.Start()
             update_proc.WaitForExit()
 
@@ -249,10 +250,11 @@ Public Class ServiceManager
         install_proc.StartInfo.FileName = as_insutilLoc
         install_proc.StartInfo.Arguments = as_proc & """" & as_servicelocation & """"
         install_proc.Start()
-        install_proc.WaitForExit()
         as_output = install_proc.StandardOutput.ReadToEnd()
+        install_proc.WaitForExit()
         GetLogger().WriteLine("Install Monitor Service: " & vbNewLine & as_output, LOG_SECTION)
         install_proc.WaitForExit()
+        install_proc.Dispose()
     End Sub
 
     'Starting, Stopping, Enable, Disabling
@@ -406,14 +408,14 @@ Public Class ServiceManager
         ' If the legacy service key has a Start value, the legacy service is changed. Otherwise
         ' the profile-based name is used. Start 3 means manual start. The string is converted to a
         ' DWORD when it is written.
-        Dim l_scheduleServiceWithoutProfile As Object = Registry.GetValue("HKEY_LOCAL_MACHINE\SYSTEM\ControlSet001\Services\" & GetLegacyScheduleServiceName(ai_scheduleId), "Start", Nothing)
+        Dim l_scheduleServiceWithoutProfile As Object = Registry.GetValue("HKEY_LOCAL_MACHINE\SYSTEM\CurrentControlSet\Services\" & GetLegacyScheduleServiceName(ai_scheduleId), "Start", Nothing)
         If Not l_scheduleServiceWithoutProfile Is Nothing Then
-            Registry.SetValue("HKEY_LOCAL_MACHINE\SYSTEM\ControlSet001\Services\" & GetLegacyScheduleServiceName(ai_scheduleId), "Start", "3", RegistryValueKind.DWord)
+            Registry.SetValue("HKEY_LOCAL_MACHINE\SYSTEM\CurrentControlSet\Services\" & GetLegacyScheduleServiceName(ai_scheduleId), "Start", "3", RegistryValueKind.DWord)
         Else
             If Not ai_profileId Is Nothing Then
-                Registry.SetValue("HKEY_LOCAL_MACHINE\SYSTEM\ControlSet001\Services\" & GetScheduleServiceName(ai_scheduleId, ai_profileId), "Start", "3", RegistryValueKind.DWord)
+                Registry.SetValue("HKEY_LOCAL_MACHINE\SYSTEM\CurrentControlSet\Services\" & GetScheduleServiceName(ai_scheduleId, ai_profileId), "Start", "3", RegistryValueKind.DWord)
             Else
-                Registry.SetValue("HKEY_LOCAL_MACHINE\SYSTEM\ControlSet001\Services\" & GetScheduleServiceName(ai_scheduleId), "Start", "3", RegistryValueKind.DWord)
+                Registry.SetValue("HKEY_LOCAL_MACHINE\SYSTEM\CurrentControlSet\Services\" & GetScheduleServiceName(ai_scheduleId), "Start", "3", RegistryValueKind.DWord)
             End If
         End If
     End Sub
@@ -467,7 +469,8 @@ Public Class ServiceManager
 
         ' Only entries that have an ImagePath are returned, so keys without an executable are
         ' skipped.
-        s_out = Array.FindAll(s_out, Function(x) x.StartsWith(SHEDULE_SERVICE_FULLPREFIX) And key.OpenSubKey(x).GetValue("ImagePath") IsNot Nothing)
+        s_out = Array.FindAll(s_out, Function(x) x.StartsWith(SHEDULE_SERVICE_FULLPREFIX) AndAlso HasImagePath(key, x))
+        key.Close()
 
         Return s_out
     End Function
@@ -476,9 +479,16 @@ Public Class ServiceManager
         Dim key As RegistryKey = Registry.LocalMachine.OpenSubKey(SERVICESKEY.Replace("HKEY_LOCAL_MACHINE\", ""))
         Dim s_out = key.GetSubKeyNames()
 
-        s_out = Array.FindAll(s_out, Function(x) x.StartsWith(as_servicePrefix) And key.OpenSubKey(x).GetValue("ImagePath") IsNot Nothing)
+        s_out = Array.FindAll(s_out, Function(x) x.StartsWith(as_servicePrefix) AndAlso HasImagePath(key, x))
+        key.Close()
 
         Return s_out
+    End Function
+
+    Private Shared Function HasImagePath(ao_parent As RegistryKey, as_name As String) As Boolean
+        Using l_key As RegistryKey = ao_parent.OpenSubKey(as_name)
+            Return l_key.GetValue("ImagePath") IsNot Nothing
+        End Using
     End Function
 
     Public Function GetScheduleServiceControllers() As IEnumerable(Of ServiceProcess.ServiceController)
@@ -500,6 +510,9 @@ Public Class ServiceManager
         ' With ImagePath "...exe" -sid 107 -profile 1, the first split leaves 107 -profile 1 and
         ' the second leaves 107. A non-numeric id returns -1.
         Dim as_split() As String = Split(as_path, """ -sid ")
+        If as_split.Length < 2 Then
+            Return -1
+        End If
         Dim ai_scheduleId As String = as_split(1)
         Dim as_sids() As String = Split(ai_scheduleId, " -")
         Dim as_sid As String = Trim(as_sids(0))
