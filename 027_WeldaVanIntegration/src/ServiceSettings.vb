@@ -89,9 +89,11 @@ Public Class ServiceSettings
     Private Sub cbStart_Click(sender As Object, e As EventArgs) Handles cbStart.Click
         Try
             Dim lo_form As New ProgressForm()
-            lo_form.SetAction(AddressOf _startService, "Starting Service " & io_scheduleItem.DisplayName,
-                              _serviceManager.GetScheduleServiceController(CInt(io_scheduleItem.ScheduleItemID)))
-            lo_form.ShowDialog(Me)
+            Using lo_controller As ServiceController = _serviceManager.GetScheduleServiceController(CInt(io_scheduleItem.ScheduleItemID))
+                lo_form.SetAction(AddressOf _startService, "Starting Service " & io_scheduleItem.DisplayName,
+                                  lo_controller)
+                lo_form.ShowDialog(Me)
+            End Using
             ' Reloads the status once the progress dialog closes, so the buttons match the new
             ' state.
             LoadServiceInfo()
@@ -105,7 +107,11 @@ Public Class ServiceSettings
             ' Anything other than a ServiceController throws InvalidCastException here, which is
             ' handled below.
             Dim lo_service As ServiceController = DirectCast(ao_service, ServiceController)
-            lo_service.Start()
+            If lo_service.Status = ServiceControllerStatus.Paused Then
+                lo_service.Continue()
+            Else
+                lo_service.Start()
+            End If
             ' After 30 seconds without reaching Running this throws a
             ' System.ServiceProcess.TimeoutException, which the Catch below reports rather than
             ' waiting indefinitely.
