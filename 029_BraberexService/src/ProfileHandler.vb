@@ -89,9 +89,15 @@ Public Class ProfileHandler
         ' Token access below fails.
         Dim loadedProfile = profilesLoader.LoadProfiles.Profiles.Find(Function(x) x.Id = profileId)
 
-        Dim stunnelPorts = cli.GetProfileStunnelData(loadedProfile.Token)
+        Dim stunnelPorts As Profiles.ProfileStunnelData
+        Dim connStr As String
+        Try
+            stunnelPorts = cli.GetProfileStunnelData(loadedProfile.Token)
 
-        Dim connStr = cli.GetConnectionString(profileId, "consolidated", True, False, connectionType)
+            connStr = cli.GetConnectionString(profileId, "consolidated", True, False, connectionType)
+        Finally
+            CloseProfileClient(cli)
+        End Try
         connStr = connStr.Replace("{CREDENTIALS}", userpass)
 
         Dim stunnelIni = New INIFile(_stunnelLocation)
@@ -270,7 +276,7 @@ Public Class ProfileHandler
     End Sub
 
     Private Function ShouldEnableHAFtp() As Boolean
-        Dim procs = Process.GetProcessesByName("tlswrap.exe")
+        Dim procs = Process.GetProcessesByName("tlswrap")
         Return procs.Any
     End Function
 
@@ -312,6 +318,16 @@ Public Class ProfileHandler
         Dim usedPorts As New List(Of String)
         ' Process single entry stunnel configs
         For Each service In knownServices
+            ' The HA FTP sections are added below, with their own hosts, while the FTP wrapper runs.
+            If service = "FTPDATA" OrElse service = "FTPCONTROL" Then Continue For
+            If service.EndsWith("-PROXY") Then
+                Dim baseService = service.Substring(0, service.Length - "-PROXY".Length)
+                If hasProxy AndAlso Not knownServices.Contains(baseService) Then
+                    stunnelConfig &= GetConfigProxyElement(baseService, systemProxy, HOST_DB_1, HOST_DB_2, odbcStartport)
+                    usedPorts.Add("127.0.0.1:" & odbcStartport - 1)
+                End If
+                Continue For
+            End If
             stunnelConfig &= GetConfigElement(service, HOST_DB_1, HOST_DB_2, odbcStartport)
             usedPorts.Add("127.0.0.1:" & odbcStartport - 1)
             If hasProxy Then
@@ -387,6 +403,8 @@ Public Class ProfileHandler
                 End If
             End Try
         Next
+
+        CloseProfileClient(cli)
 
         profileLoader.SaveProfiles(remainingProfiles)
 
@@ -490,8 +508,27 @@ Public Class ProfileHandler
         End If
 
         Dim profileClient = New ChannelFactory(Of Profiles.IProfiles)(httpsBinding, New EndpointAddress(profileServiceAddress))
-        Return profileClient.CreateChannel
+        Dim channel = profileClient.CreateChannel
+        Dim commObj = CType(channel, ICommunicationObject)
+        AddHandler commObj.Closed, Sub(sender, e) profileClient.Abort()
+        Return channel
     End Function
+
+    Private Shared Sub CloseProfileClient(cli As Profiles.IProfiles)
+        Dim channel = TryCast(cli, ICommunicationObject)
+        If channel Is Nothing Then Return
+        Try
+            If channel.State = CommunicationState.Faulted Then
+                channel.Abort()
+            Else
+                channel.Close()
+            End If
+        Catch ex As Exception
+            channel.Abort()
+        End Try
+    End Sub
+
+    Private Shared ReadOnly _profileWriteLock As New Object
 
     Public Function GetContactProfiles(contno As Integer, cwskey As String, Optional profileid As Integer? = Nothing) As BraberexService.Profiles.ProfileConfiguration Implements IProfileHandler.GetContactProfiles
         Try
@@ -521,15 +558,20 @@ Public Class ProfileHandler
                 contact = cli.GetProfileConfiguration(cwskey, contno, hostname, _currentlySupportElevating)
             Catch ex As Exception
                 Throw New Exception("Error obtaining profiles for " & contno & ": " & ex.ToString, ex)
+            Finally
+                CloseProfileClient(cli)
             End Try
 
             If contact IsNot Nothing Then
-                profile.Contacts.RemoveAll(Function(x) x.ContNo = contact.ContNo)
-                profile.Contacts.Add(contact)
-                SaveProfileConfig(profile)
-                ' Gives the new profiles' services stunnel sections before the contact is
-                ' returned.
-                UpdateStunnelConfig()
+                SyncLock _profileWriteLock
+                    profile = LoadProfileDataFromDisk()
+                    profile.Contacts.RemoveAll(Function(x) x.ContNo = contact.ContNo)
+                    profile.Contacts.Add(contact)
+                    SaveProfileConfig(profile)
+                    ' Gives the new profiles' services stunnel sections before the contact is
+                    ' returned.
+                    UpdateStunnelConfig()
+                End SyncLock
 
                 Return contact
             Else
@@ -572,6 +614,8 @@ Public Class ProfileHandler
             Next
         Catch ex As Exception
             EventLog.WriteEntry(My.Application.Info.AssemblyName, "Error refreshing profiles: " & ex.ToString, EventLogEntryType.Error)
+        Finally
+            CloseProfileClient(cli)
         End Try
 
         ' If any single contact fails, the old file is kept, so one bad fetch does not drop the
@@ -700,8 +744,9 @@ Public Class ProfileHandler
         ' list is still returned. If the web call fails, the cache is used. If that also fails, an
         ' ApplicationException is raised.
         Dim cachedFile As String = GetSystemDataLocation() & "\features.dat"
+        Dim cli As Profiles.IProfiles = Nothing
         Try
-            Dim cli As Profiles.IProfiles = CreateProfileClient()
+            cli = CreateProfileClient()
             Dim features = cli.GetInsiderFeatures()
             Try
                 File.WriteAllBytes(cachedFile, SerializeEncrypted(features))
@@ -716,6 +761,8 @@ Public Class ProfileHandler
             Catch ex2 As Exception
                 Throw New ApplicationException("Unable to load insider features list", ex2)
             End Try
+        Finally
+            CloseProfileClient(cli)
         End Try
 
     End Function

@@ -118,6 +118,24 @@ Public Class ProfileServiceTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub UpdateStunnelConfig_WritesTheHaFtpSectionsOnceWhileTheFtpWrapperRuns()
+        Dim wrapper = Path.Combine(_fx.WorkDir, "tlswrap")
+        Using ftpWrapper = Process.Start(New ProcessStartInfo("/bin/sh", "-c ""cp /bin/sleep '" & wrapper & "' && exec '" & wrapper & "' 60""") With {.UseShellExecute = False})
+            Try
+                Threading.SpinWait.SpinUntil(Function() Process.GetProcessesByName("tlswrap").Any(), 5000)
+                _fx.Client().UpdateStunnelConfig()
+                _fx.Client().UpdateStunnelConfig()
+
+                Dim conf = File.ReadAllText(_fx.StunnelConf)
+                Assert.Equal(1, conf.Split({"[FTPDATA]"}, StringSplitOptions.None).Length - 1)
+                Assert.Contains("connect = haftpproxy1.", conf)
+            Finally
+                ftpWrapper.Kill()
+            End Try
+        End Using
+    End Sub
+
     Private Shared Function PortIsFree(port As Integer) As Boolean
         Try
             Using probe As New Net.Sockets.Socket(Net.Sockets.AddressFamily.InterNetwork, Net.Sockets.SocketType.Stream, Net.Sockets.ProtocolType.Tcp)
