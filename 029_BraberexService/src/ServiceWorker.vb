@@ -21,7 +21,7 @@ Public MustInherit Class ServiceWorker
         ' These are defaults that a subclass constructor can override. Interval is the pause after
         ' a successful PerformTask; RetryInterval is the pause after one that throws.
         Interval = TimeSpan.FromHours(1)
-        RetryInterval = TimeSpan.FromHours(30)
+        RetryInterval = TimeSpan.FromSeconds(30)
 
     End Sub
 
