@@ -260,7 +260,7 @@ Partial Public MustInherit Class IntegrationExtension
         If FileLogger.SystemEnabledLogSections.Contains(LOG_SECTION) Then
             GetLogger.WriteLine("Items in product dictionary:", LOG_SECTION)
             For Each li In ltsv_updateFields
-                GetLogger.WriteLine("Key: " & li.Key & ", Value: " & li.Value.ToString(), LOG_SECTION)
+                GetLogger.WriteLine("Key: " & li.Key & ", Value: " & Convert.ToString(li.Value), LOG_SECTION)
             Next
         End If
         ' Hands the copied fields to the three-argument overload.
@@ -316,7 +316,7 @@ Partial Public MustInherit Class IntegrationExtension
             If FileLogger.SystemEnabledLogSections.Contains(LOG_SECTION) Then
                 GetLogger.WriteLine("Items in product dictionary:", LOG_SECTION)
                 For Each li In ltsv_updateFields
-                    GetLogger.WriteLine("Key: " & li.Key & ", Value: " & li.Value.ToString(), LOG_SECTION)
+                    GetLogger.WriteLine("Key: " & li.Key & ", Value: " & Convert.ToString(li.Value), LOG_SECTION)
                 Next
             End If
             UpdateProduct(ls_opco, ls_prodRef, ltsv_updateFields)
