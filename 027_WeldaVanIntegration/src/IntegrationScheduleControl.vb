@@ -582,6 +582,7 @@ Public Class IntegrationScheduleControl
                                 Dim lo_f As New ProgressForm
                                 lo_f.SetAction(AddressOf _stopService, "Stopping Service " & io_scheduleItem.DisplayName, io_scheduleItem.ScheduleItemID)
                                 lo_f.ShowDialog(Me)
+                                lo_f.Dispose()
 
                             End If
 
@@ -595,10 +596,12 @@ Public Class IntegrationScheduleControl
                                 Me.io_scheduleItem.ServiceUserName = f.UserName
                                 Me.io_scheduleItem.ServiceUserPassword = f.Password
                             End If
+                            f.Dispose()
 
                             Dim io_f As New ProgressForm
                             io_f.SetAction(AddressOf _startService, "Starting Service " & io_scheduleItem.DisplayName, io_scheduleItem)
                             io_f.ShowDialog(Me)
+                            io_f.Dispose()
                             Exit Sub
 
                         Case Windows.Forms.DialogResult.Cancel
