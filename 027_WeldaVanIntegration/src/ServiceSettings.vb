@@ -94,6 +94,7 @@ Public Class ServiceSettings
                                   lo_controller)
                 lo_form.ShowDialog(Me)
             End Using
+            lo_form.Dispose()
             ' Reloads the status once the progress dialog closes, so the buttons match the new
             ' state.
             LoadServiceInfo()
