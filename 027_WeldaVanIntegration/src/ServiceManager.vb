@@ -182,6 +182,7 @@ Public Class ServiceManager
             Dim as_output As String = update_proc.StandardOutput.ReadToEnd
             GetLogger().WriteLine("Update service user for Service: " & vbNewLine & as_output, LOG_SECTION)
             update_proc.WaitForExit()
+            update_proc.Dispose()
 
             ' sc.exe reports errors in its output text. The service registration is removed before
             ' throwing, so the service is not left behind under the wrong account.
