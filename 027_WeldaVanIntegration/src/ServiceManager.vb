@@ -187,7 +187,7 @@ Public Class ServiceManager
             ' sc.exe reports errors in its output text. The service registration is removed before
             ' throwing, so the service is not left behind under the wrong account.
             If as_output.Contains("FAILED") Then
-                InstallScheduleService(ai_scheduleId, AppObject.GetProfile(), True) 'Remove the service registration
+                InstallScheduleService(ai_scheduleId, CInt(GetSetting("PS Integration", "Install", "ProfileName")), True) 'Remove the service registration
                 Throw New ApplicationException("The service user could not be set. " & vbNewLine & as_output)
             End If
         End If
