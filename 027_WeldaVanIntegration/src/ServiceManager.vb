@@ -453,7 +453,7 @@ Public Class ServiceManager
     Public Function IsServiceMarkedForDeletion(as_serviceName As String) As Boolean
         ' The service control manager sets DeleteFlag to 1 on a service that has been deleted
         ' while still open. A missing value counts as "0".
-        Dim as_Deleted As String = Registry.GetValue("HKEY_LOCAL_MACHINE\SYSTEM\ControlSet001\Services\" & as_serviceName, "DeleteFlag", "0")
+        Dim as_Deleted As String = Registry.GetValue("HKEY_LOCAL_MACHINE\SYSTEM\CurrentControlSet\Services\" & as_serviceName, "DeleteFlag", "0")
 
         If as_Deleted = "1" Then
             Return True
