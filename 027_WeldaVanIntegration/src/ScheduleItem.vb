@@ -344,9 +344,9 @@ Public MustInherit Class ScheduleItem
 
     Private Shared Function VersionFromAppPaths(ByVal as_component As String) As String
         ' The default value of the App Paths key is the executable's path. If the key exists but
-        ' has no default value, the component name itself is passed on.
-        Dim ls_path As String = Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\" & as_component,
-                                                  "", as_component).ToString()
+        ' has no default value, or there is no such key, the component name itself is passed on.
+        Dim ls_path As String = If(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\App Paths\" & as_component,
+                                                  "", as_component), as_component).ToString()
         ' Surrounding quotes are removed so the path can be opened.
         ls_path = ls_path.Trim(CType("""", Char))
         Return VersionFromPath(ls_path)
