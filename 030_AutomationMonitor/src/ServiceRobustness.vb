@@ -22,7 +22,7 @@ Public Class ServiceRobustness
 
         ' A start type of 4 is the Windows "disabled" type; a missing Start value yields the -9999
         ' default and counts as not disabled.
-        ls_startValue = Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SYSTEM\ControlSet001\Services\" & as_serviceName, "Start", "-9999").ToString()
+        ls_startValue = Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\SYSTEM\CurrentControlSet\Services\" & as_serviceName, "Start", "-9999").ToString()
 
         If ls_startValue = "4" Then
             Return True
