@@ -193,7 +193,7 @@ Public Class LocalDataValidationItem : Inherits ValidationItem
 
         ' Each share is a multi-string value with entries such as "Path=D:\acc"; Substring(5)
         ' strips the "Path=" prefix.
-        Dim regKeyValues() As String = Registry.GetValue("HKEY_LOCAL_MACHINE\SYSTEM\ControlSet001\Services\lanmanserver\Shares", shareName, New String() {})
+        Dim regKeyValues() As String = Registry.GetValue("HKEY_LOCAL_MACHINE\SYSTEM\CurrentControlSet\Services\lanmanserver\Shares", shareName, New String() {})
 
         For Each key As String In regKeyValues
             If Left(key, 5) = "Path=" Then
