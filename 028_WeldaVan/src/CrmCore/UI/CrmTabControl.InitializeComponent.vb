@@ -37,7 +37,7 @@ Partial Class CrmTabControl
         Me.ctxCloseOtherTabs.Name = "ctxCloseOtherTabs"
         Me.ctxCloseOtherTabs.Text = "Close Other Tabs"
         Me.ctxCloseAllTabs.Name = "ctxCloseAllTabs"
-        Me.ctxCloseAllTabs.Text = "Close Tabs to the Right"
+        Me.ctxCloseAllTabs.Text = "Close All Tabs"
         Me.ToolStripSeparator1.Name = "ToolStripSeparator1"
         Me.ctxDuplicateTab.Name = "ctxDuplicateTab"
         Me.ctxDuplicateTab.Text = "Duplicate Tab"

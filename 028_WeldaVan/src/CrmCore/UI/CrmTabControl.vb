@@ -240,7 +240,7 @@ Friend Class CrmTabControl
                         Dim w As Window = _windowTabLookup(tab)
                         ' Locked windows get their menu items disabled.
                         ctxCloseTab.Enabled = w.AllowClose
-                        ctxCloseAllTabs.Enabled = Not (pvMain.Pages.IndexOf(tab.Page) = pvMain.Pages.Count - 1)
+                        ctxCloseAllTabs.Enabled = True
                         ctxCloseOtherTabs.Enabled = pvMain.Pages.Count > 1
                         ctxDuplicateTab.Enabled = w.AllowDuplicate
                         ctxMenu.Show(pvMain.PointToScreen(e.Location))
@@ -248,7 +248,7 @@ Friend Class CrmTabControl
                 End If
             End If
         Catch ex As Exception
-
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
