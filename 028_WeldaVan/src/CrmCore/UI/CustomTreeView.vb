@@ -112,7 +112,7 @@ Namespace CrmCore.UI
       ''' </summary>
       Friend Sub StoreImage()
         If TreeView IsNot Nothing Then
-          If Not TreeView.ImageList.Images.ContainsKey(ImageKey) Then
+          If TreeView.ImageList IsNot Nothing AndAlso Image IsNot Nothing AndAlso Not TreeView.ImageList.Images.ContainsKey(ImageKey) Then
             TreeView.ImageList.Images.Add(ImageKey, Image)
           End If
           For Each node As CustomTreeNode In Nodes
@@ -272,7 +272,7 @@ Namespace CrmCore.UI
           MyBase.Nodes.Insert(e.NewIndex, _bindingList(e.NewIndex))
           ' The root's image is stored here directly; its children register themselves recursively
           ' below.
-          If Not Me.ImageList.Images.ContainsKey(_bindingList(e.NewIndex).ImageKey) Then
+          If Me.ImageList IsNot Nothing AndAlso _bindingList(e.NewIndex).Image IsNot Nothing AndAlso Not Me.ImageList.Images.ContainsKey(_bindingList(e.NewIndex).ImageKey) Then
             Me.ImageList.Images.Add(_bindingList(e.NewIndex).ImageKey, _bindingList(e.NewIndex).Image)
           End If
 
@@ -291,7 +291,7 @@ Namespace CrmCore.UI
     Private Sub CustomTreeView_BeforeSelect(sender As Object, e As TreeViewCancelEventArgs) Handles Me.BeforeSelect
       ' Keeps the selected image equal to the normal one. IndexOfKey gives -1 when the key is not
       ' in the list.
-      e.Node.SelectedImageIndex = ImageList.Images.IndexOfKey(e.Node.ImageKey)
+      If ImageList IsNot Nothing Then e.Node.SelectedImageIndex = ImageList.Images.IndexOfKey(e.Node.ImageKey)
     End Sub
 
 
