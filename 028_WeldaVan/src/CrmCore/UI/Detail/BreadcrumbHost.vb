@@ -38,6 +38,10 @@ Partial Friend Class BreadcrumbHost
                 Return
             End If
 
+            For Each oldCrumb In _controls
+                oldCrumb.Dispose()
+            Next
+
             ' Clear also removes pbMore, so it is added back before the crumbs.
             Controls.Clear()
             Controls.Add(pbMore)
@@ -121,8 +125,9 @@ Partial Friend Class BreadcrumbHost
 
 #Region "Reports"
     Private Shared LoadingMenuItems As System.Threading.ManualResetEvent
-    Private Shared MenuItemCache As New Dictionary(Of String, List(Of ReportItem))
+    Private Shared MenuItemCache As New Dictionary(Of String, List(Of ReportItem))(StringComparer.OrdinalIgnoreCase)
     Private _reportItems As New Dictionary(Of ToolStripMenuItem, ReportItem)
+    Private _shownMenu As ContextMenuStrip
 
     Private Class ReportItem
         Public Property Text As String
@@ -149,6 +154,30 @@ Partial Friend Class BreadcrumbHost
         Return Item
     End Function
 
+    Private Sub ReleaseMenuItems(items As ToolStripItemCollection)
+        For Each entry As ToolStripItem In items
+            Dim menuItem = TryCast(entry, ToolStripMenuItem)
+            If menuItem Is Nothing Then Continue For
+            _reportItems.Remove(menuItem)
+            If menuItem.HasDropDownItems Then ReleaseMenuItems(menuItem.DropDownItems)
+        Next
+    End Sub
+
+    Private Sub ReleaseShownMenu()
+        If _shownMenu Is Nothing Then Return
+        ReleaseMenuItems(_shownMenu.Items)
+        _shownMenu.Dispose()
+        _shownMenu = Nothing
+    End Sub
+
+    Private Shared Sub EndMenuItemLoad()
+        SyncLock MenuItemCache
+            LoadingMenuItems.Set()
+            LoadingMenuItems = Nothing
+            System.Threading.Monitor.PulseAll(MenuItemCache)
+        End SyncLock
+    End Sub
+
     Private Sub GetMenuItems(objectType As String, callback As Action(Of List(Of ReportItem)))
         Try
             SyncLock MenuItemCache
@@ -158,10 +187,11 @@ Partial Friend Class BreadcrumbHost
                     If LoadingMenuItems Is Nothing Then
                         LoadingMenuItems = New System.Threading.ManualResetEvent(False)
                     Else
-                        ' A load is already running. Block until it signals, then retry, which now
-                        ' takes the cached path. Monitor locks are reentrant, so the recursive
-                        ' SyncLock on the same thread does not block itself.
-                        LoadingMenuItems.WaitOne()
+                        ' A load is already running. Wait releases the lock until the load signals,
+                        ' then retry, which takes the cached path, or loads again if that load failed.
+                        ' Monitor locks are reentrant, so the recursive SyncLock on the same thread
+                        ' does not block itself.
+                        System.Threading.Monitor.Wait(MenuItemCache)
                         GetMenuItems(objectType, callback)
                         Return
                     End If
@@ -169,15 +199,16 @@ Partial Friend Class BreadcrumbHost
                     ' thread, so callers marshal to the UI thread. On the cached path the callback
                     ' runs synchronously on the calling thread while the lock is held.
                     System.Threading.ThreadPool.QueueUserWorkItem(Sub()
+                                                                      Dim loadEnded = False
                                                                       Try
                                                                           Dim list As New List(Of ReportItem)
+                                                                          Dim loaded As New Dictionary(Of String, List(Of ReportItem))(StringComparer.OrdinalIgnoreCase)
                                                                           Using reports = Globals.CacheManager.GetXmlApiCacheManager.LoadCachedReport("d_list_explorer_reports_all")
                                                                               ' DataWindow rows are numbered from 1.
                                                                               reports.Retrieve()
                                                                               For row = 1 To reports.RowCount
                                                                                   ' Cache keys keep the case of parenttype as read,
-                                                                                  ' and later lookups compare them case-sensitively.
-                                                                                  ' Only this first-load filter ignores case.
+                                                                                  ' and lookups ignore case.
                                                                                   ' ParentType on the item is stored lowercased.
                                                                                   Dim typ = reports.GetItem(row, "parenttype")
                                                                                   ' Rows with a child_list are skipped and never
@@ -186,10 +217,10 @@ Partial Friend Class BreadcrumbHost
                                                                                       Dim item = New ReportItem() With {.ParentType = typ.ToLower, .ReportId = reports.GetItem(row, "content_Report"), .Text = reports.GetItem(row, "foldername")}
 
                                                                                       'Code that adds report to cache
-                                                                                      If MenuItemCache.ContainsKey(typ) Then
-                                                                                          MenuItemCache(typ).Add(item)
+                                                                                      If loaded.ContainsKey(typ) Then
+                                                                                          loaded(typ).Add(item)
                                                                                       Else
-                                                                                          MenuItemCache.Add(typ, New List(Of ReportItem) From {item})
+                                                                                          loaded.Add(typ, New List(Of ReportItem) From {item})
                                                                                       End If
 
                                                                                       'Code that needs to return the item
@@ -202,17 +233,24 @@ Partial Friend Class BreadcrumbHost
                                                                               If list.Count = 0 Then
                                                                                   Dim item = New ReportItem() With {.Text = "No Reports"}
                                                                                   list.Add(item)
-                                                                                  MenuItemCache.Add(objectType, New List(Of ReportItem) From {item})
+                                                                                  loaded.Add(objectType, New List(Of ReportItem) From {item})
                                                                               End If
                                                                           End Using
 
-                                                                          ' Set before the field is cleared, so waiters
-                                                                          ' blocked in WaitOne wake up and find the cache
-                                                                          ' filled.
-                                                                          LoadingMenuItems.Set()
-                                                                          LoadingMenuItems = Nothing
+                                                                          ' The loaded entries are merged under the lock,
+                                                                          ' then waiters wake up and find the cache filled.
+                                                                          SyncLock MenuItemCache
+                                                                              For Each pair In loaded
+                                                                                  MenuItemCache(pair.Key) = pair.Value
+                                                                              Next
+                                                                          End SyncLock
+                                                                          EndMenuItemLoad()
+                                                                          loadEnded = True
                                                                           callback.Invoke(list)
                                                                       Catch ex As Exception
+                                                                          ' Waiters are woken even when the load fails,
+                                                                          ' so a later call can load again.
+                                                                          If Not loadEnded Then EndMenuItemLoad()
                                                                           ExceptionManager.HandleError(ex)
                                                                       End Try
                                                                   End Sub)
@@ -240,7 +278,9 @@ Partial Friend Class BreadcrumbHost
         Try
             CrmHostForm.Instance.HasOpenDialog = True
 
+            ReleaseShownMenu()
             Dim reportMenu As ContextMenuStrip = New ContextMenuStrip()
+            _shownMenu = reportMenu
             Dim pos = PointToScreen(breadcrumbItem.Location)
             ' Anchors the menu 30 px left of the crumb's right edge, just below the bar.
             Dim x = pos.X + breadcrumbItem.Width - 30
@@ -255,6 +295,9 @@ Partial Friend Class BreadcrumbHost
             GetMenuItems(breadcrumbItem.Ancestor.ObjectType,
                         Sub(items As List(Of ReportItem))
                             CrmHostForm.Instance.Invoke(New MethodInvoker(Sub()
+                                                                              ' The load callback can arrive after the menu has
+                                                                              ' been disposed.
+                                                                              If reportMenu.IsDisposed Then Return
                                                                               reportMenu.Items.Clear()
                                                                               For Each item In items
                                                                                   Dim newItem = CreateActionItem(item, breadcrumbItem.Ancestor.ObjectId)
@@ -291,7 +334,9 @@ Partial Friend Class BreadcrumbHost
 
     Private Sub pbMore_Click(sender As Object, e As EventArgs) Handles pbMore.Click
         Try
+            ReleaseShownMenu()
             Dim moreMenu As ContextMenuStrip = New ContextMenuStrip()
+            _shownMenu = moreMenu
 
             For Each crumb In _collapsed
                 Dim tab = CreateItem(crumb.lblText.Text)
