@@ -77,6 +77,13 @@ Namespace CrmCore.UI.Detail
             End Try
         End Sub
 
+        Private Sub BreadcrumbItem_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+            If pbIcon.Image IsNot Nothing Then
+                pbIcon.Image.Dispose()
+                pbIcon.Image = Nothing
+            End If
+        End Sub
+
         Private Sub pbArrow_Click(sender As Object, e As EventArgs) Handles pbArrow.Click
             Try
                 ' Passes this item so the owner knows which ancestor's reports to open.
