@@ -33,7 +33,7 @@ Friend Class DockContainer
         End Property
 
         Public Sub Popout(ao_ctrl As BaseDockingControl)
-            Dim lo_docker As New DockingPanel(Me, ao_ctrl)
+            Dim lo_docker As DockingPanel = Me.CreateDocker(ao_ctrl)
 
             Call Me.Controls.Add(lo_docker)
             lo_docker.BringToFront()
