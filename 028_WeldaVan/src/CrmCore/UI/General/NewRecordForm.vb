@@ -152,9 +152,6 @@ Public Class NewRecordForm
             ' accept text may change columns etc, so we need to copy them
             ' because the detail process is in a new thread, causing drilldown incompatibilities
             ' because this is a child thread
-            Dim fsMain As DataWindowFullState = rvMain.DataWindowControl.GetFullState()
-            Dim fsAddress As DataWindowFullState = rvAddress.DataWindowControl.GetFullState()
-
             rvMain.AcceptText()
             rvAddress.AcceptText()
 
@@ -166,6 +163,9 @@ Public Class NewRecordForm
                 newCompanyRecord = rvMain.GetItem(1, "company_owner")
                 rvMain.SetItem(1, "division_account_mgr", newCompanyRecord)
             End If
+
+            Dim fsMain As DataWindowFullState = rvMain.DataWindowControl.GetFullState()
+            Dim fsAddress As DataWindowFullState = rvAddress.DataWindowControl.GetFullState()
 
             ' Both panels are checked together so one message lists every missing field.
             Dim mandatoryFields As List(Of DWColumn) = rvMain.DataWindowControl.GetMissingRequiredFields()
@@ -339,7 +339,7 @@ Public Class NewRecordForm
 
             ' Rejecting the change stops the typed value from being written over the fields set
             ' below.
-            If value <> msg.GetDataValueString(field) Then
+            If value <> msg.GetDataValueString(Mid(field, Len("address_") + 1)) Then
                 e.Action = Sybase.DataWindow.ItemChangedAction.RejectAndAllowFocusChange
             End If
 
