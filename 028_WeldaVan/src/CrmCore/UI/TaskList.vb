@@ -240,10 +240,11 @@ Public Class TaskList
                             End If
                             ' For example, surname "Lee", forename "Sam" and division "North" give
                             ' "Lee, Sam of North".
-                            item.ContactInfo += forename + " of "
+                            item.ContactInfo += forename
                         End If
 
                         item.DivisionName = _report.GetItem(i, "divname")
+                        If Not String.IsNullOrWhiteSpace(item.ContactInfo) Then item.ContactInfo += " of "
                         item.ContactInfo += item.DivisionName
 
                         ' RowNumber is the 1-based report row, not the position on screen, so it
@@ -305,7 +306,14 @@ Public Class TaskList
 
     Private Sub Populate()
         Try
+            Dim oldControls = pnlList.Controls.Cast(Of Control)().ToArray()
             pnlList.Controls.Clear()
+            For Each c In oldControls
+                If Not _items.Contains(TryCast(c, TaskListItem)) Then
+                    If c Is _lastSelected Then _lastSelected = Nothing
+                    c.Dispose()
+                End If
+            Next
             ' Drawing is switched off while the panel is rebuilt. The Finally turns it back on
             ' even if building fails, or the control would stay unpainted.
             WeldaVan.UI.Native.NativeMethods.SendMessage(Me.Handle, Win32.WM_SETREDRAW, IntPtr.Zero, IntPtr.Zero)
@@ -315,9 +323,9 @@ Public Class TaskList
             Dim hasMoreRecords As Boolean = _report.RowCount > _items.Count
             Dim totalText As String = If(hasMoreRecords, "+", "")
             llblShowAllRecalls.Visible = hasMoreRecords
-            ' Uses the same rounded day count as the Due grouping, so this count matches the
+            ' Uses the same day count as the Due grouping, so this count matches the
             ' Overdue section.
-            Dim overdueCount As Integer = _items.Where(Function(item) CInt((item.Due - Today).TotalDays) < 0).Count
+            Dim overdueCount As Integer = _items.Where(Function(item) (item.Due.Date - Today).Days < 0).Count
             ' The overdue count gets a "+" only when every shown item is overdue and rows were cut
             ' off, because the unshown rows may be overdue too. For example, 40 report rows with
             ' 25 shown, all overdue, gives "Total: 25+  Overdue: 25+".
@@ -385,12 +393,10 @@ Public Class TaskList
                     ' below against the same variable that assigned it, so the labels always
                     ' follow the sign of the day count.
                     Dim orderGrouped = orderedItems.GroupBy(Function(i)
-                                                                ' CInt rounds to the nearest whole number, with
-                                                                ' halves going to even. A Due 18 hours after
-                                                                ' midnight gives 0.75, becomes 1 and counts as
-                                                                ' upcoming. One 12 hours before midnight gives -0.5,
-                                                                ' becomes 0 and counts as today.
-                                                                Dim days As Integer = CInt((i.Due - Today).TotalDays)
+                                                                ' Compares calendar dates, so anything due later
+                                                                ' today counts as today and anything due on an
+                                                                ' earlier day counts as overdue.
+                                                                Dim days As Integer = (i.Due.Date - Today).Days
                                                                 If days = 0 Then
                                                                     Return groupSort
                                                                 ElseIf days > 0 Then
