@@ -27,7 +27,7 @@ Friend Class TreeViewDataBindingList
         Implements IEnumerator
 
         Private _report As DataWindow.DataStore
-        Private _currentRow As Integer = 1
+        Private _currentRow As Integer = 0
 
         Public Sub New(ByVal ao_report As DataWindow.DataStore)
 
@@ -38,7 +38,7 @@ Friend Class TreeViewDataBindingList
         Public ReadOnly Property Current As Object Implements System.Collections.IEnumerator.Current
             Get
 
-                MsgBox("Current: " & _currentRow)
+                System.Diagnostics.Debug.WriteLine("Current: " & _currentRow)
                 ' Rows outside 1 to RowCount return Nothing rather than throwing. With an empty
                 ' DataStore, even row 1 is outside.
                 If _currentRow < 1 Or _currentRow > _report.RowCount Then
@@ -54,8 +54,8 @@ Friend Class TreeViewDataBindingList
 
         Public Function MoveNext() As Boolean Implements System.Collections.IEnumerator.MoveNext
 
-            MsgBox("Move Next: " & _currentRow)
-            ' For example, with RowCount 3 this returns True twice (moving to rows 2 and 3), then
+            System.Diagnostics.Debug.WriteLine("Move Next: " & _currentRow)
+            ' For example, with RowCount 3 this returns True three times (moving to rows 1, 2 and 3), then
             ' False. With RowCount 0 it returns False at once.
             If _currentRow < _report.RowCount Then
                 _currentRow += 1
@@ -67,8 +67,8 @@ Friend Class TreeViewDataBindingList
         End Function
 
         Public Sub Reset() Implements System.Collections.IEnumerator.Reset
-            MsgBox("Reset")
-            _currentRow = 1
+            System.Diagnostics.Debug.WriteLine("Reset")
+            _currentRow = 0
         End Sub
 
     End Class
