@@ -214,6 +214,8 @@ Namespace CrmCore.UI
 
           ElseIf Me.Method = NodeMoveMethod.Move Then
             'Attempts MOVE flag aka REMOVE then COPY
+            ' Only root nodes of Destination are valid targets; leave the node in place otherwise.
+            If destinationNode IsNot Nothing AndAlso Destination.Nodes.IndexOf(destinationNode) = -1 Then Return
             node.Remove()
           Else
           ' this is not supported.
