@@ -217,9 +217,8 @@ Public Class HtmlDetailControl
             ' Values are turned into strings. A null value stays Nothing.
             Return values.ToDictionary(Function(kvp) kvp.Key, Function(kvp) kvp.Value?.ToString())
         Catch ex As Exception
-            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
-            ' Callers receive Nothing on failure, not an empty dictionary.
-            Return Nothing
+            ' Failures are passed on to the caller, which decides how to handle them.
+            Throw
         End Try
     End Function
 
