@@ -44,8 +44,9 @@ Public Class SelectModelOffline
     End Sub
 
     Private Sub rvModelAccount_Load(sender As Object, e As EventArgs) Handles rvModelAccount.Load
+        Dim libinstring As String = Nothing
         Try
-            Dim libinstring As String = _app.GetInstallation().GetCrmLibraryList()
+            libinstring = _app.GetInstallation().GetCrmLibraryList()
 
             _app.GetInstallation().SetCrmLibraryList(libinstring & ";C:\Dev\CRM Current\Express.pbl;")
 
@@ -63,6 +64,8 @@ Public Class SelectModelOffline
             rvModelAccount.DataWindowControl.Retrieve()
         Catch ex As Exception
             ExceptionManager.HandleError(ex)
+        Finally
+            If libinstring IsNot Nothing Then _app.GetInstallation().SetCrmLibraryList(libinstring)
         End Try
     End Sub
 

@@ -149,6 +149,7 @@ Public Class DialogTests
     <Fact>
     Public Sub Model_ReturnsTheModelAccountTheUserPicks_OnlyTheCompanysModelAccountsListed()
         _manager.ExecuteNonQuery("insert into dba.sledger (opco, sledgerid, name, ismodelaccount) values ('UK', 'S028MODEL', 'Shell model', '1'), ('UK', 'S028PLAIN', 'Shell customer', '0'), ('S028', 'S028ELSE', 'Other model', '1')")
+        Dim libraries = _app.GetInstallation().GetCrmLibraryList()
         Using dialog As New SelectModelOffline("UK")
             Dim accounts As List(Of String) = Nothing
             Assert.Equal(DialogResult.OK, TestApp.ShowDialogAndClick(dialog, "btnOK", Sub()
@@ -160,6 +161,8 @@ Public Class DialogTests
             Assert.DoesNotContain("S028PLAIN", accounts)
             Assert.DoesNotContain("S028ELSE", accounts)
         End Using
+        ' The dialog leaves the installation's library list as it found it.
+        Assert.Equal(libraries, _app.GetInstallation().GetCrmLibraryList())
     End Sub
 
     <Fact>
