@@ -49,7 +49,9 @@ Public Class SelectRelationshipType
         Try
             Dim libinstring As String = _app.GetInstallation().GetCrmLibraryList()
 
-            _app.GetInstallation().SetCrmLibraryList(libinstring & ";C:\Dev\CRM Current\Express.pbl;")
+            If System.IO.File.Exists("C:\Dev\CRM Current\Express.pbl") AndAlso Not libinstring.Contains("C:\Dev\CRM Current\Express.pbl") Then
+                _app.GetInstallation().SetCrmLibraryList(libinstring & ";C:\Dev\CRM Current\Express.pbl;")
+            End If
 
             Dim ds As WeldaVan.DataWindow.DataStore
             ' Rows come from the cache, with the record type as the only argument value.

@@ -168,6 +168,7 @@ Public Class DialogTests
     <Fact>
     Public Sub RelationshipType_ReturnsTheTypeTheUserPicks_FromTheRecordsTypes()
         _manager.ExecuteNonQuery("insert into dba.relationshiptype (relationship_code, from_object_type, to_object_type, description) values ('S028WORKS', 'contact', 'company', 'Works for'), ('S028OWNS', 'company', 'company', 'Owns') on conflict do nothing")
+        Dim libraries = _app.GetInstallation().GetCrmLibraryList()
         Using dialog As New SelectRelationshipType("contact")
             Dim types As List(Of String) = Nothing
             Assert.Equal(DialogResult.OK, TestApp.ShowDialogAndClick(dialog, "btnOK", Sub()
@@ -178,6 +179,8 @@ Public Class DialogTests
             Assert.Equal("S028WORKS", dialog.RelationshipTypeCode)
             Assert.DoesNotContain("S028OWNS", types)
         End Using
+        ' The dialog leaves the installation's library list as it found it.
+        Assert.Equal(libraries, _app.GetInstallation().GetCrmLibraryList())
     End Sub
 
     Private Shared Function AddressBox(dialog As Form, side As String, field As String) As TextBox
