@@ -94,6 +94,9 @@ Namespace UI.Detail
                 _lastLoadObjectIdResult = -3
             Catch ex As UserCancelledException
                 _lastLoadObjectIdResult = -4
+            Catch ex As System.Threading.ThreadAbortException
+                ' Aborted by a newer out-of-process load, which waits for this thread and sets the
+                ' result itself. An error report here would wait for the UI thread it is blocking.
             Catch ex As Exception
                 ExceptionManager.HandleError(ex)
                 _lastLoadObjectIdResult = -1
@@ -106,6 +109,7 @@ Namespace UI.Detail
                 ' runs at a time and _lastLoadObjectIdResult belongs to the latest call.
                 If _LoadObjectIdThread IsNot Nothing Then
                     _LoadObjectIdThread.Abort()
+                    _LoadObjectIdThread.Join()
                 End If
 
                 _LoadObjectIdThread = New System.Threading.Thread(AddressOf _loadObjectId)
@@ -229,6 +233,7 @@ Namespace UI.Detail
         Public Function Save(ByVal data As Byte(), ByVal data2 As Byte()) As Integer
             Try
                 _lastSaveResult = 0
+                _saveErrorText = Nothing
                 Dim thrd As System.Threading.Thread = New System.Threading.Thread(Sub()
                                                                                    Try
                                                                                        Dim detailFullState As Sybase.DataWindow.DataWindowFullState = Sybase.DataWindow.DataWindowFullState.FromByteArray(data)
