@@ -31,7 +31,9 @@ Public Class SelectWarehouseOffline
         Try
             Dim cacheResultset As WeldaVan.DataWindow.DataStore
             Dim ls_libraryList As String = _app.GetInstallation().GetCrmLibraryList()
-            _app.GetInstallation().SetCrmLibraryList(ls_libraryList + ";" + "C:\Dev\CRM Current\Express.pbl;")
+            If System.IO.File.Exists("C:\Dev\CRM Current\Express.pbl") AndAlso Not ls_libraryList.Contains("C:\Dev\CRM Current\Express.pbl") Then
+                _app.GetInstallation().SetCrmLibraryList(ls_libraryList + ";" + "C:\Dev\CRM Current\Express.pbl;")
+            End If
             cacheResultset = _app.GetCacheManager.LoadCachedReport("d_cache_warehouse_prospect", "", 1, {"datavalues\warehouse"}, {_opco})
 
             Me.rvOfflineWarehouse.SetDataStore(cacheResultset, True)

@@ -134,6 +134,7 @@ Public Class DialogTests
     <Fact>
     Public Sub Warehouse_ReturnsTheOperatingCompanysWarehouseTheUserPicks()
         _manager.ExecuteNonQuery("insert into dba.warehouse (opco, warehousecode, warehousename, obsolete) values ('UK', 'S028WH', 'Shell store', 0), ('UK', 'S028OLD', 'Closed store', 1)")
+        Dim libraries = _app.GetInstallation().GetCrmLibraryList()
         Using dialog As New SelectWarehouseOffline("UK")
             Dim codes As List(Of String) = Nothing
             Assert.Equal(DialogResult.OK, TestApp.ShowDialogAndClick(dialog, "btnOK", Sub()
@@ -144,6 +145,8 @@ Public Class DialogTests
             Assert.Equal("S028WH", dialog.WarehouseCode)
             Assert.DoesNotContain("S028OLD", codes)
         End Using
+        ' The dialog leaves the installation's library list as it found it.
+        Assert.Equal(libraries, _app.GetInstallation().GetCrmLibraryList())
     End Sub
 
     <Fact>
@@ -248,7 +251,8 @@ Public Class DialogTests
         _manager.ExecuteNonQuery("insert into dba.contact (contno, divno, addrno, forename, surname) values (?, ?, ?, 'Ann', 'Page')", _id, _id, _id)
         _manager.ExecuteNonQuery("insert into dba.quotehdr (quoteno, contno, opco_code) values (?, ?, ?)", _id, _id, opco)
         ' A client reads the system options once, when it starts; one started now sees the new option. (An earlier
-        ' test in this process may have read them already.)
+        ' test in this process may have read them already.) Starting, it reads the cache sections' hashes afresh.
+        App.SharedInstance.GetCacheManager().ReloadCache()
         GetType(PsSystem).GetField("_systemOptionsReport", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(App.SharedInstance.GetPsSystem(), Nothing)
         Try
             Using Answer(Of EvtaRo.DeliveryAddressForm)(Sub(dialog) dialog.BeginInvoke(New Action(AddressOf TestApp.Find(Of Button)(dialog, "cbOK").PerformClick)))
