@@ -207,7 +207,7 @@ Friend Class CrmTabControl
                 End If
             End If
         Catch ex As Exception
-
+            WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
         End Try
     End Sub
 
