@@ -73,19 +73,23 @@ Public Class Utility
     ''' discards it.
     ''' </summary>
     Public Shared Function CreateProfileClient(ByRef factory As ChannelFactory(Of IProfileHandler)) As IProfileHandler
-        factory = New ChannelFactory(Of IProfileHandler)(CreateProfileHandlerBinding(), New EndpointAddress(ProfileHandlerAddress))
-        Dim channel As IProfileHandler = factory.CreateChannel()
         ' Mono's net.tcp listener can miss a connection (its accept queue takes no lock), and its client then waits
-        ' for the answer to its preamble for ever: a channel not open within the binding's OpenTimeout is aborted,
-        ' so the caller's retry connects anew.
-        Dim client As IClientChannel = CType(channel, IClientChannel)
-        Dim opening As Threading.Tasks.Task = Threading.Tasks.Task.Run(Sub() client.Open())
-        If Threading.Tasks.Task.WaitAny({opening}, factory.Endpoint.Binding.OpenTimeout) < 0 Then
+        ' for the answer to its preamble for ever: a channel not open within the binding's OpenTimeout is aborted
+        ' and a new one connects, three times at most (the caller's retry waits on a service controller, which
+        ' Mono has not).
+        For attempt As Integer = 1 To 3
+            factory = New ChannelFactory(Of IProfileHandler)(CreateProfileHandlerBinding(), New EndpointAddress(ProfileHandlerAddress))
+            Dim channel As IProfileHandler = factory.CreateChannel()
+            Dim client As IClientChannel = CType(channel, IClientChannel)
+            Dim opening As Threading.Tasks.Task = Threading.Tasks.Task.Run(Sub() client.Open())
+            If Threading.Tasks.Task.WaitAny({opening}, factory.Endpoint.Binding.OpenTimeout) >= 0 Then
+                opening.GetAwaiter().GetResult()
+                Return channel
+            End If
             client.Abort()
-            Throw New TimeoutException("The profile service at " & ProfileHandlerAddress & " did not answer within " & factory.Endpoint.Binding.OpenTimeout.ToString())
-        End If
-        opening.GetAwaiter().GetResult()
-        Return channel
+            factory.Abort()
+        Next
+        Throw New TimeoutException("The profile service at " & ProfileHandlerAddress & " did not answer within " & factory.Endpoint.Binding.OpenTimeout.ToString())
 
     End Function
 
