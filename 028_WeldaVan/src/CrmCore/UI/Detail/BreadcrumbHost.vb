@@ -172,7 +172,6 @@ Partial Friend Class BreadcrumbHost
 
     Private Shared Sub EndMenuItemLoad()
         SyncLock MenuItemCache
-            LoadingMenuItems.Set()
             LoadingMenuItems = Nothing
             System.Threading.Monitor.PulseAll(MenuItemCache)
         End SyncLock
