@@ -956,9 +956,7 @@ Public Class App : Implements IDisposable
         ' to three. For example 7, 2, 15, 3 gives "702015003". Numeric comparisons of these
         ' strings keep version order only while minor stays below 100 and patch and EBF below
         ' 1000.
-        Dim ls_version As String = CInt(InternalObject.getmajorversion).ToString + CInt(InternalObject.getminorversion).ToString("00") + CInt(InternalObject.getpatchversion).ToString("000") + CInt(InternalObject.getebfversion).ToString("000")
-
-        Return ls_version
+        Return CInt(InternalObject.getmajorversion).ToString + CInt(InternalObject.getminorversion).ToString("00") + CInt(InternalObject.getpatchversion).ToString("000") + CInt(InternalObject.getebfversion).ToString("000")
     End Function
 
     <ComVisible(False), System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Advanced)>
