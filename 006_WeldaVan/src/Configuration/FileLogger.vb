@@ -139,7 +139,7 @@ Namespace Configuration
         Public Shared Sub SetLoggingExpiryKey(expires As DateTime)
             ' Stored in the current culture's date format and parsed back with the current
             ' culture, so a reader under another culture may fail to parse it and get no expiry.
-            Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan\WeldaVanFramework", "LogFileExpiry", CStr(expires.ToString))
+            Registry.SetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan\WeldaVanFramework", "LogFileExpiry", expires.ToString)
         End Sub
 
         Public Shared Sub SetLogFileEnabledKey(enabled As Boolean)
@@ -162,8 +162,7 @@ Namespace Configuration
             Try
                 Dim regVal As String = CStr(Registry.GetValue("HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan\WeldaVanFramework", "LogFileExpiry", ""))
                 If Not String.IsNullOrWhiteSpace(regVal) Then
-                    Dim dt As DateTime = DateTime.Parse(regVal)
-                    Return dt
+                    Return DateTime.Parse(regVal)
                 End If
                 'Else Return nothing (default)
             Catch ex As Exception
