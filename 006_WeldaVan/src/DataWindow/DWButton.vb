@@ -211,8 +211,7 @@ Public Class DWButton
     Private Function GetPointer(ByVal ai_pointer As SybasePointers) As String
         ' The enum member name gets a trailing "!", so a member named HourGlass becomes
         ' "HourGlass!".
-        Dim value As String = ai_pointer.ToString() & "!"
-        Return value
+        Return ai_pointer.ToString() & "!"
     End Function
 
     Public Sub SetPointer(ByVal ai_pointer As SybasePointers)
