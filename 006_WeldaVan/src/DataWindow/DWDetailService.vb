@@ -57,8 +57,7 @@ Public Class DWDetailService
         ' The count of "column=(" after the insert is returned. With three columns already present
         ' this gives 4, the new column's position.
         Dim ls_split() As String = Split(_syntax, "column=(")
-        Dim li_column As Integer = ls_split.Count - 1
-        Return li_column
+        Return ls_split.Count - 1
     End Function
 
     ''' <summary>
