@@ -69,8 +69,7 @@ Public MustInherit Class BaseDataWindowChild
 
         Dim objects As Dictionary(Of String, BaseDataWindowChild) = Describeable.GetControlObjects(ControlType.Text)
         If objects.ContainsKey(textControlName) Then
-            Dim textLabel As DWText = TryCast(objects.Item(textControlName), DWText)
-            Return textLabel
+            Return TryCast(objects.Item(textControlName), DWText)
         End If
 
         Return Nothing
