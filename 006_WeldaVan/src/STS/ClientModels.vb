@@ -178,9 +178,7 @@ Public Class ClientInfo
         reader = New Xml.XmlNodeReader(doc)
         ' If the root element is not ClientInfo, or a value cannot be converted, this throws
         ' InvalidOperationException.
-        Dim result = DirectCast(New XmlSerializer(GetType(ClientInfo)).Deserialize(reader), ClientInfo)
-
-        Return result
+        Return DirectCast(New XmlSerializer(GetType(ClientInfo)).Deserialize(reader), ClientInfo)
     End Function
 
     <Guid(InterfaceId)>
