@@ -251,8 +251,7 @@ Friend Class VersionSetup
 		' Example: <base>\WeldaVan\WeldaVan CRM 6\Profiles\<profile>\Settings.
 		Dim profilesPath As String = IO.Path.Combine(_baseDataPath, "WeldaVan\WeldaVan CRM 6\Profiles")
 		Dim profilePath As String = IO.Path.Combine(profilesPath, _profileName)
-		Dim settingsPath As String = IO.Path.Combine(profilePath, "Settings")
-		Return settingsPath
+		Return IO.Path.Combine(profilePath, "Settings")
 	End Function
 
 	Private Function GetDsn() As String
@@ -384,8 +383,7 @@ Friend Class VersionSetup
 		' n_comapp_threadsafe may be created before initialisation, with the name matched
 		' case-insensitively. The type name is also matched ignoring case.
 		If Not Initialised AndAlso className.ToLower() <> "n_comapp_threadsafe" Then Throw New InvalidOperationException("GetNewObjectInstance cannot be called until the App object has been initialised")
-		Dim obj As Object = _xmlApiAssembly.CreateInstance("WeldaVan.VersionSpecific." & className, True)
-		Return obj
+		Return _xmlApiAssembly.CreateInstance("WeldaVan.VersionSpecific." & className, True)
 	End Function
 
 	Public Function GetNewNetObjectInstance(ByVal className As String, Optional app As App = Nothing) As Object
