@@ -687,8 +687,7 @@ Public Class ProfileHandler
         Dim json As String = JsonConvert.SerializeObject(data)
         ' LocalMachine scope ties the cached file to this machine, and it cannot be decrypted on
         ' another.
-        Dim encryptedBuf As Byte() = ProtectedData.Protect(Encoding.UTF8.GetBytes(json), Nothing, DataProtectionScope.LocalMachine)
-        Return encryptedBuf
+        Return ProtectedData.Protect(Encoding.UTF8.GetBytes(json), Nothing, DataProtectionScope.LocalMachine)
     End Function
 
     Private Function DeserializeDecrypted(Of TData)(data As Byte()) As TData
