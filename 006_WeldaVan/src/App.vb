@@ -990,9 +990,9 @@ Public Class App : Implements IDisposable
             ' No row gives Nothing. The patch column becomes Version.Build, and Revision stays
             ' -1.
             If versionReader.Read Then
-                appVersion = New Version(CInt(versionReader.GetInt32(versionReader.GetOrdinal("major"))), _
-                                      CInt(versionReader.GetInt32(versionReader.GetOrdinal("minor"))), _
-                                      CInt(versionReader.GetInt32(versionReader.GetOrdinal("patch"))))
+                appVersion = New Version(versionReader.GetInt32(versionReader.GetOrdinal("major")), _
+                                      versionReader.GetInt32(versionReader.GetOrdinal("minor")), _
+                                      versionReader.GetInt32(versionReader.GetOrdinal("patch")))
             End If
         End Using
 
