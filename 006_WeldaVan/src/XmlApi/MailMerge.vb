@@ -138,7 +138,7 @@ Public Class MailMerge
     ''' </summary>
     <DispId(1)> _
     Public Overloads Function Load(id As Integer) As Integer
-        Return DirectCast(GetInternalObject(), Object).load(id)
+        Return GetInternalObject().load(id)
     End Function
 
     ''' <summary>
