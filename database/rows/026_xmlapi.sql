@@ -1,4 +1,4 @@
--- The rows an installation needs for 026: the key increments of the tables 026 adds to (pb026).
+-- The rows an installation needs for 026: the key increments of the tables 026 adds to.
 insert into dba.system_increments values ('contact', '0') on conflict do nothing;
 insert into dba.system_increments values ('addphone.addphoneid', '0') on conflict do nothing;
 insert into dba.system_increments values ('spokehistory.spokehistoryid', '0') on conflict do nothing;

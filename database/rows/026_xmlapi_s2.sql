@@ -1,3 +1,3 @@
--- The rows an installation needs for 026's quotes (pb026): the key increments of quote headers and lines.
+-- The rows an installation needs for 026's quotes: the key increments of quote headers and lines.
 insert into dba.system_increments values ('quotehdr', '0') on conflict do nothing;
 insert into dba.system_increments values ('quotelne.lineid', '0') on conflict do nothing;

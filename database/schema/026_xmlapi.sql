@@ -1,4 +1,4 @@
--- Tables that 026's DataWindow objects and embedded SQL read (plainest form; written by pb026).
+-- Tables that 026's DataWindow objects and embedded SQL read.
 create table if not exists dba.system_comaddinregister (
   developerid varchar(64),
   addinid varchar(64),

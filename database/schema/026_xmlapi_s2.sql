@@ -1,4 +1,4 @@
--- Tables, columns and functions that 026's admin, quote pricing and CMS jobs use (plainest form; written by pb026).
+-- Tables, columns and functions that 026's admin, quote pricing and CMS jobs use.
 -- The report definitions admin (d_admin_reportdefs) lists each definition's comment and when it last changed.
 alter table dba.system_reportdefs add column if not exists memo varchar(255);
 alter table dba.system_reportdefs add column if not exists lastupdatedtimestamp timestamp default current_timestamp;
