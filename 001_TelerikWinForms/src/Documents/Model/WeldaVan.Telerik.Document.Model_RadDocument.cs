@@ -598,14 +598,14 @@ namespace Telerik.WinForms.Documents.Model
 
         #region events
         // Handlers of the events below, kept in these fields by the add/remove accessors.
-        private EventHandler<DocumentVariableEvaluatingEventArgs> bjm;
-        private EventHandler bjn;
-        private EventHandler<PresentationChangedEventArgs> bjo;
-        private EventHandler bjp;
-        private EventHandler bjq;
-        private EventHandler bjr;
-        private EventHandler<DocumentCommandExecutingEventArgs> bjs;
-        private EventHandler<DocumentCommandExecutedEventArgs> bjt;
+        private EventHandler<DocumentVariableEvaluatingEventArgs> documentVariableEvaluatingHandlers;
+        private EventHandler presentationChangingHandlers;
+        private EventHandler<PresentationChangedEventArgs> presentationChangedHandlers;
+        private EventHandler documentContentChangedHandlers;
+        private EventHandler documentArrangedHandlers;
+        private EventHandler layoutModeChangedHandlers;
+        private EventHandler<DocumentCommandExecutingEventArgs> commandExecutingHandlers;
+        private EventHandler<DocumentCommandExecutedEventArgs> commandExecutedHandlers;
 
         /// <summary>
         /// Fires before DocumentVariableField instance(s) are evaluated. This event is used to specify the variable value from a formatProvider.
@@ -614,18 +614,18 @@ namespace Telerik.WinForms.Documents.Model
         {
             add
             {
-                this.bjm += value;
+                this.documentVariableEvaluatingHandlers += value;
             }
             remove
             {
-                this.bjm -= value;
+                this.documentVariableEvaluatingHandlers -= value;
             }
         }
         internal virtual void OnDocumentVariableEvaluating(DocumentVariableEvaluatingEventArgs eventArgs)
         {
-            if (this.bjm != null)
+            if (this.documentVariableEvaluatingHandlers != null)
             {
-                this.bjm(this, eventArgs);
+                this.documentVariableEvaluatingHandlers(this, eventArgs);
             }
         }
 
@@ -636,11 +636,11 @@ namespace Telerik.WinForms.Documents.Model
         {
             add
             {
-                this.bjn += value;
+                this.presentationChangingHandlers += value;
             }
             remove
             {
-                this.bjn -= value;
+                this.presentationChangingHandlers -= value;
             }
         }
 
@@ -649,9 +649,9 @@ namespace Telerik.WinForms.Documents.Model
         /// </summary>
         protected virtual void OnPresentationChanging()
         {
-            if (this.bjn != null)
+            if (this.presentationChangingHandlers != null)
             {
-                this.bjn(this, EventArgs.Empty);
+                this.presentationChangingHandlers(this, EventArgs.Empty);
             }
         }
 
@@ -662,11 +662,11 @@ namespace Telerik.WinForms.Documents.Model
         {
             add
             {
-                this.bjo += value;
+                this.presentationChangedHandlers += value;
             }
             remove
             {
-                this.bjo -= value;
+                this.presentationChangedHandlers -= value;
             }
         }
 
@@ -676,9 +676,9 @@ namespace Telerik.WinForms.Documents.Model
         /// <param name="e"></param>
         protected virtual void OnPresentationChanged(PresentationChangedEventArgs e)
         {
-            if (this.bjo != null)
+            if (this.presentationChangedHandlers != null)
             {
-                this.bjo(this, e);
+                this.presentationChangedHandlers(this, e);
             }
         }
 
@@ -686,11 +686,11 @@ namespace Telerik.WinForms.Documents.Model
         {
             add
             {
-                this.bjp += value;
+                this.documentContentChangedHandlers += value;
             }
             remove
             {
-                this.bjp -= value;
+                this.documentContentChangedHandlers -= value;
             }
         }
 
@@ -718,9 +718,9 @@ namespace Telerik.WinForms.Documents.Model
         /// </summary>
         protected virtual void OnDocumentContentChanged()
         {
-            if (this.bjp != null)
+            if (this.documentContentChangedHandlers != null)
             {
-                this.bjp(this, EventArgs.Empty);
+                this.documentContentChangedHandlers(this, EventArgs.Empty);
             }
         }
 
@@ -754,11 +754,11 @@ namespace Telerik.WinForms.Documents.Model
         {
             add
             {
-                this.bjq += value;
+                this.documentArrangedHandlers += value;
             }
             remove
             {
-                this.bjq -= value;
+                this.documentArrangedHandlers -= value;
             }
         }
 
@@ -767,9 +767,9 @@ namespace Telerik.WinForms.Documents.Model
         /// </summary>
         protected virtual void OnDocumentArranged()
         {
-            if (this.bjq != null)
+            if (this.documentArrangedHandlers != null)
             {
-                this.bjq(this, EventArgs.Empty);
+                this.documentArrangedHandlers(this, EventArgs.Empty);
             }
         }
 
@@ -806,11 +806,11 @@ namespace Telerik.WinForms.Documents.Model
         {
             add
             {
-                this.bjr += value;
+                this.layoutModeChangedHandlers += value;
             }
             remove
             {
-                this.bjr -= value;
+                this.layoutModeChangedHandlers -= value;
             }
         }
 
@@ -819,9 +819,9 @@ namespace Telerik.WinForms.Documents.Model
         /// </summary>
         protected virtual void OnLayoutModeChanged()
         {
-            if (this.bjr != null)
+            if (this.layoutModeChangedHandlers != null)
             {
-                this.bjr(this, EventArgs.Empty);
+                this.layoutModeChangedHandlers(this, EventArgs.Empty);
             }
         }
 
@@ -833,11 +833,11 @@ namespace Telerik.WinForms.Documents.Model
         {
             add
             {
-                this.bjs += value;
+                this.commandExecutingHandlers += value;
             }
             remove
             {
-                this.bjs -= value;
+                this.commandExecutingHandlers -= value;
             }
         }
 
@@ -847,7 +847,7 @@ namespace Telerik.WinForms.Documents.Model
         /// <param name="args">The execution arguments.</param>
         internal void OnCommandExecuting(DocumentCommandExecutingEventArgs args)
         {
-            EventHandler<DocumentCommandExecutingEventArgs> handler = this.bjs;
+            EventHandler<DocumentCommandExecutingEventArgs> handler = this.commandExecutingHandlers;
             if (handler != null)
             {
                 // Handlers are called one at a time so that a cancellation stops the handlers
@@ -873,11 +873,11 @@ namespace Telerik.WinForms.Documents.Model
         {
             add
             {
-                this.bjt += value;
+                this.commandExecutedHandlers += value;
             }
             remove
             {
-                this.bjt -= value;
+                this.commandExecutedHandlers -= value;
             }
         }
 
@@ -894,9 +894,9 @@ namespace Telerik.WinForms.Documents.Model
                 }
             }
 
-            if (this.bjt != null)
+            if (this.commandExecutedHandlers != null)
             {
-                this.bjt(this, args);
+                this.commandExecutedHandlers(this, args);
             }
         }
         #endregion
