@@ -511,13 +511,13 @@ namespace Telerik.WinForms.RichTextEditor
       if (sortingType == BookmarksSortingType.ByName)
       {
         // The key selectors are created once and cached in the static fields.
-        if (cfh == null)
-          cfh = new Func<BookmarkRangeStart, string>(GetBookmarkSortName);
-        return bookmarks.OrderBy(cfh);
+        if (bookmarkSortNameKeySelector == null)
+          bookmarkSortNameKeySelector = new Func<BookmarkRangeStart, string>(GetBookmarkSortName);
+        return bookmarks.OrderBy(bookmarkSortNameKeySelector);
       }
-      if (cfi == null)
-        cfi = new Func<BookmarkRangeStart, HierarchicalIndex>(GetBookmarkHierarchicalIndex);
-      return bookmarks.OrderBy(cfi);
+      if (bookmarkHierarchicalIndexKeySelector == null)
+        bookmarkHierarchicalIndexKeySelector = new Func<BookmarkRangeStart, HierarchicalIndex>(GetBookmarkHierarchicalIndex);
+      return bookmarks.OrderBy(bookmarkHierarchicalIndexKeySelector);
     }
 
     private void InsertBookmarkCore(string bookmarkName)

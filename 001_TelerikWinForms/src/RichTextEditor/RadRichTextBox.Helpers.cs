@@ -12,8 +12,8 @@ namespace Telerik.WinForms.RichTextEditor
     /// </summary>
     public partial class RadRichTextBox
     {
-        private static Func<BookmarkRangeStart, string> cfh;
-        private static Func<BookmarkRangeStart, HierarchicalIndex> cfi;
+        private static Func<BookmarkRangeStart, string> bookmarkSortNameKeySelector;
+        private static Func<BookmarkRangeStart, HierarchicalIndex> bookmarkHierarchicalIndexKeySelector;
 
         /// <summary>The editor that changes this control's document.</summary>
         internal RadDocumentEditor DocumentEditor
