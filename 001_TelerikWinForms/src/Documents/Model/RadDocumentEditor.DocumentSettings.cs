@@ -350,11 +350,11 @@ namespace Telerik.WinForms.Documents.Model
 			TableCellCollection cells = r.Cells;
 			
 				// The delegate is created once and kept in a static field shared by all calls.
-				if (bed == null)
+				if (cellHasRowSpanPredicate == null)
 				{
-					bed = new System.Func<TableCell, bool>(CellHasRowSpan);
+					cellHasRowSpanPredicate = new System.Func<TableCell, bool>(CellHasRowSpan);
 				}
-				return System.Linq.Enumerable.All<TableCell>(cells, bed);
+				return System.Linq.Enumerable.All<TableCell>(cells, cellHasRowSpanPredicate);
 			
 		}
 
