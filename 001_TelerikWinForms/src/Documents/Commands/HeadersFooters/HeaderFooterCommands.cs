@@ -21,7 +21,7 @@ namespace Telerik.WinForms.Documents.Commands.HeadersFooters
 
         public Section GetSection()
         {
-            return (Section)this.Document.Sections.ToArray()[this.SectionIndex];
+            return this.Document.Sections.ToArray()[this.SectionIndex];
         }
     }
 
@@ -97,7 +97,7 @@ namespace Telerik.WinForms.Documents.Commands.HeadersFooters
 
         public Section GetSection()
         {
-            return (Section)this.Document.Sections.ToArray()[this.SectionIndex];
+            return this.Document.Sections.ToArray()[this.SectionIndex];
         }
     }
 
