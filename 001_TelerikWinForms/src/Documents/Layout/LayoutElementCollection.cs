@@ -43,7 +43,7 @@ namespace Telerik.WinForms.Documents.Layout
 
         bool ICollection<LayoutElement>.Contains(LayoutElement item)
         {
-            foreach (LayoutElement element in (IEnumerable<LayoutElement>)this)
+            foreach (LayoutElement element in this)
             {
                 if (element == item)
                 {
@@ -56,7 +56,7 @@ namespace Telerik.WinForms.Documents.Layout
 
         void ICollection<LayoutElement>.CopyTo(LayoutElement[] array, int arrayIndex)
         {
-            foreach (LayoutElement element in (IEnumerable<LayoutElement>)this)
+            foreach (LayoutElement element in this)
             {
                 array[arrayIndex++] = element;
             }
