@@ -37,7 +37,7 @@ namespace Telerik.WinForms.Documents.Commands.Styles
 
 		/// <summary>A context without a value: the command clears the elements' local values.</summary>
 		protected ChangeElementsStylePropertyCommandContext(RadDocument document, IEnumerable<TElement> elements)
-			: base(document, (ValueBox<TProperty>)null)
+			: base(document, null)
 		{
 			this.elements = elements;
 		}
