@@ -641,8 +641,7 @@ namespace Telerik.WinControls.UI
 
         private static RectangleF AlignRect(RectangleF area, SizeF size, ContentAlignment alignment)
         {
-            Rectangle r = Align(Rectangle.Round(area), Size.Ceiling(size), alignment);
-            return r;
+            return Align(Rectangle.Round(area), Size.Ceiling(size), alignment);
         }
 
         protected override void PaintElement(IGraphics graphics, float angle, SizeF scale)
