@@ -254,20 +254,20 @@ namespace Telerik.WinForms.RichTextEditor
     protected override SizeF MeasureOverride(SizeF availableSize)
     {
       base.MeasureOverride(availableSize);
-      SizeF empty1 = SizeF.Empty;
-      SizeF empty2 = SizeF.Empty;
-      SizeF availableSize1 = availableSize;
+      SizeF horizontalScrollBarSize = SizeF.Empty;
+      SizeF verticalScrollBarSize = SizeF.Empty;
+      SizeF contentAvailableSize = availableSize;
       if (this.verticalScrollBar.Visibility != ElementVisibility.Collapsed)
-        empty2 = new SizeF((float) SystemInformation.VerticalScrollBarWidth, availableSize.Height);
+        verticalScrollBarSize = new SizeF((float) SystemInformation.VerticalScrollBarWidth, availableSize.Height);
       if (this.horizontalScrollBar.Visibility != ElementVisibility.Collapsed)
-        empty1 = new SizeF(availableSize.Width, (float) SystemInformation.HorizontalScrollBarHeight);
+        horizontalScrollBarSize = new SizeF(availableSize.Width, (float) SystemInformation.HorizontalScrollBarHeight);
       // The content gets the space left after visible scroll bars are removed. A collapsed bar
       // keeps an empty size and takes nothing.
-      availableSize1.Width -= empty2.Width;
-      availableSize1.Height -= empty1.Height;
-      this.verticalScrollBar.Measure(empty2);
-      this.horizontalScrollBar.Measure(empty1);
-      this.contentPresenter.Measure(availableSize1);
+      contentAvailableSize.Width -= verticalScrollBarSize.Width;
+      contentAvailableSize.Height -= horizontalScrollBarSize.Height;
+      this.verticalScrollBar.Measure(verticalScrollBarSize);
+      this.horizontalScrollBar.Measure(horizontalScrollBarSize);
+      this.contentPresenter.Measure(contentAvailableSize);
       // The control always reports the full available size, whatever the content needs.
       return availableSize;
     }
@@ -277,36 +277,36 @@ namespace Telerik.WinForms.RichTextEditor
       base.ArrangeOverride(finalSize);
       RectangleF bounds = new RectangleF(PointF.Empty, finalSize);
       RectangleF rect = bounds;
-      RectangleF empty1 = RectangleF.Empty;
-      RectangleF empty2 = RectangleF.Empty;
-      RectangleF rectangleF = rect;
+      RectangleF horizontalScrollBarRect = RectangleF.Empty;
+      RectangleF verticalScrollBarRect = RectangleF.Empty;
+      RectangleF contentRect = rect;
       // The vertical bar sits at the right edge, and the horizontal bar sits at the bottom. When
       // both are shown, each is shortened by the other's thickness so they do not overlap in the
       // corner.
       if (this.verticalScrollBar.Visibility != ElementVisibility.Collapsed)
-        empty2 = new RectangleF(new PointF(bounds.Right - (float) SystemInformation.VerticalScrollBarWidth, bounds.Top), new SizeF((float) SystemInformation.VerticalScrollBarWidth, bounds.Height));
+        verticalScrollBarRect = new RectangleF(new PointF(bounds.Right - (float) SystemInformation.VerticalScrollBarWidth, bounds.Top), new SizeF((float) SystemInformation.VerticalScrollBarWidth, bounds.Height));
       if (this.horizontalScrollBar.Visibility != ElementVisibility.Collapsed)
       {
-        empty1 = new RectangleF(new PointF(bounds.Left, bounds.Bottom - (float) SystemInformation.HorizontalScrollBarHeight), new SizeF(bounds.Width, (float) SystemInformation.HorizontalScrollBarHeight));
+        horizontalScrollBarRect = new RectangleF(new PointF(bounds.Left, bounds.Bottom - (float) SystemInformation.HorizontalScrollBarHeight), new SizeF(bounds.Width, (float) SystemInformation.HorizontalScrollBarHeight));
         if (this.verticalScrollBar.Visibility != ElementVisibility.Collapsed)
         {
-          empty1.Width -= (float) SystemInformation.VerticalScrollBarWidth;
-          empty2.Height -= (float) SystemInformation.HorizontalScrollBarHeight;
+          horizontalScrollBarRect.Width -= (float) SystemInformation.VerticalScrollBarWidth;
+          verticalScrollBarRect.Height -= (float) SystemInformation.HorizontalScrollBarHeight;
         }
       }
-      rectangleF.Width -= empty2.Width;
-      rectangleF.Height -= empty1.Height;
+      contentRect.Width -= verticalScrollBarRect.Width;
+      contentRect.Height -= horizontalScrollBarRect.Height;
       // Mirror all three rectangles within the bounds for right-to-left layout, after the sizes
       // are computed.
       if (this.RightToLeft)
       {
-        empty1 = Telerik.WinControls.Layouts.LayoutUtils.RTLTranslateNonRelative(empty1, bounds);
-        empty2 = Telerik.WinControls.Layouts.LayoutUtils.RTLTranslateNonRelative(empty2, bounds);
-        rectangleF = Telerik.WinControls.Layouts.LayoutUtils.RTLTranslateNonRelative(rectangleF, bounds);
+        horizontalScrollBarRect = Telerik.WinControls.Layouts.LayoutUtils.RTLTranslateNonRelative(horizontalScrollBarRect, bounds);
+        verticalScrollBarRect = Telerik.WinControls.Layouts.LayoutUtils.RTLTranslateNonRelative(verticalScrollBarRect, bounds);
+        contentRect = Telerik.WinControls.Layouts.LayoutUtils.RTLTranslateNonRelative(contentRect, bounds);
       }
-      this.verticalScrollBar.Arrange(empty2);
-      this.horizontalScrollBar.Arrange(empty1);
-      this.contentPresenter.Arrange(rectangleF);
+      this.verticalScrollBar.Arrange(verticalScrollBarRect);
+      this.horizontalScrollBar.Arrange(horizontalScrollBarRect);
+      this.contentPresenter.Arrange(contentRect);
       return finalSize;
     }
 
