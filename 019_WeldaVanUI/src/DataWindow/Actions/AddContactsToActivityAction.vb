@@ -22,39 +22,39 @@ Namespace DataWindow.Actions
         Text = "Campaign Activity has existing contacts"
         Width = 415
         Height = 150
-        Dim e As New Label()
-        e.Text = String.Format("The campaign activity you have chosen already has some contacts assigned.{0}Would you like to delete the existing contacts and start from scratch, or keep the existing contacts?", vbCrLf)
-        e.Location = New Point(10, 10)
-        e.Width = 380
-        e.Height = 80
+        Dim lblMessage As New Label()
+        lblMessage.Text = String.Format("The campaign activity you have chosen already has some contacts assigned.{0}Would you like to delete the existing contacts and start from scratch, or keep the existing contacts?", vbCrLf)
+        lblMessage.Location = New Point(10, 10)
+        lblMessage.Width = 380
+        lblMessage.Height = 80
 
-        Dim b1 As New Button()
-        Dim b2 As New Button()
-        Dim b3 As New Button()
+        Dim btnDelete As New Button()
+        Dim btnKeep As New Button()
+        Dim btnCancel As New Button()
 
-        b1.Width = 150
-        b2.Width = 150
-        b3.Width = 75
+        btnDelete.Width = 150
+        btnKeep.Width = 150
+        btnCancel.Width = 75
 
-        b1.Text = "Delete existing contacts"
-        b2.Text = "Keep existing contacts"
-        b3.Text = "Cancel"
+        btnDelete.Text = "Delete existing contacts"
+        btnKeep.Text = "Keep existing contacts"
+        btnCancel.Text = "Cancel"
 
-        b2.Location = New Point(10, 90)
-        b1.Location = New Point(165, 90)
-        b3.Location = New Point(320, 90)
+        btnKeep.Location = New Point(10, 90)
+        btnDelete.Location = New Point(165, 90)
+        btnCancel.Location = New Point(320, 90)
 
-        AddHandler b1.Click, Sub()
+        AddHandler btnDelete.Click, Sub()
                                result = "DELETE"
                                Me.DialogResult = Windows.Forms.DialogResult.OK
                                Me.Close()
                              End Sub
-        AddHandler b2.Click, Sub()
+        AddHandler btnKeep.Click, Sub()
                                result = "KEEP"
                                Me.DialogResult = Windows.Forms.DialogResult.OK
                                Me.Close()
                              End Sub
-        AddHandler b3.Click, Sub()
+        AddHandler btnCancel.Click, Sub()
                                result = "CANCEL"
                                Me.DialogResult = Windows.Forms.DialogResult.Cancel
                                Me.Close()
@@ -69,7 +69,7 @@ Namespace DataWindow.Actions
                            Me.Location = New Point(x, y)
                          End Sub
 
-        Me.Controls.AddRange(New Control() {e, b2, b1, b3})
+        Me.Controls.AddRange(New Control() {lblMessage, btnKeep, btnDelete, btnCancel})
       End Sub
     End Class
 
