@@ -128,9 +128,7 @@ Namespace Controls
             ' Speed is sin(x / (-Width/π)) + 1.3, which stays between 0.3 and 2.3, so dots always
             ' move right. With width 242, a dot at x = 121 gets sin(-π/2) + 1.3 = 0.3, the slowest
             ' point.
-            Dim acceleration As Decimal = CDec(Math.Sin(CDbl(x / Me._widthOverPi)) + 1.3)
-
-            Return acceleration
+            Return CDec(Math.Sin(CDbl(x / Me._widthOverPi)) + 1.3)
         End Function
 
         Private Sub ResetDots()
