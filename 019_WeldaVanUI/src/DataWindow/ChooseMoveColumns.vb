@@ -373,7 +373,7 @@ Public Class ChooseMoveColumns
 
             Finally
                 If Not loDt Is Nothing Then
-                    CType(loDt, IDisposable).Dispose()
+                    loDt.Dispose()
                 End If
             End Try
         Next
