@@ -308,12 +308,12 @@ Public Class SearchDropDownForm
         Dim h As IntPtr = handle
         While h <> IntPtr.Zero
 
-            Dim h1 As IntPtr = h
+            Dim child As IntPtr = h
             h = NativeMethods.GetParent(h)
 
             Dim name As String = NativeMethods.GetClassName(h)
             If name = "MDIClient" Then
-                result = h1
+                result = child
                 Exit While
             End If
 
