@@ -71,9 +71,7 @@ Public Class ReportWithArgsSearchType
         Dim argstr As String = GetSearchTypeControl(True).rvArguments.Describe("DataWindow.Data")
         ' Describe returns tab-separated columns ending in CRLF, so "A<tab>B<CRLF>" gives {"A",
         ' "B"}. Every value is a string, whatever the argument type.
-        Dim args() As Object = Split(Replace(argstr, vbCrLf, ""), vbTab)
-
-        Return args
+        Return Split(Replace(argstr, vbCrLf, ""), vbTab)
     End Function
 
     Public Overrides Sub PerformSearch(searchText As String, operatingCompany As String)
