@@ -565,9 +565,8 @@ Public Class NotifyDialog
             Return Nothing
         End If
 
-        Dim contactNumbers = (From n In rvContacts.DataWindowControl.GetSelectedRows _
+        Return (From n In rvContacts.DataWindowControl.GetSelectedRows _
                              Select Convert.ToInt32(rvContacts.GetItemDecimal(CInt(n), contnoColumn))).ToList
-        Return contactNumbers
     End Function
 
     Private Function ResolveInvalidContacts(contactNumbers As List(Of Integer)) As Boolean
