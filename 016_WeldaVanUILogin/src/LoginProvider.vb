@@ -736,13 +736,11 @@ Public Class LoginProvider
 
         If String.IsNullOrWhiteSpace(password) Then Throw New ArgumentNullException("Stored password is null in path " & Trim(path))
 
-        Dim credentials As New AppCredentals() With {
+        Return New AppCredentals() With {
             .ProfileId = profileId,
             .UserId = DecryptText(userName),
             .Password = DecryptText(password)
         }
-
-        Return credentials
     End Function
 
     ''' <summary>
