@@ -66,7 +66,7 @@ Friend NotInheritable Class UacHelper
         Dim tempFile As String = Path.GetTempFileName()
         Dim childProcess As New Process()
         childProcess.StartInfo.FileName = Assembly.GetEntryAssembly().Location
-        childProcess.StartInfo.Arguments = Convert.ToString(UAC_RELAUNCH & Convert.ToString(" """)) & tempFile & """ " & String.Join(" ", args.[Select](Function(a) ("""" & a & """")).ToArray())
+        childProcess.StartInfo.Arguments = UAC_RELAUNCH & " """ & tempFile & """ " & String.Join(" ", args.[Select](Function(a) ("""" & a & """")).ToArray())
         childProcess.StartInfo.Verb = "runas"
 
         Try
