@@ -84,7 +84,7 @@ Friend NotInheritable Class UacHelper
 
             ' Both exit codes are reserved, so a delegate that returns either one is read as a
             ' failure.
-            If childProcess.ExitCode = -2147483648 Then
+            If childProcess.ExitCode = System.Int32.MinValue Then
                 Throw New Exception("Failed to launch child as admin")
             ElseIf childProcess.ExitCode = -2147483647 Then
 
@@ -107,8 +107,8 @@ Friend NotInheritable Class UacHelper
             ' was never called.
             Return method.Invoke(args)
         ElseIf IsRelaunched() Then
-            Environment.[Exit](-2147483648)
-            Return -2147483648
+            Environment.[Exit](System.Int32.MinValue)
+            Return System.Int32.MinValue
         Else
             Return LaunchUacChild(args)
         End If
