@@ -46,7 +46,7 @@ Public Class RibbonButtonConfiguration
                 ElseIf detail.WhenProperty.StartsWith("$restriction") Then
                     Dim parts = detail.WhenProperty.Split(":"c)
 
-                    Dim suire = propertyGetter(dataSource, "UserRestriction")
+                    Dim userRestriction = propertyGetter(dataSource, "UserRestriction")
 
                     If parts.Length = 1 Then
 
