@@ -60,14 +60,14 @@ Public Class DwGridStyle
                                     ByVal dwGrid As DwGridStyleProperties)
 
         Dim dwControls() As String = dw.GetControls
-        Dim ctredDW As Dictionary(Of String, BaseDataWindowChild) = dw.GetControlObjects(ControlType.AllEnterableField)
+        Dim enterableFields As Dictionary(Of String, BaseDataWindowChild) = dw.GetControlObjects(ControlType.AllEnterableField)
         Dim ctrName As String
         For Each gc As GridLayoutControl In dwGrid.LayoutControls
             ctrName = gc.Name
 
             Dim resp As String
             'If the control is not an enterable field, assign the title to its _t text control
-            If Not ctredDW.ContainsKey(ctrName) Then
+            If Not enterableFields.ContainsKey(ctrName) Then
                 ' Controls that are not enterable fields take their title on the matching "_t"
                 ' text control.
                 ctrName &= "_t"
