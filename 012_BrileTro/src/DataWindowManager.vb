@@ -904,8 +904,8 @@ Public Class DataWindowManager
                 Me.Requests.Remove(requestId)
             End If
         End SyncLock
-        Dim blah As String = Nothing
-        _errors.TryRemove(requestId, blah)
+        Dim removedError As String = Nothing
+        _errors.TryRemove(requestId, removedError)
         Dim byteArr As Byte() = Nothing
         Me._requestResults.TryRemove(requestId, byteArr)
     End Sub
