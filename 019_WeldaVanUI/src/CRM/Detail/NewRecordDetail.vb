@@ -92,20 +92,20 @@ Public Class NewRecordDetail
         End If
         Dim result As Integer
         'Save address/contact first...
-        Dim daw As DataStore = GetDetail2Report()
-        daw.SetFullState(fullStates(1))
+        Dim addressDataStore As DataStore = GetDetail2Report()
+        addressDataStore.SetFullState(fullStates(1))
         'Primary key for address
-        If daw.GetRowStatus(1, Sybase.DataWindow.DataBuffer.Primary) = Sybase.DataWindow.RowStatus.NewModified Then
-            Dim addrno As String = daw.GetItem(1, "address_addrno")
+        If addressDataStore.GetRowStatus(1, Sybase.DataWindow.DataBuffer.Primary) = Sybase.DataWindow.RowStatus.NewModified Then
+            Dim addrno As String = addressDataStore.GetItem(1, "address_addrno")
             AppObject.GetLogger.WriteLine("Address: " & addrno, LOG_SECTION)
             'Assign a primary key if required
             If Not IsNumeric(addrno) OrElse CInt(addrno) < 1 Then
                 addrno = AppObject.GetPsSystem.GetNextPrimary("address")
                 AppObject.GetLogger.WriteLine("New Address: " & addrno, LOG_SECTION)
-                daw.SetItem(1, "address_addrno", addrno)
+                addressDataStore.SetItem(1, "address_addrno", addrno)
             End If
         End If
-        Dim resInt As Integer = daw.Save(True)
+        Dim resInt As Integer = addressDataStore.Save(True)
         AppObject.GetLogger.WriteLine("Address Save: " & resInt, LOG_SECTION)
         ' If the address save returns below 1, the contact is not saved, and that address result
         ' is returned.
@@ -123,7 +123,7 @@ Public Class NewRecordDetail
                 SetPrimaryKeys()
             End If
             'Ok, everything is okay, now set address to the relevant detect_addrnos.
-            Dim addrno As String = daw.GetItem(1, "address_addrno")
+            Dim addrno As String = addressDataStore.GetItem(1, "address_addrno")
             'set the detect_addrno if necessary.
             If contactDataStore.GetItem(1, "contact_addrno") <> addrno Then
                 AppObject.GetLogger.WriteLine("Setting contact addrno: " & addrno, LOG_SECTION)
