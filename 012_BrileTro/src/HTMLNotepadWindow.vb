@@ -36,7 +36,7 @@ Public Class HTMLNotepadWindow
     ''' <summary>
     ''' The frame is attached before the resize, because the first size is read from it.
     ''' </summary>
-    Private Sub MountBrowser2(ByVal handle As IntPtr, ByVal objectId As String, ByVal objectType As String)
+    Private Sub MountBrowserInHostWindow(ByVal handle As IntPtr, ByVal objectId As String, ByVal objectType As String)
         If _browser Is Nothing Then
             _browser = New WebBrowser()
         End If
@@ -62,7 +62,7 @@ Public Class HTMLNotepadWindow
     ''' </summary>
     Public Sub MountBrowser(ByVal handle As Int32, ByVal objectId As String, ByVal objectType As String)
         Try
-            MountBrowser2(CType(handle, IntPtr), objectId, objectType)
+            MountBrowserInHostWindow(CType(handle, IntPtr), objectId, objectType)
         Catch ex As Exception
             MessageBox.Show(ex.ToString)
         End Try
@@ -129,7 +129,7 @@ Public Class HTMLNotepadWindow
 
     ''' <summary>
     ''' Keeps the browser the size of the host window. _browser is always set here, because
-    ''' MountBrowser2 creates it before assigning _crmFrame.
+    ''' MountBrowserInHostWindow creates it before assigning _crmFrame.
     ''' </summary>
     Private Shared Sub _crmFrame_Resized(ByVal sender As Object, ByVal e As ContentsResizedEventArgs) Handles _crmFrame.Resized
         _browser.Size = e.NewRectangle.Size
