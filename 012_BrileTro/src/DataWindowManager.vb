@@ -25,7 +25,7 @@ Public Class DataWindowManager
     Public Const InterfaceId As String = "47137e52-9292-406e-9cbd-a938600dda2a"
     Public Const EventsId As String = "fe3d0a6d-531f-4458-9769-797fd0da3531"
 
-    Private lo_a As RuntimePolicyHelper = New RuntimePolicyHelper
+    Private lo_runtimePolicy As RuntimePolicyHelper = New RuntimePolicyHelper
 
     Private Const LOG_SECTION As String = "crm_dwmanager"
 
