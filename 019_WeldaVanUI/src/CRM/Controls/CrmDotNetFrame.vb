@@ -85,7 +85,7 @@ Namespace CRM.Controls
                 ' changes.
                 Dim hIcon As IntPtr = value.GetHicon()
                 _icon = value
-                NativeMethods.SendMessage(CrmWindowHandle, 128, IntPtr.Zero, hIcon)
+                NativeMethods.SendMessage(CrmWindowHandle, NativeMethods.WM_SETICON, IntPtr.Zero, hIcon)
                 If (_hIcon <> IntPtr.Zero) Then
                     NativeMethods.DestroyIcon(_hIcon)
                 End If
