@@ -369,7 +369,7 @@ Public Class SearchDropDownForm
             End If
 
             Select Case m.Msg
-                Case &H222 ' WM_MDIACTIVATE
+                Case NativeMethods.WM_MDIACTIVATE
                     ' LParam of WM_MDIACTIVATE is the child being activated, so close only when a
                     ' different child gains activation.
                     If m.LParam <> IntPtr.Zero AndAlso MyBase.Handle <> m.LParam Then
