@@ -1,4 +1,4 @@
-// PFC service pfc_n_cst_dwobjectattrib (compfc.pbl, not in the given code): the members 026 calls, written from its callers.
+// PFC service pfc_n_cst_dwobjectattrib (compfc.pbl, not part of this source): the members 026 calls, written from its callers.
 using Sybase.PowerBuilder;
 
 [PBGroup("pfc_n_cst_dwobjectattrib", PBGroupType.NonVisual, "", "compfc.pbl", null, "dotnetxmlapi")]

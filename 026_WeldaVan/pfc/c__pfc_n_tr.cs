@@ -1,4 +1,4 @@
-// PFC transaction pfc_n_tr (compfc.pbl, not in the given code): base of n_tr, written from its callers
+// PFC transaction pfc_n_tr (compfc.pbl, not part of this source): base of n_tr, written from its callers
 // (connect, disconnect, commit, rollback, execute, name, user, copy, the owning application).
 using Sybase.PowerBuilder;
 
