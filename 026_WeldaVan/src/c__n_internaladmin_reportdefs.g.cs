@@ -394,8 +394,8 @@ public virtual c__n_comadmindata_reportdefs getdetailobj ()
 {
 	if ((bool)(!Sybase.PowerBuilder.PBSystemFunctions.IsValid(io_detail)))
 	{
-		// Mends CreateInstance(typeof(c__n_comadmindata_reportdefs)): that object had no internal application, so libraryexport
-		// stopped with a null object reference; getcomobject creates the same class and hands it the application.
+		// getcomobject creates the same class as CreateInstance(typeof(c__n_comadmindata_reportdefs)) and also hands it the
+		// internal application, without which libraryexport stops with a null object reference.
 		io_detail = (c__n_comadmindata_reportdefs)getappobj().getcomobject(new Sybase.PowerBuilder.PBString("reportdefs"), new Sybase.PowerBuilder.PBInt(2));
 	}
 	return io_detail;
