@@ -86,8 +86,8 @@ Public Module Main
 
     Private Sub Register()
 
-        RegisterFor("mibelor")
-        RegisterFor("tel")
+        RegisterFor(PROTOCOL_MIBELOR)
+        RegisterFor(PROTOCOL_TEL)
 
         MsgBox("Successfully Registered", MsgBoxStyle.Information, "Register")
 
