@@ -48,12 +48,12 @@ namespace WeldaVan.BusinessObjects.Logic
         {
             // Public handlers are looked up by convention on this provider's type and invoked on
             // this provider, e.g. OnNameChanged(PropertyChangedEventArgs).
-            var attrib = reflector.GetMethod("On" + e.PropertyName + "Changed", new Type[] { typeof(PropertyChangedEventArgs) });
-            if (attrib != null)
+            var handler = reflector.GetMethod("On" + e.PropertyName + "Changed", new Type[] { typeof(PropertyChangedEventArgs) });
+            if (handler != null)
             {
                 try
                 {
-                    attrib.Invoke(this, new[] { e });
+                    handler.Invoke(this, new[] { e });
                 }
                 catch (TargetInvocationException ex)
                 {
@@ -66,12 +66,12 @@ namespace WeldaVan.BusinessObjects.Logic
 
         private void Entity_PropertyChanging(object sender, PropertyChangingEventArgs e)
         {
-            var attrib = reflector.GetMethod("On" + e.PropertyName + "Changing", new Type[] { typeof(PropertyChangingEventArgs) });
-            if (attrib != null)
+            var handler = reflector.GetMethod("On" + e.PropertyName + "Changing", new Type[] { typeof(PropertyChangingEventArgs) });
+            if (handler != null)
             {
                 try
                 {
-                    attrib.Invoke(this, new[] { e });
+                    handler.Invoke(this, new[] { e });
                 }
                 catch (TargetInvocationException ex)
                 {
