@@ -144,7 +144,7 @@ namespace WeldaVan.BusinessObjects.Logic
         {
             // Arguments are matched by parameter name; a missing one throws KeyNotFoundException
             // and a null one throws inside ChangeType.
-            return method.Invoke(this, method.GetParameters().Select(p => TypeHelper.ChangeType(args[p.Name], p.ParameterType)).ToArray() as object[]);
+            return method.Invoke(this, method.GetParameters().Select(p => TypeHelper.ChangeType(args[p.Name], p.ParameterType)).ToArray());
         }
     }
 }
