@@ -65,14 +65,14 @@ namespace WeldaVan.VersionSpecific.Tests
                 System.Threading.Thread.Sleep(1100);
                 Assert.Equal(1, recent.AddToHistory("company", second));
                 int rows = recent.LoadHistory();
-                int at1 = 0, at2 = 0;
+                int firstRow = 0, secondRow = 0;
                 for (int row = 1; row <= rows; row++)
                 {
                     string id = recent.GetItem(row, "recentobjects_objectid");
-                    if (id == first) at1 = row;
-                    if (id == second) { at2 = row; Assert.Equal("company", recent.GetItem(row, "recentobjects_objecttype")); }
+                    if (id == first) firstRow = row;
+                    if (id == second) { secondRow = row; Assert.Equal("company", recent.GetItem(row, "recentobjects_objecttype")); }
                 }
-                Assert.True(at2 > 0 && at1 > at2, "newest first: " + at2 + " before " + at1);
+                Assert.True(secondRow > 0 && firstRow > secondRow, "newest first: " + secondRow + " before " + firstRow);
             }
         }
     
