@@ -111,14 +111,14 @@ namespace WeldaVan.BusinessObjects.Logic
         public static IEnumerable<LogicProvider> Initialise(Entity entity)
         {
             var types = LogicProviderRepository.GetProviders(entity.Configuration.EntityName, entity.Configuration.IsCore);
-            var rt = new List<LogicProvider>();
+            var providers = new List<LogicProvider>();
             foreach (Type type in types)
             {
-                var obj = (LogicProvider)Activator.CreateInstance(type);
-                obj.Hook(entity);
-                rt.Add(obj);
+                var provider = (LogicProvider)Activator.CreateInstance(type);
+                provider.Hook(entity);
+                providers.Add(provider);
             }
-            return rt;
+            return providers;
         }
 
         internal bool IfInvoke(string functionName, Dictionary<string, object> args, out object result)
