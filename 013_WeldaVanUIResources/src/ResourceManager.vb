@@ -78,8 +78,8 @@ Public Class ResourceManager
     Private Shared Function LoadImage(ByVal path As String) As Image
         ' Copying into a new Bitmap lets the file-backed one be disposed, so the file is not
         ' kept locked while the returned image lives.
-        Using stuff As New Bitmap(path)
-            Return New Bitmap(stuff)
+        Using fileImage As New Bitmap(path)
+            Return New Bitmap(fileImage)
         End Using
     End Function
 
