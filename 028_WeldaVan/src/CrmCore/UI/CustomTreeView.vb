@@ -101,9 +101,9 @@ Namespace CrmCore.UI
       ''' The base clone does not carry _Image; the clone shares the same Image instance.
       ''' </summary>
       Public Overrides Function Clone() As Object
-        Dim node__1 As CustomTreeNode = DirectCast(MyBase.Clone(), CustomTreeNode)
-        node__1.Image = Me.Image
-        Return node__1
+        Dim clonedNode As CustomTreeNode = DirectCast(MyBase.Clone(), CustomTreeNode)
+        clonedNode.Image = Me.Image
+        Return clonedNode
       End Function
 
       ''' <summary>
