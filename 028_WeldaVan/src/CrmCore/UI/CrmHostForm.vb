@@ -648,7 +648,7 @@ Partial Public Class CrmHostForm
         End If
     End Sub
 
-    Private Sub BackstageViewMenu1_VisibleChanged(sender As Object, e As EventArgs) Handles _backstageView.VisibleChanged
+    Private Sub BackstageView_VisibleChanged(sender As Object, e As EventArgs) Handles _backstageView.VisibleChanged
         If CrmHostForm.Instance.RibbonHelper IsNot Nothing Then
             If _backstageView.Visible Then
                 ' An empty name hides the contextual tab while the backstage menu is open. The
