@@ -220,13 +220,13 @@ Friend Class BackstageViewMenu
     End Sub
 #End Region
 
-    Private Sub PictureBox1_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbBackButton.MouseEnter
+    Private Sub pbBackButton_MouseEnter(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbBackButton.MouseEnter
         ' Hovering shows a greyed copy of the image. Leaving reloads the image from resources, so
         ' the greyed copy is never greyed again.
         pbBackButton.Image = System.Windows.Forms.ToolStripRenderer.CreateDisabledImage(pbBackButton.Image)
     End Sub
 
-    Private Sub PictureBox1_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbBackButton.MouseLeave
+    Private Sub pbBackButton_MouseLeave(ByVal sender As Object, ByVal e As System.EventArgs) Handles pbBackButton.MouseLeave
         pbBackButton.Image = Global.WeldaVan.CrmCore.Resources.Resources.Backstage_Back
     End Sub
 
