@@ -301,9 +301,9 @@ Public Class MultiLineOrderEntrySearchService
             ' The first character of ObjectId is the type and the rest the ID, so "P123" gives "P"
             ' and "123". An empty ObjectId makes Substring throw.
             Dim type As String = drillDownValue.ObjectId.Substring(0, 1)
-            Dim t1 As String = drillDownValue.ObjectId.Substring(1)
+            Dim id As String = drillDownValue.ObjectId.Substring(1)
 
-            Dim e As New WeldaVan.UI.CRM.Detail.ProductSpecialPricingQuantityChangedEventArgs(_quoteNo, type, t1, qty)
+            Dim e As New WeldaVan.UI.CRM.Detail.ProductSpecialPricingQuantityChangedEventArgs(_quoteNo, type, id, qty)
             _mloeTabItem.OnMloeQuantityChanged(Me, e)
         End If
     End Sub
