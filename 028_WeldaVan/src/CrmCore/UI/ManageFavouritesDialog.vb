@@ -14,7 +14,7 @@ Friend Class ManageFavouritesDialog
 
     Private WithEvents _menuDD As TreeViewDragDropHelper(Of CustomTreeView, CustomTreeNode)
     Private WithEvents _favDD As TreeViewDragDropHelper(Of CustomTreeView, CustomTreeNode)
-    Private WithEvents _favDD2 As TreeViewDragDropHelper(Of CustomTreeView, CustomTreeNode)
+    Private WithEvents _favToMenuDD As TreeViewDragDropHelper(Of CustomTreeView, CustomTreeNode)
     ''' <summary>
     ''' Node images are disposed when the dialog closes, so images the trees still hold are not kept
     ''' after it goes.
@@ -44,7 +44,7 @@ Friend Class ManageFavouritesDialog
         _favDD = New TreeViewDragDropHelper(Of CustomTreeView, CustomTreeView.CustomTreeNode)(tvFavourites, tvFavourites, NodeMoveMethod.Move)
         ' Dropping a favourite back on the menu only removes it, so no insertion line is drawn
         ' there.
-        _favDD2 = New TreeViewDragDropHelper(Of CustomTreeView, CustomTreeView.CustomTreeNode)(tvFavourites, tvMenu, NodeMoveMethod.Remove) With {
+        _favToMenuDD = New TreeViewDragDropHelper(Of CustomTreeView, CustomTreeView.CustomTreeNode)(tvFavourites, tvMenu, NodeMoveMethod.Remove) With {
             .DrawLine = False
         }
         For Each objNode As CustomTreeView.CustomTreeNode In ReportMenu.GetMenuNodes(WeldaVan.UI.Resources.ResourceManager.ImageSize.Size_16)
