@@ -327,7 +327,7 @@ Partial Public Class CrmHostForm
             MDIHelper.SetBevel(CRM.MdiFrameHandle, False)
             Opacity = 1 ' Attempt form transition by showing form late and setting opacity
             ' From here on, GetWindowHandle returns this form's handle through Config.ParentForm.
-            Config.SetParentForm(CType(Me, IWin32Window))
+            Config.SetParentForm(Me)
             _backstageView.ClientInfo = _clientInfo
             PanelManager.Tasks.Initialise()
             Return 1
