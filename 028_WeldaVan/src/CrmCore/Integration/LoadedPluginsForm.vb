@@ -36,7 +36,7 @@ Public Class LoadedPluginsForm
     Private Sub LoadPlugins()
         For Each item As KeyValuePair(Of String, EventManager.PluginContainer) In _eventManager.Plugins
             With rvPlugins.DataWindowControl
-                Dim row As Integer = CInt(.InsertRow())
+                Dim row As Integer = .InsertRow()
                 .SetItem(row, "pluginname", item.Value.Name)
                 .SetItem(row, "pluginstatus", If(item.Value.Enabled, "Active", "Inactive"))
                 .SetItem(row, "pluginversion", item.Value.Version)

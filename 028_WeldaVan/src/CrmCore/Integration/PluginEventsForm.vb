@@ -13,7 +13,7 @@ Public Class PluginEventsForm
                 ' Rows come from the host form's event manager, not from a retrieve; Sequence is
                 ' stored as text.
                 For Each registration As EventManager.EventRegistration In WeldaVan.CrmCore.UI.CrmHostForm.Instance.GetEventManager.Events
-                    row = CInt(.InsertRow())
+                    row = .InsertRow()
                     .SetItem(row, "pluginname", registration.PluginName)
                     .SetItem(row, "eventid", registration.EventId)
                     .SetItem(row, "pluginnumber", CStr(registration.Sequence))
