@@ -54,9 +54,9 @@ Namespace My
                     ' Define
                     Dim lc_processComplete As Boolean = False
                     Dim lc_uiEventAction As String = ""
-                    Dim lc_uiEventFormName As String = ""
-                    Dim lc_uiEventFormProject As String = ""
-                    Dim lc_uiEventSeconds As String = ""
+                    Dim lc_uiEventGuid As String = ""
+                    Dim lc_uiEventActionName As String = ""
+                    Dim lc_uiEventHandle As String = ""
                     Dim lo_uiEvent As UIEvent
                     ' Make sure we suport -close
                     If ao_clp.Contains("-close") Then
@@ -79,18 +79,18 @@ Namespace My
                                     Exit For
                             End Select
                         Else
-                            ' If we have an event action then get form name, project, and seconds
-                            If lc_uiEventFormName = "" Then
-                                ' Values fill in order: form name, project, seconds. For
-                                ' "-postaction Main Billing 5", the form is "Main", the project is
-                                ' "Billing" and the delay is 5.
-                                lc_uiEventFormName = ls_cla
-                            ElseIf lc_uiEventFormProject = "" Then
-                                lc_uiEventFormProject = ls_cla
-                            ElseIf lc_uiEventSeconds = "" Then
-                                lc_uiEventSeconds = ls_cla
-                                If IsNumeric(lc_uiEventSeconds) = False Then
-                                    ' A non-numeric delay drops the request. Exit Sub still
+                            ' If we have an event action then get GUID, action name, and window handle
+                            If lc_uiEventGuid = "" Then
+                                ' Values fill in order: GUID, action name, window handle. For
+                                ' "-postaction req-1 openwindow 5", the GUID is "req-1", the action
+                                ' name is "openwindow" and the handle is 5.
+                                lc_uiEventGuid = ls_cla
+                            ElseIf lc_uiEventActionName = "" Then
+                                lc_uiEventActionName = ls_cla
+                            ElseIf lc_uiEventHandle = "" Then
+                                lc_uiEventHandle = ls_cla
+                                If IsNumeric(lc_uiEventHandle) = False Then
+                                    ' A non-numeric handle drops the request. Exit Sub still
                                     ' releases the lock.
                                     Exit Sub
                                 End If
@@ -100,12 +100,12 @@ Namespace My
                     ' Perform action
                     Select Case lc_uiEventAction
                         Case "postaction"
-                            ' If no seconds were given, CLng("") throws, and the catch below
+                            ' If no handle was given, CLng("") throws, and the catch below
                             ' reports it.
-                            lo_uiEvent = New UIEvent(lc_uiEventFormName, lc_uiEventFormProject, lc_uiEventAction, CLng(lc_uiEventSeconds))
+                            lo_uiEvent = New UIEvent(lc_uiEventGuid, lc_uiEventActionName, lc_uiEventAction, CLng(lc_uiEventHandle))
                             io_queueManager.AddToPostQueue(lo_uiEvent)
                         Case "doaction"
-                            lo_uiEvent = New UIEvent(lc_uiEventFormName, lc_uiEventFormProject, lc_uiEventAction, CLng(lc_uiEventSeconds))
+                            lo_uiEvent = New UIEvent(lc_uiEventGuid, lc_uiEventActionName, lc_uiEventAction, CLng(lc_uiEventHandle))
                             io_queueManager.AddToDoQueue(lo_uiEvent)
                         Case "dequeue"
                             io_queueManager.DeQueue()
