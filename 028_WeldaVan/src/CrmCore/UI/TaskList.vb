@@ -100,12 +100,12 @@ Public Class TaskList
         End Try
 
         'Sort Direction
-        Dim sundirectionSetting As String = _appProfile.GetProfileSetting("TaskList", "Sort", Nothing)
+        Dim sortDirectionSetting As String = _appProfile.GetProfileSetting("TaskList", "Sort", Nothing)
         Try
-            If String.IsNullOrWhiteSpace(sundirectionSetting) Then
+            If String.IsNullOrWhiteSpace(sortDirectionSetting) Then
                 _sortByDirection = ListSortDirection.Descending
             Else
-                _sortByDirection = CType([Enum].Parse(GetType(ListSortDirection), sundirectionSetting), ListSortDirection)
+                _sortByDirection = CType([Enum].Parse(GetType(ListSortDirection), sortDirectionSetting), ListSortDirection)
             End If
         Catch ex As Exception
             _sortByDirection = ListSortDirection.Descending
