@@ -49,7 +49,7 @@ Namespace CrmCore.AddressUtilities.Controllers
         Dim surname As String = ""
 
         ' Titles are matched after lower-casing, with or without a trailing dot.
-        Dim titlets() = {"mr", "mrs", "miss", "ms", "mr.", "mrs.", "miss.", "ms."}
+        Dim titles() = {"mr", "mrs", "miss", "ms", "mr.", "mrs.", "miss.", "ms."}
         ' Splits on single spaces, so consecutive spaces give empty parts. For example, "Mrs Jane
         ' Ann Smith" gives title "Mrs", forename "Jane Ann" and surname "Smith".
         Dim names = p365Data.Name.Split(" "c).ToList()
@@ -59,7 +59,7 @@ Namespace CrmCore.AddressUtilities.Controllers
             Case 1 'Only surname and needs to be populated
               surname = names(0)
             Case 2 'Only title or forename and surname
-              If titlets.Contains(names(0).ToLower()) Then
+              If titles.Contains(names(0).ToLower()) Then
                 title = names(0)
               Else
                 forename = names(0)
@@ -69,7 +69,7 @@ Namespace CrmCore.AddressUtilities.Controllers
             ' optional leading title and it becomes the forename. "Dr Jo Lee" has no listed title,
             ' so its forename is "Dr Jo".
             Case Else 'possibilities are multiple forenames, multipla forenames with title or multipla forenames with surname only
-              If titlets.Contains(names(0).ToLower()) Then
+              If titles.Contains(names(0).ToLower()) Then
                 title = names(0)
                 names.RemoveAt(0)
               End If
