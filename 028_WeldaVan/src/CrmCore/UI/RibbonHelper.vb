@@ -1001,8 +1001,8 @@ Friend Class RibbonHelper
                                 btn.Enabled = False
                             Next
 
-                            For Each btn2 In g.Items.OfType(Of RadRibbonBarButtonGroup)()
-                                For Each btn As RadButtonElement In btn2.Items.OfType(Of RadButtonElement)
+                            For Each bgroup In g.Items.OfType(Of RadRibbonBarButtonGroup)()
+                                For Each btn As RadButtonElement In bgroup.Items.OfType(Of RadButtonElement)
                                     btn.Enabled = False
                                 Next
                             Next
