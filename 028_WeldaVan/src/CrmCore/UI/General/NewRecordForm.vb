@@ -59,11 +59,11 @@ Public Class NewRecordForm
         rvAddress.DataWindowControl.FullStateDwName = _detail.GetDetail2Report().GetDataWindowName()
 
         With rvMain.DataWindowControl
-            Dim divsionOpCoDdw As DataWindowChild = .GetChild("division_opcompany")
+            Dim divisionOpCoDdw As DataWindowChild = .GetChild("division_opcompany")
             ' With only one operating company it is filled in, and tab sequence 0 takes it out of
             ' the tab order.
-            If divsionOpCoDdw.RowCount = 1 Then
-                .SetItem(1, "division_opcompany", divsionOpCoDdw.GetItemString(1, "opco_code"))
+            If divisionOpCoDdw.RowCount = 1 Then
+                .SetItem(1, "division_opcompany", divisionOpCoDdw.GetItemString(1, "opco_code"))
                 .GetControlObject(Of DWColumnDDDW)("division_opcompany").TabSequence = 0
             End If
         End With
