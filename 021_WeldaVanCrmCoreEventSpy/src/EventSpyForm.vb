@@ -4,7 +4,7 @@ Imports WeldaVan.UI
 
 Public Class EventSpyForm
 
-    Private Const FILE_XMLEVENTPROPERY As String = "pscrmxmleventproperty.xml"
+    Private Const FILE_XMLEVENTPROPERTY As String = "pscrmxmleventproperty.xml"
 
     Private WithEvents _eventSpyHandler As New EventSpyHandler
 
@@ -131,7 +131,7 @@ Public Class EventSpyForm
 
             ' Every click overwrites the same temp file, which opens with whatever program is
             ' associated with .xml.
-            Dim filename As String = Path.Combine(Environment.ExpandEnvironmentVariables("%TEMP%"), FILE_XMLEVENTPROPERY)
+            Dim filename As String = Path.Combine(Environment.ExpandEnvironmentVariables("%TEMP%"), FILE_XMLEVENTPROPERTY)
             File.WriteAllText(filename, txtPropertyValue.Text)
 
             Process.Start(filename)
