@@ -966,7 +966,7 @@ Friend Class RibbonHelper
     Public Sub ShowContextualTab(windowName As String)
         Try
             CrmHostForm.Instance.SuspendLayout()
-            Dim showand As Boolean = False
+            Dim tabShown As Boolean = False
 
             ' Every contextual group is visited, and each one is either shown or collapsed. Longer
             ' keys come first, so when several patterns match, the shortest matching key is
@@ -989,7 +989,7 @@ Friend Class RibbonHelper
                         DirectCast(code.Value.TabItems(0), RibbonTab).IsSelected = True
                     End If
 
-                    showand = True
+                    tabShown = True
                     ' This takes whatever tab is selected now. When the ribbon is not expanded,
                     ' nothing was selected above, so it holds the previously selected tab rather
                     ' than the contextual one.
@@ -1020,7 +1020,7 @@ Friend Class RibbonHelper
 
             ' Only the change from showing to not showing a contextual tab reselects the first
             ' visible tab. Repeated calls with no match leave the selection alone.
-            If showand Then
+            If tabShown Then
                 _showingContextualTab = True
             ElseIf _showingContextualTab Then
                 SelectFirstRibbonTab()
