@@ -109,15 +109,15 @@ Friend Class RibbonHelper
                                 ' Creating a Bitmap with a zero size throws, so a minimised or
                                 ' hidden ribbon gets no background.
                                 If ribbon.Width > 0 AndAlso ribbon.Height > 0 Then
-                                    Dim image2 As New Bitmap(ribbon.Width, ribbon.Height)
+                                    Dim background As New Bitmap(ribbon.Width, ribbon.Height)
 
-                                    Using pain As Graphics = Graphics.FromImage(image2)
+                                    Using canvas As Graphics = Graphics.FromImage(background)
                                         ' The image is drawn against the right edge. A ribbon 1200
                                         ' pixels wide with a 300-pixel image draws it at x 900.
-                                        pain.DrawImage(_ribbonImage, ribbon.Width - _ribbonImage.Width, 0)
+                                        canvas.DrawImage(_ribbonImage, ribbon.Width - _ribbonImage.Width, 0)
                                     End Using
 
-                                    ribbon.BackgroundImage = image2
+                                    ribbon.BackgroundImage = background
                                 End If
                             Catch ex As Exception
 
@@ -449,12 +449,12 @@ Friend Class RibbonHelper
                 If e.Property.Name = "Bounds" Then
                     If radButton.Size.Width > 0 Then
                         Dim radElementCollection = radButton.Children
-                        Dim image2 As New RadImageItem() With {.Image = largeImage}
-                        image2.ShouldHandleMouseInput = False
-                        image2.MaxSize = largeImage.Size
-                        image2.Alignment = ContentAlignment.TopCenter
-                        image2.PositionOffset = New SizeF(-1.0F, 0.0F)
-                        radElementCollection.Add(image2)
+                        Dim imageItem As New RadImageItem() With {.Image = largeImage}
+                        imageItem.ShouldHandleMouseInput = False
+                        imageItem.MaxSize = largeImage.Size
+                        imageItem.Alignment = ContentAlignment.TopCenter
+                        imageItem.PositionOffset = New SizeF(-1.0F, 0.0F)
+                        radElementCollection.Add(imageItem)
                         radButton.TextElement.PositionOffset = New SizeF(0.0F, -14.0F)
 
                         RemoveHandler radButton.RadPropertyChanged, propertyChangedHandler
