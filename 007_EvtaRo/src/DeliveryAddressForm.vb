@@ -297,17 +297,17 @@ Public Class DeliveryAddressForm
 
     Private Sub PopulateAddress(ao_crmAddress As CrmAddress)
         Dim ls_forename As String
-        Dim ss As String
+        Dim ls_postDeliveryName As String
         Dim las_lines() As String
         Dim li_ndx As Integer
 
         ls_forename = ao_crmAddress.GetFormattedDeliveryName()
 
-        ss = _app.GetPsSystem.GetSystemOption("post delivery name", GetOpco)
+        ls_postDeliveryName = _app.GetPsSystem.GetSystemOption("post delivery name", GetOpco)
 
         ' The name is written only when the option is set. Otherwise any existing delivery name is
         ' left unchanged.
-        If ss <> "" Then rvMain.SetItem(1, "deliveryname", ls_forename)
+        If ls_postDeliveryName <> "" Then rvMain.SetItem(1, "deliveryname", ls_forename)
 
         las_lines = ao_crmAddress.GetFormattedLines()
 
@@ -372,16 +372,16 @@ Public Class DeliveryAddressForm
     Private Sub CountryChanged(recalculateTax As Boolean)
         Dim number_lines_displayed As Integer
         Dim visibility As String
-        Dim ss As String
+        Dim ls_postDeliveryName As String
         Dim currentCountry As String
 
 
         number_lines_displayed = 5
 
         'test to see if we are displaying the person's name
-        ss = _app.GetPsSystem.GetSystemOption("post delivery name", GetOpco)
+        ls_postDeliveryName = _app.GetPsSystem.GetSystemOption("post delivery name", GetOpco)
 
-        If ss <> "" Then
+        If ls_postDeliveryName <> "" Then
             number_lines_displayed -= 1
         End If
 
