@@ -170,27 +170,27 @@ Friend Class BackstageViewMenu
                     Dim pnl As Panel = New Panel()
                     pnl.Height = 35
                     pnl.Dock = DockStyle.Top
-                    Dim mylabel As Label = New Label()
-                    mylabel.AutoSize = False
-                    mylabel.TextAlign = ContentAlignment.MiddleLeft
-                    mylabel.Padding = New Padding(5, 0, 0, 0)
-                    mylabel.Dock = DockStyle.Left
+                    Dim codeLabel As Label = New Label()
+                    codeLabel.AutoSize = False
+                    codeLabel.TextAlign = ContentAlignment.MiddleLeft
+                    codeLabel.Padding = New Padding(5, 0, 0, 0)
+                    codeLabel.Dock = DockStyle.Left
                     ' With 5 pixels of left padding, 26 of the 31 pixels are left for the company
                     ' code.
-                    mylabel.Width = 31
-                    mylabel.Text = opco.Code
-                    mylabel.Font = _opcoCodeFont
+                    codeLabel.Width = 31
+                    codeLabel.Text = opco.Code
+                    codeLabel.Font = _opcoCodeFont
 
-                    Dim mylabel2 As Label = New Label()
-                    mylabel2.Dock = DockStyle.Fill
-                    mylabel2.AutoSize = False
-                    mylabel2.TextAlign = ContentAlignment.MiddleLeft
-                    mylabel2.Text = opco.Description
+                    Dim descriptionLabel As Label = New Label()
+                    descriptionLabel.Dock = DockStyle.Fill
+                    descriptionLabel.AutoSize = False
+                    descriptionLabel.TextAlign = ContentAlignment.MiddleLeft
+                    descriptionLabel.Text = opco.Description
 
                     ' The Fill label is added first so the Left-docked code label is laid out
                     ' before it, and the Fill label takes the remaining width.
-                    pnl.Controls.Add(mylabel2)
-                    pnl.Controls.Add(mylabel)
+                    pnl.Controls.Add(descriptionLabel)
+                    pnl.Controls.Add(codeLabel)
                     pnlOpcos.Controls.Add(pnl)
                     pnl.SendToBack()
                 Next
