@@ -1,8 +1,11 @@
 Imports System.ComponentModel
 
-Public Enum AnalysisType
+''' <summary>
+''' Explicit values keep each member's integer fixed even if declaration order changes.
+''' </summary>
+Public Enum AnalysisType As Integer
     <Description("S")>
-    Sales
+    Sales = 0
     <Description("B")>
-    Purchase
+    Purchase = 1
 End Enum
