@@ -519,8 +519,8 @@ Public MustInherit Class ImportItem
 
     Public Property ImportProperties() As ImportProperties
         Get
-            ' Mends "Return io_importFlags": the older engine's items (024) set only its options (UseNotes, WhereClauses,
-            ' DELETE_DISABLED ...) or an ImportType, and with the flags as set they inserted, updated and deleted nothing.
+            ' The older engine's items (024) set only its options (UseNotes, WhereClauses, DELETE_DISABLED ...) or an
+            ' ImportType: the operations those leave in force are worked out here from the flags as set.
             Dim lo_flags As ImportProperties = io_importFlags
             ' Flags of the older engine only (no Insert/Update/Delete): all three unless disabled.
             If lo_flags <> 0 AndAlso (lo_flags And ImportProperties.StandardAll) = 0 Then
