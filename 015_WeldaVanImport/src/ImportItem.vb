@@ -2517,7 +2517,7 @@ Public MustInherit Class ImportItem
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function IsImportPropertySet(ByVal ao_importProperty As ImportProperties) As Boolean
-        Return CType(Me.ImportProperties, ImportProperties) = (CType(Me.ImportProperties, ImportProperties) Or CType(ao_importProperty, ImportProperties))
+        Return Me.ImportProperties = (Me.ImportProperties Or ao_importProperty)
     End Function
 
     ''' <summary>
