@@ -123,7 +123,7 @@ Public Class ImageDetail
 
             Dim li_newBitmap As New Drawing.Bitmap(li_widthRatio, li_heightRatio)
 
-            Using lo_graphics As Drawing.Graphics = Drawing.Graphics.FromImage(CType(li_newBitmap, Drawing.Image))
+            Using lo_graphics As Drawing.Graphics = Drawing.Graphics.FromImage(li_newBitmap)
                 lo_graphics.SmoothingMode = SmoothingMode.AntiAlias
                 lo_graphics.CompositingQuality = CompositingQuality.HighQuality
                 lo_graphics.PixelOffsetMode = PixelOffsetMode.HighQuality
@@ -150,7 +150,7 @@ Public Class ImageDetail
         Dim li_newBitmap As New Drawing.Bitmap(li_widthNew, li_heightNew)
 
         ' Draws with the default Graphics settings, unlike the fit-to-limits overload.
-        Using lo_graphics As Drawing.Graphics = Drawing.Graphics.FromImage(CType(li_newBitmap, Drawing.Image))
+        Using lo_graphics As Drawing.Graphics = Drawing.Graphics.FromImage(li_newBitmap)
             lo_graphics.DrawImage(ao_bitmap, 0, 0, li_widthNew, li_heightNew)
         End Using
 
