@@ -121,9 +121,9 @@ Public Class ImageDetail
                 li_widthRatio = ai_maxWidth
             End If
 
-            Dim li_newBitmap As New Drawing.Bitmap(li_widthRatio, li_heightRatio)
+            Dim lo_newBitmap As New Drawing.Bitmap(li_widthRatio, li_heightRatio)
 
-            Using lo_graphics As Drawing.Graphics = Drawing.Graphics.FromImage(li_newBitmap)
+            Using lo_graphics As Drawing.Graphics = Drawing.Graphics.FromImage(lo_newBitmap)
                 lo_graphics.SmoothingMode = SmoothingMode.AntiAlias
                 lo_graphics.CompositingQuality = CompositingQuality.HighQuality
                 lo_graphics.PixelOffsetMode = PixelOffsetMode.HighQuality
@@ -131,7 +131,7 @@ Public Class ImageDetail
                 lo_graphics.DrawImage(ao_bitmap, 0, 0, li_widthRatio, li_heightRatio)
             End Using
 
-            Return li_newBitmap
+            Return lo_newBitmap
         End If
     End Function
 
@@ -147,14 +147,14 @@ Public Class ImageDetail
         li_widthNew = CInt(lo_bitmap.Width - (lo_bitmap.Width * ad_percentResize))
         li_heightNew = CInt(lo_bitmap.Height - (lo_bitmap.Height * ad_percentResize))
 
-        Dim li_newBitmap As New Drawing.Bitmap(li_widthNew, li_heightNew)
+        Dim lo_newBitmap As New Drawing.Bitmap(li_widthNew, li_heightNew)
 
         ' Draws with the default Graphics settings, unlike the fit-to-limits overload.
-        Using lo_graphics As Drawing.Graphics = Drawing.Graphics.FromImage(li_newBitmap)
+        Using lo_graphics As Drawing.Graphics = Drawing.Graphics.FromImage(lo_newBitmap)
             lo_graphics.DrawImage(ao_bitmap, 0, 0, li_widthNew, li_heightNew)
         End Using
 
-        Return li_newBitmap
+        Return lo_newBitmap
     End Function
 End Class
 End Namespace
