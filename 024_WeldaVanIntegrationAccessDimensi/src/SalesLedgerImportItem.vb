@@ -79,7 +79,6 @@ Public Class SalesLedgerImportItem
 	End Sub
 
 	Protected Overrides Function GetSourceColumnValue(ai_sourceRow As Integer, as_column As String) As String
-		Dim value As String
 		Dim result As String = MyBase.GetSourceColumnValue(ai_sourceRow, as_column)
 
 		Select Case as_column
@@ -109,12 +108,10 @@ Public Class SalesLedgerImportItem
 				' written.
 				result = RemoveCarriageReturns(result)
 		End Select
-		value = result
-		Return value
+		Return result
 	End Function
 
 	Protected Overrides Function GetTargetColumnValue(ai_targetRow As Integer, as_column As String) As String
-		Dim value As String
 		Dim result As String = MyBase.GetTargetColumnValue(ai_targetRow, as_column)
 		Select Case as_column
 			Case "lastinvoice", "lastreceipt"
@@ -126,8 +123,7 @@ Public Class SalesLedgerImportItem
 					result = ""
 				End If
 		End Select
-		value = result
-		Return value
+		Return result
 	End Function
 
 	Protected Overrides Function GetNewIntegrationItemSettings() As IntegrationItemSettings
