@@ -252,9 +252,7 @@ Public Class ConfirmOfflineOrdersItem
     ''' </summary>
     Private Function GetExpectedLedger(quoteId As Integer) As String
         Dim q1ParametersExpanded As String = "/GetExpectedLedger()"
-        Dim iResponse As String = MyBase.AppObject.ODataHelper.GetRequestValue(Of String)("Quotes", quoteId, q1ParametersExpanded).Value
-
-        Return iResponse
+        Return MyBase.AppObject.ODataHelper.GetRequestValue(Of String)("Quotes", quoteId, q1ParametersExpanded).Value
     End Function
 
     Public Function CreateOrder(quote As Quote) As String
@@ -1419,8 +1417,7 @@ Public Class ConfirmOfflineOrdersItem
     End Sub
 
     Private Function GetAccessOrderNumberOutOfSyncDisabledConfirmationOption(as_opco As String) As String
-        Dim ooptionresponse As String = MyBase.AppObject.ODataHelper.GetSystemOption("access order numbers out of sync disabled order confirmation", as_opco)
-        Return ooptionresponse
+        Return MyBase.AppObject.ODataHelper.GetSystemOption("access order numbers out of sync disabled order confirmation", as_opco)
     End Function
 
     ''' <summary>
@@ -1439,8 +1436,7 @@ Public Class ConfirmOfflineOrdersItem
     End Sub
 
     Private Function GetLastAccessOrderNumber(as_opco As String) As String
-        Dim ooptionresponse As String = MyBase.AppObject.ODataHelper.GetSystemOption("last confirmed access order number", as_opco)
-        Return ooptionresponse
+        Return MyBase.AppObject.ODataHelper.GetSystemOption("last confirmed access order number", as_opco)
     End Function
 
     Private Sub SetLastAccessOrderNumber(as_opco As String, as_ordernumber As String)
