@@ -65,9 +65,7 @@ Public Class LogOptionsForm
         Dim txt = txtLogForSchedules.Text
         ' Empty items are dropped but spaces are kept, so "a,,b," becomes "a,b".
         Dim list = txt.Split({","c}, StringSplitOptions.RemoveEmptyEntries)
-        Dim str = String.Join(",", list)
-
-        Return str
+        Return String.Join(",", list)
     End Function
 
     Private Sub UpdateStatus()
