@@ -531,7 +531,7 @@ Public Class RecordSelect
                 ls_attachdesc = ls_attachdesc + "removed (size: " + HelperFunctions.formatBytes(il_removesize) + "). "
                 ' A value of 0 means discard. Any value other than 0 or SAVE_INDIVIDUALLY is
                 ' described as saving to a folder.
-                If mo_currentitem.discardAction = 0 Then
+                If mo_currentitem.discardAction = MailItem.DISCARD_ACTIONS.DISCARD Then
                     ls_attachdesc = ls_attachdesc + "Removed attachments will be discarded. "
                 ElseIf mo_currentitem.discardAction = MailItem.DISCARD_ACTIONS.SAVE_INDIVIDUALLY Then
                     ls_attachdesc = ls_attachdesc + "Removed attachments will be saved individually. "
