@@ -16,9 +16,9 @@ Public Class TestForm
     End Sub
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
-        Dim as_serviceNames() As ServiceController = ServiceController.GetServices
+        Dim lo_services() As ServiceController = ServiceController.GetServices
 
-        For Each ao_serv As ServiceController In as_serviceNames
+        For Each ao_serv As ServiceController In lo_services
             ' The pattern matches any service name that begins with "WeldaVan Integration", for
             ' example "WeldaVan Integration 2".
             If ao_serv.ServiceName Like "WeldaVan Integration*" Then
