@@ -31,12 +31,12 @@ Public Class OperaBatchItems
 		' Product categories are gated by the ProductItems licence; there is no separate
 		' category licence check.
 		If AppObject.GetPsSystem().IsModuleLicensed(Integration.ImportModules.ProductItems) Then
-			Dim kio_il As OperaImportItem
+			Dim lo_importItem As OperaImportItem
 
 			'product categories
-               kio_il = New OperaProductCategories(AppObject)
-               kio_il.ConnectionModule = ConnectionModules.Products
-			list.Add(kio_il)
+               lo_importItem = New OperaProductCategories(AppObject)
+               lo_importItem.ConnectionModule = ConnectionModules.Products
+			list.Add(lo_importItem)
 		End If
 
 		Return list
@@ -54,11 +54,11 @@ Public Class OperaBatchItems
            ' stock-only licence still gets them.
            If AppObject.GetPsSystem().IsModuleLicensed(Integration.ImportModules.ProductItems) _
                OrElse AppObject.GetPsSystem().IsModuleLicensed(Integration.ImportModules.StockManagement) Then
-               Dim kio_il As OperaImportItem
+               Dim lo_importItem As OperaImportItem
 
-               kio_il = New OperaWarehouse(AppObject)
-               kio_il.ConnectionModule = ConnectionModules.Products
-               list.Add(kio_il)
+               lo_importItem = New OperaWarehouse(AppObject)
+               lo_importItem.ConnectionModule = ConnectionModules.Products
+               list.Add(lo_importItem)
            End If
 
            Return list
@@ -73,14 +73,14 @@ Public Class OperaBatchItems
 		Dim list As New List(Of BatchIntegrationItem)
 
 		If AppObject.GetPsSystem().IsModuleLicensed(Integration.ImportModules.ProductItems) Then
-			Dim kio_il As OperaImportItem
+			Dim lo_importItem As OperaImportItem
 
 			'product catalogue
-			kio_il = New OperaProductItems(AppObject, _integrationExtension)
+			lo_importItem = New OperaProductItems(AppObject, _integrationExtension)
                ' An item's ConnectionModule selects which accounts connection it reads; every
                ' product item here uses the Products connection.
-               kio_il.ConnectionModule = ConnectionModules.Products
-			list.Add(kio_il)
+               lo_importItem.ConnectionModule = ConnectionModules.Products
+			list.Add(lo_importItem)
 
 			' product item udf
 			Using table As New Database.SqlAnywhere.Table(AppObject)
@@ -90,24 +90,24 @@ Public Class OperaBatchItems
 			End Using
 
 			'supplier / product
-			kio_il = New OperaProductSupplier(AppObject)
-               kio_il.ConnectionModule = ConnectionModules.Products
-			list.Add(kio_il)
+			lo_importItem = New OperaProductSupplier(AppObject)
+               lo_importItem.ConnectionModule = ConnectionModules.Products
+			list.Add(lo_importItem)
 
 			'stocks by warehouse
-			kio_il = New OperaStockByWarehouse(AppObject)
-               kio_il.ConnectionModule = ConnectionModules.Products
-			list.Add(kio_il)
+			lo_importItem = New OperaStockByWarehouse(AppObject)
+               lo_importItem.ConnectionModule = ConnectionModules.Products
+			list.Add(lo_importItem)
 
 			'discount matrix
-			kio_il = New OperaDiscountMatrix(AppObject)
-               kio_il.ConnectionModule = ConnectionModules.Products
-			list.Add(kio_il)
+			lo_importItem = New OperaDiscountMatrix(AppObject)
+               lo_importItem.ConnectionModule = ConnectionModules.Products
+			list.Add(lo_importItem)
 
 			' pricelisting
-			kio_il = New OperaPriceList(AppObject)
-               kio_il.ConnectionModule = ConnectionModules.Products
-			list.Add(kio_il)
+			lo_importItem = New OperaPriceList(AppObject)
+               lo_importItem.ConnectionModule = ConnectionModules.Products
+			list.Add(lo_importItem)
 		End If
 
 		Return list
@@ -116,10 +116,10 @@ Public Class OperaBatchItems
        Public Function GetSalesLedgerImportItems() As List(Of BatchIntegrationItem)
            Dim list As New List(Of BatchIntegrationItem)
            If AppObject.GetPsSystem().IsModuleLicensed(Integration.ImportModules.SalesLedgerManagement) Then
-               Dim kio_il As OperaImportItem
-               kio_il = New OperaSalesLedger(AppObject, _integrationExtension)
-               kio_il.ConnectionModule = ConnectionModules.SalesLedger
-               list.Add(kio_il)
+               Dim lo_importItem As OperaImportItem
+               lo_importItem = New OperaSalesLedger(AppObject, _integrationExtension)
+               lo_importItem.ConnectionModule = ConnectionModules.SalesLedger
+               list.Add(lo_importItem)
                ' sales ledger udf
                Dim s As String
                Using table As New Database.SqlAnywhere.Table(AppObject)
@@ -139,14 +139,14 @@ Public Class OperaBatchItems
                End If
 
                'Sales vat rate
-               kio_il = New OperaVATRate(AppObject)
-               kio_il.ConnectionModule = ConnectionModules.SalesLedger
-               list.Add(kio_il)
+               lo_importItem = New OperaVATRate(AppObject)
+               lo_importItem.ConnectionModule = ConnectionModules.SalesLedger
+               list.Add(lo_importItem)
 
                'vat country
-               kio_il = New OperaVATCountry(AppObject)
-               kio_il.ConnectionModule = ConnectionModules.SalesLedger
-               list.Add(kio_il)
+               lo_importItem = New OperaVATCountry(AppObject)
+               lo_importItem.ConnectionModule = ConnectionModules.SalesLedger
+               list.Add(lo_importItem)
            End If
            Return list
        End Function
@@ -155,11 +155,11 @@ Public Class OperaBatchItems
            Dim list As New List(Of BatchIntegrationItem)
 
            If AppObject.GetPsSystem().IsModuleLicensed(Integration.ImportModules.PurchaseLedgerManagement) Then
-               Dim kio_il As OperaImportItem
+               Dim lo_importItem As OperaImportItem
 
-               kio_il = New OperaPurchaseLedgers(AppObject)
-               kio_il.ConnectionModule = ConnectionModules.PurchaseLedger
-               list.Add(kio_il)
+               lo_importItem = New OperaPurchaseLedgers(AppObject)
+               lo_importItem.ConnectionModule = ConnectionModules.PurchaseLedger
+               list.Add(lo_importItem)
 
                ' purchase ledger is using original api for udf, because item key is accno
                Dim s As String
@@ -189,13 +189,13 @@ Public Class OperaBatchItems
 		Dim list As New List(Of BatchIntegrationItem)
 
 		If AppObject.GetPsSystem().IsModuleLicensed(Integration.ImportModules.MultipleCurrencies) Then
-			Dim kio_il As OperaImportItem
+			Dim lo_importItem As OperaImportItem
 
-			kio_il = New OperaFCurrency(AppObject)
+			lo_importItem = New OperaFCurrency(AppObject)
                ' Currencies are read through the History connection, not a products or ledger
                ' connection.
-               kio_il.ConnectionModule = ConnectionModules.History
-			list.Add(kio_il)
+               lo_importItem.ConnectionModule = ConnectionModules.History
+			list.Add(lo_importItem)
 
 		End If
 
@@ -206,24 +206,24 @@ Public Class OperaBatchItems
            Dim list As New List(Of BatchIntegrationItem)
 
            If AppObject.GetPsSystem().IsModuleLicensed(Integration.ImportModules.SalesHistory) Then
-               Dim kio_il As OperaImportItem
+               Dim lo_importItem As OperaImportItem
 
                'sales order
-               kio_il = New OperaOrders(AppObject)
-               kio_il.ConnectionModule = ConnectionModules.History
-               list.Add(kio_il)
+               lo_importItem = New OperaOrders(AppObject)
+               lo_importItem.ConnectionModule = ConnectionModules.History
+               list.Add(lo_importItem)
 
-               kio_il = New OperaSalesOrderHeaders(AppObject)
-               kio_il.ConnectionModule = ConnectionModules.History
-               list.Add(kio_il)
+               lo_importItem = New OperaSalesOrderHeaders(AppObject)
+               lo_importItem.ConnectionModule = ConnectionModules.History
+               list.Add(lo_importItem)
 
-               kio_il = New OperaInvoices(AppObject)
-               kio_il.ConnectionModule = ConnectionModules.History
-               list.Add(kio_il)
+               lo_importItem = New OperaInvoices(AppObject)
+               lo_importItem.ConnectionModule = ConnectionModules.History
+               list.Add(lo_importItem)
 
-               kio_il = New OperaCredit(AppObject)
-               kio_il.ConnectionModule = ConnectionModules.History
-               list.Add(kio_il)
+               lo_importItem = New OperaCredit(AppObject)
+               lo_importItem.ConnectionModule = ConnectionModules.History
+               list.Add(lo_importItem)
            End If
 
            Return list
@@ -232,10 +232,10 @@ Public Class OperaBatchItems
 	Public Function GetSalesPaymentsImportItems() As List(Of BatchIntegrationItem)
 		Dim list As New List(Of BatchIntegrationItem)
 		If AppObject.GetPsSystem().IsModuleLicensed(Integration.ImportModules.SalesPayments) Then
-               Dim kio_il As OperaImportItem
-               kio_il = New OperaPayments(AppObject)
-               kio_il.ConnectionModule = ConnectionModules.History
-               list.Add(kio_il)
+               Dim lo_importItem As OperaImportItem
+               lo_importItem = New OperaPayments(AppObject)
+               lo_importItem.ConnectionModule = ConnectionModules.History
+               list.Add(lo_importItem)
            End If
 
            Return list
@@ -244,15 +244,15 @@ Public Class OperaBatchItems
        Public Function GetPurchaseHistoryImportItems() As List(Of BatchIntegrationItem)
            Dim list As New List(Of BatchIntegrationItem)
            If AppObject.GetPsSystem().IsModuleLicensed(Integration.ImportModules.PurchaseHistory) Then
-               Dim kio_il As OperaImportItem
+               Dim lo_importItem As OperaImportItem
                ' Both purchase history items use the Purchases connection.
-               kio_il = New OperaPurchaseOrder(AppObject)
-               kio_il.ConnectionModule = ConnectionModules.Purchases
-               list.Add(kio_il)
+               lo_importItem = New OperaPurchaseOrder(AppObject)
+               lo_importItem.ConnectionModule = ConnectionModules.Purchases
+               list.Add(lo_importItem)
 
-               kio_il = New OperaPurchaseOrderCompleted(AppObject)
-               kio_il.ConnectionModule = ConnectionModules.Purchases
-               list.Add(kio_il)
+               lo_importItem = New OperaPurchaseOrderCompleted(AppObject)
+               lo_importItem.ConnectionModule = ConnectionModules.Purchases
+               list.Add(lo_importItem)
 
            End If
            Return list
