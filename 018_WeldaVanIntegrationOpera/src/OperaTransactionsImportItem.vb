@@ -18,7 +18,7 @@ Public MustInherit Class OperaTransactionsImportItem
 		MyBase.New( appObject )
 
 		MyBase.PerformCataloguePriorityChecks = False
-		MyBase.ImportProperties = CType(ImportProperties.CreateNewRecords Or ImportProperties.PreventDeletions, ImportProperties)
+		MyBase.ImportProperties = ImportProperties.CreateNewRecords Or ImportProperties.PreventDeletions
 	End Sub
 
 	Protected Overrides Function GetNewIntegrationItemSettings() As WeldaVan.Integration.IntegrationItemSettings
@@ -41,7 +41,7 @@ Public MustInherit Class OperaTransactionsImportItem
 			AppObject.GetLogger().WriteLine( "AutoRange set to: " + _fromAutoRange, GetLogSection() )
 
 			GetIntegrationItemSettings().From = _fromAutoRange
-		    CType(GetIntegrationItemSettings(), IntegrationItemSettings).SaveSettings()
+		    GetIntegrationItemSettings().SaveSettings()
 		End If
 	End Sub
 
@@ -76,7 +76,7 @@ Public MustInherit Class OperaTransactionsImportItem
 
                         GetIntegrationItemSettings().From = currentIncrement
                         GetIntegrationItemSettings().To = nextIncrement
-                        CType(GetIntegrationItemSettings(), IntegrationItemSettings).SaveSettings()
+                        GetIntegrationItemSettings().SaveSettings()
                     Else
 
                         'we need to add 100,000 to the 'from' value
@@ -99,7 +99,7 @@ Public MustInherit Class OperaTransactionsImportItem
                         refFrom &= tempFrom.ToString().PadLeft(fromWidth, "0"c)
                         GetIntegrationItemSettings().From = currentIncrement
                         GetIntegrationItemSettings().To = refFrom
-                        CType(GetIntegrationItemSettings(), IntegrationItemSettings).SaveSettings()
+                        GetIntegrationItemSettings().SaveSettings()
 
                         Dim tempTo As Integer
                         ' The next start is moved back 100000 (never below 0) so the following run
@@ -120,7 +120,7 @@ Public MustInherit Class OperaTransactionsImportItem
 
         End Select
         ' Settings are saved in every range mode, not only in auto-increment mode.
-        CType(GetIntegrationItemSettings(), IntegrationItemSettings).SaveSettings()
+        GetIntegrationItemSettings().SaveSettings()
     End Sub
 
 	''' <summary>
