@@ -204,16 +204,16 @@ Public Class JobImportItem
                             End If
                         End If
 
-                        .SetItem(lngDestinationRow, "exch_jc_job_udf1", CType(IJC.jrUserField1, String))
-                        .SetItem(lngDestinationRow, "exch_jc_job_udf2", CType(IJC.jrUserField2, String))
-                        .SetItem(lngDestinationRow, "exch_jc_job_udf3", CType(IJC.jrUserField3, String))
-                        .SetItem(lngDestinationRow, "exch_jc_job_udf4", CType(IJC.jrUserField4, String))
-                        .SetItem(lngDestinationRow, "exch_jc_job_udf5", CType(IJC.jrUserField5, String))
-                        .SetItem(lngDestinationRow, "exch_jc_job_udf6", CType(IJC.jrUserField6, String))
-                        .SetItem(lngDestinationRow, "exch_jc_job_udf7", CType(IJC.jrUserField7, String))
-                        .SetItem(lngDestinationRow, "exch_jc_job_udf8", CType(IJC.jrUserField8, String))
-                        .SetItem(lngDestinationRow, "exch_jc_job_udf9", CType(IJC.jrUserField9, String))
-                        .SetItem(lngDestinationRow, "exch_jc_job_udf10", CType(IJC.jrUserField10, String))
+                        .SetItem(lngDestinationRow, "exch_jc_job_udf1", IJC.jrUserField1)
+                        .SetItem(lngDestinationRow, "exch_jc_job_udf2", IJC.jrUserField2)
+                        .SetItem(lngDestinationRow, "exch_jc_job_udf3", IJC.jrUserField3)
+                        .SetItem(lngDestinationRow, "exch_jc_job_udf4", IJC.jrUserField4)
+                        .SetItem(lngDestinationRow, "exch_jc_job_udf5", IJC.jrUserField5)
+                        .SetItem(lngDestinationRow, "exch_jc_job_udf6", IJC.jrUserField6)
+                        .SetItem(lngDestinationRow, "exch_jc_job_udf7", IJC.jrUserField7)
+                        .SetItem(lngDestinationRow, "exch_jc_job_udf8", IJC.jrUserField8)
+                        .SetItem(lngDestinationRow, "exch_jc_job_udf9", IJC.jrUserField9)
+                        .SetItem(lngDestinationRow, "exch_jc_job_udf10", IJC.jrUserField10)
                         GC.Collect()
 
                         lngRowCount += 1
