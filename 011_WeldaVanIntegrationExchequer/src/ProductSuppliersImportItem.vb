@@ -195,7 +195,7 @@ Public Class ProductSuppliersImportItem
                                         ' a different key.
                                         ls_hash = HashString(UCase(MyBase.SourceReport.GetItem(ll_row_stalt, "prodref")))
                                         ls_hash = ls_hash & HashString(UCase(MyBase.SourceReport.GetItem(ll_row_stalt, "supaccount")))
-                                        ls_hash = ls_hash & CType(HashString(UCase(MyBase.SourceReport.GetItem(ll_row_stalt, "supref"))), String)
+                                        ls_hash = ls_hash & HashString(UCase(MyBase.SourceReport.GetItem(ll_row_stalt, "supref")))
                                         MyBase.SourceReport.SetItem(ll_row_stalt, "customsort", HashString(UCase(ls_hash)))
 
                                     End If
