@@ -931,9 +931,7 @@ Public Class SalesOrderConfirmation
             cmd.Parameters.Add(New OleDbParameter("qty", amountAllocated))
             cmd.Parameters.Add(New OleDbParameter("ref", line.it_stock))
 
-            Dim recordsaffected = cmd.ExecuteNonQuery
-
-            Return recordsaffected
+            Return cmd.ExecuteNonQuery
         End Using
     End Function
 
@@ -1042,8 +1040,7 @@ Public Class SalesOrderConfirmation
                 cmd.CommandText = cmdText
                 cmd.Parameters.Add(New OleDbParameter("qty", line.it_quan))
                 cmd.Parameters.Add(New OleDbParameter("ref", line.it_stock))
-                Dim rowsAffected = cmd.ExecuteNonQuery
-                Return rowsAffected
+                Return cmd.ExecuteNonQuery
             End Using
         Catch ex As Exception
             Return -1
@@ -1075,8 +1072,7 @@ Public Class SalesOrderConfirmation
                 cmd.Parameters.Add(New OleDbParameter("qty", line.it_quan))
                 cmd.Parameters.Add(New OleDbParameter("ref", line.it_stock))
                 cmd.Parameters.Add(New OleDbParameter("war", line.it_cwcode))
-                Dim rowsAffected = cmd.ExecuteNonQuery
-                Return rowsAffected
+                Return cmd.ExecuteNonQuery
             End Using
         Else
             Dim cmdText As String = "INSERT INTO cstwh(cs_ref, cs_whar, cs_saleord) VALUES (?,?,?);"
@@ -1086,8 +1082,7 @@ Public Class SalesOrderConfirmation
                 cmd.Parameters.Add(New OleDbParameter("ref", line.it_stock))
                 cmd.Parameters.Add(New OleDbParameter("war", line.it_cwcode))
                 cmd.Parameters.Add(New OleDbParameter("qty", line.it_quan))
-                Dim rowsAffected = cmd.ExecuteNonQuery
-                Return rowsAffected
+                Return cmd.ExecuteNonQuery
             End Using
         End If
     End Function
@@ -1103,8 +1098,7 @@ Public Class SalesOrderConfirmation
             cmd.CommandText = cmdText
             cmd.Parameters.Add(New OleDbParameter("value", netValue))
             cmd.Parameters.Add(New OleDbParameter("account", ledger))
-            Dim rowsAffected = cmd.ExecuteNonQuery
-            Return rowsAffected
+            Return cmd.ExecuteNonQuery
         End Using
     End Function
 
