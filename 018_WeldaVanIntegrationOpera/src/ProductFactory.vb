@@ -200,8 +200,7 @@ Public Class ProductFactory
         End If
         ' Every CrLf pair left in the text is kept as is, since the memo is bound as a
         ' parameter.
-        Dim sSql As String = dlm
-        Return sSql
+        Return dlm
     End Function
 
     ''' <summary>
