@@ -28,8 +28,7 @@ Public Class CostCentreImportItem
     End Function
 
     Public Overrides Function GetNewSourceReport() As WeldaVan.DataWindow.DataStore
-        Dim ds = DirectCast(GetSourceDataStoreFactory(), WeldaVan.DataWindow.DataStoreFactory).GetUpdateableReport("zaccounts.exch_cost_centre", GetSourceColumns)
-        Return ds
+        Return DirectCast(GetSourceDataStoreFactory(), WeldaVan.DataWindow.DataStoreFactory).GetUpdateableReport("zaccounts.exch_cost_centre", GetSourceColumns)
     End Function
 
     Public Overrides Function GetNewTargetReport() As WeldaVan.DataWindow.DataStore

@@ -16,8 +16,7 @@ Public Class GeneralLedgerImportItem
 
 #Region "Datastores"
     Public Overrides Function GetNewSourceReport() As WeldaVan.DataWindow.DataStore
-        Dim ds = DirectCast(GetSourceDataStoreFactory(), WeldaVan.DataWindow.DataStoreFactory).GetUpdateableReport("zaccounts.exch_general_ledger", GetSourceColumns)
-        Return ds
+        Return DirectCast(GetSourceDataStoreFactory(), WeldaVan.DataWindow.DataStoreFactory).GetUpdateableReport("zaccounts.exch_general_ledger", GetSourceColumns)
     End Function
 
     Public Overrides Function GetNewTargetReport() As WeldaVan.DataWindow.DataStore
