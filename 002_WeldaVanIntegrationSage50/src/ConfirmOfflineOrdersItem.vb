@@ -66,8 +66,7 @@ Public Class ConfirmOfflineOrdersItem
 
     Private Function GetExpectedLedger(quoteId As Integer) As String
         Dim expectedLedgerUriString As String = $"Quotes({quoteId})/GetExpectedLedger()"
-        Dim ledgerId As String = AppObject.ODataHelper.GetRequestValue(Of String)(expectedLedgerUriString).Value
-        Return ledgerId
+        Return AppObject.ODataHelper.GetRequestValue(Of String)(expectedLedgerUriString).Value
     End Function
 
     Public Overrides Function ProcessRow(ai_row As Integer) As Long
@@ -233,8 +232,7 @@ Public Class ConfirmOfflineOrdersItem
         Dim params As New Dictionary(Of String, Object)
         params.Add("OperatingCompanyCode", _quote.OperatingCompanyCode)
         params.Add("SalesLedgerId", sledgerId)
-        Dim salesLedger As SalesLedger = AppObject.ODataHelper.GetRequest(Of SalesLedger)("SalesLedgers", params).Value.FirstOrDefault()
-        Return salesLedger
+        Return AppObject.ODataHelper.GetRequest(Of SalesLedger)("SalesLedgers", params).Value.FirstOrDefault()
     End Function
 
     Private Sub CreateOrUpdateLedgerIfRequired(sledgerId As String)

@@ -142,8 +142,7 @@ Namespace Factory
                     _connection = InitConnection.InitialiseSageConnection(opco, ConnectionModule.Sales, AppObject)
                 End If
 
-                Dim customerExists As Object = _connection.GetCustomer(sledgerId)
-                Return customerExists
+                Return _connection.GetCustomer(sledgerId)
 
             Finally
                 'Dispose any created objects depending on if connection is shared or not
