@@ -176,7 +176,7 @@ Public Class SalesCreditImportItem
         ' DECLARATION STATEMENTS
         Dim li_stocknofound As Integer
         Dim li_linecount As Integer
-        Dim ll_prodcost2 As Long
+        Dim ll_qty As Long
         Dim ll_prodcost As Long
         Dim ls_temptlstockcode As String
         Dim ls_tempdescr As String
@@ -323,14 +323,14 @@ Public Class SalesCreditImportItem
 
                                 ' QTY
                                 qtyInEx = SCR.thLines.thLine(li_linecount).tlQty
-                                stockConverter.Qty_ExchToWeldaVan(ls_temptlstockcode, qtyInEx, ll_prodcost2, qtyType, li_prodquantitydecimals, li_factor)
-                                SourceReport.SetItem(li_Row, "inv_orderqty", ll_prodcost2)
+                                stockConverter.Qty_ExchToWeldaVan(ls_temptlstockcode, qtyInEx, ll_qty, qtyType, li_prodquantitydecimals, li_factor)
+                                SourceReport.SetItem(li_Row, "inv_orderqty", ll_qty)
                                 SourceReport.SetItem(li_Row, "qtytype", qtyType)
                                 SourceReport.SetItem(li_Row, "qtydecimals", li_prodquantitydecimals)
                                 SourceReport.SetItem(li_Row, "qtyfactor", li_factor)
 
-                                SourceReport.SetItem(li_Row, "qtydelivered", ll_prodcost2)
-                                SourceReport.SetItem(li_Row, "inv_invoiceqty", ll_prodcost2)
+                                SourceReport.SetItem(li_Row, "qtydelivered", ll_qty)
+                                SourceReport.SetItem(li_Row, "inv_invoiceqty", ll_qty)
 
                                 ' keep a note of the qty so we can use it when calculating the costprice                    
                                 Try
@@ -341,13 +341,13 @@ Public Class SalesCreditImportItem
                                         ' factor 12 gives 0.5. A zero factor gives an infinite
                                         ' or NaN Double that cannot become a Decimal, so it is
                                         ' reported with the line's details.
-                                        invoicedQty = ll_prodcost2 * (0.1 ^ li_prodquantitydecimals)
+                                        invoicedQty = ll_qty * (0.1 ^ li_prodquantitydecimals)
                                     Else
-                                        invoicedQty = ll_prodcost2 / li_factor
+                                        invoicedQty = ll_qty / li_factor
                                     End If
                                 Catch ex As Exception
                                     Throw New InvalidCastException("Error converting quantity to decimal: " & ex.ToString & vbCrLf & _
-                                                                    " qty=" & ll_prodcost2 & vbCrLf & _
+                                                                    " qty=" & ll_qty & vbCrLf & _
                                                                     " qtydecimal=" & li_prodquantitydecimals & vbCrLf & _
                                                                     " qtytype=" & qtyType & vbCrLf & _
                                                                     " inv_document=" & SCR.thOurRef & vbCrLf & _
