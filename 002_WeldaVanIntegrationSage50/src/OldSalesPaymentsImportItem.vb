@@ -28,7 +28,7 @@ Public Class OldSalesPaymentsImportItem
 		' Target rows are matched on invoice number plus line, so each (invoiceno, inv_line) pair
 		' must be unique.
 		Me.SetTargetPrimaryKeys(New String() {"invoiceno", "inv_line"})
-		Me.ImportProperties = 2
+		Me.ImportProperties = Import.ImportProperties.Update
 
 	End Sub
 
