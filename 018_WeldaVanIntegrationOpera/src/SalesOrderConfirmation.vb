@@ -1457,11 +1457,11 @@ Public Class SalesOrderConfirmation
 
         ' A numeric option overrides the quote date even when that is later; "7" gives today plus
         ' seven days.
-        Dim sysoposet = _appObject.ODataHelper.GetSystemOption("Order due Date days ahead", quote.OperatingCompanyCode, "")
-        If Not IsNumeric(sysoposet) Then
+        Dim orderDueDateDays = _appObject.ODataHelper.GetSystemOption("Order due Date days ahead", quote.OperatingCompanyCode, "")
+        If Not IsNumeric(orderDueDateDays) Then
             newOrder.ih_due = quote.OrderDueDate
         Else
-            newOrder.ih_due = Date.Today.AddDays(sysoposet)
+            newOrder.ih_due = Date.Today.AddDays(orderDueDateDays)
         End If
 
         newOrder.ih_dcontr = 0
