@@ -37,9 +37,7 @@ Public MustInherit Class TransactionsImportItem
     ''' matching that filter.
     ''' </summary>
     Public Overrides Function GetNewTargetReport() As WeldaVan.DataWindow.DataStore
-        Dim lo_ds As WeldaVan.DataWindow.DataStore
-        lo_ds = _dataStoreFactory.GetUpdateableReport("salestrans", _dataStoreFactory.GetUpdateableColumns("salestrans", True), GetTargetReportWhereClause())
-        Return lo_ds
+        Return _dataStoreFactory.GetUpdateableReport("salestrans", _dataStoreFactory.GetUpdateableColumns("salestrans", True), GetTargetReportWhereClause())
     End Function
     Protected Overrides Function GetNewIntegrationItemSettings() As IntegrationItemSettings
         Return New TransactionsFromToImportItemSettings(Me.AppObject)
