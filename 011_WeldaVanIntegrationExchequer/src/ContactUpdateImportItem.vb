@@ -101,10 +101,7 @@ Public Class ContactUpdateImportItem
         Dim ls_connstring As String = Me.AppObject.GetPsSystem.GetConnectionParameters(ls_connname)
         Me.AppObject.GetLogger.WriteLine("ConnectExchequerTransaction: ConnectionString:='" & ls_connstring & "'", "exchequerimportitem")
 
-        Dim ll_rows As Long
-        ll_rows = Me.SetupToolkit(ls_connstring)
-
-        Return ll_rows
+        Return Me.SetupToolkit(ls_connstring)
 
     End Function
 

@@ -60,9 +60,7 @@ Public Class ExchequerPcPriceList
     End Function
 
     Public Overloads Function GetIntegrationItemSettings() As WeldaVan.Integration.Exchequer.ExchFromToImportItemSettings
-        Dim lobj_Retval As WeldaVan.Integration.Exchequer.ExchFromToImportItemSettings = Nothing
-        lobj_Retval = CType(MyBase.GetIntegrationItemSettings(), Integration.Exchequer.ExchFromToImportItemSettings)
-        Return lobj_Retval
+        Return CType(MyBase.GetIntegrationItemSettings(), Integration.Exchequer.ExchFromToImportItemSettings)
     End Function
 
 #Region " Exchequer Extraction "
