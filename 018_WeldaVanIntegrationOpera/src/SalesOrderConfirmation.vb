@@ -958,11 +958,7 @@ Public Class SalesOrderConfirmation
             cmd.Parameters.Add(New OleDbParameter("id", line.id))
 
 
-            Dim recordsaffected As Integer
-
-            recordsaffected = cmd.ExecuteNonQuery
-
-            Return recordsaffected
+            Return cmd.ExecuteNonQuery
         End Using
     End Function
 
