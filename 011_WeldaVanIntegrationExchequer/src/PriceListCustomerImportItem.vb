@@ -136,9 +136,9 @@ Public Class PriceListCustomerImportItem
         Dim discbandnew As String
         Dim discval, Discpc As Long
 
-        Dim defstaffcode As String = ""
+        Dim priceUnitDesc As String = ""
 
-        Dim defstockcode As String = ""
+        Dim costUnitDesc As String = ""
 
         Dim lastcurrcust2 As String
         Dim retcust1, retcust2, retq1 As Long
@@ -293,7 +293,7 @@ Public Class PriceListCustomerImportItem
                                         currcurrbill2 = ehCust2Disc.adCurrency
                                         Dim salesprice As Decimal
                                         salesprice = CType(ehCust2Disc.adPrice, Decimal)
-                                        stkConverter.Price_ExchToWeldaVan(strcode, salesprice, sellprice, defstaffcode)
+                                        stkConverter.Price_ExchToWeldaVan(strcode, salesprice, sellprice, priceUnitDesc)
                                         Discpc = 0
                                         discval = 0
                                     Case "1"
@@ -325,7 +325,7 @@ Public Class PriceListCustomerImportItem
                                                 salesprice = salesprice - ehCust2Disc.adDiscValue
                                             End If
                                             '11/04/2012: SP-5257
-                                            stkConverter.Price_ExchToWeldaVan(strcode, salesprice, sellprice, defstaffcode)
+                                            stkConverter.Price_ExchToWeldaVan(strcode, salesprice, sellprice, priceUnitDesc)
                                             If ehCust2Disc.adDiscPercent > 0.0 Then
                                                 gotdiscperc = True
                                             End If
@@ -350,7 +350,7 @@ Public Class PriceListCustomerImportItem
                                             ' margin/100). For example, cost 60 with a 40% margin
                                             ' gives 60 / 0.6 = 100.
                                             sellcost2 = defcostprice / (1 - (ehCust2Disc.adMarkupMarginPercent / 100))
-                                            stkConverter.Cost_ExchToWeldaVan(strcode, sellcost2, costdefault, costdecimals, defstockcode)
+                                            stkConverter.Cost_ExchToWeldaVan(strcode, sellcost2, costdefault, costdecimals, costUnitDesc)
                                             sellprice = costdefault
                                             ' Margin and markup rows take their decimals from the
                                             ' cost conversion rather than the sales decimals.
@@ -377,7 +377,7 @@ Public Class PriceListCustomerImportItem
                                             ' markup/100). For example, cost 60 with a 25% markup
                                             ' gives 75.
                                             sellcost2 = defcostprice * (1 + (ehCust2Disc.adMarkupMarginPercent / 100))
-                                            stkConverter.Cost_ExchToWeldaVan(strcode, sellcost2, costdefault, costdecimals, defstockcode)
+                                            stkConverter.Cost_ExchToWeldaVan(strcode, sellcost2, costdefault, costdecimals, costUnitDesc)
                                             sellprice = costdefault
                                             selldecimals = costdecimals
                                             Discpc = 0
@@ -421,13 +421,13 @@ Public Class PriceListCustomerImportItem
                                                     Dim salesprice As Decimal = CType(stk5.stSalesBands(discbandnew).stPrice, Decimal)
                                                     currcurrbill2 = stk5.stSalesBands(discbandnew).stCurrency
                                                     '11/04/2012: SP-5257
-                                                    stkConverter.Price_ExchToWeldaVan(strcode, salesprice, sellprice, defstaffcode)
+                                                    stkConverter.Price_ExchToWeldaVan(strcode, salesprice, sellprice, priceUnitDesc)
                                                     '14/08/08  Support for quantity Special Prices/Quantity Margin/Quantity Markup
                                                     Select Case CStr(ehCust2Disc.adQtyBreaks.qbType)
                                                         Case "0"
                                                             salesprice = CType(ehCust2Disc.adQtyBreaks.qbPrice, Decimal)
                                                             currcurrbill2 = ehCust2Disc.adQtyBreaks.qbCurrency
-                                                            stkConverter.Price_ExchToWeldaVan(strcode, salesprice, QtyPrice(qtynum2), defstaffcode)
+                                                            stkConverter.Price_ExchToWeldaVan(strcode, salesprice, QtyPrice(qtynum2), priceUnitDesc)
                                                             qtyfrom = CType(ehCust2Disc.adQtyBreaks.qbQuantityFrom, Decimal)
                                                             ' CLng rounds fractional quantities to the nearest
                                                             ' whole number, with ties going to even. For
@@ -446,7 +446,7 @@ Public Class PriceListCustomerImportItem
                                                             If ehCust2Disc.adQtyBreaks.qbDiscValue > 0.0 Then
                                                                 salesprice = salesprice - ehCust2Disc.adQtyBreaks.qbDiscValue
                                                             End If
-                                                            stkConverter.Price_ExchToWeldaVan(strcode, salesprice, QtyPrice(qtynum2), defstaffcode)
+                                                            stkConverter.Price_ExchToWeldaVan(strcode, salesprice, QtyPrice(qtynum2), priceUnitDesc)
                                                             qtyfrom = CType(ehCust2Disc.adQtyBreaks.qbQuantityFrom, Decimal)
                                                             start_qty(qtynum2) = CLng(qtyfrom)
                                                             '29/01/2015: SP-7023
@@ -460,7 +460,7 @@ Public Class PriceListCustomerImportItem
                                                             currcurrbill2 = stk5.stCostPriceCur
                                                             defcostprice = CType(stk5.stCostPrice, Decimal)
                                                             sellcost2 = defcostprice / (1 - (ehCust2Disc.adQtyBreaks.qbMarkupMarginPercent / 100))
-                                                            stkConverter.Price_ExchToWeldaVan(strcode, sellcost2, costdefault, defstaffcode)
+                                                            stkConverter.Price_ExchToWeldaVan(strcode, sellcost2, costdefault, priceUnitDesc)
                                                             qtyfrom = CType(ehCust2Disc.adQtyBreaks.qbQuantityFrom, Decimal)
                                                             start_qty(qtynum2) = CLng(qtyfrom)
                                                             QtyPrice(qtynum2) = costdefault
@@ -471,7 +471,7 @@ Public Class PriceListCustomerImportItem
                                                             currcurrbill2 = stk5.stCostPriceCur
                                                             defcostprice = CType(stk5.stCostPrice, Decimal)
                                                             sellcost2 = defcostprice * (1 + (ehCust2Disc.adQtyBreaks.qbMarkupMarginPercent / 100))
-                                                            stkConverter.Price_ExchToWeldaVan(strcode, sellcost2, costdefault, defstaffcode)
+                                                            stkConverter.Price_ExchToWeldaVan(strcode, sellcost2, costdefault, priceUnitDesc)
                                                             qtyfrom = CType(ehCust2Disc.adQtyBreaks.qbQuantityFrom, Decimal)
                                                             start_qty(qtynum2) = CLng(qtyfrom)
                                                             QtyPrice(qtynum2) = costdefault
