@@ -50,14 +50,14 @@ Public Class PurchaseOrdersImportItem
         Dim Prefix1 As Double
         Dim ErrString As String
         Dim TempS As String
-        Dim TempS2 As String
+        Dim ProdRef As String
         Dim ExtDesc As String = ""
         Dim ThisRow As Integer = 0
 
         Dim BOMKitCode As Integer
 
         Dim LineTotal As Double
-        Dim UnitRef As Double
+        Dim ExchQty As Double
 
         Dim FullyDeliv As Boolean = False
         Dim newRow As Integer
@@ -159,21 +159,21 @@ Public Class PurchaseOrdersImportItem
                                         TempS = poObj.thOurRef
                                         SourceReport.SetItem(newRow, "inv_orderno", TempS)
 
-                                        TempS2 = Trim(poObj.thLines.thLine(lineCnt).tlStockCode)
-                                        SourceReport.SetItem(newRow, "prodref", TempS2)
+                                        ProdRef = Trim(poObj.thLines.thLine(lineCnt).tlStockCode)
+                                        SourceReport.SetItem(newRow, "prodref", ProdRef)
                                         'Our Description
                                         TempS = poObj.thLines.thLine(lineCnt).tlDescr
                                         SourceReport.SetItem(newRow, "inv_productdesc", TempS)
 
                                         ' Ordered quantity net of write-offs. For example, 10
                                         ' ordered with 2 written off gives 8.
-                                        UnitRef = poObj.thLines.thLine(lineCnt).tlQty - poObj.thLines.thLine(lineCnt).tlQtyWOFF
+                                        ExchQty = poObj.thLines.thLine(lineCnt).tlQty - poObj.thLines.thLine(lineCnt).tlQtyWOFF
 
                                         ' The converter returns an integer quantity plus its
                                         ' type, decimals and divisor. The type, decimals and
                                         ' factor written to the row come from the second call,
                                         ' for the delivered quantity.
-                                        converter.Qty_ExchToWeldaVan(TempS2, UnitRef, newQty, newQtyType, QtyDecimals, newQtyDiv)
+                                        converter.Qty_ExchToWeldaVan(ProdRef, ExchQty, newQty, newQtyType, QtyDecimals, newQtyDiv)
 
                                         POProdQty = newQty
 
@@ -183,7 +183,7 @@ Public Class PurchaseOrdersImportItem
                                             Prefix1 = POProdQty / newQtyDiv
                                         End If
 
-                                        converter.Price_ExchToWeldaVan(TempS2, poObj.thLines.thLine(lineCnt).tlNetValue, newPrice, OurCurrSymbol)
+                                        converter.Price_ExchToWeldaVan(ProdRef, poObj.thLines.thLine(lineCnt).tlNetValue, newPrice, OurCurrSymbol)
 
                                         SourceReport.SetItem(newRow, "inv_price", newPrice)
 
@@ -198,9 +198,9 @@ Public Class PurchaseOrdersImportItem
                                         End If
                                         SourceReport.SetItem(newRow, "warehousecode", TempS)
 
-                                        UnitRef = poObj.thLines.thLine(lineCnt).tlQtyDel
+                                        ExchQty = poObj.thLines.thLine(lineCnt).tlQtyDel
 
-                                        converter.Qty_ExchToWeldaVan(TempS2, UnitRef, PODelQty, newQtyType, QtyDecimals, newQtyDiv)
+                                        converter.Qty_ExchToWeldaVan(ProdRef, ExchQty, PODelQty, newQtyType, QtyDecimals, newQtyDiv)
 
                                         SourceReport.SetItem(newRow, "qtytype", newQtyType)
                                         SourceReport.SetItem(newRow, "qtydecimals", QtyDecimals)
