@@ -219,8 +219,7 @@ Public Class PhoneNumber
     ''' </summary>
     Public Property DateAndTime_Renamed() As DateTime
         Get
-            Dim ld_dateAndTime As DateTime = md_dateAndTime
-            Return ld_dateAndTime
+            Return md_dateAndTime
         End Get
         Set(ByVal Value As DateTime)
             md_dateAndTime = Value
