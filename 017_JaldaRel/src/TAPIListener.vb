@@ -120,26 +120,26 @@ Public Class TAPIListener
 
 		Me.AppObject.GetLogger.WriteLine("In getSettingsFromRegistry()", "crmtapi")
 		
-		Me._respondToCallerIDEvents = CInt(GetSetting(gs_fullRegAppName, "Advanced", "CallerIDEvents", 0))
-		Me.AppObject.GetLogger.WriteLine("Got Setting: " & gs_fullRegAppName & ", Advanced, CallerIDEvents, " & CInt(0) & ": " & Me._respondToCallerIDEvents, "crmtapi")
+		Me._respondToCallerIDEvents = CInt(GetSetting(gs_fullRegAppName, "Advanced", "CallerIDEvents", CONST_REG_KEY_CALLERID_DEFAULT))
+		Me.AppObject.GetLogger.WriteLine("Got Setting: " & gs_fullRegAppName & ", Advanced, CallerIDEvents, " & CONST_REG_KEY_CALLERID_DEFAULT & ": " & Me._respondToCallerIDEvents, "crmtapi")
 
 		Me._externalPrefix = GetSetting(gs_fullRegAppName, "Dialling", "ExternalPrefix", "")
 		Me.AppObject.GetLogger.WriteLine("Got Setting: " & gs_fullRegAppName & ", Dialling, ExternalPrefix, " & ": " & Me._externalPrefix, "crmtapi")
 
-		Me._internalNumberLength = CInt(GetSetting(gs_fullRegAppName, "Dialling", "InternalNumberLength", 0))
-		Me.AppObject.GetLogger.WriteLine("Got Setting: " & gs_fullRegAppName & ", Dialling, InternalNumberLength, " & CInt(0) & ": " & Me._internalNumberLength, "crmtapi")
+		Me._internalNumberLength = CInt(GetSetting(gs_fullRegAppName, "Dialling", "InternalNumberLength", CONST_REG_KEY_INTERNALNUMBERLENGTH_DEFAULT))
+		Me.AppObject.GetLogger.WriteLine("Got Setting: " & gs_fullRegAppName & ", Dialling, InternalNumberLength, " & CONST_REG_KEY_INTERNALNUMBERLENGTH_DEFAULT & ": " & Me._internalNumberLength, "crmtapi")
 
-		Me._stripPrefixOnIncoming = CInt(GetSetting(gs_fullRegAppName, "Dialling", "StripPrefixOnIncoming", 0))
-		Me.AppObject.GetLogger.WriteLine("Got Setting: " & gs_fullRegAppName & ", Dialling, StripPrefixOnIncoming, " & CInt(0) & ": " & Me._stripPrefixOnIncoming, "crmtapi")
+		Me._stripPrefixOnIncoming = CInt(GetSetting(gs_fullRegAppName, "Dialling", "StripPrefixOnIncoming", CONST_REG_KEY_STRIPPREFIXONINCOMING_DEFAULT))
+		Me.AppObject.GetLogger.WriteLine("Got Setting: " & gs_fullRegAppName & ", Dialling, StripPrefixOnIncoming, " & CONST_REG_KEY_STRIPPREFIXONINCOMING_DEFAULT & ": " & Me._stripPrefixOnIncoming, "crmtapi")
 
 		Me._deviceName = GetSetting(gs_fullRegAppName, "DeviceConfig", "DeviceName", "")
 		Me.AppObject.GetLogger.WriteLine("Got Setting: " & gs_fullRegAppName & ", DeviceConfig, DeviceName, " & ": " & Me._deviceName, "crmtapi")
 
-		Me._deviceId = CInt(GetSetting(gs_fullRegAppName, "DeviceConfig", "DeviceID", 0))
-		Me.AppObject.GetLogger.WriteLine("Got Setting: " & gs_fullRegAppName & ", DeviceConfig, DeviceID, " & CInt(0) & ": " & Me._deviceId, "crmtapi")
+		Me._deviceId = CInt(GetSetting(gs_fullRegAppName, "DeviceConfig", "DeviceID", CONST_REG_KEY_DEVICEID_DEFAULT))
+		Me.AppObject.GetLogger.WriteLine("Got Setting: " & gs_fullRegAppName & ", DeviceConfig, DeviceID, " & CONST_REG_KEY_DEVICEID_DEFAULT & ": " & Me._deviceId, "crmtapi")
 		
-		Me._enabled = CInt(GetSetting(gs_fullRegAppName, "AppSettings", "Enabled", 1))
-		Me.AppObject.GetLogger.WriteLine("Got Setting: " & gs_fullRegAppName & ", AppSettings, Enabled, " & CInt(1) & ": " & Me._enabled, "crmtapi")
+		Me._enabled = CInt(GetSetting(gs_fullRegAppName, "AppSettings", "Enabled", CONST_REG_KEY_ENABLED_DEFAULT))
+		Me.AppObject.GetLogger.WriteLine("Got Setting: " & gs_fullRegAppName & ", AppSettings, Enabled, " & CONST_REG_KEY_ENABLED_DEFAULT & ": " & Me._enabled, "crmtapi")
 
 		
 		Me.AppObject.GetLogger.WriteLine("Got All Settings", "crmtapi")
