@@ -46,7 +46,7 @@ Module modGlobals
     Public Const CONST_REG_SECTION_APPCONFIG As String = "AppSettings"
 
     Public Const CONST_REG_KEY_CONFIGCOMPLETE As String = "ConfigComplete"
-    Public Const CONST_REG_KEY_CONGIGCOMPLETE_DEFAULT As Integer = 0
+    Public Const CONST_REG_KEY_CONFIGCOMPLETE_DEFAULT As Integer = 0
 
     Public Const CONST_REG_KEY_NOTIFYACTION As String = "NotifyAction"
     Public Const CONST_REG_KEY_NOTIFYACTION_DEFAULT As Integer = 0
