@@ -22,7 +22,7 @@ Friend Class frmConfig
         AppObject.GetLogger.WriteLine("About to load settings", "crmtapi")
 
         Dim ls_temp As String
-        ls_temp = GetSetting(gs_fullRegAppName, "AppConfigured", "ConfigComplete", 0)
+        ls_temp = GetSetting(gs_fullRegAppName, "AppConfigured", "ConfigComplete", CONST_REG_KEY_CONFIGCOMPLETE_DEFAULT)
         AppObject.GetLogger.WriteLine("Got Config Complete: " & ls_temp, "crmtapi")
         If IsNumeric(ls_temp) Then
             ml_configComplete = CInt(ls_temp)
@@ -77,7 +77,7 @@ Friend Class frmConfig
 
         AppObject.GetLogger.WriteLine("Got Logging Config Info", "crmtapi")
 
-        If GetSetting(gs_fullRegAppName, "Advanced", "CallerIDEvents", 0) = "1" Then
+        If GetSetting(gs_fullRegAppName, "Advanced", "CallerIDEvents", CONST_REG_KEY_CALLERID_DEFAULT) = "1" Then
             Me.chkCallerID.CheckState = System.Windows.Forms.CheckState.Checked
         Else
             Me.chkCallerID.CheckState = System.Windows.Forms.CheckState.Unchecked
@@ -85,7 +85,7 @@ Friend Class frmConfig
 
         ' When the key is missing, integration defaults to on and missed-call logging defaults to
         ' on.
-        If GetSetting(gs_fullRegAppName, "AppSettings", "Enabled", 1) = "1" Then
+        If GetSetting(gs_fullRegAppName, "AppSettings", "Enabled", CONST_REG_KEY_ENABLED_DEFAULT) = "1" Then
             Me.chkEnabled.CheckState = System.Windows.Forms.CheckState.Checked
         Else
             Me.chkEnabled.CheckState = System.Windows.Forms.CheckState.Unchecked
@@ -93,8 +93,8 @@ Friend Class frmConfig
 
         Me.txtDialingPrefix.Text = GetSetting(gs_fullRegAppName, "Dialling", "ExternalPrefix")
         ' This overwrites the designer's "5". When the key is missing, 0 is shown.
-        Me.txtInternalLength.Text = GetSetting(gs_fullRegAppName, "Dialling", "InternalNumberLength", 0)
-        Dim ls_strip As String = GetSetting(gs_fullRegAppName, "Dialling", "StripPrefixOnIncoming", 0)
+        Me.txtInternalLength.Text = GetSetting(gs_fullRegAppName, "Dialling", "InternalNumberLength", CONST_REG_KEY_INTERNALNUMBERLENGTH_DEFAULT)
+        Dim ls_strip As String = GetSetting(gs_fullRegAppName, "Dialling", "StripPrefixOnIncoming", CONST_REG_KEY_STRIPPREFIXONINCOMING_DEFAULT)
 
         AppObject.GetLogger.WriteLine("stripPrefix: " & ls_strip, "crmtapi")
 
@@ -104,7 +104,7 @@ Friend Class frmConfig
             Me.chkStripPrefixOnIncoming.CheckState = System.Windows.Forms.CheckState.Unchecked
         End If
 
-        Me.txtRecentlyDialiedLength.Text = GetSetting(gs_fullRegAppName, "RecentlyDialled", "MenuSize", 30)
+        Me.txtRecentlyDialiedLength.Text = GetSetting(gs_fullRegAppName, "RecentlyDialled", "MenuSize", CONST_REG_KEY_MAXRECENTSIZE_DEFAULT)
         ' Only the loaded value is checked here. The value saved back is the raw text.
         If Not IsNumeric(Me.txtRecentlyDialiedLength.Text) Then
             Me.txtRecentlyDialiedLength.Text = "0"
@@ -112,7 +112,7 @@ Friend Class frmConfig
 
         AppObject.GetLogger.WriteLine("Got Recently Dialled Length: " & Me.txtRecentlyDialiedLength.Text, "crmtapi")
 
-        If GetSetting(gs_fullRegAppName, "AppSettings", "NotifyAction", 0) = "1" Then
+        If GetSetting(gs_fullRegAppName, "AppSettings", "NotifyAction", CONST_REG_KEY_NOTIFYACTION_DEFAULT) = "1" Then
             Me.optClickNotifyAnswerCall.Checked = True
         Else
             Me.optClickNotifyShowTab.Checked = True
@@ -120,7 +120,7 @@ Friend Class frmConfig
 
         AppObject.GetLogger.WriteLine("Got Click Notify Answer Call Setting: " & Me.optClickNotifyAnswerCall.Checked, "crmtapi")
 
-        If GetSetting(gs_fullRegAppName, "CallHistory", "LogMissedCalls", 1) = "1" Then
+        If GetSetting(gs_fullRegAppName, "CallHistory", "LogMissedCalls", CONST_REG_KEY_LOGMISSEDCALLS_DEFAULT) = "1" Then
             Me.chkLogMissedCalls.CheckState = System.Windows.Forms.CheckState.Checked
         Else
             Me.chkLogMissedCalls.CheckState = System.Windows.Forms.CheckState.Unchecked

@@ -102,9 +102,9 @@ Partial Friend Class frmLoadProgress
                 Application.DoEvents() 'Update the display
                 Dim ls_notifyAction As String
                 Dim ls_logMissedCalls As String
-                GetSetting(gs_fullRegAppName, "AppConfigured", "ConfigComplete", 0)
+                GetSetting(gs_fullRegAppName, "AppConfigured", "ConfigComplete", CONST_REG_KEY_CONFIGCOMPLETE_DEFAULT)
 
-                ls_notifyAction = GetSetting(gs_fullRegAppName, "AppSettings", "NotifyAction", 0)
+                ls_notifyAction = GetSetting(gs_fullRegAppName, "AppSettings", "NotifyAction", CONST_REG_KEY_NOTIFYACTION_DEFAULT)
                 ' Only the exact string "1" turns the action on; a missing key (default 0) or any
                 ' other value gives 0.
                 If ls_notifyAction = "1" Then
@@ -115,7 +115,7 @@ Partial Friend Class frmLoadProgress
 
                 ' A missing key defaults to 1, so missed calls are logged unless the value is
                 ' exactly "0".
-                ls_logMissedCalls = GetSetting(gs_fullRegAppName, "CallHistory", "LogMissedCalls", 1)
+                ls_logMissedCalls = GetSetting(gs_fullRegAppName, "CallHistory", "LogMissedCalls", CONST_REG_KEY_LOGMISSEDCALLS_DEFAULT)
                 If ls_logMissedCalls = "0" Then
                     gb_logMissedCalls = False
                 Else
