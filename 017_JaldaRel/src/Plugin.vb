@@ -416,7 +416,7 @@ Imports WeldaVan.UI.ErrorHandler
         Dim notifyAction As String
         ' A value of 1 makes a click answer the call. Any other value shows the telephony tab
         ' instead.
-        If gl_notifyAction = 1 Then
+        If gl_notifyAction = CONST_NOTIFYACTION_ANSWERCALL Then
             ' Notify
             ' Tell the user that they can answer this call by clicking
             notifyAction = "tapianswercall"

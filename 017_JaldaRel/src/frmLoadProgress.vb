@@ -108,9 +108,9 @@ Partial Friend Class frmLoadProgress
                 ' Only the exact string "1" turns the action on; a missing key (default 0) or any
                 ' other value gives 0.
                 If ls_notifyAction = "1" Then
-                    gl_notifyAction = 1
+                    gl_notifyAction = CONST_NOTIFYACTION_ANSWERCALL
                 Else
-                    gl_notifyAction = 0
+                    gl_notifyAction = CONST_NOTIFYACTION_SHOWTAB
                 End If
 
                 ' A missing key defaults to 1, so missed calls are logged unless the value is
