@@ -48,9 +48,9 @@ Friend Class frmAddQuickDial
                     mo_phoneNumber.ObjectID = mo_searchResults.GetItem(record, "objectid")
                     mo_phoneNumber.AddPhoneDesc = mo_searchResults.GetItem(record, "addphoneid")
                 Else
-                    ' Style 0 + 64 + 0 is an OK button with the information icon. Exit Sub leaves
+                    ' The style is an OK button with the information icon. Exit Sub leaves
                     ' the dialog open so the user can pick a row or switch mode.
-                    MsgBox("You must select a number or choose to enter one manually", 0 + 64 + 0, "Number Required")
+                    MsgBox("You must select a number or choose to enter one manually", MsgBoxStyle.OkOnly + MsgBoxStyle.Information + MsgBoxStyle.DefaultButton1, "Number Required")
                     mo_phoneNumber = Nothing
                     Exit Sub
                 End If
@@ -120,7 +120,7 @@ Friend Class frmAddQuickDial
                 lstResults.Items.Add(mo_searchResults.GetItem(l_count, "stringrep"))
             Next
         Else
-            MsgBox("No results found.", 0 + 64 + 0, "")
+            MsgBox("No results found.", MsgBoxStyle.OkOnly + MsgBoxStyle.Information + MsgBoxStyle.DefaultButton1, "")
             cbSearch.Enabled = True
             Exit Sub
         End If
