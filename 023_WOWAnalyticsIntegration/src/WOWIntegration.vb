@@ -36,7 +36,7 @@ Public Class WOWIntegration
     Private loggedlinksstale As Boolean = False
     Private _provider As LoginProvider = New WeldaVan.UI.Login.LoginProvider
 
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub WOWIntegration_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim ci_clientinfo As ClientInfo = Nothing
 
         'initialise app object
