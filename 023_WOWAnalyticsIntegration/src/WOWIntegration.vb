@@ -221,8 +221,7 @@ Public Class WOWIntegration
                 For Each item As Object In permalinklist
                     Dim determined_entry As DictionaryEntry
                     If item Is Nothing Then
-                        Dim temp As DictionaryEntry = Nothing
-                        determined_entry = temp
+                        determined_entry = Nothing
                     Else
                         determined_entry = CType(item, DictionaryEntry)
                     End If
@@ -251,8 +250,7 @@ Public Class WOWIntegration
         For Each item As Object In permalinklist
             Dim determined_entry As DictionaryEntry
             If item Is Nothing Then
-                Dim temp As DictionaryEntry = Nothing
-                determined_entry = temp
+                determined_entry = Nothing
             Else
                 determined_entry = CType(item, DictionaryEntry)
             End If
