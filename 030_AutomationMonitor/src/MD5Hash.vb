@@ -39,8 +39,7 @@ Public Class MD5Hash
             Dim hash As Byte() = _md5.ComputeHash(fs)
             ' Uses the same uppercase hex form as GetMd5Hash, so file and string hashes compare
             ' directly.
-            Dim iHash As String = BitConverter.ToString(hash).Replace("-", "")
-            Return iHash
+            Return BitConverter.ToString(hash).Replace("-", "")
         End Using
     End Function
 End Class
