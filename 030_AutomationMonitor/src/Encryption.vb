@@ -33,8 +33,7 @@ Public Class Encryption
         memStream.Close()
         cryptoStream.Close()
 
-        Dim cipherText As [String] = Convert.ToBase64String(cipherTextBytes)
-        Return cipherText
+        Return Convert.ToBase64String(cipherTextBytes)
     End Function
 
     Public Shared Function Decrypt(cipherText As [String]) As [String]
@@ -64,8 +63,6 @@ Public Class Encryption
         memStream.Close()
         cryptoStream.Close()
 
-        Dim plainText As [String] = Encoding.UTF8.GetString(plainTextBytes, 0, decryptedByteCount)
-
-        Return plainText
+        Return Encoding.UTF8.GetString(plainTextBytes, 0, decryptedByteCount)
     End Function
 End Class
