@@ -475,12 +475,12 @@ Public Class ucCategoryTreeView
                 ' DataWindow rows are numbered from 1. Rows whose catid or parentid is missing,
                 ' not numeric or not positive are skipped.
                 lo_DS.Retrieve(li_catID.ToString, "9999")
-                If (CType(lo_DS, Sybase.DataWindow.DataStore).RowCount < 1) Then
+                If (lo_DS.RowCount < 1) Then
                     If Not la_leafNodes.Contains(li_catID) Then
                         la_leafNodes.Add(li_catID)
                     End If
                 Else
-                    For i As Integer = 1 To CType(lo_DS, Sybase.DataWindow.DataStore).RowCount
+                    For i As Integer = 1 To lo_DS.RowCount
                         li_currentCategoryID = 0
                         If Int32.TryParse(lo_DS.GetItem(i, "catid"), li_currentCategoryID) AndAlso li_currentCategoryID > 0 Then
                             If Not la_leafNodes.Contains(li_currentCategoryID) Then
@@ -497,7 +497,7 @@ Public Class ucCategoryTreeView
                 End If
             Finally
                 ' Disposed on every pass, including when Retrieve throws.
-                If lo_DS IsNot Nothing Then CType(lo_DS, IDisposable).Dispose()
+                If lo_DS IsNot Nothing Then lo_DS.Dispose()
             End Try
         Next
 
