@@ -98,11 +98,11 @@ Public Class DataSource
         Dim lo_updatedNodes As New Queue(Of TreeNode)
         Dim lb_categoryHasAllChecked As Boolean
         Dim lo_sequenceIDsToSaveWithProfile As New List(Of Integer)
-        Dim lstr_memberStatus As Integer
+        Dim li_memberStatus As Integer
         If ab_isMember Then
-            lstr_memberStatus = 1
+            li_memberStatus = 1
         Else
-            lstr_memberStatus = 0
+            li_memberStatus = 0
         End If
         Using ldw_profileCriteraTable As New PSDataWindow.DataStore("profiling_update_profile_critera", IMPLEMENTATION_LIBRARY, App.SharedInstance)
             ' Delete existing criteria for the given membership status
@@ -191,7 +191,7 @@ Public Class DataSource
                 ldw_profileCriteraTable.SetItem(1, "proid", ao_profile.ID)
                 ' Stored as 1 when ab_isMember is True and 0 otherwise. These are the same values
                 ' GetProfileMemberships filters on.
-                ldw_profileCriteraTable.SetItem(1, "member", lstr_memberStatus)
+                ldw_profileCriteraTable.SetItem(1, "member", li_memberStatus)
                 ldw_profileCriteraTable.Save(True)
             Next
 
