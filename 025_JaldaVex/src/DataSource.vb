@@ -288,7 +288,7 @@ Public Class DataSource
                 If lb_goodNode Then
                     ' Each kept category runs one more retrieve for its valid levels, so a parent
                     ' with N children costs N+1 queries.
-                    lo_childNodes.Add(New Category(li_catid, li_parentId, lstr_name, li_sequence, getVaildLevels(li_catid).ToArray))
+                    lo_childNodes.Add(New Category(li_catid, li_parentId, lstr_name, li_sequence, getValidLevels(li_catid).ToArray))
                 End If
             Next
             Return lo_childNodes
@@ -297,7 +297,7 @@ Public Class DataSource
     ' ======================================================================================================================
     ' Description: Returns any valid levels from the profilingcategorylevels
     ' ----------------------------------------------------------------------------------------------------------------------
-    Private Shared Function getVaildLevels(ByVal ai_catID As Integer) As List(Of String)
+    Private Shared Function getValidLevels(ByVal ai_catID As Integer) As List(Of String)
         ' Returns an empty list when the category has no rows in profiling_levels_for_cat.
         Using ldw_categoryLevels As New PSDataWindow.DataStore("profiling_levels_for_cat", IMPLEMENTATION_LIBRARY, App.SharedInstance)
             Dim lo_validLevels As New List(Of String)
@@ -326,7 +326,7 @@ Public Class DataSource
                         li_sequence = 0
                     End If
                     ' A parent ID of 0 marks these categories as roots.
-                    lo_topCategories.Add(New Category(li_id, 0, ldw_rootCats.GetItem(i, "profilingcategory_name"), li_sequence, getVaildLevels(li_id).ToArray))
+                    lo_topCategories.Add(New Category(li_id, 0, ldw_rootCats.GetItem(i, "profilingcategory_name"), li_sequence, getValidLevels(li_id).ToArray))
                     lo_alreadyAddedIDs.Add(li_id)
                 End If
             Next
@@ -349,7 +349,7 @@ Public Class DataSource
                     If Not Integer.TryParse(ldw_rootCats.GetItem(i, "sequence"), li_sequence) Then
                         li_sequence = 0
                     End If
-                    lo_topCategories.Add(New Category(li_id, 0, ldw_rootCats.GetItem(i, "name"), li_sequence, getVaildLevels(li_id).ToArray))
+                    lo_topCategories.Add(New Category(li_id, 0, ldw_rootCats.GetItem(i, "name"), li_sequence, getValidLevels(li_id).ToArray))
                     lo_alreadyAddedIDs.Add(li_id)
                 End If
             Next
