@@ -544,8 +544,8 @@ Public Class DataSource
     End Function
     Public Shared Sub DeleteProfile(ao_profile As Profile)
         Dim lo_args(2) As String
-        Dim lo_args1(1) As String
-        Dim lo_args2(2) As String
+        Dim lo_profileArgs(1) As String
+        Dim lo_criterionArgs(2) As String
         Using ldw_Criteria As New PSDataWindow.DataStore("profiling_critera_for_profile", IMPLEMENTATION_LIBRARY, App.SharedInstance), _
             ldw_UpdateProfile As New PSDataWindow.DataStore("profiling_update_profile", IMPLEMENTATION_LIBRARY, App.SharedInstance), _
             ldw_UpdateProfileCriteria As New PSDataWindow.DataStore("profiling_update_profile_critera", IMPLEMENTATION_LIBRARY, App.SharedInstance)
@@ -561,15 +561,15 @@ Public Class DataSource
             ' Criteria rows are removed one at a time before the profile row itself, which is
             ' deleted last.
             For li_row = 1 To li_numrows
-                lo_args2 = New String() {ldw_Criteria.GetItem(li_row, "profilingprofilecriteria_catid"), ao_profile.ID}
-                ldw_UpdateProfileCriteria.Retrieve(lo_args2)
+                lo_criterionArgs = New String() {ldw_Criteria.GetItem(li_row, "profilingprofilecriteria_catid"), ao_profile.ID}
+                ldw_UpdateProfileCriteria.Retrieve(lo_criterionArgs)
                 If ldw_UpdateProfileCriteria.RowCount > 0 Then
                     ldw_UpdateProfileCriteria.DeleteRow(1)
                     ldw_UpdateProfileCriteria.Save(True)
                 End If
             Next
-            lo_args1(0) = ao_profile.ID
-            ldw_UpdateProfile.Retrieve(lo_args1)
+            lo_profileArgs(0) = ao_profile.ID
+            ldw_UpdateProfile.Retrieve(lo_profileArgs)
             If ldw_UpdateProfile.RowCount > 0 Then
                 ldw_UpdateProfile.DeleteRow(1)
                 ldw_UpdateProfile.Save(True)
