@@ -15,7 +15,7 @@ Public Class ServiceManager
     ''' Every schedule service name starts with this prefix and ends with ")". The name lists use
     ''' the prefix to find schedule services.
     ''' </summary>
-    Private Const SHEDULE_SERVICE_FULLPREFIX As String = SCHEDULE_SERVICE_PREFIX & " - ("
+    Private Const SCHEDULE_SERVICE_FULLPREFIX As String = SCHEDULE_SERVICE_PREFIX & " - ("
     Public Const SCHEDULE_SERVICE_MONITOR_NAME As String = SCHEDULE_SERVICE_PREFIX & " Monitor"
 
     Public Const REGKEY_SERVICE_SETTINGS As String = "HKEY_LOCAL_MACHINE\SOFTWARE\WeldaVan\Integration"
@@ -266,11 +266,11 @@ Public Class ServiceManager
     Public Function GetScheduleServiceName(ai_scheduleId As Integer, as_profileName As String) As String
         ' For profile "1" and schedule 107 this gives "WeldaVan Automation - (1:107)". The legacy
         ' form has no profile and gives "WeldaVan Automation - (107)".
-        Return SHEDULE_SERVICE_FULLPREFIX & as_profileName & ":" & ai_scheduleId & ")"
+        Return SCHEDULE_SERVICE_FULLPREFIX & as_profileName & ":" & ai_scheduleId & ")"
     End Function
 
     Public Function GetLegacyScheduleServiceName(ai_scheduleId As Integer) As String
-        Return SHEDULE_SERVICE_FULLPREFIX & ai_scheduleId & ")"
+        Return SCHEDULE_SERVICE_FULLPREFIX & ai_scheduleId & ")"
     End Function
 
     Public Sub StartScheduleService(ai_scheduleid As Integer, Optional ao_timeToWait As TimeSpan = Nothing)
@@ -470,7 +470,7 @@ Public Class ServiceManager
 
         ' Only entries that have an ImagePath are returned, so keys without an executable are
         ' skipped.
-        s_out = Array.FindAll(s_out, Function(x) x.StartsWith(SHEDULE_SERVICE_FULLPREFIX) AndAlso HasImagePath(key, x))
+        s_out = Array.FindAll(s_out, Function(x) x.StartsWith(SCHEDULE_SERVICE_FULLPREFIX) AndAlso HasImagePath(key, x))
         key.Close()
 
         Return s_out
