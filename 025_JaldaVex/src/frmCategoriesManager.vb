@@ -571,16 +571,16 @@ Public Class frmCategoriesManager
     End Sub
 
     Private Sub processMoveAsChild()
-        Dim io_category As Category, llo_targetCat As Category
+        Dim lo_category As Category, llo_targetCat As Category
 
         If io_moveSourceNode Is Nothing OrElse io_moveTargetNode Is Nothing Then
             Exit Sub
         End If
 
 
-        io_category = TryCast(io_moveSourceNode.Tag, Category)
+        lo_category = TryCast(io_moveSourceNode.Tag, Category)
         llo_targetCat = TryCast(io_moveTargetNode.Tag, Category)
-        If io_category Is Nothing OrElse llo_targetCat Is Nothing Then
+        If lo_category Is Nothing OrElse llo_targetCat Is Nothing Then
             Exit Sub
         End If
 
@@ -599,21 +599,21 @@ Public Class frmCategoriesManager
 
         ' The child count is taken after the add, so it includes the moved node. A target with 2
         ' children passes 3.
-        io_transactionStore.AddMoveParentTransaction(io_category, llo_targetCat, io_moveTargetNode.Nodes.Count)
+        io_transactionStore.AddMoveParentTransaction(lo_category, llo_targetCat, io_moveTargetNode.Nodes.Count)
 
 
     End Sub
 
     Private Sub processMoveAsSibling(ByVal ab_moveBelowTarget As Boolean)
-        Dim io_category As Category, llo_targetCat As Category, lo_pCat As Category, lo_index As Integer, lo_nodes As TreeNodeCollection
+        Dim lo_category As Category, llo_targetCat As Category, lo_pCat As Category, lo_index As Integer, lo_nodes As TreeNodeCollection
 
         If io_moveSourceNode Is Nothing OrElse io_moveTargetNode Is Nothing Then
             Exit Sub
         End If
 
-        io_category = TryCast(io_moveSourceNode.Tag, Category)
+        lo_category = TryCast(io_moveSourceNode.Tag, Category)
         llo_targetCat = TryCast(io_moveTargetNode.Tag, Category)
-        If io_category Is Nothing OrElse llo_targetCat Is Nothing Then
+        If lo_category Is Nothing OrElse llo_targetCat Is Nothing Then
             Exit Sub
         End If
         If io_moveTargetNode.Parent Is Nothing Then
@@ -628,7 +628,7 @@ Public Class frmCategoriesManager
             ' Reordering under the same parent only queues a sequence change. A node that is not
             ' yet in the tree has no parent, so a new node under a non-root parent gets one here.
             If io_moveSourceNode.Parent Is Nothing OrElse Not io_moveSourceNode.Parent.Equals(io_moveTargetNode.Parent) Then
-                io_transactionStore.AddMoveParentTransaction(io_category, lo_pCat, io_moveTargetNode.Nodes.Count)
+                io_transactionStore.AddMoveParentTransaction(lo_category, lo_pCat, io_moveTargetNode.Nodes.Count)
 
             End If
         End If
@@ -637,10 +637,10 @@ Public Class frmCategoriesManager
         If lo_pCat Is Nothing Then
 
             ' 0 is passed as the parent ID when the target is a root category.
-            io_transactionStore.AddChangeSequenceTransaction(0, io_category.ID, llo_targetCat.ID, ab_moveBelowTarget)
+            io_transactionStore.AddChangeSequenceTransaction(0, lo_category.ID, llo_targetCat.ID, ab_moveBelowTarget)
 
         Else
-            io_transactionStore.AddChangeSequenceTransaction(lo_pCat.ID, io_category.ID, llo_targetCat.ID, ab_moveBelowTarget)
+            io_transactionStore.AddChangeSequenceTransaction(lo_pCat.ID, lo_category.ID, llo_targetCat.ID, ab_moveBelowTarget)
         End If
 
         ' The source is removed before IndexOf, so the index is taken from the list without it.
