@@ -605,7 +605,7 @@ Public Class frmCategoriesManager
     End Sub
 
     Private Sub processMoveAsSibling(ByVal ab_moveBelowTarget As Boolean)
-        Dim lo_category As Category, llo_targetCat As Category, lo_pCat As Category, lo_index As Integer, lo_nodes As TreeNodeCollection
+        Dim lo_category As Category, llo_targetCat As Category, lo_pCat As Category, li_index As Integer, lo_nodes As TreeNodeCollection
 
         If io_moveSourceNode Is Nothing OrElse io_moveTargetNode Is Nothing Then
             Exit Sub
@@ -653,11 +653,11 @@ Public Class frmCategoriesManager
             lo_nodes = io_moveTargetNode.Parent.Nodes
         End If
 
-        lo_index = lo_nodes.IndexOf(io_moveTargetNode)
+        li_index = lo_nodes.IndexOf(io_moveTargetNode)
         If ab_moveBelowTarget Then
-            lo_index = lo_index + 1
+            li_index = li_index + 1
         End If
-        lo_nodes.Insert(lo_index, io_moveSourceNode)
+        lo_nodes.Insert(li_index, io_moveSourceNode)
 
         io_ucCategoryTreeView.tvCategories.Refresh()
         io_moveSourceNode.EnsureVisible()
