@@ -138,9 +138,9 @@ Public Class Category
     End Function
     Public Function GetValidLevels() As List(Of String)
         Dim lo_levels As New List(Of String)
-        For Each ls_levelCode As KeyValuePair(Of String, Boolean) In io_levels
-            If ls_levelCode.Value = True Then
-                lo_levels.Add(ls_levelCode.Key)
+        For Each lkvp_level As KeyValuePair(Of String, Boolean) In io_levels
+            If lkvp_level.Value = True Then
+                lo_levels.Add(lkvp_level.Key)
             End If
         Next
         Return lo_levels
