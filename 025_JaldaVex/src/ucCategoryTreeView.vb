@@ -157,8 +157,8 @@ Public Class ucCategoryTreeView
                 If io_mode <> ControlMode.SelectNoEdit Then
                     io_categoryLevels.Add("*", "All Levels")
                 End If
-                For Each li_kvp As KeyValuePair(Of String, String) In ao_validLevels
-                    io_categoryLevels.Add(li_kvp.Key, li_kvp.Value)
+                For Each lkvp_level As KeyValuePair(Of String, String) In ao_validLevels
+                    io_categoryLevels.Add(lkvp_level.Key, lkvp_level.Value)
                 Next
             End If
 
