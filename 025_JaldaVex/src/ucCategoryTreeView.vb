@@ -451,7 +451,7 @@ Public Class ucCategoryTreeView
     Public Sub LoadSelectedForProfile(ByVal ao_profile As Profile, ByVal ab_showIncludeMemberships As Boolean, _
                                     ByVal ab_ShowExcludeMemberships As Boolean, ByVal ao_alsoLoadTheseCategories As List(Of Category))
 
-        Dim li_selectedMemberships As New List(Of Int32)
+        Dim la_selectedMemberships As New List(Of Int32)
         Dim la_leafNodes As New List(Of Int32)
         Dim li_currentCategoryID As Int32
         Dim li_catParentID As Int32
@@ -460,16 +460,16 @@ Public Class ucCategoryTreeView
 
         If ab_showIncludeMemberships Then
             'load include memberships
-            li_selectedMemberships.AddRange(DataSource.GetProfileMemberships(ao_profile, True))
+            la_selectedMemberships.AddRange(DataSource.GetProfileMemberships(ao_profile, True))
         End If
         If ab_ShowExcludeMemberships Then
             'load exclude memberships
-            li_selectedMemberships.AddRange(DataSource.GetProfileMemberships(ao_profile, False))
+            la_selectedMemberships.AddRange(DataSource.GetProfileMemberships(ao_profile, False))
         End If
 
         'scan the membership list for leafs
         'and any categories that do not have any children
-        For Each li_catID As Int32 In li_selectedMemberships
+        For Each li_catID As Int32 In la_selectedMemberships
             lo_DS = New WeldaVan.DataWindow.DataStore("profiling_get_child_categories", Globals.IMPLEMENTATION_LIBRARY, WeldaVan.App.SharedInstance)
             Try
                 ' DataWindow rows are numbered from 1. Rows whose catid or parentid is missing,
