@@ -290,10 +290,10 @@ Public Class frmProfilesManager
 
             'Get the catlevels of this level and everything above it in the hierarchy
             Dim li_givenLevelCategoryID As Integer
-            Dim ls_alreadyLoadedCategories As List(Of String) = New List(Of String)
+            Dim la_levelsForThisAndAbove As List(Of String) = New List(Of String)
             ' The objecttype values below are upper-cased and trimmed before Contains, which is
             ' case-sensitive, so these keys only match if they are in that same form.
-            ls_alreadyLoadedCategories.AddRange(Globals.GetCategoryLevelsForThisAndAbove(is_loadingForLevel).Keys.ToList)
+            la_levelsForThisAndAbove.AddRange(Globals.GetCategoryLevelsForThisAndAbove(is_loadingForLevel).Keys.ToList)
 
             'New list of valid profiles
             io_validProfilesForLoadedLevel = New List(Of Profile)
@@ -351,7 +351,7 @@ Public Class frmProfilesManager
                             lb_profileIsValid = False
                             For i As Integer = 1 To lds_levelsForTable.RowCount
                                 ' One matching catlevel is enough to make this membership valid.
-                                If ls_alreadyLoadedCategories.Contains(lds_levelsForTable.GetItem(i, "objecttype").ToUpper.Trim) Then
+                                If la_levelsForThisAndAbove.Contains(lds_levelsForTable.GetItem(i, "objecttype").ToUpper.Trim) Then
                                     'Profile can view this thing
                                     lb_profileIsValid = True
                                     Exit For
