@@ -542,14 +542,14 @@ Public Class Plugin
             If lfrm_myProfiles.ShowDialog() = DialogResult.OK Then
                 If lfrm_myProfiles.SelectedProfileID > 0 Then
 
-                    Dim ls_catid_xml As String
+                    Dim ls_proid_xml As String
                     ' The key is the event id up to ".xmlevent", plus ".returnstring". For
                     ' example, "w_a.dw_b.xmlevent.prof_select_pro_x" becomes
                     ' "w_a.dw_b.returnstring". The id must have a dot directly before "xmlevent",
                     ' or Substring throws and processevent's handler catches it.
-                    ls_catid_xml = ao_event.GetEventID.Substring(0, ao_event.GetEventID.IndexOf(".xmlevent")) & ".returnstring"
+                    ls_proid_xml = ao_event.GetEventID.Substring(0, ao_event.GetEventID.IndexOf(".xmlevent")) & ".returnstring"
 
-                    ao_event.SetDataString(ls_catid_xml, lfrm_myProfiles.SelectedProfileID)
+                    ao_event.SetDataString(ls_proid_xml, lfrm_myProfiles.SelectedProfileID)
                 End If
             End If
         Finally
