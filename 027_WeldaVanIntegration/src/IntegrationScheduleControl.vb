@@ -404,9 +404,9 @@ Public Class IntegrationScheduleControl
     End Sub
 
 
-    Private Sub BrintItemToFront(ByVal ao_batchItem As BatchIntegrationItem)
+    Private Sub BringItemToFront(ByVal ao_batchItem As BatchIntegrationItem)
         If Me.InvokeRequired Then
-            Dim methodToCallOnInvokeControlThread As New Action(Of BatchIntegrationItem)(AddressOf BrintItemToFront)
+            Dim methodToCallOnInvokeControlThread As New Action(Of BatchIntegrationItem)(AddressOf BringItemToFront)
             Me.Invoke(methodToCallOnInvokeControlThread, ao_batchItem)
         Else
             ' Controls are created the first time an item is shown or when a run starts, not when
@@ -908,7 +908,7 @@ Public Class IntegrationScheduleControl
     Private Sub lvMain_SelectedIndexChanged(sender As Object, e As EventArgs) Handles lvMain.SelectedIndexChanged
         Try
             If lvMain.SelectedItems.Count > 0 Then
-                Me.BrintItemToFront(CType(lvMain.SelectedItems(0).Tag, BatchIntegrationItem))
+                Me.BringItemToFront(CType(lvMain.SelectedItems(0).Tag, BatchIntegrationItem))
             End If
         Catch ex As Exception
 
