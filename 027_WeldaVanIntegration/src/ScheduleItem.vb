@@ -1123,7 +1123,7 @@ Public MustInherit Class ScheduleItem
             End If
         Next
 
-        Dim num As Integer = Save(True)
+        Save(True)
 
     End Sub
 
