@@ -1500,7 +1500,7 @@ Public MustInherit Class ScheduleItem
         'Set the on hold code against that quote for order confirmation COREFAILURE!!!
         Dim lo_patch As New QuoteCoreFailurePatch
         lo_patch.PlugInOnHold = "COREFAILURE: " & lo_savedMessage.MessageId
-        Dim persistedValue = AppObject.ODataHelper.PatchRequest(Of QuoteCoreFailurePatch)("Quotes", quoteId, lo_patch)
+        AppObject.ODataHelper.PatchRequest(Of QuoteCoreFailurePatch)("Quotes", quoteId, lo_patch)
 
     End Sub
 
