@@ -89,8 +89,6 @@ Public Class MonitorProfile
         While True
             Try
                 Dim ls_subject As String = EmailBuilder.GetSubject("Automation Monitor Run Report", Config)
-                Dim lb_inCritical As Boolean = ServiceRobustness.IsCritical
-                Dim lb_inWarning As Boolean = ServiceRobustness.IsWarning
                 Logger.LogEvent("Sending email report for " + ToString(), EventLogEntryType.Information, 1, "automationmonitor")
 
                 SendEmail(GenerateRunReport(), ls_subject)
