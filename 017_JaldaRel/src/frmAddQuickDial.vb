@@ -160,7 +160,6 @@ Friend Class frmAddQuickDial
     Private Sub frmAddQuickDial_FormClosing(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
         Try
             Dim cancel As Boolean = eventArgs.Cancel
-            Dim UnloadMode As System.Windows.Forms.CloseReason = eventArgs.CloseReason
 
             eventArgs.Cancel = cancel
         Catch ex As Exception
