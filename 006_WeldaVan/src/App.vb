@@ -498,7 +498,7 @@ Public Class App : Implements IDisposable
     '''  </para></remarks>
     Private Function InitialiseInternal() As Integer
         ' Pushes the stored credentials into the runtime object and calls its initialise.
-        ' Returns the runtime's result, or -9980 when the profile yields no connection string.
+        ' Returns the runtime's result, or InitialiseResponses.ConnectionStringBlank when the profile yields no connection string.
         ' Exceptions propagate to the caller; the Finally only disposes the profile object
         ' used by older profiles.
         Dim lo_profile As Object = Nothing
@@ -562,7 +562,7 @@ Public Class App : Implements IDisposable
                 ' Returning here skips initialise, so the connected flags keep their previous
                 ' values.
                 If Trim(ls_connectionString) = "" Then
-                    Return -9980
+                    Return Enumerations.InitialiseResponses.ConnectionStringBlank
                 End If
 
                 Utilities.InvokeMethod(Of String)(Me.InternalObject, "setconnectionstring", ls_connectionString)
