@@ -179,7 +179,7 @@ Public Class ProfileHandler
     ''' </summary>
     Private Shared Function FreeTcpPort(ByRef startat As Integer) As Boolean
         Dim tcpListen As Integer = -1
-        Dim firstException As System.Exception = Nothing
+        Dim lastException As System.Exception = Nothing
         For port = startat To STUNNEL_STARTPORT + 999
             Try
                 Dim listener = New TcpListener(Net.IPAddress.Loopback, port)
@@ -205,14 +205,14 @@ Public Class ProfileHandler
             Catch ex As Exception
                 ' Other failures do not stop the scan. Only the most recent is kept for the final
                 ' error message.
-                firstException = ex
+                lastException = ex
             End Try
         Next
 
-        If firstException Is Nothing Then
+        If lastException Is Nothing Then
             Throw New Exception("Failed to obtain free tcp port. No free ports available.")
         Else
-            Throw New Exception("Failed to obtain free tcp port. Last exception: " & firstException.Message, firstException)
+            Throw New Exception("Failed to obtain free tcp port. Last exception: " & lastException.Message, lastException)
         End If
     End Function
 
