@@ -552,17 +552,11 @@ Public Class DataStore
                 Case DataType.TIME      ' Time
                     Return GetItemDateTime(ai_row, lsColumnName, ao_buffer, ab_orignalData).ToShortTimeString()
                 Case DataType.TIMESTAMP, DataType.DATETIME
-                    Dim ldt As DateTime
-                    ldt = GetItemDateTime(ai_row, lsColumnName, ao_buffer, ab_orignalData)
-                    Return ldt
+                    Return GetItemDateTime(ai_row, lsColumnName, ao_buffer, ab_orignalData)
                 Case DataType.DECIMAL
-                    Dim ldc As Decimal
-                    ldc = GetItemDecimal(ai_row, lsColumnName, ao_buffer, ab_orignalData)
-                    Return ldc
+                    Return GetItemDecimal(ai_row, lsColumnName, ao_buffer, ab_orignalData)
                 Case DataType.DOUBLE
-                    Dim lddb As Double
-                    lddb = GetItemDouble(ai_row, lsColumnName, ao_buffer, ab_orignalData)
-                    Return lddb
+                    Return GetItemDouble(ai_row, lsColumnName, ao_buffer, ab_orignalData)
                 Case DataType.LINT 'no wprries about overflow of large
                     Dim lint As Integer
                     lint = GetItemDouble(ai_row, lsColumnName, ao_buffer, ab_orignalData)
