@@ -779,10 +779,7 @@ Partial Public Class ConnectionManager
             Try
                 Using command As IDbCommand = PrepareConnection(sql, args)
                     ao_connection = command.Connection
-                    Dim ll_ret As Integer
-
-                    ll_ret = command.ExecuteNonQuery()
-                    Return ll_ret
+                    Return command.ExecuteNonQuery()
                 End Using
             Catch ex As InvalidOperationException When HandleDbException(ex)
                 DestroyConnection(ao_connection)
@@ -806,9 +803,7 @@ Partial Public Class ConnectionManager
         Dim ao_connection As IDbConnection = Nothing
         Using command As IDbCommand = PrepareConnection(sql, trans, args)
             ao_connection = command.Connection
-            Dim ll_ret As Integer
-            ll_ret = command.ExecuteNonQuery()
-            Return ll_ret
+            Return command.ExecuteNonQuery()
         End Using
     End Function
 
