@@ -16,7 +16,6 @@ Public Class Utility
             props = CreateHostedManagementService()
             Dim connectionString As String = props.GetConnectionString(CStr(profileId), publisher, True, True, connectionType)
             DirectCast(props, ICommunicationObject).Close()
-            Dim credentials As String
             Dim IdAndPassword As String
             ' Trim of Nothing returns "", so a missing or blank user id drops the credentials. For
             ' example, user id sa with password x gives "UID=sa;PWD=x;".
@@ -25,8 +24,7 @@ Public Class Utility
             Else
                 IdAndPassword = ""
             End If
-            credentials = connectionString.Replace("{CREDENTIALS}", IdAndPassword)
-            Return credentials
+            Return connectionString.Replace("{CREDENTIALS}", IdAndPassword)
         Else
             Dim result As String = Nothing
             ' Up to 10 attempts. The service is started only when its status is Stopped.
