@@ -297,9 +297,9 @@ Public Class DWText
             Try
                 ' A non-numeric X or Y throws, and then both fall back to 0,0. The Size is
                 ' converted to a Point, with width becoming X and height becoming Y.
-                Dim val1 As Integer = Describeable.Describe(Name & ".X")
-                Dim val2 As Integer = Describeable.Describe(Name & ".Y")
-                Return New Size(val1, val2)
+                Dim ll_x As Integer = Describeable.Describe(Name & ".X")
+                Dim ll_y As Integer = Describeable.Describe(Name & ".Y")
+                Return New Size(ll_x, ll_y)
             Catch ex As Exception
                 Return New Size(0, 0)
             End Try
