@@ -678,17 +678,17 @@ Public Class DataStoreFactory
     ''' True) yields Cust.id. Company-code columns are added only when ab_includeOpco is set.
     ''' </summary>
     Public Function GetUpdateableColumns(ByVal as_tableName As String, ByVal ab_includeOpco As Boolean, ByVal ab_includeTablePrefix As Boolean) As List(Of String)
-        Dim ls1_result As New List(Of String)
-        Using datastorelite1 As New DataStoreLite(Me.AppObject)
-            datastorelite1.Initialise("SQL_GET_COLUMNS_BY_TABLENAME", My.Resources.DataWindowResources.ResourceManager, Me.AppObject)
+        Dim ls_result As New List(Of String)
+        Using columnsStore As New DataStoreLite(Me.AppObject)
+            columnsStore.Initialise("SQL_GET_COLUMNS_BY_TABLENAME", My.Resources.DataWindowResources.ResourceManager, Me.AppObject)
             Dim row_count As Long
-            row_count = datastorelite1.Retrieve(as_tableName)
+            row_count = columnsStore.Retrieve(as_tableName)
             Dim ltx_colnam As String
-            Dim li2 As Integer
-            Dim i2_rowcount As Integer = datastorelite1.RowCount
+            Dim li_row As Integer
+            Dim li_rowCount As Integer = columnsStore.RowCount
             ' Loop through and fill the list.
-            For li2 = 1 To i2_rowcount
-                ltx_colnam = datastorelite1.GetItem(li2, "column_name").ToLower
+            For li_row = 1 To li_rowCount
+                ltx_colnam = columnsStore.GetItem(li_row, "column_name").ToLower
                 If ltx_colnam = "opco" OrElse _
                     ltx_colnam = "opcode" OrElse _
                     ltx_colnam = "opcompany" OrElse _
@@ -698,17 +698,17 @@ Public Class DataStoreFactory
                         If ab_includeTablePrefix Then
                             ltx_colnam = as_tableName & "." & ltx_colnam
                         End If
-                        ls1_result.Add(ltx_colnam)
+                        ls_result.Add(ltx_colnam)
                     End If
                     Continue For
                 End If
                 If ab_includeTablePrefix Then
                     ltx_colnam = as_tableName & "." & ltx_colnam
                 End If
-                ls1_result.Add(ltx_colnam)
+                ls_result.Add(ltx_colnam)
             Next
         End Using
-        Return ls1_result
+        Return ls_result
     End Function
 
     Public Function GetKeyColumns(ByVal as_tableName As String) As List(Of String)
