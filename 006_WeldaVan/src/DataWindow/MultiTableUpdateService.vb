@@ -197,8 +197,8 @@ Namespace DataWindow
                                                    LOG_SECTION)
       Dim lo_cols As Dictionary(Of String, BaseDataWindowChild) = _dataWindow.GetControlObjects(ControlType.Column)
       Dim lo_col As DWColumn
-      Dim ls_val1 As String
-      Dim ls_val2 As String
+      Dim ls_toValue As String
+      Dim ls_fromValue As String
       Dim ls_fromField As String
       Dim ls_toField As String
 
@@ -236,12 +236,12 @@ Namespace DataWindow
           ' DataWindow rows are numbered from 1, while the saved status lists are 0-based, hence i
           ' - 1.
           For i As Integer = 1 To _dataWindow.RowCount
-            ls_val1 = _dataWindow.GetItem(i, ls_toField)
-            ls_val2 = _dataWindow.GetItem(i, ls_fromField)
+            ls_toValue = _dataWindow.GetItem(i, ls_toField)
+            ls_fromValue = _dataWindow.GetItem(i, ls_fromField)
 
             ' Only differing values are written, so rows already in step keep their status.
-            If ls_val1 <> ls_val2 Then
-              _dataWindow.SetItem(i, ls_toField, ls_val2)
+            If ls_toValue <> ls_fromValue Then
+              _dataWindow.SetItem(i, ls_toField, ls_fromValue)
 
               ' Copying into a key column marks the row as modified for this table so that it is
               ' written.
