@@ -591,18 +591,18 @@ Public Class DataStoreFactory
     Public Function SetRetrievalArguments(ByVal as_syntax As String, ByVal ao_args As List(Of KeyValuePair(Of String, String))) As String
 
         Dim ls_syntax As String
-        Dim ls_temp_array() As String
-        Dim ls_temp_array2() As String
-        Dim ls_temp_array3() As String
+        Dim ls_retrieveParts() As String
+        Dim ls_retrieveLines() As String
+        Dim ls_argumentParts() As String
         Dim ls_argList As String
 
         ' Get the retrieval arguments.
-        ls_temp_array = Split(as_syntax, "retrieve=" & Chr(34))
+        ls_retrieveParts = Split(as_syntax, "retrieve=" & Chr(34))
         ' Keeps only the rest of the first line after retrieve=" so that line can be rewritten.
         ' The syntax must contain retrieve=" and that line must end with the table's closing ")".
-        ls_temp_array2 = Split(ls_temp_array(1), vbCrLf, 2)
-        If ls_temp_array2(1).Contains("arguments=") Then
-            ls_temp_array3 = Split(ls_temp_array(1), "arguments=")
+        ls_retrieveLines = Split(ls_retrieveParts(1), vbCrLf, 2)
+        If ls_retrieveLines(1).Contains("arguments=") Then
+            ls_argumentParts = Split(ls_retrieveParts(1), "arguments=")
         End If
 
         ' Format and add the new retrieval arguments.
@@ -615,7 +615,7 @@ Public Class DataStoreFactory
         ' ao_args must hold at least one entry. With none, the list collapses to a lone ")".
         ls_argList = ls_argList.Substring(0, ls_argList.Length - 1) & ")"
         ' Add the closing ")" to the end of the retrieval arguments.
-        ls_syntax = as_syntax.Replace(ls_temp_array2(0), ls_temp_array2(0).Trim.Substring(0, ls_temp_array2(0).Trim.Length - 1) & " arguments=" & ls_argList & ")")
+        ls_syntax = as_syntax.Replace(ls_retrieveLines(0), ls_retrieveLines(0).Trim.Substring(0, ls_retrieveLines(0).Trim.Length - 1) & " arguments=" & ls_argList & ")")
 
         Return ls_syntax
 
