@@ -52,6 +52,16 @@ Public Class DatabaseTests
         ' The pool keeps working after the failure.
         Assert.Equal(1, CInt(manager.ExecuteScalar("select count(*) from sys.dummy")))
     End Sub
+
+    <Fact>
+    Public Sub ExecuteReader_AnotherQueryWhileTheReaderIsOpen_TakesAnotherConnection()
+        Dim manager As ConnectionManager = _app.GetConnectionFactory().GetConnectionManager()
+        Using reader As Data.IDataReader = manager.ExecuteReader("select pg_backend_pid()")
+            Assert.True(reader.Read())
+            Assert.NotEqual(CInt(reader.GetValue(0)), CInt(manager.ExecuteScalar("select pg_backend_pid()")))
+        End Using
+        Assert.Equal(1, CInt(manager.ExecuteScalar("select count(*) from sys.dummy")))
+    End Sub
 End Class
 
 ''' <summary>Runs alone, so that the manager's next call takes the connection whose server session ended.</summary>

@@ -743,7 +743,12 @@ Partial Public Class ConnectionManager
                 ' Unlike ExecuteScalar, retries here may take another connection from the pool.
                 Using command As IDbCommand = PrepareConnection(sql, args)
                     ao_connection = command.Connection
-                    Return command.ExecuteReader()
+                    ' The reader closes the connection when it is closed. Taken out of
+                    ' _inUseConnections here, the connection is not pushed back into the pool by
+                    ' the ReleaseConnection in Finally while the returned reader still uses it.
+                    Dim ao_reader As IDataReader = command.ExecuteReader(CommandBehavior.CloseConnection)
+                    _inUseConnections.TryRemove(ao_connection, ao_connection)
+                    Return ao_reader
                 End Using
             Catch ex As InvalidOperationException When HandleDbException(ex)
                 DestroyConnection(ao_connection)
