@@ -322,14 +322,14 @@ Public Class DWColumnDDDW : Inherits DWColumn
     Public Property Enabled() As Boolean
         Set(ByVal value As Boolean)
             If value = True Then
-                SetProtect(True)
-            Else
                 SetProtect(False)
+            Else
+                SetProtect(True)
             End If
         End Set
 
         Get
-            Return Protect
+            Return Not Protect
         End Get
     End Property
 End Class
@@ -543,11 +543,11 @@ Public Class DWColumnDDLB : Inherits DWColumn
 
     Public Property Enabled() As Boolean
         Set(ByVal value As Boolean)
-            SetProtect(value) 'DropDownDataWindow:ddlb.Protect
+            SetProtect(Not value) 'DropDownDataWindow:ddlb.Protect
         End Set
 
         Get
-            Return Protect
+            Return Not Protect
         End Get
     End Property
 End Class
@@ -873,16 +873,16 @@ Public Class DWColumnEdit : Inherits DWColumn
 
     Public Property Enabled() As Boolean
         Set(ByVal value As Boolean)
-            ' DisplayOnly and protect take the same value here, which keeps the And in the getter
-            ' consistent with what was set.
-            DisplayOnly = value
-            SetProtect(value) 'Edit.TabSequence - This attribute is readonly - setting the protect T value does in effect what we want.
+            ' DisplayOnly and protect both take the opposite of value here, which keeps the Or in
+            ' the getter consistent with what was set.
+            DisplayOnly = Not value
+            SetProtect(Not value) 'Edit.TabSequence - This attribute is readonly - setting the protect T value does in effect what we want.
         End Set
         Get
-            ' True only when both DisplayOnly and Protect are set. The setter writes both from the
+            ' True only when neither DisplayOnly nor Protect is set. The setter writes both from the
             ' same value, so this reads back what was last set unless one of them is changed
             ' elsewhere.
-            Return DisplayOnly And Protect
+            Return Not (DisplayOnly Or Protect)
         End Get
     End Property
 End Class
@@ -1206,11 +1206,11 @@ Public Class DWColumnEditMask : Inherits DWColumn
 
     Public Property Enabled() As Boolean
         Set(ByVal value As Boolean)
-            SetProtect(value) 'EditMask:EditMask.TabSequence,EditMask.DDCalendar
+            SetProtect(Not value) 'EditMask:EditMask.TabSequence,EditMask.DDCalendar
         End Set
 
         Get
-            Return Protect
+            Return Not Protect
         End Get
     End Property
 End Class

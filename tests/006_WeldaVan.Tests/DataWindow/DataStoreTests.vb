@@ -212,6 +212,19 @@ Public Class DataStoreTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub ColumnEnabled_LeavesAnEnabledColumnEditableAndProtectsADisabledOne()
+        Using ds = NewSystemsStore()
+            Dim column = ds.GetControlObject(Of DWColumnEdit)("description")
+            column.Enabled = True
+            Assert.Equal({"0", "no"}, {ds.Describe("description.Protect"), ds.Describe("description.Edit.DisplayOnly")})
+            Assert.True(column.Enabled)
+            column.Enabled = False
+            Assert.Equal({"1", "yes"}, {ds.Describe("description.Protect"), ds.Describe("description.Edit.DisplayOnly")})
+            Assert.False(column.Enabled)
+        End Using
+    End Sub
+
     ''' <summary>Runs the body on an STA thread with the DataWindowControl on a shown form (Xvfb), the DataStore's rows shared into it.</summary>
     Private Sub WithControl(ds As WeldaVan.DataWindow.DataStore, body As Action(Of Sybase.DataWindow.DataWindowControl, DataGridView))
         Dim failure As Exception = Nothing
