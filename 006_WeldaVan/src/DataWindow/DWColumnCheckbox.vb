@@ -127,10 +127,10 @@ Public Class DWColumnCheckbox
 
     Public Property Enabled As Boolean
         Get
-            Return Protect
+            Return Not Protect
         End Get
         Set(value As Boolean)
-            Me.SetProtect(value)
+            Me.SetProtect(Not value)
         End Set
     End Property
 End Class
