@@ -41,6 +41,7 @@ namespace WeldaVan.BusinessObjects.Tests
     {
         private string title;
         public string Title { get { return title; } set { Set(this, ref title, value, nameof(Title)); } }
+        public string[] Tags { get; set; }
     }
 
     [Entity("Memo")]
@@ -89,6 +90,15 @@ namespace WeldaVan.BusinessObjects.Tests
             Assert.Null(note.Get<string>("Text"));
             Assert.True(note.TryGet("Text", out string text));
             Assert.Null(text);
+        }
+
+        [Fact]
+        public void Get_ReadsAPropertyHoldingStringsAsTheyAre()
+        {
+            var memo = new WrappedEntity(new Memo { Tags = new[] { "a", "b" } });
+            Assert.Equal(new[] { "a", "b" }, memo.Get<string[]>("Tags"));
+            Assert.True(memo.TryGet("Tags", out string[] tags));
+            Assert.Equal(new[] { "a", "b" }, tags);
         }
 
         [Fact]

@@ -46,8 +46,8 @@ namespace WeldaVan.BusinessObjects.Data
 
         /// <summary>
         /// Entities come back as WrappedEntity so callers can reach their logic providers. Any
-        /// enumerable that is not a string becomes a lazy sequence of wrapped entities, and its
-        /// non-Entity items are dropped by OfType. Strings and value types pass through unchanged.
+        /// enumerable of entities becomes a lazy sequence of wrapped entities. Strings, value types
+        /// and other enumerables, such as a list of strings or numbers, pass through unchanged.
         /// </summary>
         private object WrapIfRequired(object obj)
         {
@@ -58,7 +58,7 @@ namespace WeldaVan.BusinessObjects.Data
             Type type = obj.GetType();
             if (!type.IsValueType && (obj is string) == false)
             {
-                if (typeof(System.Collections.IEnumerable).IsAssignableFrom(type))
+                if (typeof(IEnumerable<Entity>).IsAssignableFrom(type))
                     obj = (obj as System.Collections.IEnumerable).OfType<Entity>().Select(o => WrapIfRequired(o));
                 else if (typeof(Entity).IsAssignableFrom(type))
                     obj = new WrappedEntity(obj as Entity);
