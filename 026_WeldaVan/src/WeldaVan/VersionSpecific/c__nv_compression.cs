@@ -123,10 +123,13 @@ using PBWinFunctions = Sybase.PowerBuilder.PBSystemFunctions;
 		public virtual PBInt of_uncompressfile()
 		{
 			PBString pathname = PBString.DefaultValue;
+			PBString ls_folder = PBString.DefaultValue;
 			PBBlob blob_data = PBBlob.DefaultValue;
 			PBBlob blob_res = PBBlob.DefaultValue;
 			if ((PBLong)of_selectfile(ref pathname) > new PBInt(0))
 			{
+				// The selected file's folder, up to and including its last separator.
+				ls_folder = ((string)pathname).Substring(0, ((string)pathname).LastIndexOfAny(new char[] { '\\', '/' }) + 1);
 				if ((PBLong)of_readfile(pathname, ref blob_data) < new PBInt(0))
 				{
 					return new PBInt(-1);
@@ -135,7 +138,9 @@ using PBWinFunctions = Sybase.PowerBuilder.PBSystemFunctions;
 				{
 					return new PBInt(-1);
 				}
-				if ((PBLong)of_writefile(pathname, ref blob_res) < new PBInt(0))
+				// Only the file name of the path stored in the header is used, so the output is
+				// written beside the selected file and never to another folder.
+				if ((PBLong)of_writefile(ls_folder + ((string)pathname).Substring(((string)pathname).LastIndexOfAny(new char[] { '\\', '/' }) + 1), ref blob_res) < new PBInt(0))
 				{
 					return new PBInt(-1);
 				}
@@ -236,8 +241,8 @@ using PBWinFunctions = Sybase.PowerBuilder.PBSystemFunctions;
 			PBULong dest_len = PBULong.DefaultValue;
 			PBULong data_len = PBULong.DefaultValue;
 			PBBlob blob_tmp = PBBlob.DefaultValue;
-			// The first 256 header bytes become the output file name, so decompression writes back
-			// to the path that was stored when compressing.
+			// The first 256 header bytes hold the path that was stored when compressing;
+			// of_uncompressfile writes the output under its file name, beside the compressed file.
 			as_indicator = PBSystemFunctions.String(PBSystemFunctions.BlobMid(abl_data.ToPBBlob(), new PBULong(1), new PBULong(256)));
 			dest_len = (PBULong)PBSystemFunctions.Long(PBSystemFunctions.BlobMid(abl_data.ToPBBlob(), new PBULong((PBLong)new PBInt(256) + 5), new PBULong(4)));
 			// A null or zero original length returns 0 without writing anything; callers that test
