@@ -27,6 +27,7 @@ namespace Sybase.DataWindow
                     try { schema = reader.GetSchemaTable(); } catch (Exception) { }
                     var selectItems = SelectItems(sql);
                     string singleTable = SingleTable(sql);
+                    var correlations = Correlations(sql);
                     // A select list of one "table.*" names its columns table_column, as the painter expands it.
                     var star = selectItems != null && selectItems.Count == 1 ? Regex.Match(selectItems[0].Replace("\"", ""), @"^(?:\w+\.)?(?<table>\w+)\.\*$") : Match.Empty;
                     for (int i = 0; i < reader.FieldCount; i++)
@@ -38,7 +39,7 @@ namespace Sybase.DataWindow
                             string table = star.Groups["table"].Value.ToLowerInvariant(), column = reader.GetName(i).ToLowerInvariant();
                             name = table + "_" + column; dbname = table + "." + column;
                         }
-                        else if (selectItems != null && selectItems.Count == reader.FieldCount) (name, dbname) = NameOf(selectItems[i], singleTable, i);
+                        else if (selectItems != null && selectItems.Count == reader.FieldCount) (name, dbname) = NameOf(selectItems[i], singleTable, correlations, i);
                         else { name = reader.GetName(i); dbname = singleTable == null ? name : singleTable + "." + name; }
                         if (string.IsNullOrEmpty(name)) name = "compute_" + (i + 1).ToString("0000", CultureInfo.InvariantCulture);
                         columns.Add((Unique(columns.Select(c => c.name), name.ToLowerInvariant()), type, dbname));
@@ -135,8 +136,24 @@ namespace Sybase.DataWindow
             return keys;
         }
 
-        /// <summary>table.column gives name table_column and dbname table.column; an alias keeps the table prefix.</summary>
-        private static (string name, string dbname) NameOf(string item, string singleTable, int index)
+        /// <summary>The FROM clause's correlation names, each with its table ("dba.system_dbconnections dbc" gives dbc).</summary>
+        private static Dictionary<string, string> Correlations(string sql)
+        {
+            var result = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
+            var m = Regex.Match(sql, @"\sfrom\s+(?<from>.*?)(\swhere\s|\sorder\s+by\s|\sgroup\s+by\s|\shaving\s|$)", RegexOptions.IgnoreCase | RegexOptions.Singleline);
+            if (!m.Success) return result;
+            foreach (Match t in Regex.Matches(m.Groups["from"].Value.Replace("\"", ""),
+                @"(?:^|,|\bjoin\b)\s*(?:\w+\.)?(?<table>\w+)\s+(?:as\s+)?(?<alias>(?!(?:on|join|inner|left|right|full|outer|cross|natural|key|using)\b)\w+)", RegexOptions.IgnoreCase))
+                result[t.Groups["alias"].Value] = t.Groups["table"].Value.ToLowerInvariant();
+            return result;
+        }
+
+        /// <summary>
+        /// table.column gives name table_column and dbname table.column; an alias keeps the table prefix. A correlation
+        /// name stands for its table: dbc.connection_name gives system_dbconnections_connection_name when the FROM clause
+        /// has "dba.system_dbconnections dbc".
+        /// </summary>
+        private static (string name, string dbname) NameOf(string item, string singleTable, Dictionary<string, string> correlations, int index)
         {
             string alias = null, expression = item;
             var asMatch = Regex.Match(item, @"^(?<expr>.*)\s+as\s+(?<alias>[""\w]+)\s*$", RegexOptions.IgnoreCase | RegexOptions.Singleline);
@@ -146,6 +163,7 @@ namespace Sybase.DataWindow
             if (colMatch.Success)
             {
                 string table = colMatch.Groups["table"].Value.ToLowerInvariant(), column = colMatch.Groups["column"].Value.ToLowerInvariant();
+                if (correlations.TryGetValue(table, out string correlated)) table = correlated;
                 return (table + "_" + (alias ?? column).ToLowerInvariant(), table + "." + column);
             }
             if (Regex.IsMatch(plain, @"^\w+$"))

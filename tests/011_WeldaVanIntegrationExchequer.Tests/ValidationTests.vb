@@ -15,4 +15,13 @@ Public Class ValidationTests
         Assert.Equal(Validation.ErrorSeverity.Warning, problem.Severity)
         Assert.Equal("No mapped network drives were found for the current machine", problem.ErrorTitle)
     End Sub
+
+    <Fact>
+    Public Sub LocalDataPath_ChecksTheCompanysDataFolder()
+        EnsureCompany(_app.GetConnectionFactory().GetConnectionManager())
+        Dim item As New LocalDataValidationItem(_app)
+        item.Run()
+        ' The company's data folder is local, so only the unregistered toolkit is reported.
+        Assert.Equal("The COM toolkit is not registered", Assert.Single(item.ErrorList).ErrorTitle)
+    End Sub
 End Class
