@@ -169,6 +169,7 @@ Public Class SalesLedgerFactory
                         If reader.Read() Then
                             ' The currency code from the query is converted to an Exchequer
                             ' currency number before it is assigned.
+                            _currencyConverter = New CurrencyConverter(exchequerToolkit.Toolkit, Nothing, LOG_SECTION)
                             account.acCurrency = _currencyConverter.Ps_currencycode_to_exch_currencyno(GetString(reader.GetValue(0)))
                             account.acVATCode = GetString(reader.GetValue(1))
                             Dim finAccount = GetString(reader.GetValue(1))
