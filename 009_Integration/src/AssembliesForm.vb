@@ -43,6 +43,10 @@ Public Class AssembliesForm
                     'Get version
                     la_splitName = Split(cultureOrVersion, "\")
                     la_splitName = Split(la_splitName(la_splitName.Count - 1), "_")
+                    ' A subfolder of this .NET 4 GAC begins with the runtime, e.g. "v4.0_1.0.0.0__token":
+                    ' that part is dropped, so the three parts below fill the Version, Culture and
+                    ' Public Key Token columns.
+                    If la_splitName.Count = 4 Then la_splitName = la_splitName.Skip(1).ToArray()
                     ' The version is the last underscore-separated part of the subfolder name. The
                     ' middle part is kept only when there are exactly three parts, e.g. "a_b_c"
                     ' gives "c" and "b".
