@@ -37,8 +37,8 @@ Public Class MailItem
     Public size As Long
     Public MessageID As String
     ''' <summary>
-    ''' Slot 0 holds the counterpart: the sender for incoming mail, otherwise toAddress. Slots 1..n
-    ''' hold the recipients in Outlook's order.
+    ''' Slot 0 holds the counterpart: the sender for incoming mail, otherwise empty, as the
+    ''' recipients are the counterparts. Slots 1..n hold the recipients in Outlook's order.
     ''' </summary>
     Public emailAddresses(0) As String
     ''' <summary>
@@ -385,6 +385,9 @@ Public Class MailItem
         ' The array is sized Count + 1, so slot 0 is left for the counterpart.
         ReDim emailAddresses(mo_internalItem.Recipients.Count)
 
+        'handles counting of addresses of each type (built afresh on each load). Reset before slot 0
+        ' is set, so an outgoing item's slot 0 is empty on every load, not the list a reload built.
+        toAddress = "" : ccAddress = "" : bccAddress = ""
         If getDirection() = EmailDirection.Outgoing Then
             emailAddresses(0) = toAddress
         Else
@@ -392,8 +395,6 @@ Public Class MailItem
         End If
 
 
-        'handles counting of addresses of each type (built afresh on each load)
-        toAddress = "" : ccAddress = "" : bccAddress = ""
         For countAddress = 1 To mo_internalItem.Recipients.Count
             Try
                 emailAddresses(countAddress) = mo_internalItem.Recipients(countAddress).PropertyAccessor.GetProperty(PR_SMTP_ADDRESS)

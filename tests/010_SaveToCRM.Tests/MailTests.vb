@@ -77,6 +77,19 @@ Public Class MailTests
     End Sub
 
     <Fact>
+    Public Sub Addresses_AnOutgoingMailLoadedAgainStillSuggestsItsRecipient()
+        Dim mail = CType(OutlookHost.App().CreateItem(Outlook.OlItemType.olMailItem), Outlook.MailItem)
+        mail.To = "bob@example.com"
+        Dim wrapper As New MailItem()
+        wrapper.initialise(mail)
+        wrapper.loadData()
+        wrapper.loadData()
+
+        Assert.Equal("bob@example.com", wrapper.getPrimaryEmail())
+        Assert.Equal("bob@example.com", wrapper.getSearchAddressList())
+    End Sub
+
+    <Fact>
     Public Sub NewRecordPrompt_ClosesWhenTheCrmTellsOfTheNewRecordOfItsType()
         Dim prompt As New NewRecordPrompt()
         prompt.initialise("contact")
