@@ -46,6 +46,7 @@ namespace Telerik.WinForms.Documents.Commands.Lists
             foreach (var paragraph in paragraphs)
             {
                 paragraph.ListId = newDocumentList.ID;
+                newDocumentList.AddParagraphInternal(paragraph, paragraph.ListLevel);
             }
         }
 
@@ -111,6 +112,7 @@ namespace Telerik.WinForms.Documents.Commands.Lists
             foreach (var paragraph in paragraphs)
             {
                 paragraph.ListId = newList.ID;
+                newList.AddParagraphInternal(paragraph, paragraph.ListLevel);
             }
         }
 

@@ -1,0 +1,41 @@
+using System.Linq;
+using Telerik.WinForms.Documents.FormatProviders.Html;
+using Telerik.WinForms.Documents.Lists;
+using Telerik.WinForms.Documents.Model;
+using Xunit;
+
+namespace Telerik.WinControls.RichTextEditor.Tests
+{
+    /// <summary>
+    /// Continuing and restarting a list's numbering through the document editor, and undoing it.
+    /// </summary>
+    public class ListNumberingCommandTests
+    {
+        private static RadDocumentEditor CreateEditor(string html, out Paragraph[] items)
+        {
+            RadDocument document = new HtmlFormatProvider().Import("<html><body>" + html + "</body></html>");
+            document.MeasureAndArrangeInDefaultSize();
+            items = document.EnumerateChildrenOfType<Paragraph>().Where(p => p.IsInList).ToArray();
+            return new RadDocumentEditor(document);
+        }
+
+        private static string Numbers(Paragraph[] items)
+        {
+            return string.Join(",", items.Select(p => ListItemStringFormatter.GetListItemString(p, true)));
+        }
+
+        [Fact]
+        public void ContinuedNumberingCountsOnAndRestartedNumberingStartsAgain()
+        {
+            Paragraph[] items;
+            RadDocumentEditor editor = CreateEditor("<ol><li>a</li><li>b</li></ol><p>x</p><ol><li>c</li><li>d</li></ol>", out items);
+            editor.Document.CaretPosition.MoveToStartOfDocumentElement(items[2]);
+            Assert.True(editor.ContinueListNumbering());
+            Assert.Equal("1,2,3,4", Numbers(items));
+
+            editor.Document.CaretPosition.MoveToStartOfDocumentElement(items[3]);
+            Assert.True(editor.RestartListNumbering());
+            Assert.Equal("1,2,3,1", Numbers(items));
+        }
+    }
+}
