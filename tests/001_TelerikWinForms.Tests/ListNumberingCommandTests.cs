@@ -37,5 +37,18 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             Assert.True(editor.RestartListNumbering());
             Assert.Equal("1,2,3,1", Numbers(items));
         }
+
+        [Fact]
+        public void UndoingContinuedNumberingGivesTheListItsOwnStyleBack()
+        {
+            Paragraph[] items;
+            RadDocumentEditor editor = CreateEditor("<ul><li>a</li><li>b</li></ul><ol><li>c</li><li>d</li></ol>", out items);
+            editor.Document.CaretPosition.MoveToStartOfDocumentElement(items[2]);
+            Assert.True(editor.ContinueListNumbering());
+            Assert.True(items[3].IsInBulletedList(editor.Document));
+
+            editor.Undo();
+            Assert.Equal("1,2", Numbers(items.Skip(2).ToArray()));
+        }
     }
 }

@@ -29,6 +29,7 @@ namespace Telerik.WinForms.Documents.Commands.Lists
             context.Document.BeginUpdate();
             context.Document.BeginStructureChange();
 
+            context.ListStyleBefore = this.GetCurrentList(context).ActualStyle;
             ContinueNumbering(context.Document);
 
             context.Document.EndStructureChange(true);
@@ -45,8 +46,8 @@ namespace Telerik.WinForms.Documents.Commands.Lists
             context.Document.BeginStructureChange();
 
             // Undo splits the list again at the caret, which relies on the caret restored above
-            // being the first paragraph of the merged part.
-            RestartNumbering(context.Document);
+            // being the first paragraph of the merged part, and gives it its style from before.
+            RestartNumbering(context.Document, context.ListStyleBefore);
 
             context.Document.EndStructureChange(true);
             context.Document.EndUpdate();

@@ -26,15 +26,15 @@ namespace Telerik.WinForms.Documents.Commands.Lists
 
         /// <summary>
         /// Splits off the caret paragraph and every later paragraph of its list into a new list
-        /// with a copy of the style, so numbering starts again there.
+        /// with a copy of the given style, or else of the list's, so numbering starts again there.
         /// </summary>
-        protected void RestartNumbering(RadDocument document)
+        protected void RestartNumbering(RadDocument document, ListStyle style = null)
         {
             Paragraph currentParagraph = document.CaretPosition.GetCurrentParagraphBox().AssociatedParagraph;
 
             DocumentList currentList = document.ListManager.GetDocumentListById(currentParagraph.ListId);
 
-            ListStyle listStyle = new ListStyle(currentList.ActualStyle);
+            ListStyle listStyle = new ListStyle(style ?? currentList.ActualStyle);
             // The copied style is detached from style links so changes to it do not reach the
             // original list's style.
             listStyle.StyleLink = null;
