@@ -20,18 +20,14 @@ namespace Telerik.WinForms.Documents.Model.Themes
         private ThemeColorsEnum followedHyperlink  = ThemeColorsEnum.followedHyperlink;
         private ThemeColorsEnum hyperlink = ThemeColorsEnum.hyperlink;
         /// <summary>
-        /// Text1, Text2 and Background1 default to the dark1, dark2 and light1 slots. The text1,
-        /// text2, background1 and background2 enum values are the keys that GetMappedColor
-        /// receives.
+        /// Text1, Text2, Background1 and Background2 default to the dark1, dark2, light1 and
+        /// light2 slots. The text1, text2, background1 and background2 enum values are the keys
+        /// that GetMappedColor receives.
         /// </summary>
         private ThemeColorsEnum text1 = ThemeColorsEnum.dark1;
         private ThemeColorsEnum text2 = ThemeColorsEnum.dark2;
         private ThemeColorsEnum background1 = ThemeColorsEnum.light1;
-        /// <summary>
-        /// Background2 defaults to the text2 slot, not light2. IsDefault and the XamlSerializable
-        /// default below both expect text2, so all three must change together.
-        /// </summary>
-        private ThemeColorsEnum background2 = ThemeColorsEnum.text2;
+        private ThemeColorsEnum background2 = ThemeColorsEnum.light2;
 
         [XamlSerializable(ThemeColorsEnum.accent1)]
         public ThemeColorsEnum Accent1
@@ -209,7 +205,7 @@ namespace Telerik.WinForms.Documents.Model.Themes
             }
         }
 
-        [XamlSerializable(ThemeColorsEnum.text2)]
+        [XamlSerializable(ThemeColorsEnum.light2)]
         public ThemeColorsEnum Background2
         {
             get
@@ -257,7 +253,7 @@ namespace Telerik.WinForms.Documents.Model.Themes
                     this
 .Background1 == ThemeColorsEnum.light1 &&
                     this
-.Background2 == ThemeColorsEnum.text2;
+.Background2 == ThemeColorsEnum.light2;
             }
         }
 
