@@ -1036,7 +1036,9 @@ namespace Telerik.WinControls
                     this.PaintElement(graphics, totalAngle, totalScale);
                 }
 
-                this.PaintChildren(graphics, clipRectangle, totalAngle, totalScale, useRelativeTransformation);
+                // The clip is not mapped through a scale or turn, so a transformed element's children are not culled by it.
+                bool transformed = ownAngle != 0f || ownScale != new SizeF(1f, 1f);
+                this.PaintChildren(graphics, transformed ? Rectangle.Empty : clipRectangle, totalAngle, totalScale, useRelativeTransformation);
                 this.PostPaintChildren(graphics, clipRectangle, totalAngle, totalScale);
             }
             finally
@@ -1066,7 +1068,7 @@ namespace Telerik.WinControls
 
         protected virtual bool IsInVisibleClipBounds(Rectangle clipRectangle)
         {
-            return clipRectangle.IsEmpty || clipRectangle.IntersectsWith(this.ControlBoundingRectangle) || this.ScaleTransform != new SizeF(1f, 1f);
+            return clipRectangle.IsEmpty || clipRectangle.IntersectsWith(this.ControlBoundingRectangle) || this.ScaleTransform != new SizeF(1f, 1f) || this.AngleTransform != 0f;
         }
 
         private static void StableSortByZIndex(List<RadElement> list)

@@ -5,6 +5,7 @@ using System.Windows.Forms;
 using Telerik.WinControls.UI;
 using Telerik.WinForms.Documents.FormatProviders.Txt;
 using Telerik.WinForms.Documents.Model;
+using Telerik.WinForms.Documents.UI;
 using Xunit;
 
 namespace Telerik.WinControls.RichTextEditor.Tests
@@ -14,7 +15,8 @@ namespace Telerik.WinControls.RichTextEditor.Tests
     /// its document out in pages for printing, which gives the page count, to draw each page, and to come back to its
     /// own view afterwards. Mono's page settings want an installed printer for the preview (the CUPS PDF printer that
     /// .ci/run installs and starts). The pages themselves: a line or a table cell's paragraph that does not fit above
-    /// the bottom margin goes on to the next page.
+    /// the bottom margin goes on to the next page. A page larger than the printable area is shrunk to it, and one whose
+    /// orientation differs from the area's is turned.
     /// </summary>
     public class PrintingTests
     {
@@ -53,6 +55,60 @@ namespace Telerik.WinControls.RichTextEditor.Tests
                 Assert.StartsWith("Still editable: ", new TxtFormatProvider().Export(editor.Document));
                 form.Close();
             }
+        }
+
+        [Fact]
+        public void APageIsShrunkOrTurnedToFitThePrintableArea()
+        {
+            // A letter page (816 x 1056) shrunk to half: its text at the 96-pixel margins comes out at 48.
+            using (Bitmap printed = PrintFirstPage(false, 408, 528))
+            {
+                Assert.True(HasInk(printed, new Rectangle(44, 44, 30, 20)));
+            }
+
+            // A landscape page on a portrait area turns a quarter clockwise: its top-left corner goes to the top right.
+            using (Bitmap printed = PrintFirstPage(true, 816, 1056))
+            {
+                Assert.True(HasInk(printed, new Rectangle(690, 90, 30, 50)));
+                Assert.False(HasInk(printed, new Rectangle(90, 90, 60, 30)));
+            }
+        }
+
+        private static Bitmap PrintFirstPage(bool landscape, int width, int height)
+        {
+            using (Form form = new Form { Size = new Size(700, 500) })
+            {
+                RadRichTextEditor editor = new RadRichTextEditor { Dock = DockStyle.Fill };
+                form.Controls.Add(editor);
+                form.Show();
+                RadDocument document = new TxtFormatProvider().Import("Top");
+                if (landscape)
+                {
+                    document.Sections.First.PageSize = new Telerik.WinControls.RichTextEditor.UI.Size(1056, 816);
+                }
+
+                editor.Document = document;
+                Application.DoEvents();
+                IPrintable printable = editor;
+                printable.BeginPrint(null, null);
+                DocumentPrintPresenter presenter = (DocumentPrintPresenter)editor.RichTextBoxElement.ActiveEditorPresenter;
+                presenter.Settings.PrintScaling = PrintScaling.ShrinkToPageSize;
+                Bitmap printed = new Bitmap(width, height);
+                using (Graphics graphics = Graphics.FromImage(printed))
+                {
+                    graphics.Clear(Color.White);
+                    presenter.PrintPage(graphics, 0, new System.Drawing.RectangleF(0, 0, width, height));
+                }
+
+                printable.EndPrint(null, null);
+                form.Close();
+                return printed;
+            }
+        }
+
+        private static bool HasInk(Bitmap bitmap, Rectangle area)
+        {
+            return Enumerable.Range(area.Left, area.Width).Any(x => Enumerable.Range(area.Top, area.Height).Any(y => bitmap.GetPixel(x, y).GetBrightness() < 0.8f));
         }
 
         [Fact]

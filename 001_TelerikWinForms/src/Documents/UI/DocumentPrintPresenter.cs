@@ -399,6 +399,12 @@ namespace Telerik.WinForms.Documents.UI
 
 			float scaling = CalculateScaling(pageSize, this.printableArea);
 			editorCanvas.RenderTransformOrigin = new Point(0, 0);
+			// A quarter turn about the top-left corner puts the page left of the area, so the
+			// offset moves it back by its turned width.
+			editorCanvas.UseCenteredAngleTransform = false;
+			editorCanvas.AngleTransform = shouldRotate ? 90 : 0;
+			editorCanvas.ScaleTransform = new System.Drawing.SizeF(scaling, scaling);
+			editorCanvas.PositionOffset = shouldRotate ? new System.Drawing.SizeF(pageSize.Width * scaling, 0) : System.Drawing.SizeF.Empty;
 		}
 
 		private RectangleF GetVisibleDocumentRectangle(Size finalSize)
