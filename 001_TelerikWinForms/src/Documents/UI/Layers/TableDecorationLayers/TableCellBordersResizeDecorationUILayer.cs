@@ -92,25 +92,25 @@ namespace Telerik.WinForms.Documents.UI.Layers.TableDecorationLayers
                                          this.CalculateMinCanvasLeft(tableCell));         // considering max padding
             }
             double maxCanvasLeft;
-            // A next column exists only if this is not the last grid column; otherwise the border
-            // can move right without limit.
+            // A next column exists only if this is not the last grid column; otherwise a right
+            // border can move right without limit.
             if (rightGridColumnIndex + 1 < tableCell.Row.Table.Grid.Columns.Count)
             {
                 // The limit is the far edge of the next column, narrowed by the padding of cells
                 // that start right after this one.
                 maxCanvasLeft = Math.Min(boundingRectangle.Left + boundingRectangle.Width + tableCell.Row.Table.Grid.Columns[rightGridColumnIndex + 1].Width,  // position of thumb
                                          this.CalculateMaxCanvasLeft(tableCell));       // considering potential spans
-                if (thumb.IsLeftBorder)
-                {
-                    // A left-border thumb is capped at the cell's right edge minus its padding,
-                    // and then resizes column 0.
-                    maxCanvasLeft = boundingRectangle.Left + boundingRectangle.Width - tableCell.Padding.Horizontal;
-                    rightGridColumnIndex = 0; // In order to resize first column (instead of the column to the left).
-                }
             }
             else
             {
                 maxCanvasLeft = double.MaxValue;
+            }
+            if (thumb.IsLeftBorder)
+            {
+                // A left-border thumb, also one of a cell that reaches the last grid column, is
+                // capped at the cell's right edge minus its padding, and then resizes column 0.
+                maxCanvasLeft = boundingRectangle.Left + boundingRectangle.Width - tableCell.Padding.Horizontal;
+                rightGridColumnIndex = 0; // In order to resize first column (instead of the column to the left).
             }
             
             thumb.MinCanvasLeft = minCanvasLeft;
