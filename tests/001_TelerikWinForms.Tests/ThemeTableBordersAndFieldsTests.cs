@@ -1,7 +1,9 @@
 using System.Drawing;
+using System.IO;
 using System.Linq;
 using System.Windows.Forms;
 using Telerik.WinControls.UI;
+using Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx;
 using Telerik.WinForms.Documents.FormatProviders.Txt;
 using Telerik.WinForms.Documents.Model;
 using Telerik.WinForms.Documents.Model.Themes;
@@ -18,6 +20,7 @@ namespace Telerik.WinControls.RichTextEditor.Tests
     /// <summary>
     /// The theme's colour slots as a document asks for them; the cell-border resize layer that an editor's layers
     /// builder can add (run under xvfb-run): a table's left border dragged to the right stops at the cell's right edge.
+    /// The editor shows fields by their results: a loaded document's merge fields preview a record's values.
     /// </summary>
     public class ThemeTableBordersAndFieldsTests
     {
@@ -64,6 +67,32 @@ namespace Telerik.WinControls.RichTextEditor.Tests
                 thumb.CallDoMouseUp(new MouseButtonEventArgs(new MouseEventArgs(MouseButtons.Left, 1, 1000, 10, 0)));
 
                 Assert.InRange(table.Grid.Columns[0].PreferredWidth.Value, 1, width / 2);
+                form.Close();
+            }
+        }
+
+        [Fact]
+        public void MergeFieldOfALoadedDocumentShowsTheRecordInThePreview()
+        {
+            RadDocument source = new TxtFormatProvider().Import("Dear ");
+            source.MeasureAndArrangeInDefaultSize();
+            source.CaretPosition.MoveToLastPositionInDocument();
+            new RadDocumentEditor(source).InsertField(new MergeField { PropertyPath = "Name" }, FieldDisplayMode.Result);
+            MemoryStream docx = new MemoryStream();
+            new DocxFormatProvider().Export(source, docx);
+
+            System.Threading.SynchronizationContext.SetSynchronizationContext(new WindowsFormsSynchronizationContext());
+            using (Form form = new Form { Size = new Size(1000, 700) })
+            {
+                RadRichTextEditor editor = new RadRichTextEditor { Dock = DockStyle.Fill };
+                form.Controls.Add(editor);
+                form.Show();
+                editor.Document = new DocxFormatProvider().Import(docx.ToArray());
+                editor.Document.MailMergeDataSource.ItemsSource = new[] { new EditorRoundTripTests.Customer { Name = "Ann" } };
+                Pump();
+
+                Assert.True(editor.PreviewFirstMailMergeDataRecord());
+                Assert.Equal("Dear Ann", new TxtFormatProvider().Export(editor.Document).Trim());
                 form.Close();
             }
         }

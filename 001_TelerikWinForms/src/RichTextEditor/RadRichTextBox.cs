@@ -606,9 +606,9 @@ namespace Telerik.WinForms.RichTextEditor
         private DocumentSelectReplaceStateService selectReplaceService;
 
         /// <summary>
-        /// By default, fields start out showing their code rather than their result.
+        /// By default, fields show their result rather than their code.
         /// </summary>
-        private FieldDisplayMode fieldsDisplayMode = FieldDisplayMode.Code;
+        private FieldDisplayMode fieldsDisplayMode = FieldDisplayMode.Result;
 
         /// <summary>
         /// By default, field shading is automatic.
