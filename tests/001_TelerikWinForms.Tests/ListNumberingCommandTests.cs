@@ -7,7 +7,7 @@ using Xunit;
 namespace Telerik.WinControls.RichTextEditor.Tests
 {
     /// <summary>
-    /// Continuing and restarting a list's numbering through the document editor, and undoing it.
+    /// Numbering paragraphs, and continuing and restarting a list's numbering, through the document editor, and undoing it.
     /// </summary>
     public class ListNumberingCommandTests
     {
@@ -49,6 +49,19 @@ namespace Telerik.WinControls.RichTextEditor.Tests
 
             editor.Undo();
             Assert.Equal("1,2", Numbers(items.Skip(2).ToArray()));
+        }
+
+        [Fact]
+        public void NumberingParagraphsCountsThemAndUndoTakesItOff()
+        {
+            Paragraph[] items;
+            RadDocumentEditor editor = CreateEditor("<p>a</p><p>b</p><p>c</p>", out items);
+            items = editor.Document.EnumerateChildrenOfType<Paragraph>().ToArray();
+            editor.ChangeParagraphListStyle(DefaultListStyles.Numbered, items);
+            Assert.Equal("1,2,3", Numbers(items));
+
+            editor.Undo();
+            Assert.DoesNotContain(editor.Document.EnumerateChildrenOfType<Paragraph>(), p => p.IsInList);
         }
     }
 }

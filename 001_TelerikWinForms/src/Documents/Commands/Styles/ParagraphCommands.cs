@@ -124,6 +124,7 @@ namespace Telerik.WinForms.Documents.Commands.Styles.Paragraphs
                 }
 
                 newList.AddParagraph(paragraph, level);
+                newList.AddParagraphInternal(paragraph, level);
             }
         }
     }
