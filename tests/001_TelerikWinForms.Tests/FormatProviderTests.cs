@@ -104,6 +104,19 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             Assert.Equal(new[] { "Hello XAML", "Closing words" }, Paragraphs(imported).Where(p => p.Length > 0).ToArray());
         }
 
+        /// <summary>A numbered list with a nested level is saved and opened again with its numbers and indent.</summary>
+        [Fact]
+        public void XamlRoundTripKeepsListNumbering()
+        {
+            RadDocument document = new HtmlFormatProvider().Import("<html><body><ol><li>a</li><li>b<ol><li>b1</li></ol></li><li>c</li></ol></body></html>");
+            XamlFormatProvider provider = new XamlFormatProvider();
+            RadDocument imported = provider.Import(provider.Export(document));
+
+            Paragraph[] items = imported.EnumerateChildrenOfType<Paragraph>().Where(p => p.IsInList).ToArray();
+            Assert.Equal("1,2,1,3", string.Join(",", items.Select(p => ListItemStringFormatter.GetListItemString(p, true))));
+            Assert.Equal(48, imported.ListManager.GetDocumentListById(items[0].ListId).Style.Levels[0].Indent);
+        }
+
         private const string SmallHtml = "<html><body><h1>Quarterly report</h1><p>Plain <b>bold</b> and <i>italic</i> words</p>"
             + "<table><tr><td>alpha</td><td>beta</td></tr><tr><td>gamma</td><td>delta</td></tr></table>"
             + "<ul><li>first item</li><li>second item</li></ul></body></html>";

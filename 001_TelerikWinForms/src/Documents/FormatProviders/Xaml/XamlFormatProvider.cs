@@ -796,7 +796,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.Xaml
                         attr = reader.GetAttribute("LevelText");
                         if (attr != null)
                         {
-                            levelStyle.LevelText = attr;
+                            levelStyle.LevelText = attr.StartsWith("{}") ? attr.Substring(2) : attr;
                         }
 
                         attr = reader.GetAttribute("NumberingFormat");
@@ -810,6 +810,20 @@ namespace Telerik.WinForms.Documents.FormatProviders.Xaml
                         {
                             levelStyle.StartingIndex = (int)this.int32Converter.ConvertFromInvariantString(attr);
                         }
+
+                        attr = reader.GetAttribute("Indent");
+                        if (attr != null)
+                        {
+                            levelStyle.Indent = double.Parse(attr, CultureInfo.InvariantCulture);
+                        }
+
+                        attr = reader.GetAttribute("HangingIndent");
+                        if (attr != null)
+                        {
+                            levelStyle.HangingIndent = double.Parse(attr, CultureInfo.InvariantCulture);
+                        }
+
+                        style.Levels.Add(levelStyle);
                     }
                     else if (parents[reader.Depth] is HyperlinkRangeStart)
                     {
@@ -1283,6 +1297,18 @@ namespace Telerik.WinForms.Documents.FormatProviders.Xaml
             if (attr != null)
             {
                 paragraph.TextAlignment = (RadTextAlignment)Enum.Parse(typeof(RadTextAlignment), attr);
+            }
+
+            attr = reader.GetAttribute("ListId");
+            if (attr != null)
+            {
+                paragraph.ListId = (int)this.int32Converter.ConvertFromInvariantString(attr);
+            }
+
+            attr = reader.GetAttribute("ListLevel");
+            if (attr != null)
+            {
+                paragraph.ListLevel = (int)this.int32Converter.ConvertFromInvariantString(attr);
             }
 
             ((BlockContainerBase)parents[reader.Depth]).Blocks.Add(paragraph);
