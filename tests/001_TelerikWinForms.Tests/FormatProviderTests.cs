@@ -97,11 +97,11 @@ namespace Telerik.WinControls.RichTextEditor.Tests
         public void XamlRoundTripKeepsParagraphs()
         {
             XamlFormatProvider provider = new XamlFormatProvider();
-            string xaml = provider.Export(CreateDocument("Hello XAML", "Closing words"));
+            string xaml = provider.Export(CreateDocument("Hello XAML", "{Name} closing words"));
             Assert.Contains("Hello XAML", xaml);
 
             RadDocument imported = provider.Import(xaml);
-            Assert.Equal(new[] { "Hello XAML", "Closing words" }, Paragraphs(imported).Where(p => p.Length > 0).ToArray());
+            Assert.Equal(new[] { "Hello XAML", "{Name} closing words" }, Paragraphs(imported).Where(p => p.Length > 0).ToArray());
         }
 
         /// <summary>A numbered list with a nested level is saved and opened again with its numbers and indent.</summary>

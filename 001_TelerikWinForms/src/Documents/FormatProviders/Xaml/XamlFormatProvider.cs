@@ -1164,7 +1164,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.Xaml
                 string attr = reader.GetAttribute("Text");
                 if (attr != null)
                 {
-                    span.Text = attr;
+                    span.Text = attr.StartsWith("{}") ? attr.Substring(2) : attr;
                 }
 
                 attr = reader.GetAttribute("FontFamily");
