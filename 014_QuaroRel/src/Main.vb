@@ -23,8 +23,8 @@ Public Module Main
                 displayUsage()                      ' Display usage message
             Else
 
-                ' Lowercasing the whole argument also lowercases every parameter value and phone
-                ' text that reaches Process.
+                ' Only the switches are matched in lower case; Process gets the link as given, so
+                ' parameter values keep their case.
                 Dim argument As String = args(0).ToLower()
 
                 Select Case argument
@@ -43,7 +43,7 @@ Public Module Main
 
                     Case Else
 
-                        process(argument)           ' Process the supplied parameter
+                        process(args(0))            ' Process the supplied parameter
 
                 End Select
 

@@ -53,6 +53,13 @@ Public Class QuaroRelTests
     End Sub
 
     <Fact>
+    Public Sub MibelorLink_KeepsTheCaseOfItsValues()
+        RunExe("mibelor://openwindow/?objecttype=sledger&objectid=AbC001")
+
+        Assert.Equal("AbC001", NextAction().GetParameterValue("objectid"))
+    End Sub
+
+    <Fact>
     Public Sub TelLink_DialsTheNumberInTheRunningCrm()
         RunExe("tel:+441234567890")
 
