@@ -43,7 +43,7 @@ Public Class FileTransfer
 
     Public Overridable Sub Transfer()
         ' The source is flushed only after SaveFile has taken the stream.
-        Me.ProtocolSet.SaveFile(Me.ProtocolGet.GetNewFileStream())
+        Me.ProtocolSet.SaveFile(Me.ProtocolGet.GetFile())
         Me.ProtocolGet.Flush()
     End Sub
 
