@@ -5,8 +5,8 @@ using Sybase.PowerBuilder.Win;
 [PBGroupAttribute("n_intdata_contactspendlimit", PBGroupType.UserObject, "", g_pbtarget = @"c:\users\administrator\desktop\powerbuilder repositories\7.02.000\7.02.000000 2017-10-02 dev 2. full build\intnlobj.pbl", g_pborca_version = "dotnetxmlapi")]
 class c__n_intdata_contactspendlimit:c__n_internaldataobj_detail
 {
-[PBFunctionAttribute("load", new Type[] {typeof(PBInt)}, PBModifier.None, PBFunctionType.Public)]
-public virtual PBInt load (PBInt limitid)
+[PBFunctionAttribute("load", new Type[] {typeof(PBLong)}, PBModifier.None, PBFunctionType.Public)]
+public virtual PBInt load (PBLong limitid)
 {
 // The key is passed to Retrieve as a string; the row count is cast to PBInt.
 return (PBInt)ids_data.Retrieve((PBAny)PBSystemFunctions.String(limitid));

@@ -227,5 +227,17 @@ namespace WeldaVan.VersionSpecific.Tests
             // The session's connection stays usable after the save's follow-up statements.
             NewSaveLoad(new Job(app), () => new Job(app), "job", "jobid");
         }
+
+        [Fact]
+        public void ContactSpendLimit_LoadsAnIdBeyondTheIntegerRange()
+        {
+            var app = XmlApiSession.Get();
+            XmlApiSession.Sql("insert into dba.contactspendlimit (limitid, contno) values (70026, 9026) on conflict do nothing");
+            using (var l = new ContactSpendLimit(app))
+            {
+                Assert.Equal(1, l.Load(70026));
+                Assert.Equal("9026", l.GetItem(1, "contactspendlimit_contno"));
+            }
+        }
     }
 }
