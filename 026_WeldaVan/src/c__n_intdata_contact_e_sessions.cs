@@ -17,11 +17,13 @@ public virtual PBString getsessionxml (PBLong row)
 {
 c__n_tr tr1 = null;
 PBString sessionxml = PBString.DefaultValue;
+// The session XML is that of the contact held in the given row.
+PBLong contno = PBSystemFunctions.Long(getitem(row, "contact_e_sessions_contno").ToAny());
 tr1 = getappobj().getconnectionmanager().getsystemconnection();
     do
     {
    IPBValue[] outputs = new IPBValue[] {(IPBValue)sessionxml};
-   PBSQL.Select(((PBSessionBase)PBSession.CurrentSession).RTThis, new DBStatement(new DBStatement(new string [] {"select SessionXML  from dba.contact_e_sessions "}, (IPBValue[])null), new DBOutputVarInfo[] {new DBOutputVarInfo(false)}), (IPBValue[])null,outputs, new PBDataType[] {PBDataType.PBString}, tr1);
+   PBSQL.Select(((PBSessionBase)PBSession.CurrentSession).RTThis, new DBStatement(new DBStatement(new string [] {"select SessionXML  from dba.contact_e_sessions where dba.contact_e_sessions.contno = ", " "}, new IPBValue[] {contno}), new DBOutputVarInfo[] {new DBOutputVarInfo(false)}), new IPBValue[] {contno},outputs, new PBDataType[] {PBDataType.PBString}, tr1);
    sessionxml = (PBString)outputs[0];
     }
     while( !c__f_validateconnection.f_validateconnection(tr1));

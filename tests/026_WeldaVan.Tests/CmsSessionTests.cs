@@ -1,4 +1,6 @@
 using System;
+using System.Reflection;
+using Sybase.PowerBuilder;
 using WeldaVan.Cms;
 using WeldaVan.XmlApi;
 using Xunit;
@@ -50,6 +52,26 @@ namespace WeldaVan.VersionSpecific.Tests
             Assert.Equal("<sessionXML><basket>1</basket></sessionXML>", session.GetSessionXML());
             session.Logout();
             Assert.Equal(AuthenticateResult.NotLoggedIn, session.AuthenticateLogin());
+        }
+
+        [Fact]
+        public void ContactESessions_GetSessionXml_IsThatOfTheLoadedContact()
+        {
+            var app = XmlApiSession.Get();
+            int contno = Convert.ToInt32(XmlApiSession.Scalar("select coalesce(max(contno), 0) + 1 from dba.contact_e_sessions"));
+            XmlApiSession.Sql("insert into dba.contact_e_sessions (contno, sessionid, sessionxml) values (?, 'S026A', '<other/>'), (?, 'S026B', '<mine/>')", contno, contno + 1);
+            object factory = typeof(App).GetProperty("ObjectFactory", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(app, null);
+            object wrapper = factory.GetType().GetMethod("getcontactesessions").Invoke(factory, null);
+            var nvo = (PBPowerObject)wrapper.GetType().GetField("__nvo__", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(wrapper);
+            var appType = XmlApiSession.VersionSpecificAssembly().GetType("c__dotnetxmlapi");
+            appType.GetMethod("InitSession").Invoke(null, new object[] { nvo.Session });
+            try
+            {
+                object data = nvo.GetType().GetMethod("getinternaldescendentobject").Invoke(nvo, null);
+                Assert.Equal(1, (int)(PBLong)data.GetType().GetMethod("load", new[] { typeof(PBLong) }).Invoke(data, new object[] { new PBLong(contno + 1) }));
+                Assert.Equal("<mine/>", (string)(PBString)data.GetType().GetMethod("getsessionxml").Invoke(data, new object[] { new PBLong(1) }));
+            }
+            finally { appType.GetMethod("RestoreOldSession").Invoke(null, null); }
         }
 
         [Fact]
