@@ -8,12 +8,11 @@ internal partial class c__n_comdata_contactauthorisation:c__n_comdataobj_detail 
 	public c__n_internaldataobj_detail  io_detail;
 
 	/// <summary>
-	/// The limit id is narrowed to PBInt before it reaches the internal object, and the result is
-	/// converted back to PBLong.
+	/// The limit id is passed on as a long, and the result is converted back to PBLong.
 	/// </summary>
 	[Sybase.PowerBuilder.PBFunctionAttribute("load", new string[] {"long"}, Sybase.PowerBuilder.PBModifier.@protected, Sybase.PowerBuilder.PBFunctionType.eventorfunction)]
 	public  virtual Sybase.PowerBuilder.PBLong load( Sybase.PowerBuilder.PBLong limitid){
-		return(Sybase.PowerBuilder.PBLong) getinternaldescendentobject().load((Sybase.PowerBuilder.PBInt)limitid);
+		return(Sybase.PowerBuilder.PBLong) getinternaldescendentobject().load(limitid);
 	}
 	/// <summary>
 	/// The cast is valid only while getbaseinternalobject creates a

@@ -5,10 +5,10 @@ using Sybase.PowerBuilder;
 internal class @c__n_intdata_contactauthorisation : c__n_internaldataobj_detail
 {
 
-	[PBFunction("load", new string[] { "integer" }, PBModifier.Public, PBFunctionType.kUserFunction)]
-	public virtual PBInt load (PBInt limitid)
+	[PBFunction("load", new string[] { "long" }, PBModifier.Public, PBFunctionType.kUserFunction)]
+	public virtual PBInt load (PBLong limitid)
 	{
-		// The integer id is passed to Retrieve as a string argument; the return is Retrieve's row
+		// The id is passed to Retrieve as a string argument; the return is Retrieve's row
 		// count or error code.
 		return ids_data.Retrieve(@PBSystemFunctions.String(@limitid));
 	}

@@ -229,14 +229,20 @@ namespace WeldaVan.VersionSpecific.Tests
         }
 
         [Fact]
-        public void ContactSpendLimit_LoadsAnIdBeyondTheIntegerRange()
+        public void ContactSpendLimitAndAuthorisation_LoadAnIdBeyondTheIntegerRange()
         {
             var app = XmlApiSession.Get();
             XmlApiSession.Sql("insert into dba.contactspendlimit (limitid, contno) values (70026, 9026) on conflict do nothing");
+            XmlApiSession.Sql("insert into dba.contactauthorisation (limitid, contno) values (70026, 9026) on conflict do nothing");
             using (var l = new ContactSpendLimit(app))
             {
                 Assert.Equal(1, l.Load(70026));
                 Assert.Equal("9026", l.GetItem(1, "contactspendlimit_contno"));
+            }
+            using (var a = new ContactAuthorisation(app))
+            {
+                Assert.Equal(1, a.Load(70026));
+                Assert.Equal("9026", a.GetItem(1, "contactauthorisation_contno"));
             }
         }
     }
