@@ -231,6 +231,20 @@ Public Class DetailTests
             _manager.ExecuteNonQuery("delete from dba.lead where leadno = ?", CInt(detail.GetObjectId()))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub Job_OpensWithItsOwnFields()
+        Dim jobid = _ids.Next(100000000, 900000000)
+        _manager.ExecuteNonQuery("insert into dba.job (jobid, contno, description) values (?, ?, 'UI019 job')", jobid, _contno)
+        Try
+            Using detail As New JobDetail()
+                detail.SetObjectId(CStr(jobid))
+                Assert.Equal("UI019 job", detail.GetDetailReport().GetItem(1, "job_description"))
+            End Using
+        Finally
+            _manager.ExecuteNonQuery("delete from dba.job where jobid = ?", jobid)
+        End Try
+    End Sub
     ''' <summary>
     ''' The product search's detail pane (quote lines): a tab that the user's dictionary shows and the
     ''' default one hides is shown, and a user tab that both dictionaries define is shown once.

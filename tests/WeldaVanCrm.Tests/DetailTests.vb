@@ -65,7 +65,7 @@ Partial Public Class ShellTests
     <InlineData("contract", "7001", "contract_description", "Maintenance 2027")>
     <InlineData("contractschedule", "7001", "contractschedule_description", "Quarterly visit")>
     <InlineData("document", "7001", "document_description", "Survey report")>
-    <InlineData("job", "7001", "inventory_description", "Spindle moulder")>
+    <InlineData("job", "7001", "job_description", "Fit staircase")>
     <InlineData("inventory", "7001", "inventory_description", "Spindle moulder")>
     <InlineData("proditem", "hoak1", "proditem_proddesc", "Oak spindle")>
     <InlineData("prodcatg", "hstair", "prodcatg_categdesc", "Staircase parts")>

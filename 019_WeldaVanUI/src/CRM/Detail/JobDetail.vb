@@ -61,7 +61,7 @@ Public Class JobDetail
     End Sub
 
     Protected Overrides Function GetNewDetailObject() As DetailObject
-        Return New XmlApi.Inventory(AppObject)
+        Return New XmlApi.Job(AppObject)
     End Function
 
     Protected Overrides Function GetDependantSections() As System.Collections.Generic.IEnumerable(Of String)
