@@ -245,6 +245,19 @@ Public Class DetailTests
             _manager.ExecuteNonQuery("delete from dba.job where jobid = ?", jobid)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub NewJob_UnderItsContact_IsSavedWithANewJobNumber()
+        Using detail As New JobDetail()
+            detail.CreateNew(Parents({"contact", CStr(_contno), ""}, {"division", CStr(_divno), ""}, {"company", CStr(_compno), "UI019AM"}))
+            Dim report = detail.GetDetailReport()
+            report.SetItem(1, "job_description", "UI019 new job")
+
+            Assert.Equal(1, detail.Save({report.GetFullState()}))
+            Assert.Equal(_contno & "|UI019 new job", _manager.ExecuteScalar("select contno || '|' || description from dba.job where jobid = ?", CInt(detail.GetObjectId())))
+            _manager.ExecuteNonQuery("delete from dba.job where jobid = ?", CInt(detail.GetObjectId()))
+        End Using
+    End Sub
     ''' <summary>
     ''' The product search's detail pane (quote lines): a tab that the user's dictionary shows and the
     ''' default one hides is shown, and a user tab that both dictionaries define is shown once.

@@ -17,16 +17,16 @@ Public Class JobDetail
         Dim valid As Boolean
         AppObject.GetLogger.WriteLine("Division: " & divno, LOG_SECTION)
         If IsNumeric(divno) AndAlso CInt(divno) > 0 Then
-            GetDetailReport.SetItem(1, "document_divno", divno)
+            GetDetailReport.SetItem(1, "job_divno", divno)
         Else
             valid = True
         End If
         AppObject.GetLogger.WriteLine("Contact: " & contno, LOG_SECTION)
         If IsNumeric(contno) AndAlso CInt(contno) > 0 Then
-            GetDetailReport.SetItem(1, "document_contno", contno)
+            GetDetailReport.SetItem(1, "job_contno", contno)
         Else
             If valid Then
-                Throw New KeyNotFoundException("Failed to locate the parent division for this new document")
+                Throw New KeyNotFoundException("Failed to locate the parent division for this new job")
             End If
         End If
 
@@ -35,7 +35,7 @@ Public Class JobDetail
         Dim leadno As String = parentAncestorDataStore.GetAncestorObjectIdByObjectType("lead")
         AppObject.GetLogger.WriteLine("Lead: " & leadno, LOG_SECTION)
         If IsNumeric(leadno) AndAlso CInt(leadno) > 0 Then
-            GetDetailReport.SetItem(1, "document_leadno", leadno)
+            GetDetailReport.SetItem(1, "job_leadno", leadno)
         Else
 
         End If
@@ -43,7 +43,7 @@ Public Class JobDetail
         Dim problemno As String = parentAncestorDataStore.GetAncestorObjectIdByObjectType("problem")
         AppObject.GetLogger.WriteLine("Problem: " & problemno, LOG_SECTION)
         If IsNumeric(problemno) AndAlso CInt(problemno) > 0 Then
-            GetDetailReport.SetItem(1, "document_probno", problemno)
+            GetDetailReport.SetItem(1, "job_probno", problemno)
         Else
 
         End If
@@ -51,13 +51,13 @@ Public Class JobDetail
         Dim quoteno As String = parentAncestorDataStore.GetAncestorObjectIdByObjectType("quote")
         AppObject.GetLogger.WriteLine("Quote: " & quoteno, LOG_SECTION)
         If IsNumeric(quoteno) AndAlso CInt(quoteno) > 0 Then
-            GetDetailReport.SetItem(1, "document_quoteno", quoteno)
+            GetDetailReport.SetItem(1, "job_quoteno", quoteno)
         Else
 
         End If
 
         ' The current user is always recorded on the new record, whichever parents were found.
-        GetDetailReport().SetItem(1, "document_user", AppObject.GetUserID)
+        GetDetailReport().SetItem(1, "job_user", AppObject.GetUserID)
     End Sub
 
     Protected Overrides Function GetNewDetailObject() As DetailObject
@@ -69,15 +69,15 @@ Public Class JobDetail
     End Function
 
     ''' <summary>
-    ''' The key drawn here is the inventory id, and it also becomes the object id.
+    ''' The key drawn here is the job id, and it also becomes the object id.
     ''' </summary>
     Protected Overrides Sub SetPrimaryKeys()
-        Dim objectid As String = GetDetailReport.GetItem(1, "inventory_inventoryid")
-        AppObject.GetLogger.WriteLine("inventoryid: " & objectid, LOG_SECTION)
+        Dim objectid As String = GetDetailReport.GetItem(1, "job_jobid")
+        AppObject.GetLogger.WriteLine("jobid: " & objectid, LOG_SECTION)
         If Not IsNumeric(objectid) OrElse CInt(objectid) < 1 Then
-            objectid = AppObject.GetPsSystem.GetNextPrimary("inventory.inventoryid")
-            AppObject.GetLogger.WriteLine("New inventoryid: " & objectid, LOG_SECTION)
-            GetDetailReport().SetItem(1, "inventory_inventoryid", objectid)
+            objectid = AppObject.GetPsSystem.GetNextPrimary("job.jobid")
+            AppObject.GetLogger.WriteLine("New jobid: " & objectid, LOG_SECTION)
+            GetDetailReport().SetItem(1, "job_jobid", objectid)
             SetObjectId(objectid, False)
         End If
     End Sub
