@@ -33,7 +33,7 @@ Public Class NotifyDialog
                 doctype.Load(typeCode)
                 doctype.GetDocumentBlob(blob)
 
-                Dim body As String = System.Text.Encoding.ASCII.GetString(blob)
+                Dim body As String = System.Text.Encoding.UTF8.GetString(blob)
                 _documentTypeCode = typeCode
                 MainBody = body
                 SubjectLine = doctype.Subject
