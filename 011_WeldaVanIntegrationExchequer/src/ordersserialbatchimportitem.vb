@@ -107,9 +107,8 @@ Public Class OrdersSerialBatchImportItem
 
             lo_trans = Me.ExchequerToolkit.Transaction
             Me.SourceReport.Reset()
-            ' OurRef is the working index. The run-number key is used only to position the first
-            ' read of each pass.
-            lo_trans.Index = Enterprise04.TTransactionIndex.thIdxOurRef
+            ' The run number is the working index: each pass positions and walks by run number.
+            lo_trans.Index = Enterprise04.TTransactionIndex.thIdxRunNo
 
             Me.AppObject.GetPsSystem().IsModuleLicensed(WeldaVan.PscrmModules.SalesOrders)
             Dim ll_recursedirection As Integer
@@ -274,7 +273,7 @@ Public Class OrdersSerialBatchImportItem
                                           vbNewLine & "Current doctype after error " & lo_trans.thDocType
                             OnMessage(ls_message)
                             ' Index positioning by OurRef is done with no index selected. The
-                            ' OurRef index is restored straight afterwards, so later GetPrevious
+                            ' run-number index is restored straight afterwards, so later GetPrevious
                             ' and GetNext calls keep their order.
                             lo_trans.Index = Enterprise04.TTransactionIndex.thIdxNone
                             If ll_recursedirection = 0 Then
@@ -282,7 +281,7 @@ Public Class OrdersSerialBatchImportItem
                             Else
                                 ll_returncode = lo_trans.GetGreaterThan(lo_trans.BuildOurRefIndex(ls_compareWithLastTransIndex))
                             End If
-                            lo_trans.Index = Enterprise04.TTransactionIndex.thIdxOurRef
+                            lo_trans.Index = Enterprise04.TTransactionIndex.thIdxRunNo
                         End If
                     End While
                 Else

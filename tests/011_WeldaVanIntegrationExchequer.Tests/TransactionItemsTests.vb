@@ -84,18 +84,15 @@ Public Class TransactionItemsTests
     End Sub
 
     <Fact>
-    Public Sub OrdersSerialBatch_PositionedByRunNumberOnTheOurRefIndexFindNoOrdersAndKeepTheRows()
-        WriteFile("transactions", "[" & SerialTransaction("SOR0000001", 8, -40) & "]")
+    Public Sub OrdersSerialBatch_AreTheSerialNumbersOnOrdersOfRunNumbersMinus40And0()
+        WriteFile("transactions", "[" & SerialTransaction("SOR0000001", 8, -40) & ", " & SerialTransaction("SOR0000002", 8, 0) & ", " & SerialTransaction("SIN0000001", 0, 5) & "]")
         _manager.ExecuteNonQuery("insert into zaccounts.exch_serialbatch (opco, customsort, serialno, outdocref) values (?, 'T11STALE', 'SN-0', 'SOR0000000')", Opco)
-        Dim messages As New List(Of String)
         Using item As New OrdersSerialBatchImportItem(_app) With {.OperatingCompany = Opco}
-            AddHandler item.Message, Sub(s, e) messages.Add(e.Message)
             Dim errors As List(Of String) = RunImport(item)
             Assert.True(errors.Count = 0, String.Join(vbLf, errors))
         End Using
-        ' The item reads the run-number key -40 on the OurRef index, before every reference: its load ends there.
-        Assert.Contains("No sales orders currently available in the Exchequer data.", messages)
-        Assert.Equal({"True||SN-0||SOR0000000||"}, SerialRows())
+        ' The posted invoice (run 5) is not an open order.
+        Assert.Equal({"False|1|SN-1|PIN0000001|SOR0000001|1|2027-12-31", "False|1|SN-1|PIN0000001|SOR0000002|1|2027-12-31"}, SerialRows())
     End Sub
 
     <Fact>
