@@ -272,10 +272,10 @@ Public Class OrdersSerialBatchImportItem
                                           vbNewLine & "Current record after error " & lo_trans.thOurRef & _
                                           vbNewLine & "Current doctype after error " & lo_trans.thDocType
                             OnMessage(ls_message)
-                            ' Index positioning by OurRef is done with no index selected. The
+                            ' Index positioning by OurRef is done on the OurRef index. The
                             ' run-number index is restored straight afterwards, so later GetPrevious
                             ' and GetNext calls keep their order.
-                            lo_trans.Index = Enterprise04.TTransactionIndex.thIdxNone
+                            lo_trans.Index = Enterprise04.TTransactionIndex.thIdxOurRef
                             If ll_recursedirection = 0 Then
                                 ll_returncode = lo_trans.GetLessThan(lo_trans.BuildOurRefIndex(ls_compareWithLastTransIndex))
                             Else

@@ -96,6 +96,17 @@ Public Class TransactionItemsTests
     End Sub
 
     <Fact>
+    Public Sub OrdersSerialBatch_AfterAnIndexFaultResumeFromTheOrderBeforeTheLastOneRead()
+        ' Walking back from SOR0000002 lands on an invoice filed under run -40: the pass resumes at the reference before SOR0000002.
+        WriteFile("transactions", "[" & SerialTransaction("SOR0000001", 8, -40) & ", " & SerialTransaction("SIN0000009", 0, -40) & ", " & SerialTransaction("SOR0000002", 8, -40) & ", " & SerialTransaction("SIN0000005", 0, 5) & "]")
+        Using item As New OrdersSerialBatchImportItem(_app) With {.OperatingCompany = Opco}
+            Dim errors As List(Of String) = RunImport(item)
+            Assert.True(errors.Count = 0, String.Join(vbLf, errors))
+        End Using
+        Assert.Equal({"False|1|SN-1|PIN0000001|SOR0000001|1|2027-12-31", "False|1|SN-1|PIN0000001|SOR0000002|1|2027-12-31"}, SerialRows())
+    End Sub
+
+    <Fact>
     Public Sub TransactionSerialBatch_AreTheSerialNumbersOnPostedInvoicesInTheRange()
         WriteFile("transactions", "[" & SerialTransaction("SIN0000001", 0, 5) & ", " & SerialTransaction("SIN0000002", 0, 0) & "]")
         _manager.ExecuteNonQuery("insert into zaccounts.exch_serialbatch (opco, customsort, serialno, outdocref) values (?, 'T11STALE', 'SN-0', 'SIN0000003'), (?, 'T11OTHER', 'SN-9', 'SOR0000001')", Opco, Opco)
