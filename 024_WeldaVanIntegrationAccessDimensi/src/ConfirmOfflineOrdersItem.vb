@@ -1314,7 +1314,7 @@ Public Class ConfirmOfflineOrdersItem
 
         Dim dicProductCodes As Dictionary(Of String, String) = New Dictionary(Of String, String)
         ' The line id was staged into USER_KEY n and is read back from OD_DIMENSION n. orderId is
-        ' matched against OD_ORDER_NUMBER.
+        ' the order number (OH_ORDER_NUMBER), matched against OD_ORDER_NUMBER.
         Dim getOrderDetailWithCorrespondingQuoteLineId As String = $"SELECT OD_DIMENSION{userKeyNumber} as lineid, OD_PRIMARY FROM ORD_DETAIL WHERE OD_ORDER_NUMBER = ?"
 
         Using rdr As IDataReader = _accessConnMgr.ExecuteReader(getOrderDetailWithCorrespondingQuoteLineId, orderId)
@@ -1373,7 +1373,7 @@ Public Class ConfirmOfflineOrdersItem
                     Select Case _accessUserFieldForLineId
                         Case "1", "2", "3"
 
-                            Dim odProductCodeMapping As Dictionary(Of String, String) = GetOrderDetailToQuoteLineIdMapping(CInt(_accessUserFieldForLineId), ai_accessOrderId)
+                            Dim odProductCodeMapping As Dictionary(Of String, String) = GetOrderDetailToQuoteLineIdMapping(CInt(_accessUserFieldForLineId), ai_accessOrderNo)
                             For Each fieldMap In lc_detail_fields
                                 For l As Integer = 1 To lineCount
                                     Dim qline As String = quoteLineList.GetItem(l, "quotelne_lineid")
