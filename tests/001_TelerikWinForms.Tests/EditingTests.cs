@@ -28,6 +28,23 @@ namespace Telerik.WinControls.RichTextEditor.Tests
         }
 
         [Fact]
+        public void TextTypedAfterARunJoinsItWithTheEqualRunBeforeIt()
+        {
+            RadDocument document = new TxtFormatProvider().Import("ab");
+            document.MeasureAndArrangeInDefaultSize();
+            Paragraph paragraph = document.EnumerateChildrenOfType<Paragraph>().Single();
+            paragraph.Inlines.Add(new Span("cd"));
+            Span bold = new Span("EF") { FontWeight = Telerik.WinControls.RichTextEditor.UI.FontWeights.Bold };
+            paragraph.Inlines.Add(bold);
+            document.MeasureAndArrangeInDefaultSize();
+
+            document.CaretPosition.MoveToStartOfDocumentElement(bold);
+            new RadDocumentEditor(document).Insert("x");
+
+            Assert.Equal(new[] { "abcdx", "EF" }, paragraph.EnumerateChildrenOfType<Span>().Select(s => s.Text));
+        }
+
+        [Fact]
         public void CodeFormatterStylesCSharpKeywordsAndComments()
         {
             CodeFormatter formatter = new CodeFormatter();

@@ -114,7 +114,7 @@ namespace Telerik.WinForms.Documents.Model
             if (prevSiblingBox != null && !prevSiblingBox.IsReadonly && isPrevSiblingOfSameType)
             {
                 prevSiblingBox.Update(prevSiblingBox.Text + text);
-                MergeSpansWithSameStyle(prevBox);
+                MergeSpansWithSameStyle(prevSiblingBox);
 
                 // A trailing space, Enter or tab closes a word, so the cached spell-check result
                 // of the neighbouring run is dropped to make it be checked again.
