@@ -163,6 +163,17 @@ namespace Telerik.WinControls.RichTextEditor.Tests
         }
 
         [Fact]
+        public void InsertCaptionDialogNamesWhatEachCheckBoxDoes()
+        {
+            this.Load("A chart");
+            this.editor.ShowInsertCaptionDialog();
+            InsertCaptionDialog dialog = Application.OpenForms.OfType<InsertCaptionDialog>().Single();
+
+            Assert.Equal("Exclude label from caption", Named<RadCheckBox>(dialog, "radCheckBoxExcludeLabel").Text);
+            Assert.Equal("Include chapter number", Named<RadCheckBox>(dialog, "radCheckBoxIncludeChapterNumber").Text);
+        }
+
+        [Fact]
         public void InsertTableDialogInsertsATableOfTheGivenSize()
         {
             this.Load("Before");

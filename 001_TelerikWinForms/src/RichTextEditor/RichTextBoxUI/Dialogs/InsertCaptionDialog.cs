@@ -79,8 +79,8 @@ namespace Telerik.WinForms.RichTextEditor.RichTextBoxUI.Dialogs
             this.radLabel8.Text = LocalizationManager.GetString("Documents_InsertCaptionDialog_UseSeparator");
             this.radLabel9.Text = LocalizationManager.GetString("Documents_InsertCaptionDialog_Examples");
             this.radLabel10.Text = LocalizationManager.GetString("Documents_InsertCaptionDialog_CaptionExamples");
-            this.radCheckBoxExcludeLabel.Text = LocalizationManager.GetString("Documents_InsertCaptionDialog_CaptionExamples");
-            this.radCheckBoxIncludeChapterNumber.Text = LocalizationManager.GetString("Documents_InsertCaptionDialog_CaptionExamples");
+            this.radCheckBoxExcludeLabel.Text = LocalizationManager.GetString("Documents_InsertCaptionDialog_ExcludeLabelFromCaption");
+            this.radCheckBoxIncludeChapterNumber.Text = LocalizationManager.GetString("Documents_InsertCaptionDialog_IncludeChapterNumber");
             this.radButtonDeleteLabel.Text = LocalizationManager.GetString("Documents_InsertCaptionDialog_DeleteLabel");
             this.radButtonNewLabel.Text = LocalizationManager.GetString("Documents_InsertCaptionDialog_NewLabel");
             this.radButtonCancel.Text = LocalizationManager.GetString("Cancel");
