@@ -242,6 +242,16 @@ Public Class DialogTests
     End Sub
 
     <Fact>
+    Public Sub AddressChange_ForAConsumerWithNoLedgerAccountYet_SavesAndOpensTheAccount()
+        Dim account = "S028" & (_id Mod 100000).ToString()
+        _manager.ExecuteNonQuery("insert into dba.contact (contno, divno, forename, surname) values (?, 0, 'J', 'Smith')", _id)
+        Dim details As New WeldaVan.CrmCore.AddressUtilities.AddressDetails() With {.AddressNo = _id, .Name = "Mr J Smith", .SLAccount = account, .Address1 = "2 Home Lane", .Postcode = "YO1 1AA"}
+
+        Assert.Equal("", New WeldaVan.CrmCore.AddressUtilities.Controllers.B2CAddressChangeController().SaveAddressDetails(CStr(_id), "UK", details, details))
+        Assert.Equal("Mr J Smith|2", CStr(_manager.ExecuteScalar("select name || '|' || tempaccount from dba.sledger where opco = 'UK' and sledgerid = ?", account)))
+    End Sub
+
+    <Fact>
     Public Sub DeliveryAddress_ForAQuote_FillsTheBlankAddressFromTheDivision_AndSavesIt()
         Dim opco = "D" & (_id Mod 100000).ToString()
         _manager.ExecuteNonQuery("insert into dba.address (addrno, address1, address2, postcode) values (?, '1 High Street', 'Leeds', 'LS1 1AA')", _id)
