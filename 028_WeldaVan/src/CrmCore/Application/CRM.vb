@@ -169,12 +169,12 @@ Public NotInheritable Class CRM
         ''' </summary>
         Public ReadOnly Property IsDotNetReport As Boolean
             Get
-                Return CRM.SelectedWindow.PBClassName.ToLower.Contains("w_sheet_dotnetreport")
+                Return PBClassName IsNot Nothing AndAlso PBClassName.ToLower.Contains("w_sheet_dotnetreport")
             End Get
         End Property
         Public ReadOnly Property IsDotNetSearch As Boolean
             Get
-                Return CRM.SelectedWindow.PBClassName.ToLower.Contains("w_sheet_dotnetsearch")
+                Return PBClassName IsNot Nothing AndAlso PBClassName.ToLower.Contains("w_sheet_dotnetsearch")
             End Get
         End Property
         Public ReadOnly Property IsDotNet As Boolean
@@ -413,13 +413,13 @@ Public NotInheritable Class CRM
             End Select
         End Function
         ''' <summary>
-        ''' Returns the first live SearchControl among the selected window's frames. Dead references
+        ''' Returns the first live SearchControl among this window's frames. Dead references
         ''' are skipped. Nothing means callers use the legacy message path.
         ''' </summary>
         Friend Function GetPrimaryDotNetControl() As ICrmDotNetFrame
             If Me.IsDotNet Then
                 If Me.IsDotNetReport OrElse Me.IsDotNetSearch Then
-                    For Each uctlRef In CRM.SelectedWindow.EmbeddedFrames
+                    For Each uctlRef In Me.EmbeddedFrames
                         Dim uctl As CrmDotNetFrame = Nothing
                         uctlRef.TryGetTarget(uctl)
                         If TypeOf (uctl) Is SearchControl Then
