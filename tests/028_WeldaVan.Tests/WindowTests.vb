@@ -37,6 +37,16 @@ Public Class WindowTests
         Assert.False(CBool(WindowType.GetProperty("IsDotNetSearch").GetValue(list)))
     End Sub
 
+    <Fact>
+    Public Sub F5_OnADetailBeforeAnyRibbonClick_HandsTheDetailTheRefresh()
+        Dim detail = Sheet("w_sheet_detail_contact")
+        Dim contact As New WeldaVan.UI.CRM.Detail.ContactDetail()
+        _made.Add(contact)
+        WindowType.GetMethod("SetDetail", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(detail, {contact})
+        SelectAndPressF5(detail)
+        TestApp.AssertNoErrorDialogs()
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         GetType(WeldaVan.CrmCore.Application.CRM).GetField("_selectedWindow", BindingFlags.NonPublic Or BindingFlags.Static).SetValue(Nothing, Nothing)
         For Each made In _made

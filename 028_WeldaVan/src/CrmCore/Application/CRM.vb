@@ -1027,7 +1027,7 @@ Public NotInheritable Class CRM
                         End Select
                     Case "detail-event"
                         If SelectedWindow.Detail Is Nothing Then Exit Sub
-                        SelectedWindow.Detail.PerformAction(LastActionContext)
+                        SelectedWindow.Detail.PerformAction(If(LastActionContext, LastAction))
                     Case "tapi"
                         Select Case LastAction
                             Case "hangup", "answer"
@@ -1072,6 +1072,10 @@ Public NotInheritable Class CRM
             End If
         Catch ex As Exception
             WeldaVan.UI.ErrorHandler.ExceptionManager.HandleError(ex)
+        Finally
+            ' The ribbon names its button just before each action it sends. An action sent without
+            ' one, such as a window's refresh, is not taken for the button clicked last.
+            LastActionContext = Nothing
         End Try
     End Sub
     ''' <summary>
