@@ -242,13 +242,17 @@ Public Class DialogTests
     End Sub
 
     <Fact>
-    Public Sub AddressChange_ForAConsumerWithNoLedgerAccountYet_SavesAndOpensTheAccount()
+    Public Sub AddressChange_ForAConsumerOrDivisionWithNoLedgerAccountYet_SavesAndOpensTheAccount()
         Dim account = "S028" & (_id Mod 100000).ToString()
         _manager.ExecuteNonQuery("insert into dba.contact (contno, divno, forename, surname) values (?, 0, 'J', 'Smith')", _id)
         Dim details As New WeldaVan.CrmCore.AddressUtilities.AddressDetails() With {.AddressNo = _id, .Name = "Mr J Smith", .SLAccount = account, .Address1 = "2 Home Lane", .Postcode = "YO1 1AA"}
 
         Assert.Equal("", New WeldaVan.CrmCore.AddressUtilities.Controllers.B2CAddressChangeController().SaveAddressDetails(CStr(_id), "UK", details, details))
         Assert.Equal("Mr J Smith|2", CStr(_manager.ExecuteScalar("select name || '|' || tempaccount from dba.sledger where opco = 'UK' and sledgerid = ?", account)))
+
+        details.SLAccount = account & "D"
+        Assert.Equal("", New WeldaVan.CrmCore.AddressUtilities.Controllers.DivisionAddressChangeController().SaveAddressDetails(CStr(_id), "UK", details, details))
+        Assert.Equal("Mr J Smith|2", CStr(_manager.ExecuteScalar("select name || '|' || tempaccount from dba.sledger where opco = 'UK' and sledgerid = ?", account & "D")))
     End Sub
 
     <Fact>

@@ -25,7 +25,7 @@ Namespace CrmCore.AddressUtilities.Controllers
       Dim tempAcnt = 2
       If App.SharedInstance.GetConnectionFactory().GetConnectionManager.ExecuteScalar( _
         "SELECT tempaccount FROM dba.sledger WHERE sledgerid = ? AND opco = ?;", _
-        acntData.SLAccount, opco).ToString() = "1" Then
+        acntData.SLAccount, opco)?.ToString() = "1" Then
         tempAcnt = 1
       End If
 
