@@ -55,12 +55,13 @@ Public Class TransactionStore
     End Function
     ''' <summary>
     ''' Level rows are written only for categories whose row exists. Because of that, transactions
-    ''' that create or delete categories must run before the level phase. Results of single commits
-    ''' are ignored, and 1 is always returned.
+    ''' that create or delete categories must run before the level phase. A transaction that returns
+    ''' a failure code (below 0) does not stop the others; the queue is still cleared and -1 returned.
     ''' </summary>
     Public Function CommitTransactions() As Integer
         'Commits the transactions in the order decided by their sortorder
         Dim li_counter As Integer = 0
+        Dim li_result As Integer = 1
         ' The reported value is counter times 100/Count. For example, 50 pending gives a step of
         ' 2 and a last value of 100.
         Dim ldec_stepSize As Decimal = If(io_pendingTransactions.Count = 0, 0D, 100D / io_pendingTransactions.Count)
@@ -69,7 +70,7 @@ Public Class TransactionStore
         ' ClearPending.
         For Each lo_transactions In From t As ITransaction In io_pendingTransactions Order By t.ID
             li_counter = li_counter + 1
-            lo_transactions.CommitTransaction()
+            If lo_transactions.CommitTransaction() < 0 Then li_result = -1
             RaiseEvent TransactionsCommiting(li_counter * ldec_stepSize)
             ' Lets the form repaint between database calls.
             Application.DoEvents()
@@ -90,7 +91,7 @@ Public Class TransactionStore
         ' Reached only if no commit throws, so an exception leaves the whole queue pending.
         ClearPending()
 
-        Return 1
+        Return li_result
     End Function
     ReadOnly Property TotalPendingTransactionCount As Integer
         Get

@@ -433,7 +433,9 @@ Public Class frmCategoriesManager
             Me.pbUpdating.Show()
 
             Try
-                io_transactionStore.CommitTransactions()
+                If io_transactionStore.CommitTransactions() < 0 Then
+                    MessageBox.Show("Some of the changes could not be saved.", My.Application.Info.Title, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                End If
             Finally
                 Me.pbUpdating.Hide()
 

@@ -156,4 +156,14 @@ Public Class CategoriesTests
         Assert.Equal({50D, 100D, 0D, 50D, 100D, 0D}, lo_progress)
     End Sub
 
+    <Fact>
+    Public Sub CommittingReportsATransactionThatFailed()
+        TestApp.Create()
+        Dim lo_store As New TransactionStore()
+        ' A reorder among the roots of a category that is not there (another user deleted it) saves nothing.
+        Dim lo_gone As New Category("Gone", Nothing, 10)
+        lo_store.AddChangeSequenceTransaction(0, lo_gone.ID, lo_gone.ID + 1, True)
+        Assert.Equal(-1, lo_store.CommitTransactions())
+    End Sub
+
 End Class
