@@ -63,5 +63,17 @@ namespace Telerik.WinControls.RichTextEditor.Tests
             editor.Undo();
             Assert.DoesNotContain(editor.Document.EnumerateChildrenOfType<Paragraph>(), p => p.IsInList);
         }
+
+        [Fact]
+        public void IndentingASecondListItemLowersItOneLevelAndLeavesTheList()
+        {
+            Paragraph[] items;
+            RadDocumentEditor editor = CreateEditor("<ol><li>a</li><li>b</li></ol>", out items);
+            double indent = editor.Document.ListManager.GetDocumentListById(items[0].ListId).ActualStyle.Levels[0].Indent;
+            editor.Document.CaretPosition.MoveToStartOfDocumentElement(items[1]);
+            editor.IncreaseLeftIndent();
+            Assert.Equal(new[] { 0, 1 }, items.Select(p => p.ListLevel).ToArray());
+            Assert.Equal(indent, editor.Document.ListManager.GetDocumentListById(items[0].ListId).ActualStyle.Levels[0].Indent);
+        }
     }
 }

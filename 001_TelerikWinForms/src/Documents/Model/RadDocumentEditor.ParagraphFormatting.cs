@@ -300,14 +300,13 @@ namespace Telerik.WinForms.Documents.Model
 				IEnumerable<Paragraph> paragraphsForIndent = paragraphs.Where(p => p.ListId < 0);
 				this.ExecuteChangeParagraphsLeftIndent(paragraphsForIndent, value);
 
-				IEnumerable<Paragraph> paragraphsForListIndent = paragraphs.Where(p => p.ListId >= 0);
-				// Paragraphs in a list move the whole list's indent instead of their own; the
-				// returned lists record which lists were shifted this way.
+				IEnumerable<Paragraph> paragraphsForListIndent = paragraphs.Where(p => p.ListId >= 0 && p == this.Document.ListManager.GetDocumentListById(p.ListId).FirstParagraph);
+				// The first paragraph of a list moves the whole list's indent instead of its own;
+				// the returned lists record which lists were shifted this way.
 				var alreadyIndentedLists = this.ExecuteIncreaseLeftIndentOfDocumentLists(value, paragraphsForListIndent);
 
-				// A list paragraph changes level only when its list was not shifted above. Because
-				// every list paragraph's list is added to that result, this filter comes out empty
-				// whenever the previous step ran for all of them.
+				// A list paragraph changes level only when its list was not shifted above, that is
+				// when the selection does not hold the list's first paragraph.
 				IEnumerable<Paragraph> paragraphsForIncrementListLevel = paragraphs.Where(p => p.ListId >= 0 && !alreadyIndentedLists.Contains(this.Document.ListManager.GetDocumentListById(p.ListId)));
 				// Only the sign of the indent step is used, so a step of 24 or -24 raises or
 				// lowers the list level by exactly one.
