@@ -224,6 +224,30 @@ namespace Telerik.WinControls.RichTextEditor.Tests
         }
 
         [Fact]
+        public void DocxExportNamesAnImageWithoutExtensionAfterItsSource()
+        {
+            RadDocument document = CreateDocument("x");
+            ImageInline image = new ImageInline(new MemoryStream(System.Convert.FromBase64String("iVBORw0KGgoAAAANSUhEUgAAAAEAAAABCAYAAAAfFcSJAAAADUlEQVR42mP8z8BQDwAEhQGAhKmMIQAAAABJRU5ErkJggg==")));
+            ((System.ComponentModel.ISupportInitialize)image).BeginInit();
+            image.UriSource = new System.Uri("picture.png", System.UriKind.Relative);
+            image.Extension = null;
+            document.EnumerateChildrenOfType<Paragraph>().First().Inlines.Add(image);
+
+            using (MemoryStream output = new MemoryStream())
+            {
+                new DocxFormatProvider().Export(document, output);
+                using (System.IO.Compression.ZipArchive zip = new System.IO.Compression.ZipArchive(new MemoryStream(output.ToArray())))
+                {
+                    Assert.Contains(zip.Entries, e => e.FullName.EndsWith(".png"));
+                    using (StreamReader types = new StreamReader(zip.GetEntry("[Content_Types].xml").Open()))
+                    {
+                        Assert.Contains("Extension=\"png\"", types.ReadToEnd());
+                    }
+                }
+            }
+        }
+
+        [Fact]
         public void PdfExportTakesAListLevelWithoutText()
         {
             RadDocument document = CreateDocument("first", "second");

@@ -1087,12 +1087,11 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
             }
 
             string ext = imageInline.Extension;
-            // The URI extension serves only as a test that some extension exists. The part name
-            // and registration below still use imageInline.Extension, so both checks must be kept
-            // in mind.
+            // An image without an extension takes its source address's, so that the part name,
+            // its content type and the relationship in RegisterImageRelation all carry it.
             if (string.IsNullOrEmpty(ext) && imageInline.UriSource != null)
             {
-                ext = System.IO.Path.GetExtension(imageInline.UriSource.ToString());
+                ext = System.IO.Path.GetExtension(imageInline.UriSource.ToString()).TrimStart('.');
             }
 
             if (string.IsNullOrEmpty(ext))
@@ -1100,6 +1099,7 @@ namespace Telerik.WinForms.Documents.FormatProviders.OpenXml.Docx.Export
                 return false;
             }
 
+            imageInline.Extension = ext;
             Writer.RegisterExtensionUsage(imageInline.Extension);
             byte[] bytes = imageInline.ImageBytes;
 
