@@ -220,6 +220,19 @@ Namespace DataWindow
         Private Sub ResetModifiedState(context As System.Runtime.Serialization.StreamingContext)
             ResetModifiedState() 'The tracked rows are not serialized.
         End Sub
+
+        Private Sub MoveTracking(fromRow As DataRow, toRow As DataRow)
+            ' The tracked edits and insert of a row follow it between DataTable and the filtered copy.
+            Dim state As RowState = Nothing
+            If Me.UpdatedRows.TryGetValue(fromRow, state) Then
+                Me.UpdatedRows.Remove(fromRow)
+                state.Row = toRow
+                Me.UpdatedRows.Add(toRow, state)
+            End If
+            If Me.InsertedRows.Remove(fromRow) Then
+                Me.InsertedRows.Add(toRow)
+            End If
+        End Sub
 #End Region
 
 #Region "Properties"
@@ -790,6 +803,7 @@ Namespace DataWindow
             ' The filter always starts from the full DataTable, so a new filter replaces the
             ' previous one instead of narrowing it. Select uses DataTable expression syntax.
             Me.FilteredRowsDataTable = Me.DataTable.Copy()
+            Me._filteredRowSources = New Dictionary(Of DataRow, DataRow)
             Dim filteredRows As DataRow() = Me.FilteredRowsDataTable.Select(filter)
 
             Dim rowsToRemove As New List(Of DataRow)
@@ -801,6 +815,9 @@ Namespace DataWindow
                 Dim dr As DataRow = Me.FilteredRowsDataTable.Rows(i)
                 If Not filteredRows.Contains(dr) Then
                     Me.FilteredRowsDataTable.Rows.Remove(dr)
+                Else
+                    Me._filteredRowSources.Add(dr, Me.DataTable.Rows(i))
+                    Me.MoveTracking(Me.DataTable.Rows(i), dr)
                 End If
             Next
 
@@ -810,8 +827,29 @@ Namespace DataWindow
             ResetFilteredRowsDataTable()
         End Sub
 
+        ''' <summary>The row of DataTable that each row of the filtered copy was copied from.</summary>
+        <NonSerialized()>
+        Private _filteredRowSources As Dictionary(Of DataRow, DataRow)
+
         Private Sub ResetFilteredRowsDataTable()
             If Me.FilteredRowsDataTable IsNot Nothing Then
+                ' Edits, inserts and deletes made through the filter, and their tracking, go back
+                ' to DataTable; rows inserted through the filter follow the others.
+                For Each dr As DataRow In Me.FilteredRowsDataTable.Rows
+                    Dim source As DataRow = Nothing
+                    If Me._filteredRowSources.TryGetValue(dr, source) Then
+                        For i = 0 To Me.DataTable.Columns.Count - 1
+                            If Not Object.Equals(source(i), dr(i)) Then source(i) = dr(i)
+                        Next
+                        Me._filteredRowSources.Remove(dr)
+                    Else
+                        source = Me.DataTable.Rows.Add(dr.ItemArray)
+                    End If
+                    Me.MoveTracking(dr, source)
+                Next
+                For Each source As DataRow In Me._filteredRowSources.Values
+                    Me.DataTable.Rows.Remove(source)
+                Next
                 Me.FilteredRowsDataTable.Dispose()
                 Me.FilteredRowsDataTable = Nothing
             End If

@@ -201,6 +201,26 @@ Public Class DataStoreTests
     End Sub
 
     <Fact>
+    Public Sub DataStoreLite_EditsThroughAFilter_StayOnceTheFilterIsCleared()
+        AddSystem(_prefix & "_a", "alpha")
+        AddSystem(_prefix & "_b", "beta")
+        Using lite As New DataStoreLite(_app)
+            lite.Initialise("systems", SystemsLiteDefinition, _app)
+            lite.Retrieve(_prefix & "%")
+            lite.SetFilter("description = 'beta'")
+            lite.SetItem(1, "description", "beta, edited")
+            Dim row As Integer = lite.InsertRow()
+            lite.SetItem(row, "systemcode", _prefix & "_c")
+            lite.ClearFilter()
+            Assert.Equal(3, lite.RowCount())
+            Assert.Equal(_prefix & "_b", lite.GetItem(lite.FindRow("description = 'beta, edited'", 1, 3), "systemcode"))
+            lite.Save()
+        End Using
+        Assert.Equal("beta, edited", _manager.ExecuteScalar("select description from dba.system_dbsystem where systemcode = ?", _prefix & "_b"))
+        Assert.Equal(1, CInt(_manager.ExecuteScalar("select count(*) from dba.system_dbsystem where systemcode = ?", _prefix & "_c")))
+    End Sub
+
+    <Fact>
     Public Sub RetrieveDropDown_FillsTheChildFromItsDefinitionInReportDefs()
         Using ds = NewSystemsStore()
             ' A drop-down on the code column whose DataWindow (d_system_performislivequery) only the database holds.
