@@ -823,10 +823,10 @@ Partial Public Class ConnectionManager
                 If TypeOf command Is OdbcCommand Then
                     ' ODBC and OLE DB bind parameters by position to "?" markers, not by name, so
                     ' args must be in the same order as the "?" placeholders in sql. The "@argN"
-                    ' names only label them.
-                    DirectCast(command, OdbcCommand).Parameters.AddWithValue("@arg" & i, args(i))
+                    ' names only label them. Nothing is sent as DBNull.Value.
+                    DirectCast(command, OdbcCommand).Parameters.AddWithValue("@arg" & i, If(args(i) Is Nothing, DBNull.Value, args(i)))
                 ElseIf TypeOf command Is OleDbCommand Then
-                    DirectCast(command, OleDbCommand).Parameters.AddWithValue("@arg" & i, args(i))
+                    DirectCast(command, OleDbCommand).Parameters.AddWithValue("@arg" & i, If(args(i) Is Nothing, DBNull.Value, args(i)))
                 Else
                     Throw New InvalidOperationException("Unsupported connection type. Only ODBC and OLEDB are currently supported.")
                 End If
@@ -849,8 +849,7 @@ Partial Public Class ConnectionManager
         If args IsNot Nothing Then
             For i = 0 To UBound(args)
                 If TypeOf command Is OdbcCommand Then
-                    ' Nothing is sent as DBNull.Value here; the pooled-connection overload passes
-                    ' args unchanged.
+                    ' Nothing is sent as DBNull.Value, as in the pooled-connection overload.
                     DirectCast(command, OdbcCommand).Parameters.AddWithValue("@arg" & i, If(args(i) Is Nothing, DBNull.Value, args(i)))
                 ElseIf TypeOf command Is OleDbCommand Then
                     DirectCast(command, OleDbCommand).Parameters.AddWithValue("@arg" & i, If(args(i) Is Nothing, DBNull.Value, args(i)))
