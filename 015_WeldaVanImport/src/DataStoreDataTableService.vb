@@ -66,7 +66,7 @@ Public Class DataStoreDataTableService
         Dim ls_convertedSql As String
         Dim lo_sort As List(Of Database.SortSetting) = ao_sort
 
-        ' With an empty sort list the result is the DataStore's own select, not as_sql.
+        ' With an empty sort list the result is as_sql unchanged.
         If lo_sort.Count > 0 Then
             For Each lo_sortitem As Database.SortSetting In lo_sort
                 Try
@@ -109,7 +109,7 @@ Public Class DataStoreDataTableService
 
             Return ls_convertedSql
         Else
-            Return Me._dataStore.GetSqlSelect
+            Return as_sql
         End If
     End Function
 

@@ -66,4 +66,12 @@ Public Class ProductImportTests
         End Using
         Assert.Equal({"T15-S2 | Gadget | T15CAT | S2", "T15WIDGET | Widget | SYSTEM | S1"}, products)
     End Sub
+
+    <Fact>
+    Public Sub BlockRetrieval_WithNoSortColumns_KeepsTheConvertedSql()
+        Using factory As New DataWindow.DataStoreFactory(_app), report = factory.GenerateDataStoreBySql("select prodref as proditem_prodref from dba.proditem"),
+              service As New DataStoreDataTableService(report)
+            Assert.Equal("select 'T15' as proditem_prodref", service.GetSqlWithDataWindowSortMergedIntoSql("select 'T15' as proditem_prodref", New List(Of SortSetting)))
+        End Using
+    End Sub
 End Class
