@@ -283,4 +283,17 @@ Public Class DetailTests
             _manager.ExecuteNonQuery("delete from dba.system_usertabs where windowname = 'proditem_forquote_xtra' and tabname = 'UI019 lines'")
         End Try
     End Sub
+
+    <Fact>
+    Public Sub SpecialPricingTab_OnceDisposed_GetsNoMoreQuantityChanges()
+        Dim heard As New List(Of Decimal)
+        Dim closed As New ProductsSpecialPricingTabItem()
+        AddHandler closed.QuantityChanged, Sub(s, e) heard.Add(e.Quantity)
+        closed.Dispose()
+        Using open As New ProductsSpecialPricingTabItem()
+            AddHandler open.QuantityChanged, Sub(s, e) heard.Add(e.Quantity)
+            open.OnMloeQuantityChanged(Me, New ProductSpecialPricingQuantityChangedEventArgs(1, "U", "T19", 3D))
+        End Using
+        Assert.Equal({3D}, heard)
+    End Sub
 End Class

@@ -17,8 +17,8 @@ Public Class ProductsSpecialPricingTabItem
     Inherits ReportDetailTabItem
 
     ''' <summary>
-    ''' Shared event: one call to OnMloeQuantityChanged reaches every live instance. Each instance
-    ''' re-raises it as its own QuantityChanged.
+    ''' Shared event: one call to OnMloeQuantityChanged reaches every instance not yet disposed. Each
+    ''' instance re-raises it as its own QuantityChanged.
     ''' </summary>
     Public Shared Event MloeQuantityChanged As EventHandler(Of ProductSpecialPricingQuantityChangedEventArgs)
     Public Event QuantityChanged As EventHandler(Of ProductSpecialPricingQuantityChangedEventArgs)
@@ -37,10 +37,14 @@ Public Class ProductsSpecialPricingTabItem
     End Sub
     ''' <summary>
     ''' Handles Me on a shared event subscribes each instance. That is how a single shared raise
-    ''' fans out to every instance's QuantityChanged.
+    ''' fans out to every instance's QuantityChanged. Dispose drops the subscription.
     ''' </summary>
     Private Sub ProductsSpecialPricingTabItem_MloeQuantityChanged(ByVal sender As Object, ByVal e As ProductSpecialPricingQuantityChangedEventArgs) Handles Me.MloeQuantityChanged
         OnQuantityChanged(sender, e)
+    End Sub
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        MyBase.Dispose(disposing)
+        RemoveHandler MloeQuantityChanged, AddressOf ProductsSpecialPricingTabItem_MloeQuantityChanged
     End Sub
 End Class
 End Namespace

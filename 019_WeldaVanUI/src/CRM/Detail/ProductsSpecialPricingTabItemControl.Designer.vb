@@ -11,6 +11,7 @@ Partial Class ProductsSpecialPricingTabItemControl
                 components.Dispose()
             End If
             If disposing Then
+                _spDetail = Nothing
                 If _quotelne IsNot Nothing Then
                     _quotelne.Dispose()
                     _quotelne = Nothing
