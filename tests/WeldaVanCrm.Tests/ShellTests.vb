@@ -281,19 +281,21 @@ Public Class ShellTests
         End Try
     End Sub
 
-    <Fact>
-    Public Sub Backstage_ExportsTheListAsCsv_ThroughTheSaveDialog()
+    <Theory>
+    <InlineData("CSV with headers")>
+    <InlineData("Other...")>
+    Public Sub Backstage_ExportsTheList_ThroughTheSaveDialog(format As String)
         Assert.True(ClickRibbonButton("CONTACTS"))
         Settle()
         Dim file = Path.Combine(Path.GetTempPath(), "weldavancrm-export-" & Guid.NewGuid().ToString("N") & ".csv")
         Try
-            ' The ribbon's application button opens the backstage menu; the user picks "CSV with headers" and exports.
+            ' The ribbon's application button opens the backstage menu; the user picks the format and exports.
             Ui(Sub() _host.Ribbon.RibbonBarElement.ApplicationButtonElement.PerformClick())
             Dim backstage = Ui(Function() FindControls(Of UserControl)(_host).Single(Function(c) c.GetType().Name = "BackstageViewMenu"))
             Assert.True(Ui(Function() backstage.Visible))
             Ui(Sub()
                    Dim formats = CType(backstage.Controls.Find("lstSaveAs", True).Single(), ListBox)
-                   formats.SelectedItem = formats.Items.Cast(Of WeldaVan.UI.CustomListBox.ListItem)().Single(Function(i) i.Text = "CSV with headers")
+                   formats.SelectedItem = formats.Items.Cast(Of WeldaVan.UI.CustomListBox.ListItem)().Single(Function(i) i.Text = format)
                End Sub)
             Dim export = Ui(Function() CType(backstage.Controls.Find("btnExport", True).Single(), System.Windows.Forms.Button))
             ' The backstage's Export page (the button is on it).
@@ -316,7 +318,7 @@ Public Class ShellTests
             Assert.True(click.Wait(TimeSpan.FromSeconds(30)), "the export did not end")
             Assert.False(Ui(Function() backstage.Visible))
             Dim lines = IO.File.ReadAllLines(file)
-            Assert.Contains("surname", lines(0))
+            If format = "CSV with headers" Then Assert.Contains("surname", lines(0))
             Assert.Contains(lines, Function(l) l.Contains("Shelltest"))
         Finally
             If IO.File.Exists(file) Then IO.File.Delete(file)

@@ -323,7 +323,8 @@ Friend Class BackstageViewMenu
         Me.lstSaveAs.AddItem("PDF", "17", icons_general_export_32_export_pdf_xps_png)
         Me.lstSaveAs.AddItem("Text", "1", icons_general_export_32_export_text_png)
         Me.lstSaveAs.AddItem("XML", "15", icons_general_export_32_export_xml_png)
-        Me.lstSaveAs.AddItem("Other...", "", icons_general_export_32_export_png)
+        ' Other... saves as Excel (0), a type no entry above names, through the export's save dialog.
+        Me.lstSaveAs.AddItem("Other...", "0", icons_general_export_32_export_png)
     End Sub
 
     Private Sub PopulateSendTo()
